@@ -1,0 +1,73 @@
+using System;
+using System.Web;
+using System.Web.Security;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+using System.Web.UI.WebControls.WebParts;
+using System.Web.UI.HtmlControls;
+
+using Belneren.Web;
+using Belneren.Web.Utility;
+using Belneren.Web.Business;
+using Belneren.Web.UI.WebControls;
+using Belneren.Web.UI.HtmlControls;
+
+namespace ACT
+{
+    public partial class ACT010308 : System.Web.UI.Page
+    {
+
+        protected void Page_Load(object sender, EventArgs e)
+        {
+            iReport1.LinkToolBar = btn;
+           
+            if (!Page.IsPostBack)
+            {
+                btn.DataSchema = "ACT010308";
+                //设置权限
+                AccessRight.SetUserRight(btn);
+                iReport1.DataContainer = "InputTable";
+                iReport1.QueryCondition = "compid,deptid,yymm,endyymm,";
+                compid.iValue = Business.Compid;
+                this.deptid.DataSchema = "ACT010308";
+                this.deptid.FieldID = "deptid";
+                this.deptid.Parameters = "&apfieldtablename=apfieldquery";
+                yymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.Beijing);
+                endyymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.Beijing);
+
+            }    
+            
+        }
+        protected void btn_ToolBarClick(object sender, System.EventArgs e)
+        {
+            
+            switch (btn.ButtonID)
+            {
+                case iButtonID.Query:
+                    iReport1.QueryAction();
+                    break;
+                
+                case iButtonID.Export:
+                    iReport1.ExportAction();
+                    break;
+                case iButtonID.First_Page:
+                    iReport1.toFirstPage();
+                    break;
+                case iButtonID.Previous_Page:
+                    iReport1.toPreviousPage();
+                    break;
+                case iButtonID.Next_Page:
+                    iReport1.toNextPage();
+                    break;
+                case iButtonID.Last_Page:
+                    iReport1.toLastPage();
+                    break;
+                case iButtonID.GotoPage:
+                    iReport1.toGotoPage(btn.PageIndex);
+                    break;
+           
+            }
+        }
+
+    }
+}

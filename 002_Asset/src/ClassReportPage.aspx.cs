@@ -1,0 +1,64 @@
+using System;
+
+using Belneren.Web;
+using Belneren.Web.UI.WebControls;
+using Belneren.Web.UI.HtmlControls;
+using Belneren.Web.Business;
+
+namespace Asset
+{
+    public partial class ClassReportPage : System.Web.UI.Page 
+    {
+        protected void Page_Load(object sender, System.EventArgs e)
+        {
+            // 在这里放置用户代码以初始化页面
+            this.iReport1.LinkToolBar = this.btn;
+
+            // Schema, user rights, query fields and the class list are set on the first request
+            // only; the toolbar link above is made on every request, postbacks included.
+            if (!Page.IsPostBack)
+            {
+                this.btn.DataSchema = "ass0307";
+                AccessRight.SetUserRight(this.btn);
+
+                this.iReport1.DataContainer = "InputTable";
+                // Comma-separated IDs of the filter controls, trailing comma included; keep this
+                // list in step with the controls when one is renamed.
+                this.iReport1.QueryCondition = "compid,inclasshid,begmeansid,endmeansid,inmeansname,";
+
+                string otherSql = "select classhname,classhid from assclassh";
+
+                this.inclasshid.DataBind(otherSql, true, iItemType.ItemType_首项空, "0");
+            }
+        }
+
+        protected void btn_ToolBarClick(object sender, System.EventArgs e)
+        {
+            // Button IDs not listed here do nothing.
+            switch (this.btn.ButtonID)
+            {
+                case iButtonID.iButtonID_查询:
+                    this.iReport1.QueryAction();
+                    break;
+                case iButtonID.iButtonID_报表导出:
+                    this.iReport1.ExportAction();
+                    break;
+                case iButtonID.iButtonID_首页:
+                    this.iReport1.toFirstPage();
+                    break;
+                case iButtonID.iButtonID_上一页:
+                    this.iReport1.toPreviousPage();
+                    break;
+                case iButtonID.iButtonID_下一页:
+                    this.iReport1.toNextPage();
+                    break;
+                case iButtonID.iButtonID_末页:
+                    this.iReport1.toLastPage();
+                    break;
+                case iButtonID.iButtonID_转页:
+                    this.iReport1.toGotoPage(this.btn.PageIndex);
+                    break;
+            }
+        }
+    }
+}

@@ -1,0 +1,7 @@
+namespace Asset
+{
+    public partial class _Default
+    {
+        protected System.Web.UI.HtmlControls.HtmlForm form1;
+    }
+}

@@ -1,0 +1,7 @@
+namespace EIS
+{
+    public partial class About
+    {
+        protected global::System.Web.UI.HtmlControls.HtmlForm form1;
+    }
+}

@@ -1,0 +1,90 @@
+Imports System.Configuration
+Imports Belneren.Web.Access
+Imports Belneren.Web.DataAccess
+Imports Belneren.Web.Utility
+Imports System.Data
+
+''' <summary>
+''' Picks the data access class for the configured database type and adds the per-application filter
+''' to SQL text.
+''' </summary>
+Public Class AccessDbSelector
+    ''' <summary>
+    ''' Doubles single quotes so the value fits inside a quoted SQL literal. Nothing becomes an
+    ''' empty string.
+    ''' </summary>
+    Private Shared Function SqlValue(ByVal value As Object) As String
+        Return String.Format("{0}", value).Replace("'", "''")
+    End Function
+
+    Public Shared Function FormatSql(ByVal sqlstr As String) As String
+        Dim CodeStr As String
+        ' With no UserCompField setting, the SQL is returned unchanged.
+        If String.IsNullOrEmpty(ConfigurationManager.AppSettings("UserCompField")) Then
+            Return sqlstr
+        End If
+        CodeStr = String.Format("where {0} = '{1}' and ", ConfigurationManager.AppSettings("UserCompField").Trim, SqlValue(LoginUser.ApplicationId))
+        ' Replace is case-sensitive and hits every lowercase "where", so subqueries get the filter
+        ' too. "WHERE" in capitals gets no filter.
+        Return sqlstr.Replace("where", CodeStr)
+    End Function
+    Public Shared Function FormatInsertSql(ByVal sqlstr As String) As String
+        Dim UserCompField As String
+        If String.IsNullOrEmpty(ConfigurationManager.AppSettings("UserCompField")) Then
+            Return sqlstr
+        End If
+        UserCompField = ConfigurationManager.AppSettings("UserCompField").Trim
+        Dim array() As String = sqlstr.Split("("c)
+        ' Example: "insert into t (a) values ('x')" with field comp and id 7 gives "insert into t
+        ' (comp,a) values ('7','x')". With fewer than two "(", array(2) throws
+        ' IndexOutOfRangeException.
+        sqlstr = array(0) + "({0}," + array(1) + "('{1}'," + array(2)
+        Return String.Format(sqlstr, UserCompField, SqlValue(LoginUser.ApplicationId))
+    End Function
+
+    ''' <summary>
+    ''' Returns Nothing for iOleDb, iHive, iMongoDB and any unlisted type.
+    ''' </summary>
+    Public Shared Function GetAccessDB() As iAccess
+        Dim cur As iAccess = Nothing
+        Select Case DbSelector.DataBaseType
+            Case DbSelector.DBType.iSQLDB
+                cur = New iSqlAccess
+            Case DbSelector.DBType.iOracle
+                cur = New iOracleAccess
+            Case DbSelector.DBType.iMySql
+                cur = New iMySqlAccess
+            Case DbSelector.DBType.iDb2
+                cur = New iDb2Access
+            Case DbSelector.DBType.iOleDb
+            Case DbSelector.DBType.iPgSQL
+                cur = New iPgSqlAccess
+            Case DbSelector.DBType.iHive
+            Case DbSelector.DBType.iMongoDB
+        End Select
+        Return cur
+    End Function
+
+    ''' <summary>
+    ''' Same mapping for a passed-in type. Unlisted types return Nothing.
+    ''' </summary>
+    Public Shared Function GetAccessDB(ByVal iDataBaseType As DbType) As iAccess
+        Dim cur As iAccess = Nothing
+        Select Case iDataBaseType
+            Case DbSelector.DBType.iSQLDB
+                cur = New iSqlAccess
+            Case DbSelector.DBType.iOracle
+                cur = New iOracleAccess
+            Case DbSelector.DBType.iMySql
+                cur = New iMySqlAccess
+            Case DbSelector.DBType.iDb2
+                cur = New iDb2Access
+            Case DbSelector.DBType.iOleDb
+            Case DbSelector.DBType.iPgSQL
+                cur = New iPgSqlAccess
+            Case DbSelector.DBType.iHive
+        End Select
+        Return cur
+    End Function
+
+End Class

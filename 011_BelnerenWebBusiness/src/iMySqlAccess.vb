@@ -1,0 +1,157 @@
+Imports Belneren.Web.Access
+Imports Belneren.Web.Utility
+Imports Belneren.Web.DataAccess
+
+''' <summary>
+''' Builds a program's permission strings from the MySQL permission tables, one character per
+''' permission. The user's own row and every row from the user's roles are merged.
+''' </summary>
+Public Class iMySqlAccess
+    Inherits iAccess
+
+    ''' <summary>
+    ''' MySQL treats a backslash inside a quoted literal as an escape, so backslashes are doubled as
+    ''' well as single quotes. Otherwise a value ending in a backslash would swallow the closing
+    ''' quote.
+    ''' </summary>
+    Private Shared Function SqlValue(ByVal value As String) As String
+        Return Replace(Replace(value, "\", "\\"), "'", "''")
+    End Function
+
+    ''' <summary>
+    ''' Positions are updcheck, qrycheck, checking. With no matching rows the result stays "000".
+    ''' </summary>
+    Public Overrides Function GetRightBatch(ByVal ProgramID As String, ByVal Userid As String, Optional ByVal OnlyInRole As Boolean = False) As AccessBatch
+        Dim RightStr As String = "000"
+        Dim strCmd As String
+        ' The manager ID is matched case-sensitively and the superuser ID ignoring case. Both get
+        ' every flag without a database call.
+        If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
+            RightStr = "111"
+        Else
+            strCmd = ""
+            ' Any exception is swallowed, so the caller gets the defaults, or whatever rows were
+            ' merged before the failure.
+            Try
+                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                Dim rtab As DataTable
+                Dim Rights As String = ""
+                '個別使用者有作用權限
+                If Not OnlyInRole Then
+                    ' ifnull turns a null column into '0', so each column adds exactly one
+                    ' character and later positions do not shift.
+                    strCmd = "select ifnull(updcheck,'0'),ifnull(qrycheck,'0'),ifnull(checking,'0')"
+                    strCmd = strCmd & " from apuserright where userid = '" & SqlValue(Userid) & "' and pgid = '" & SqlValue(ProgramID) & "'"
+                    ' union all keeps duplicate rows, which change nothing once rows are merged.
+                    ' With OnlyInRole set, strCmd stays empty and only the role query runs.
+                    strCmd = strCmd & " union all "
+                End If
+                '由角色帶來的作用權限
+                strCmd = strCmd & "select ifnull(updcheck,'0'),ifnull(qrycheck,'0'),ifnull(checking,'0')"
+                strCmd = strCmd & " from aproleright "
+                strCmd = strCmd & " where  roleid in(select roleid from apuserrole where userid = '" & SqlValue(Userid) & "') and pgid = '" & SqlValue(ProgramID) & "'"
+                strCmd = AccessDbSelector.FormatSql(strCmd)
+                rtab = dbProvider.GetDataTable(strCmd)
+                Dim onerow As String = ""
+                For Each r As DataRow In rtab.Rows
+                    onerow = r(0) + r(1) + r(2)
+                    ' Each row is merged into the running string, so a flag granted by the user's
+                    ' row or by any role row is kept.
+                    RightStr = iStringFunctions.do_Or(RightStr, onerow)
+                Next
+                dbProvider.Dispose()
+            Catch ex As Exception
+            End Try
+
+        End If
+        Return New AccessBatch(RightStr)
+
+    End Function
+
+    Public Overrides Function GetRightReport(ByVal ProgramID As String, ByVal Userid As String, Optional ByVal OnlyInRole As Boolean = False) As AccessReport
+        ' Positions are qrycheck, rptcheck, updcheck, a fixed 1, checking. The default "00010"
+        ' already carries that fixed 1.
+        Dim RightStr As String = "00010"
+        Dim strCmd As String
+        If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
+            RightStr = "11111"
+        Else
+            strCmd = ""
+            Try
+                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                Dim rtab As DataTable
+                '個別使用者有作用權限
+                If Not OnlyInRole Then
+                    strCmd = "select ifnull(qrycheck,'0'),ifnull(rptcheck,'0'),ifnull(updcheck,'0'),ifnull(checking,'0')"
+                    strCmd = strCmd & " from apuserright where userid = '" & SqlValue(Userid) & "' and pgid = '" & SqlValue(ProgramID) & "'"
+                    strCmd = strCmd & " union all "
+                End If
+                '由角色帶來的作用權限
+                strCmd = strCmd & "select ifnull(qrycheck,'0'),ifnull(rptcheck,'0'),ifnull(updcheck,'0'),ifnull(checking,'0')"
+                strCmd = strCmd & " from aproleright "
+                strCmd = strCmd & " where  roleid in(select roleid from apuserrole where userid = '" & SqlValue(Userid) & "') and pgid = '" & SqlValue(ProgramID) & "'"
+                strCmd = AccessDbSelector.FormatSql(strCmd)
+                rtab = dbProvider.GetDataTable(strCmd)
+                Dim onerow As String = ""
+                For Each r As DataRow In rtab.Rows
+                    ' The literal "1" fills position four so checking lands in position five,
+                    ' matching the default string.
+                    onerow = r(0) + r(1) + r(2) + "1" + r(3)
+                    RightStr = iStringFunctions.do_Or(RightStr, onerow)
+                Next
+                rtab.Dispose()
+                dbProvider.Dispose()
+            Catch ex As Exception
+            End Try
+
+        End If
+        Return New AccessReport(RightStr)
+    End Function
+
+    Public Overrides Function GetRightWork(ByVal ProgramID As String, ByVal Userid As String, Optional ByVal OnlyInRole As Boolean = False) As AccessWork
+        ' Positions are qrycheck, inscheck, updcheck, delcheck, a fixed 1, rptcheck, dinscheck,
+        ' dupdcheck, ddelcheck, checking.
+        Dim RightStr As String = "0000100000"
+        Dim strCmd As String
+        '系統經理及超級使用者有所有權限
+        If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
+            RightStr = "1111111111"
+        Else
+            strCmd = ""
+            Try
+                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                Dim rtab As DataTable
+                '個別使用者有作用權限
+                If Not OnlyInRole Then
+                    strCmd = "Select ifnull(qrycheck,'0'),ifnull(inscheck,'0'),"
+                    strCmd = strCmd & "ifnull(updcheck,'0'),ifnull(delcheck,'0'),ifnull(rptcheck,'0'),"
+                    strCmd = strCmd & "ifnull(dinscheck,'0'),ifnull(dupdcheck,'0'),ifnull(ddelcheck,'0'),ifnull(checking,'0')"
+                    strCmd = strCmd & " from apuserright"
+                    strCmd = strCmd & " where userid = '" & SqlValue(Userid) & "' and pgid = '" & SqlValue(ProgramID) & "'"
+                    strCmd = strCmd & " union all "
+                End If
+                '由角色帶來的作用權限
+                strCmd = strCmd & "Select ifnull(qrycheck,'0'),ifnull(inscheck,'0'),"
+                strCmd = strCmd & "ifnull(updcheck,'0'),ifnull(delcheck,'0'),ifnull(rptcheck,'0'),"
+                strCmd = strCmd & "ifnull(dinscheck,'0'),ifnull(dupdcheck,'0'),ifnull(ddelcheck,'0'),ifnull(checking,'0')"
+                strCmd = strCmd & " from aproleright"
+                strCmd = strCmd & " where roleid in(select roleid from apuserrole where userid = '" & SqlValue(Userid) & "') and pgid = '" & SqlValue(ProgramID) & "'"
+                strCmd = AccessDbSelector.FormatSql(strCmd)
+                rtab = dbProvider.GetDataTable(strCmd)
+                Dim onerow As String = ""
+                For Each r As DataRow In rtab.Rows
+                    ' The literal "1" sits at position five, between delcheck and rptcheck, the
+                    ' same place as in the default "0000100000".
+                    onerow = r(0) + r(1) + r(2) + r(3) + "1" + r(4) + r(5) + r(6) + r(7) + r(8)
+                    RightStr = iStringFunctions.do_Or(RightStr, onerow)
+                Next
+                rtab.Dispose()
+                dbProvider.Dispose()
+            Catch ex As Exception
+            End Try
+
+        End If
+        Return New AccessWork(RightStr)
+    End Function
+
+End Class

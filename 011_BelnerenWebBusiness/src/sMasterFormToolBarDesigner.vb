@@ -1,0 +1,25 @@
+Imports System.ComponentModel
+Imports System.ComponentModel.Design
+Imports Belneren.Web.UI.WebControls
+Imports Belneren.Web.UI.Design.WebControls
+
+
+Public Class sMasterFormToolBarDesigner
+	Inherits iToolBarDesigner
+
+	Dim xToolBar As sMasterFormToolBar
+
+	Private Sub GeneratedCodeBegin()
+	End Sub
+	''' <summary>
+	''' DirectCast throws if the component is not an sMasterFormToolBar, before the base
+	''' designer is initialized.
+	''' </summary>
+	Public Overrides Sub Initialize(ByVal component As IComponent)
+		Me.xToolBar = DirectCast(component, sMasterFormToolBar)
+		MyBase.Initialize(component)
+
+	End Sub
+
+
+End Class

@@ -1,0 +1,106 @@
+Imports Belneren.Web.DataAccess
+Imports Belneren.Web.Business
+Imports Belneren.Web.BusinessEntities
+
+Imports Belneren.Web.UI
+Imports Belneren.Web.UI.WebControls
+
+Partial Class SpecTablef
+  Inherits System.Web.UI.Page
+
+  Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+
+
+    ' These are set on every request, postbacks included.
+    btn.DataContainer = Panel1
+    btn.IsDisplay = False
+    If Not Page.IsPostBack Then
+      btn.DataSchema = "SpecTablef"
+      AccessRight.SetUserRight(btn)
+
+      GridView1.Attributes("bordercolor") = "#666666"
+      GridView1.ButtonItemLayOut.AllowAddNew = False
+      GridView1.ButtonItemLayOut.AllowDelete = False
+      ReturnFtype()
+      pid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True, iItemType.Text)
+
+      ' With npg=newload no record is loaded. Otherwise, if the query fails, the page switches to
+      ' add mode with an editable tbid taken from the query string.
+      If Not Request.QueryString("npg") = "newload" Then
+        Try
+          Dim dr As DataRow = iXmlProcess.db_Query(Panel1, btn.DataSchema, Request.QueryString)
+          btn.PgMode = PageMode.QueryMode
+        Catch ex As Exception
+          tbid.iValue = Request.QueryString("tbid")
+          tbid.ReadOnly = False
+          btn.PgMode = PageMode.AddMode
+        End Try
+      End If
+      BindGrid()
+    End If
+  End Sub
+
+  '给GridView赋值
+  Private Sub BindGrid()
+    Dim TableData As DataView
+
+    TableData = iXmlProvider.GetDataView("aptablefields", "tbid='" & Replace(tbid.iValue, "'", "''") & "'")
+    ' A table with no columns still gets one blank row, marked as added, so the grid shows an
+    ' input row. Clone copies only the schema.
+    If TableData.Count = 0 Then
+      Dim tableData2 As New DataTable("bb")
+      Dim newRow As DataRow
+      tableData2 = iXmlProvider.GetDataTable("aptablefields").Clone
+      newRow = tableData2.NewRow
+      newRow("tbid") = ""
+      newRow("fid") = ""
+      tableData2.Rows.Add(newRow)
+      GridView1.DataSource = tableData2
+      GridView1.DataBind()
+      GridView1.Rows.Item(0).Attributes("RowState") = "RowState.Add"
+      GridView1.iUpdatePanel = UpdatePanel1
+      GridView1.RegisterScript()
+      tableData2.Dispose()
+    Else
+      GridView1.DataSource = TableData
+      GridView1.DataBind()
+      GridView1.iUpdatePanel = UpdatePanel1
+      GridView1.RegisterScript()
+    End If
+    TableData.Dispose()
+  End Sub
+
+  ''' <summary>
+  ''' The type list depends on DataBaseType. Types 1 and 2 share one list, and any other value
+  ''' yields a single empty item. The trailing comma for type 0 adds an empty item at the end.
+  ''' </summary>
+  Private Sub ReturnFtype()
+    Dim tmpstr As String
+    Dim TmpFtype As String
+    TmpFtype = ""
+    Select Case DbSelector.DataBaseType
+      Case 2
+        TmpFtype = "CHAR,VARCHAR,NCHAR,NVARCHAR2,NUMBER,DATE,LONG,RAW,FLOAT"
+      Case 1
+        TmpFtype = "CHAR,VARCHAR,NCHAR,NVARCHAR2,NUMBER,DATE,LONG,RAW,FLOAT"
+      Case 0
+      TmpFtype = "nvarchar,char,nchar,varchar,int,decimal,ntext,float,datetime,image,money,numeric,real,smalldatetime,smallint,smallmoney,text,tinyint,bigint,binary,bit,"
+    End Select
+    Dim objItem As System.Web.UI.WebControls.ListItem
+    objItem = Nothing
+    For Each tmpstr In Split(TmpFtype, ",")
+      objItem = New System.Web.UI.WebControls.ListItem
+      objItem.Text = tmpstr
+      objItem.Value = tmpstr
+      ftype.Items.Add(objItem)
+    Next tmpstr
+  End Sub
+
+  ''' <summary>
+  ''' The grid is rebound from the current tbid text.
+  ''' </summary>
+  Protected Sub QueryBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles QueryBtn.Click
+    BindGrid()
+  End Sub
+
+End Class

@@ -1,0 +1,2 @@
+Partial Public Class genw_modelg1
+End Class

@@ -1,0 +1,6 @@
+namespace BelnerenWebBusiness
+{
+    public class SendMail
+    {
+    }
+}

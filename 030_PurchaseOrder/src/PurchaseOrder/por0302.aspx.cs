@@ -1,0 +1,69 @@
+using System;
+using System.Web;
+using System.Web.Security;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+using System.Web.UI.WebControls.WebParts;
+using System.Web.UI.HtmlControls;
+using Belneren.Web;
+using Belneren.Web.UI.WebControls;
+using Belneren.Web.UI.HtmlControls;
+using Belneren.Web.DataAccess;
+using Belneren.Web.Business;
+
+namespace PurchaseOrder
+{
+    public class por0302 : System.Web.UI.Page
+    {
+        protected HtmlForm form1;
+        protected iReportToolBar btn;
+        protected iSelectDate ddate;
+        protected iSelectDate endddate;
+        protected iTextBox custid;
+        protected iTextBox endcustid;
+        protected iTextBox productid;
+        protected iTextBox endproductid;
+        protected iTextBox ordid;
+        protected iTextBox endordid;
+        protected iHtmlInputHidden compid;
+        protected iReport iReport1;
+
+        protected void Page_Load(object sender, EventArgs e)
+        {
+            iReport1.LinkToolBar = btn;
+
+            if (!IsPostBack)
+            {
+                btn.DataSchema = "por0302";    
+
+                AccessRight.SetUserRight(btn);
+
+                iReport1.DataContainer = "InputTable";
+                iReport1.QueryCondition = "ddate,endddate,custid,endcustid,productid,endproductid,ordid,endordid,compid,";
+            }
+        }
+
+        protected void btn_ToolBarClick(object sender, EventArgs e)
+        {
+            switch (btn.ButtonID)
+            {
+                case iButtonID.Query:
+                    iReport1.QueryAction();                        break;
+                case iButtonID.ExportExcel:
+                    iReport1.ExportAction();                        break;
+                case iButtonID.FirstPage:
+                    iReport1.toFirstPage();                        break;
+                case iButtonID.PreviousPage:
+                    iReport1.toPreviousPage();                        break;
+                case iButtonID.NextPage:
+                    iReport1.toNextPage();                        break;
+                case iButtonID.LastPage:
+                    iReport1.toLastPage();                        break;
+                case iButtonID.GotoPage:
+                    iReport1.toGotoPage(btn.PageIndex);                        break;
+                default:
+                    break;
+            }
+        }
+}
+}
