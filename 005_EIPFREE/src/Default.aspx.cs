@@ -600,8 +600,8 @@ namespace EIPFREE
                     selectStr = "exec ap_beforepgload '" + SqlText(pgid) + "','" + Belneren.Web.Business.Business.Userid + "','" + Belneren.Web.Business.Business.Compid + "','" + Belneren.Web.Business.LoginUser.LanguageType + "'";
                     break;
 
-                case Belneren.Web.DataAccess.DbSelector.DBType.PostgreSql:
-                    selectStr = "exec ap_beforepgload('" + SqlText(pgid) + "','" + Belneren.Web.Business.Business.Userid + "','" + Belneren.Web.Business.Business.Compid + "','" + Belneren.Web.Business.LoginUser.LanguageType + "')";
+                case Belneren.Web.DataAccess.DbSelector.DBType.PgSql:
+                    selectStr = "select ap_beforepgload('" + SqlText(pgid) + "','" + Belneren.Web.Business.Business.Userid + "','" + Belneren.Web.Business.Business.Compid + "','" + Belneren.Web.Business.LoginUser.LanguageType + "')";
                     break;
             }
             string retStr = "";

@@ -139,27 +139,27 @@ Public Class AccessRight
         ' throws InvalidCastException. The first matching branch wins, and toolbars of other types
         ' are left untouched.
         If TypeOf _iToolBar Is iMasterFormToolBar Or TypeOf _iToolBar Is sMasterFormToolBar Then
-            CType(_iToolBar, iMasterFormToolBar).UserID = Userid
+            CType(_iToolBar, iMasterFormToolBar).UserID = Business.Userid
             CType(_iToolBar, iMasterFormToolBar).ButtonsRight = GetRightWork(_iToolBar.ProgramID, _iToolBar.UserID)
         ElseIf TypeOf _iToolBar Is iMasterGridToolBar Or TypeOf _iToolBar Is sMasterGridToolBar Then
-            CType(_iToolBar, iMasterGridToolBar).UserID = Userid
+            CType(_iToolBar, iMasterGridToolBar).UserID = Business.Userid
             CType(_iToolBar, iMasterGridToolBar).ButtonsRight = GetRightWork(_iToolBar.ProgramID, _iToolBar.UserID)
         ElseIf TypeOf _iToolBar Is iDetailFormToolBar Or TypeOf _iToolBar Is sDetailFormToolBar Then
-            CType(_iToolBar, iDetailFormToolBar).UserID = Userid
+            CType(_iToolBar, iDetailFormToolBar).UserID = Business.Userid
             CType(_iToolBar, iDetailFormToolBar).ButtonsRight = GetRightWork(_iToolBar.ProgramID, _iToolBar.UserID)
         ElseIf TypeOf _iToolBar Is iDetailGridToolBar Or TypeOf _iToolBar Is sDetailGridToolBar Then
-            CType(_iToolBar, iDetailGridToolBar).UserID = Userid
+            CType(_iToolBar, iDetailGridToolBar).UserID = Business.Userid
             CType(_iToolBar, iDetailGridToolBar).ButtonsRight = GetRightWork(_iToolBar.ProgramID, _iToolBar.UserID)
         ElseIf TypeOf _iToolBar Is iBatchToolBar Or TypeOf _iToolBar Is sBatchToolBar Then
-            CType(_iToolBar, iBatchToolBar).UserID = Userid
+            CType(_iToolBar, iBatchToolBar).UserID = Business.Userid
             ' Batch toolbars get batch rights, report and statistics toolbars get report rights,
             ' and all others get work rights.
             CType(_iToolBar, iBatchToolBar).ButtonsRight = GetRightBatch(_iToolBar.ProgramID, _iToolBar.UserID)
         ElseIf TypeOf _iToolBar Is iReportToolBar Or TypeOf _iToolBar Is sReportToolBar Then
-            CType(_iToolBar, iReportToolBar).UserID = Userid
+            CType(_iToolBar, iReportToolBar).UserID = Business.Userid
             CType(_iToolBar, iReportToolBar).ButtonsRight = GetRightReport(_iToolBar.ProgramID, _iToolBar.UserID)
         ElseIf TypeOf _iToolBar Is iStaToolBar Then
-            CType(_iToolBar, iStaToolBar).UserID = Userid
+            CType(_iToolBar, iStaToolBar).UserID = Business.Userid
             CType(_iToolBar, iStaToolBar).ButtonsRight = GetRightReport(_iToolBar.ProgramID, _iToolBar.UserID)
         End If
     End Sub

@@ -48,19 +48,19 @@ Public Class AccessDbSelector
     Public Shared Function GetAccessDB() As iAccess
         Dim cur As iAccess = Nothing
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.iSQLDB
+            Case DbSelector.DBType.SQLServer
                 cur = New iSqlAccess
-            Case DbSelector.DBType.iOracle
+            Case DbSelector.DBType.Oracle
                 cur = New iOracleAccess
-            Case DbSelector.DBType.iMySql
+            Case DbSelector.DBType.MySql
                 cur = New iMySqlAccess
-            Case DbSelector.DBType.iDb2
+            Case DbSelector.DBType.AS400
                 cur = New iDb2Access
-            Case DbSelector.DBType.iOleDb
-            Case DbSelector.DBType.iPgSQL
+            Case DbSelector.DBType.OleDb
+            Case DbSelector.DBType.PgSql
                 cur = New iPgSqlAccess
-            Case DbSelector.DBType.iHive
-            Case DbSelector.DBType.iMongoDB
+            Case DbSelector.DBType.Hive
+            Case DbSelector.DBType.MongoDB
         End Select
         Return cur
     End Function
@@ -71,18 +71,18 @@ Public Class AccessDbSelector
     Public Shared Function GetAccessDB(ByVal iDataBaseType As DbType) As iAccess
         Dim cur As iAccess = Nothing
         Select Case iDataBaseType
-            Case DbSelector.DBType.iSQLDB
+            Case DbSelector.DBType.SQLServer
                 cur = New iSqlAccess
-            Case DbSelector.DBType.iOracle
+            Case DbSelector.DBType.Oracle
                 cur = New iOracleAccess
-            Case DbSelector.DBType.iMySql
+            Case DbSelector.DBType.MySql
                 cur = New iMySqlAccess
-            Case DbSelector.DBType.iDb2
+            Case DbSelector.DBType.AS400
                 cur = New iDb2Access
-            Case DbSelector.DBType.iOleDb
-            Case DbSelector.DBType.iPgSQL
+            Case DbSelector.DBType.OleDb
+            Case DbSelector.DBType.PgSql
                 cur = New iPgSqlAccess
-            Case DbSelector.DBType.iHive
+            Case DbSelector.DBType.Hive
         End Select
         Return cur
     End Function

@@ -71,7 +71,7 @@ Public Class Business
             ' arguments in the same order: table, program, then name/value pairs for group,
             ' company and user. Only MsSql adds the dbo. schema prefix.
             Select Case DbSelector.DataBaseType
-                Case DbSelector.DBType.MsSql
+                Case DbSelector.DBType.SQLServer
                     sqlString = "Select dbo.getWhereString('" & SqlValue(TableName) & "','" & SqlValue(Progid) & "',"
                     sqlString = sqlString & "'" & tableGroupField & "','" & SqlValue(Groupid) & "',"
                     sqlString = sqlString & "'" & tableCompField & "','" & SqlValue(Compid) & "',"
@@ -91,7 +91,7 @@ Public Class Business
                     sqlString = sqlString & "'" & tableGroupField & "','" & SqlValue(Groupid) & "',"
                     sqlString = sqlString & "'" & tableCompField & "','" & SqlValue(Compid) & "',"
                     sqlString = sqlString & "'" & tableUserField & "','" & SqlValue(_UserID) & "')"
-                Case DbSelector.DBType.PostgreSQL
+                Case DbSelector.DBType.PgSql
                     sqlString = "Select getWhereString('" & SqlValue(TableName) & "','" & SqlValue(Progid) & "',"
                     sqlString = sqlString & "'" & tableGroupField & "','" & SqlValue(Groupid) & "',"
                     sqlString = sqlString & "'" & tableCompField & "','" & SqlValue(Compid) & "',"
@@ -188,7 +188,7 @@ Public Class Business
                 Dim UserTable As String = System.Configuration.ConfigurationManager.AppSettings("UserTable").ToLower
                 Dim UserIDColumn As String = System.Configuration.ConfigurationManager.AppSettings("UserID").ToLower
                 Select Case DbSelector.DataBaseType
-                    Case DbSelector.DBType.MsSql
+                    Case DbSelector.DBType.SQLServer
                         sql = "Select isnull(MenuStyle,'2') from " & UserTable & " where " & UserIDColumn & "='" & SqlValue(Business.Userid) & "'"
                     Case DbSelector.DBType.Oracle
                         sql = "Select NVL(MenuStyle,'2') from " & UserTable & " where " & UserIDColumn & "='" & SqlValue(Business.Userid) & "'"
@@ -196,7 +196,7 @@ Public Class Business
                         sql = "Select ifnull(MenuStyle,'2') from " & UserTable & " where " & UserIDColumn & "='" & SqlValue(Business.Userid) & "'"
                     Case DbSelector.DBType.sqlServer2008
                         sql = "Select MenuStyle from " & UserTable & " where " & UserIDColumn & "='" & SqlValue(Business.Userid) & "'"
-                    Case DbSelector.DBType.PostgreSQL
+                    Case DbSelector.DBType.PgSql
                         sql = "Select coalesce(MenuStyle,'2') from " & UserTable & " where " & UserIDColumn & "='" & SqlValue(Business.Userid) & "'"
                     Case Else
                         sql = "Select MenuStyle from " & UserTable & " where " & UserIDColumn & "='" & SqlValue(Business.Userid) & "'"
@@ -223,7 +223,7 @@ Public Class Business
         Dim sqlstring As String = ""
         ' There is no Case Else, so an unlisted dialect passes "" to FormatSql.
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.MsSql
+            Case DbSelector.DBType.SQLServer
                 sqlstring = "Select distinct pgid from ("
                 sqlstring &= "Select distinct apuserright.pgid  from apuserright "
                 sqlstring &= " where checking='1' and  userid='" & SqlValue(_Userid) & "'"
@@ -255,7 +255,7 @@ Public Class Business
                 sqlstring &= " Union "
                 sqlstring &= "Select distinct pgid  from aproleright "
                 sqlstring &= " where checking='1' and roleid in(select roleid from apuserrole where  userid='" & SqlValue(_Userid) & "')"
-            Case DbSelector.DBType.PostgreSQL
+            Case DbSelector.DBType.PgSql
                 sqlstring = "Select distinct apuserright.pgid  from apuserright "
                 sqlstring &= " where checking='1' and  userid='" & SqlValue(_Userid) & "'"
                 sqlstring &= " Union "

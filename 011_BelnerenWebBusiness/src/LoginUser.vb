@@ -166,7 +166,7 @@ Public Class LoginUser
     Public Shared Function getOnlineUsersLength(ByVal StoreId As String) As Integer
         Dim db_Login As BaseDataProvider = DbSelector.GetDbClass(DefaultConnectString)
         Dim rowsum As Integer
-        Dim tmpsql As String = "select count(*) from apuserstatus where applicationid='" + SqlValue(StoreId) + "' " + " and userid<>'" + ManagerUserID + "'"
+        Dim tmpsql As String = "select count(*) from apuserstatus where applicationid='" + SqlValue(StoreId) + "' " + " and userid<>'" + Business.ManagerUserID + "'"
         rowsum = db_Login.ExecuteScalar(tmpsql)
         db_Login.Disconnect()
         db_Login.Dispose()
@@ -226,7 +226,7 @@ Public Class LoginUser
                 Throw New Exception(iMessage.GetStringLanguage("EIS_confailed", _LanguageType))
             End Try
             If _Userid.IndexOf("'") > -1 Then Return False
-            If LCase(_Userid) = LCase(ManagerUserID) Then
+            If LCase(_Userid) = LCase(Business.ManagerUserID) Then
                 Dim dsid As New DataSet
                 Try
                     Dim path As String = HttpContext.Current.Request.MapPath("~")
@@ -271,7 +271,7 @@ Public Class LoginUser
             End If
             Dim singleuserlogin As String
             singleuserlogin = Utility.SystemSettings.GetSetting("singleuserlogin")
-            If LCase(_Userid) = LCase(ManagerUserID) Then singleuserlogin = "0"
+            If LCase(_Userid) = LCase(Business.ManagerUserID) Then singleuserlogin = "0"
             If bln_LogVerify Then
                 If _LicenseKey = "_LicenseKey_20090508" Then
                     tmpsql = "select u.compid,u.groupid,'_LicenseKey_20090508' as licensekey from " & tmp_tablename & " u"
@@ -300,11 +300,11 @@ Public Class LoginUser
                     End If
                     Dim tmpver As String = ""
                     If Not IsDBNull(rdr("licensekey")) Then tmpver = rdr("licensekey") Else tmpver = ""
-                    If tmpver <> _LicenseKey And LCase(_Userid) <> LCase(ManagerUserID) Then
+                    If tmpver <> _LicenseKey And LCase(_Userid) <> LCase(Business.ManagerUserID) Then
                         bln_LogVerify = False
                     End If
                 Else
-                    If LCase(_Userid) = LCase(ManagerUserID) Then
+                    If LCase(_Userid) = LCase(Business.ManagerUserID) Then
                         _Compid = "01"
                         _Groupid = "01"
                         _ConnectString = _ConnectString
@@ -316,7 +316,7 @@ Public Class LoginUser
 
                 Dim storetype As String = ConfigurationManager.AppSettings("StoreType")
                 If String.IsNullOrEmpty(storetype) Then storetype = "0"
-                If storetype = "6" And LCase(_Userid) = LCase(ManagerUserID) Then _Compid = StoreID
+                If storetype = "6" And LCase(_Userid) = LCase(Business.ManagerUserID) Then _Compid = StoreID
                 rdr.Close()
             End If
             db_Login.Disconnect()
@@ -368,7 +368,7 @@ Public Class LoginUser
         Dim bln_Login As Boolean = False
         If Trim(_Userid) <> "" Then
             bln_Login = LogVerify(_Userid, _Password, _LanguageType, _ConnectString, _LicenseKey, StoreID, tmp_Compid, tmp_Groupid, tmp_DBType, _SingleLogin)
-            If bln_Login = True And LCase(_Userid) <> LCase(ManagerUserID) And (Not _SingleLogin) Then
+            If bln_Login = True And LCase(_Userid) <> LCase(Business.ManagerUserID) And (Not _SingleLogin) Then
                 bln_Login = LogVerifyMaxOnline(StoreID)
                 If bln_Login = False Then
                     Throw New Exception(iMessage.GetStringLanguage("EIS_maxonline", _LanguageType))

@@ -4,10 +4,10 @@ Public Class UserProfile
 
 	Public Shared Property Items(ByVal Key As String) As String
 		Get
-			Return Belneren.Web.LoginUser.Items(Key)
+			Return Belneren.Web.Business.LoginUser.Items(Key)
 		End Get
 		Set(ByVal value As String)
-			Belneren.Web.LoginUser.Items(Key) = value
+			Belneren.Web.Business.LoginUser.Items(Key) = value
 		End Set
 	End Property
 

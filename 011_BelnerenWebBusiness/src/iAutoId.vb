@@ -78,7 +78,7 @@ Public Class iAutoID
                 sql = "select codegd,hidsno,ifnull(hid,'') from apsetidh where prg_name = '" & SqlQuote(objAutoID.Pgid) & "'"
             Case DbSelector.DBType.Access
                 sql = "select codegd,hidsno,hid from apsetidh where prg_name = '" & SqlQuote(objAutoID.Pgid) & "'"
-            Case DbSelector.DBType.Postgres
+            Case DbSelector.DBType.PgSql
                 sql = "select codegd,hidsno,coalesce(hid,'') from apsetidh where prg_name = '" & SqlQuote(objAutoID.Pgid) & "'"
             Case Else
                 sql = "select codegd,hidsno,isnull(hid,'') from apsetidh where prg_name = '" & SqlQuote(objAutoID.Pgid) & "'"

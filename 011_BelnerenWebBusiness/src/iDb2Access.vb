@@ -20,7 +20,7 @@ Public Class iDb2Access
         ' Default when no rows match: no batch rights. Order: updcheck, qrycheck, checking.
         Dim RightTemp As String = "000"
         '判断是管理员若是则返回所有权限
-        If Userid.Equals(ManagerUserID) Or LCase(Userid) = LCase(SuperUserID) Then
+        If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
             RightTemp = "111"
         Else
             Dim sqlstr As String = ""
@@ -71,7 +71,7 @@ Public Class iDb2Access
         Dim RightTemp As String = "00010"
         'QUERYCHECK,RPTCHECK,UPDATECHECK,DELCHECK,CHECKING
         '判断是管理员若是则返回所有权限
-        If Userid.Equals(ManagerUserID) Or LCase(Userid) = LCase(SuperUserID) Then
+        If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
             RightTemp = "11111"
         Else
             Dim sqlstr As String = ""
@@ -114,7 +114,7 @@ Public Class iDb2Access
         ' Default "0000100000": the fifth place is 1, matching the fixed "1" built into each row.
         Dim RightTemp As String = "0000100000"
         '判断是管理员若是则返回所有权限
-        If Userid.Equals(ManagerUserID) Or LCase(Userid) = LCase(SuperUserID) Then
+        If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
             RightTemp = "1111111111"
         Else
             Dim sqlstr As String = ""

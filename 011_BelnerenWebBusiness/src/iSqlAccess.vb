@@ -23,7 +23,7 @@ Public Class iSqlAccess
         Dim ex As Exception
         ' The manager id is compared case-sensitively and the superuser id ignoring case. Both get
         ' every flag without a database read.
-        If Userid.Equals(ManagerUserID) Or LCase(Userid) = LCase(SuperUserID) Then
+        If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
             strResult = "111"
         Else
             Sql = ""
@@ -71,7 +71,7 @@ Public Class iSqlAccess
         Dim strRight As String
         Dim drow As System.Data.DataRow
         Dim ex As Exception
-        If Userid.Equals(ManagerUserID) Or LCase(Userid) = LCase(SuperUserID) Then
+        If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
             strResult = "11111"
         Else
             Sql = ""
@@ -110,7 +110,7 @@ Public Class iSqlAccess
         Dim strRight As String
         Dim drow As System.Data.DataRow
         Dim ex As Exception
-        If Userid.Equals(ManagerUserID) Or LCase(Userid) = LCase(SuperUserID) Then
+        If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
             strResult = "1111111111"
         Else
             Sql = ""

@@ -24,6 +24,10 @@ Namespace DataAccess
             AS400 = 3
             OleDb = 4
             PgSql = 5
+            sqlServer2008 = 6
+            Access = 7
+            Hive = 8
+            MongoDB = 9
         End Enum
 
         ''' <summary>
