@@ -37,10 +37,10 @@ Public Class oException
                 End Select
 
 
-            ElseIf TypeOf InnerException Is Npgsql.NpgsqlException Then
-                Dim pgEx As Npgsql.NpgsqlException = CType(InnerException, Npgsql.NpgsqlException)
+            ElseIf TypeOf InnerException Is Npgsql.PostgresException Then
+                Dim pgEx As Npgsql.PostgresException = CType(InnerException, Npgsql.PostgresException)
                 ' Code holds the SQLSTATE, e.g. 23505 is a unique violation.
-                Select Case pgEx.Code
+                Select Case pgEx.SqlState
                     Case "23505"
                         _oMessage = iMessage.GetString("RecordExists")
                     Case "23503" ' 定義外鍵時, 但值不存在

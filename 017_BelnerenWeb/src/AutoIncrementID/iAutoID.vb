@@ -35,7 +35,7 @@ Namespace AutoIncrementID
                 ' Without updMaxId the stored counter stays unchanged, so repeated calls return
                 ' the same ID.
                 If updMaxId Then
-                    iXdb.UpdateRecord("apautoid", hid, tableName, maxID, idLength)
+                    iXdb.UpdateRecord("apautoid", New Object() {hid, tableName, maxID, idLength})
 
                 End If
 

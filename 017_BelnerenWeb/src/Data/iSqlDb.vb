@@ -36,7 +36,7 @@ Public Class iSqldb
     Public Overrides Function GetDataSet(ByVal SqlStr As String, ByVal TableName As String) As DataSet
 
         Try
-            Dim adapter As New SqlDataAdapter(SqlStr, ConnStr)
+            Dim adapter As New SqlDataAdapter(SqlStr, CType(ConnStr, SqlConnection))
             _DA = adapter
             Dim ds As DataSet
             ds = New DataSet
@@ -60,7 +60,7 @@ Public Class iSqldb
     End Function
 
     Public Overrides Function GetDataAdapter(ByVal SqlStr As String) As IDbDataAdapter
-        Dim adapter As New SqlDataAdapter(SqlStr, ConnStr)
+        Dim adapter As New SqlDataAdapter(SqlStr, CType(ConnStr, SqlConnection))
         _DA = adapter
         MyBase.Open()
         Return adapter
@@ -69,7 +69,7 @@ Public Class iSqldb
     Public Overrides Function GetDataTableSchemaOnly(ByVal TableName As String) As DataTable
 
         Try
-            Dim adapter As New SqlDataAdapter("select * from  " & TableName, ConnStr)
+            Dim adapter As New SqlDataAdapter("select * from  " & TableName, CType(ConnStr, SqlConnection))
             _DA = adapter
             Dim dt As New DataTable
             adapter.FillSchema(dt, SchemaType.Source)
@@ -149,7 +149,7 @@ Public Class iSqldb
     Public Overrides Function GetDataView(ByVal SqlStr As String) As DataView
 
         Try
-            Dim adapter As New SqlDataAdapter(SqlStr, ConnStr)
+            Dim adapter As New SqlDataAdapter(SqlStr, CType(ConnStr, SqlConnection))
             _DA = adapter
             Index = Index + 1
             Dim tableName As String = "Table" & Index
@@ -173,7 +173,7 @@ Public Class iSqldb
             TableName = "Table" & Index
         End If
         Try
-            Dim adapter As New SqlDataAdapter(SqlStr, ConnStr)
+            Dim adapter As New SqlDataAdapter(SqlStr, CType(ConnStr, SqlConnection))
             _DA = adapter
             adapter.Fill(ds, TableName)
             Return ds.Tables(TableName)

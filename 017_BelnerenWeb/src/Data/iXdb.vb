@@ -154,7 +154,7 @@ Public Class iXdb
         ' is loaded from xmldata\<TableName>.xml under SavePath.
         Dim rows() As DataRow = _DataTableMap.Select("TableName='" & TableName & "'")
         If rows.Length = 0 Then
-            AddDataTable(TableName, SavePath & "xmldata\" & TableName & ".xml")
+            AddDataTable(TableName, SavePath & "xmldata/" & TableName & ".xml")
         End If
 
     End Sub
@@ -309,8 +309,8 @@ Public Class iXdb
 
                 Dim Exeass As System.Reflection.Assembly
                 Exeass = System.Reflection.Assembly.GetAssembly(GetType(iXdb))
-                _SavePath = Exeass.CodeBase
-                _SavePath = _SavePath.Substring(8, _SavePath.Length - 23)
+                ' The site root is the folder above bin.
+                _SavePath = IO.Path.GetDirectoryName(IO.Path.GetDirectoryName(New Uri(Exeass.CodeBase).LocalPath)) & "/"
             End If
             Return _SavePath
         End Get

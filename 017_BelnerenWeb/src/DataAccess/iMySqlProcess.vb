@@ -499,7 +499,7 @@ Namespace DataAccess
                                     Case "System.Byte[]"
                                         v = ""
                                     Case "System.DateTime"
-                                        Dim usFormat As New Globalization.DateTimeFormatInfo()
+                                        Dim usFormat As New System.Globalization.DateTimeFormatInfo()
                                         usFormat.DateSeparator = "/" 'Stops automatic interpretation of "." to "/"
                                         v = dr.GetDateTime(i).ToString("yyyy/MM/dd", usFormat)
                                     Case "System.Guid"

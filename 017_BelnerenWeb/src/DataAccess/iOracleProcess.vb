@@ -961,7 +961,7 @@ Namespace DataAccess
             End If
 
             ' A caller's command on a closed connection is opened here; an open one is used as is.
-            If cmd.Connection.State = Data.ConnectionState.Closed Then cmd.Connection.Open()
+            If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
 
             Dim HasColumn As Boolean = False
             Dim IsPK As Boolean = False
@@ -1061,7 +1061,7 @@ Namespace DataAccess
             Try
                 cmd.CommandText = Sql
                 cmd.ExecuteNonQuery()
-            Catch ex As Data.SqlClient.SqlException
+            Catch ex As System.Data.SqlClient.SqlException
                 Throw New oException(ex)
             Finally
                 ' The caller's command keeps its connection. Only its parameters are cleared, so
@@ -1093,7 +1093,7 @@ Namespace DataAccess
                 cmd.Connection = dbConnection.GetConnection
             End If
 
-            If cmd.Connection.State = Data.ConnectionState.Closed Then cmd.Connection.Open()
+            If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
 
             Dim HasColumn As Boolean = False
             Dim IsPK As Boolean = False
@@ -1233,7 +1233,7 @@ Namespace DataAccess
                 cmd.Connection = dbConnection.GetConnection
             End If
 
-            If cmd.Connection.State = Data.ConnectionState.Closed Then cmd.Connection.Open()
+            If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
 
             Dim HasColumn As Boolean = False
             Dim IsPK As Boolean = False
@@ -1741,7 +1741,7 @@ Namespace DataAccess
                 cmd.Connection = dbConnection.GetConnection
             End If
 
-            If cmd.Connection.State = Data.ConnectionState.Closed Then cmd.Connection.Open()
+            If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
 
             Dim ColValue As Object
             Dim ColType As String
@@ -1788,7 +1788,7 @@ Namespace DataAccess
                 Try
                     cmd.CommandText = DeleteSQL
                     cmd.ExecuteNonQuery()
-                Catch ex As Data.SqlClient.SqlException
+                Catch ex As System.Data.SqlClient.SqlException
                     If ex.Number = 2627 Then
                         Throw New Exception(iMessage.GetString("RecordExists"))
                     Else

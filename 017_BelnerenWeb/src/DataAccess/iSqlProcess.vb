@@ -5,7 +5,6 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports Belneren.Web.Utility
 Imports Belneren.Web.UI.WebControls
-Imports Belneren.Web.UI.WebControls.iWebControl
 
 Namespace DataAccess
     ''' <summary>

@@ -75,7 +75,7 @@ Public Class iXmlProvider
         ' Every language header row pulls in its own Languages\<lgtype>.xml file, and all of them
         ' go into the single aplanguageb table.
         For Each row As DataRow In tmpds.Tables("aplanguageh").Rows
-            xmlfile = Path.Combine(XmlDirPath, "Languages\" + row("lgtype") + ".xml")
+            xmlfile = Path.Combine(XmlDirPath, "Languages/" + row("lgtype") + ".xml")
             If (File.Exists(xmlfile)) Then
                 Dim xds As DataSet = ReadXml(xmlfile)
                 MergeDataTable(tmpds, xds.Tables("aplanguageb"))
@@ -331,7 +331,7 @@ Public Class iXmlProvider
                 Dim row As DataRow
                 For i As Integer = 0 To rows.Length - 1
                     row = rows(i)
-                    xmlfile = Path.Combine(BaseXmlPath, "Languages\" + row("lgtype") + ".xml")
+                    xmlfile = Path.Combine(BaseXmlPath, "Languages/" + row("lgtype") + ".xml")
                     If (File.Exists(xmlfile)) Then
                         Dim xds As DataSet = ReadXml(xmlfile)
                         _ModularDataSet.Merge(xds.Tables("aplanguageb"))
@@ -339,7 +339,7 @@ Public Class iXmlProvider
                     End If
                 Next
             Else
-                AddDataTable(TableName, SavePath + "xmldata\" & TableName + ".xml")
+                AddDataTable(TableName, SavePath + "xmldata/" & TableName + ".xml")
             End If
         End If
     End Sub
@@ -779,8 +779,8 @@ Public Class iXmlProvider
                 Dim ass As System.Reflection.Assembly = _
                     System.Reflection.Assembly.GetAssembly( _
                         GetType(iXmlProvider))
-                _SavePath = ass.CodeBase
-                _SavePath = _SavePath.Substring(8, _SavePath.Length - 23)
+                ' The site root is the folder above bin.
+                _SavePath = Path.GetDirectoryName(Path.GetDirectoryName(New Uri(ass.CodeBase).LocalPath))
             End If
             ' A trailing separator is ensured, because callers append paths such as "xmldata\"
             ' directly.
@@ -1134,7 +1134,7 @@ Public Class iXmlProvider
                 Directory.CreateDirectory(filePath)
             End If
 
-            filePath = Path.Combine(DirPath, "Languages\" + lgh.Item("lgtype") + ".xml")
+            filePath = Path.Combine(DirPath, "Languages/" + lgh.Item("lgtype") + ".xml")
             Dim tmpdsLB As DataSet = New DataSet()
             tmpdsLB.Tables.Add(lgB)
             tmpdsLB.DataSetName = "aplanguageb"

@@ -155,9 +155,9 @@ Public NotInheritable Class iMessage
     ''' without checking that it exists.
     ''' </summary>
     Public Shared Function SystemLanguagePath(ByVal culture As String) As String
-        Dim resourceFilePath As String = Configuration.GetConfig().LanguageFilePath + "\" + culture + "\Resource.xml"
+        Dim resourceFilePath As String = IO.Path.Combine(Configuration.GetConfig().LanguageFilePath, culture, "Resource.xml")
         If Not System.IO.File.Exists(resourceFilePath) Then
-            resourceFilePath = IO.Path.Combine(Belneren.Web.DataAccess.iXmlProvider.SavePath, "Language\" + culture + "\Resource.xml")
+            resourceFilePath = IO.Path.Combine(Belneren.Web.DataAccess.iXmlProvider.SavePath, "Language/" + culture + "/Resource.xml")
         End If
         Return resourceFilePath
     End Function
@@ -170,9 +170,9 @@ Public NotInheritable Class iMessage
         ' The cache key keeps the empty language even though the file is loaded for the default
         ' culture.
         If culture = "" Then culture = Configuration.GetConfig().DefaultCultureName
-        Dim resourceFilePath As String = Configuration.GetConfig().LanguageFilePath + "\" + culture + "\Resource.xml"
+        Dim resourceFilePath As String = IO.Path.Combine(Configuration.GetConfig().LanguageFilePath, culture, "Resource.xml")
         If Not System.IO.File.Exists(resourceFilePath) Then
-            resourceFilePath = IO.Path.Combine(Belneren.Web.DataAccess.iXmlProvider.SavePath, "Language\" + culture + "\Resource.xml")
+            resourceFilePath = IO.Path.Combine(Belneren.Web.DataAccess.iXmlProvider.SavePath, "Language/" + culture + "/Resource.xml")
         End If
 
         ' Load the resource xml file 

@@ -17,6 +17,10 @@ Public Interface iWebControl
     ''' <remarks></remarks>
     Property Title As String
     ''' <summary>
+    ''' 只读
+    ''' </summary>
+    Property [ReadOnly] As Boolean
+    ''' <summary>
     ''' Ajax更新面板
     ''' </summary>
     ''' <remarks></remarks>
