@@ -8,11 +8,104 @@ Imports Belneren.Web.UI.WebControls
 
 Namespace DataAccess
     ''' <summary>
-    ''' SQL Server implementation of the BaseDataProcess operations. Statement text is built from
-    ''' the table schema, and values are bound as parameters named "@" plus the column name.
+    ''' PostgreSQL implementation of the BaseDataProcess operations, written after iSqlProcess.
+    ''' Statement text is built from the table schema, and values are bound as Npgsql parameters
+    ''' named "@" plus the column name. PostgreSQL gives column names in lower case, so controls
+    ''' are found by ID without regard to case.
     ''' </summary>
     Public Class iPgSqlProcess
         Inherits BaseDataProcess
+
+        ''' <summary>
+        ''' Connection given through DbSelector.GetDbProcess(ConnectionString, DBType). When empty,
+        ''' each operation uses the configured connection.
+        ''' </summary>
+        Private _ConnectionString As String = ""
+        Private _DataBaseType As System.Data.DbType
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public Sub New(ByVal ConnectionString As String, ByVal DataBaseType As System.Data.DbType)
+            MyBase.New()
+            _ConnectionString = ConnectionString
+            _DataBaseType = DataBaseType
+        End Sub
+
+        ''' <summary>
+        ''' A new provider for each operation, as iSqlProcess takes one from DbSelector.GetDbClass.
+        ''' The DbType given to the constructor is cast back to DbSelector.DBType.
+        ''' </summary>
+        Private Function GetDb() As BaseDataProvider
+            If String.IsNullOrEmpty(_ConnectionString) Then
+                Return DbSelector.GetDbClass()
+            End If
+            Return DbSelector.GetDbClass(_ConnectionString, _DataBaseType)
+        End Function
+
+        ''' <summary>
+        ''' The control whose ID is the column name. PostgreSQL gives unquoted names in lower case,
+        ''' so when FindControl misses, the controls inside Container are searched by ID without
+        ''' regard to case: column "userid" finds the control "UserID".
+        ''' </summary>
+        Private Shared Function FindField(ByVal Container As Control, ByVal ID As String) As iWebControl
+            Dim ctl As Control = Container.FindControl(ID)
+            If ctl Is Nothing Then
+                ctl = FindControlIgnoreCase(Container, ID)
+            End If
+            Return ctl
+        End Function
+
+        Private Shared Function FindControlIgnoreCase(ByVal Container As Control, ByVal ID As String) As Control
+            For Each child As Control In Container.Controls
+                If String.Compare(child.ID, ID, True) = 0 Then
+                    Return child
+                End If
+                If child.HasControls Then
+                    Dim found As Control = FindControlIgnoreCase(child, ID)
+                    If found IsNot Nothing Then
+                        Return found
+                    End If
+                End If
+            Next
+            Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' Npgsql 4 sends a String as text, and PostgreSQL does not put text into a number, date,
+        ''' boolean or uuid column, nor compare it with one. Text bound to such a column is therefore
+        ''' converted to the column's type first: "2026/12/14" gives a DateTime, "1" or "true" gives
+        ''' True, and empty text gives NULL. Values that are not text are bound as they are.
+        ''' </summary>
+        Private Shared Function GetParameter(ByVal ParameterName As String, ByVal Value As Object, ByVal DataType As Type) As NpgsqlParameter
+            If TypeOf Value Is String Then
+                Dim text As String = CStr(Value)
+                Select Case DataType.ToString
+                    Case "System.String", "System.Char"
+                    Case Else
+                        If text = "" Then
+                            Value = DBNull.Value
+                        Else
+                            Select Case DataType.ToString
+                                Case "System.Boolean"
+                                    Value = (text = "1" OrElse text.ToLower = "true")
+                                Case "System.DateTime"
+                                    Value = Convert.ToDateTime(text, Globalization.CultureInfo.InvariantCulture)
+                                Case "System.Guid"
+                                    Value = New Guid(text)
+                                Case "System.TimeSpan"
+                                    Value = TimeSpan.Parse(text)
+                                Case "System.Decimal", "System.Double", "System.Single"
+                                    Value = Convert.ToDecimal(text)
+                                Case "System.Byte", "System.Int16", "System.Int32", "System.Int64"
+                                    Value = Convert.ToInt64(text)
+                            End Select
+                        End If
+                End Select
+            End If
+            Return New NpgsqlParameter(ParameterName, Value)
+        End Function
 
         ''' <summary>
         ''' Inserts one row into the table mapped to _GID. Values come from the controls in
@@ -97,7 +190,7 @@ Namespace DataAccess
 
                             ' Text is checked and converted by column type. A floating or decimal
                             ' column gets a Decimal and an integer column gets an Int64, so the
-                            ' parameter type follows those .NET types and SQL Server converts to
+                            ' parameter type follows those .NET types and PostgreSQL converts to
                             ' the real column type. Text that is not a number throws here and the
                             ' whole insert rolls back. A number too large for the real column
                             ' fails at the server.
@@ -161,7 +254,7 @@ Namespace DataAccess
                 Next
 
                 dtSchema.Dispose()
-                ' ORDER is a reserved word in T-SQL, so a table of that name is written as a
+                ' ORDER is a reserved word in SQL, so a table of that name is written as a
                 ' delimited identifier. The name match ignores letter case.
                 If TableName.ToLower = "order" Then
                     TableName = """order"""
@@ -171,10 +264,9 @@ Namespace DataAccess
                 ' (@Name,@Qty)".
                 Dim sqlStr As String = "insert into " & TableName & "(" & WhereInfo & ") values (" & WhereInfo_Values & ")"
                 If Not String.IsNullOrEmpty(AutoKey) Then
-                    ' The INSERT returns no result set, so ExecuteScalar reads the first row of
-                    ' the SELECT that follows, which is the identity value just generated in this
-                    ' session.
-                    sqlStr &= ";select @@IDENTITY"
+                    ' RETURNING hands back the value the column's sequence default just gave
+                    ' the new row, and ExecuteScalar reads it.
+                    sqlStr &= " returning " & AutoKey
                     dbCommand.CommandText = sqlStr
                     Dim _Keyvalue As Object = dbCommand.ExecuteScalar()
 
@@ -335,7 +427,7 @@ Namespace DataAccess
 
                         End If
                         ' A parameter is added for every column that has a control, including
-                        ' identity and read-only columns left out of SET. SQL Server ignores
+                        ' identity and read-only columns left out of SET. Npgsql ignores
                         ' parameters that the statement does not use.
                         Dim parametername As String = "@" & fieldName
 
@@ -538,7 +630,7 @@ Namespace DataAccess
 
                 Dim sqlStr As String = "insert into " & TableName & "(" & WhereInfo & ") values (" & WhereInfo_Values & ")"
                 If AutoKey <> "" Then
-                    sqlStr &= ";select @@IDENTITY"
+                    sqlStr &= " returning " & AutoKey
                     dbCommand.CommandText = sqlStr
                     Dim _Keyvalue As Object = dbCommand.ExecuteScalar()
 
@@ -1237,7 +1329,7 @@ Namespace DataAccess
             '循环以where条件参数构造条件字符串
             For Each whKey As String In WhereKeysAndValues.AllKeys
                 ' Where keys that name no column of the table are ignored. The remaining values
-                ' are bound as text, and SQL Server converts them to the column type.
+                ' are converted to the column type by GetParameter.
                 If dtSchema.Columns.IndexOf(whKey) > -1 Then
                     If whereInfo <> "" Then
                         whereInfo &= " and "
