@@ -23,11 +23,11 @@ namespace EIPFREE
     public class Settings : System.Web.UI.Page
     {
         protected HtmlForm form1;
-        protected AjaxControlToolkit.ToolkitScriptManager ToolkitScriptManager1;
-        protected AjaxControlToolkit.TabContainer Tc;
-        protected AjaxControlToolkit.TabPanel pn1;
-        protected AjaxControlToolkit.TabContainer Tc2;
-        protected AjaxControlToolkit.TabPanel TabPanel1;
+        protected ScriptManager ToolkitScriptManager1;
+        protected Panel Tc;
+        protected Panel pn1;
+        protected Panel Tc2;
+        protected Panel TabPanel1;
         protected Literal BrowserTree;
 
         protected void Page_Load(object sender, EventArgs e)
@@ -38,20 +38,20 @@ namespace EIPFREE
                 string scode = "select tabid,tabtitle from aptab where userid='" + (Business.Userid ?? "").Replace("'", "''") + "'";
                 IDataReader dr = prodat.GetDataReader(scode);
                 Tc.Height = Unit.Pixel(700);
-                AjaxControlToolkit.TabPanel newTp = new AjaxControlToolkit.TabPanel();
-                newTp.HeaderText = iMessage.GetString("pop010106_fast");
-                newTp.OnClientClick = "tpClick";
+                Label newTp = new Label();
+                newTp.Text = iMessage.GetString("pop010106_fast");
+                newTp.Attributes["onclick"] = "tpClick(this)";
                 newTp.ID = "tp_shortcut";
                 newTp.Height = Unit.Pixel(700);
-                Tc.Tabs.Add(newTp);
+                Tc.Controls.Add(newTp);
                 while (dr.Read())
                 {
-                    newTp = new AjaxControlToolkit.TabPanel();
-                    newTp.HeaderText = dr["tabtitle"].ToString();
+                    newTp = new Label();
+                    newTp.Text = dr["tabtitle"].ToString();
                     newTp.ID = "tp_" + dr["tabid"].ToString();
                     newTp.Height = Unit.Pixel(700);
-                    newTp.OnClientClick = "tpClick";
-                    Tc.Tabs.Add(newTp);
+                    newTp.Attributes["onclick"] = "tpClick(this)";
+                    Tc.Controls.Add(newTp);
                 }
                 dr.Close();
                 prodat.Disconnect();

@@ -1,5 +1,6 @@
 Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Utility
+Imports Belneren.Web.Business
 
 Namespace Global
     ''' <summary>
