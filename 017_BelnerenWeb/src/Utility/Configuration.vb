@@ -12,8 +12,14 @@ Namespace Utility
         Private _DefaultCultureName As String = ""
         Private _LanguageFilePath As String = ""
 
+        Private Shared _Config As Configuration
+
+        ''' <summary>
+        ''' The section is read once and kept (Mono hands a legacy section handler's object out only once).
+        ''' </summary>
         Public Shared Function GetConfig() As Configuration
-            Return CType(System.Configuration.ConfigurationManager.GetSection(SectionName), Configuration)
+            If _Config Is Nothing Then _Config = CType(System.Configuration.ConfigurationManager.GetSection(SectionName), Configuration)
+            Return _Config
         End Function
 
         ''' <summary>
@@ -30,6 +36,9 @@ Namespace Utility
         ''' </summary>
         Public ReadOnly Property LanguageFilePath() As String
             Get
+                If _LanguageFilePath.StartsWith("~") Then
+                    Return IO.Path.Combine(DataAccess.iXmlProvider.SavePath, _LanguageFilePath.TrimStart("~"c, "/"c))
+                End If
                 Return _LanguageFilePath
             End Get
         End Property
@@ -37,9 +46,6 @@ Namespace Utility
         Public Sub LoadConfigValues(ByVal node As XmlNode)
             If Not node.Attributes("DefaultCultureName") Is Nothing Then _DefaultCultureName = node.Attributes("DefaultCultureName").Value
             If Not node.Attributes("LanguageFilePath") Is Nothing Then _LanguageFilePath = node.Attributes("LanguageFilePath").Value
-            If _LanguageFilePath.StartsWith("~") Then
-                _LanguageFilePath = IO.Path.Combine(DataAccess.iXmlProvider.SavePath, _LanguageFilePath.TrimStart("~"c, "/"c))
-            End If
         End Sub
     End Class
 End Namespace
