@@ -145,6 +145,25 @@ create table if not exists aploginlog (
     loginip varchar(50)
 );
 
+-- Document numbering (iAutoID): per program the kind of date part (codegd '1' the hid itself, '2' no
+-- prefix, '3'/'4'/'5' yy/yyMM/yyMMdd), the serial's length and the bill id; and the last serial per
+-- company, bill, prefix and program. codegd is read as a string and hidsno as a 32-bit integer.
+create table if not exists apsetidh (
+    prg_name varchar(50) not null primary key,
+    codegd   varchar(1) not null default '4',
+    hidsno   integer not null default 4,
+    hid      varchar(20)
+);
+
+create table if not exists apseries (
+    compid   varchar(50) not null default '',
+    billid   varchar(20) not null default '',
+    prefix   varchar(20) not null default '',
+    sno      integer not null default 0,
+    prg_name varchar(50) not null,
+    primary key (compid, billid, prefix, prg_name)
+);
+
 -- Row filter of a program's grid by group, company and user (Business.getWhereString). The text
 -- returned is appended to the grid's where clause and must start with ' and' when not empty;
 -- this plain form gives no filter.
