@@ -26,7 +26,7 @@ mkdir -p "$OUT"
 # ---------------------------------------------------------------- build
 if [ $BUILD = 1 ]; then
   echo "== build"
-  dotnet build "$ROOT/Belneren.sln" -nologo -v q -clp:ErrorsOnly -clp:NoSummary
+  dotnet build "$ROOT/Belneren.sln" -nologo -v q -clp:"ErrorsOnly;NoSummary"
 fi
 
 # ---------------------------------------------------------------- site

@@ -17,7 +17,7 @@ fi
 rc=0
 PROJECTS=$(ls "$ROOT"/tests/*/*.vbproj "$ROOT"/tests/*/*.csproj 2>/dev/null)
 for p in $PROJECTS; do
-  dotnet build "$p" -nologo -v q -clp:ErrorsOnly -clp:NoSummary || rc=1
+  dotnet build "$p" -nologo -v q -clp:"ErrorsOnly;NoSummary" || rc=1
 done
 [ $rc = 0 ] || { echo "0 passed, 1 failed"; echo "test build failed" >&2; exit 1; }
 
