@@ -126,6 +126,18 @@ if [ "$(cat "$PGDATA/belneren.schema" 2>/dev/null)" != "$HASH" ]; then
   echo "$HASH" | "${SUDO[@]}" tee "$PGDATA/belneren.schema" >/dev/null
 fi
 
+# ---------------------------------------------------------------- stand-ins
+# The activation web service stand-in (stubs/ActivationService; it always refuses) on 127.0.0.1:8091.
+STUB=$ROOT/stubs/ActivationService
+if [ -f "$STUB/ActivationService.csproj" ]; then
+  [ -f "$STUB/bin/Debug/net48/ActivationService.exe" ] && [ $BUILD = 0 ] || \
+    dotnet build "$STUB/ActivationService.csproj" -nologo -v q -clp:"ErrorsOnly;NoSummary"
+  echo "== activation stand-in 127.0.0.1:8091"
+  nohup mono "$STUB/bin/Debug/net48/ActivationService.exe" http://127.0.0.1:8091/ \
+     >"$OUT/activation-stub.log" 2>&1 </dev/null &
+  echo $! > "$OUT/activation-stub.pid"
+fi
+
 # ---------------------------------------------------------------- fastcgi-mono-server4
 echo "== fastcgi-mono-server4 127.0.0.1:$FCGI_PORT"
 nohup fastcgi-mono-server4 /applications=/:"$SITE"/ /socket=tcp:127.0.0.1:$FCGI_PORT \

@@ -22,6 +22,12 @@ if [ -f "$OUT/fastcgi.pid" ]; then
   echo "fastcgi-mono-server4 stopped"
 fi
 
+if [ -f "$OUT/activation-stub.pid" ]; then
+  kill "$(cat "$OUT/activation-stub.pid")" 2>/dev/null
+  rm -f "$OUT/activation-stub.pid"
+  echo "activation stand-in stopped"
+fi
+
 if [ -f "$PGDATA/postmaster.pid" ]; then
   if [ "$(id -u)" = 0 ]; then
     runuser -u postgres -- /usr/lib/postgresql/15/bin/pg_ctl -D "$PGDATA" -m fast -w stop >/dev/null
