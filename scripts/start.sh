@@ -78,6 +78,7 @@ mkdir -p "$SITE/common/tmp/Log" "$SITE/importxml"
 find "$SITE" -name .gitkeep -delete
 
 # ---------------------------------------------------------------- PostgreSQL
+cd /   # every path is absolute; the postgres user may not enter the working folder
 SUDO=()
 if [ "$(id -u)" = 0 ]; then SUDO=(runuser -u postgres --); fi
 PGDATA=$OUT/pgdata

@@ -2,6 +2,7 @@
 # Stops what scripts/start.sh started: nginx, fastcgi-mono-server4 and PostgreSQL (by their pid files).
 ROOT=$(cd "$(dirname "$0")/.." && pwd)
 OUT=$ROOT/out
+cd /
 PGDATA=$OUT/pgdata
 [ -f "$OUT/pgdata.path" ] && PGDATA=$(cat "$OUT/pgdata.path")
 
