@@ -41,15 +41,15 @@ declare -A URL=(
 )
 # A part that serves more than one folder keeps the others as sub-folders of its src/ of the same name.
 declare -A MORE=( [030_PurchaseOrder]="PurchaseOrder POR" [002_Asset]="ASS" )
-# Markup, styles, scripts, images and data files; never code.
-KEEP='.*\.(aspx|ascx|asmx|ashx|asax|master|skin|sitemap|config|css|js|gif|png|jpg|jpeg|bmp|ico|svg|htm|html|xml|xsd|xsl|xslt|txt|lix|swf|rpt|rdl|rdlc)$|.*/\.gitkeep$'
+# Markup, styles, scripts, images and data files: everything but code, project and build files.
+SKIP='\.(vb|cs|vbproj|csproj|resx|settings|myapp|snk|user|sql|pdb|dll|exe|svcmap|datasource|disco|wsdl)$|(^|/)(app|packages)\.config$'
 
 copy_tree() {   # copy_tree <from dir> <to dir>: the kept files of <from>, with their sub-folders
   local from=$1 to=$2
   [ -d "$from" ] || return 0
   mkdir -p "$to"
   (cd "$from" && find . \( -name bin -o -name obj -o -name datastructure \) -prune -o -type f -print \
-     | grep -iE "$KEEP" | grep -vE '(^|/)(app|packages)\.config$' | while read -r f; do
+     | grep -viE "$SKIP" | while read -r f; do
        mkdir -p "$to/$(dirname "$f")"; cp "$f" "$to/$f"; done) || true
 }
 
