@@ -27,6 +27,7 @@ RUNNER=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.
 # Each test assembly runs from its own copy of the site, with the test build as its bin/: the
 # framework finds its root (xmldata/, Language/, common/tmp/) above the folder of Belneren.Web.dll.
 rm -rf "$RES" "$OUT/tests"; mkdir -p "$RES"
+crashed=0
 for p in $PROJECTS; do
   name=$(basename "$p" | sed -E 's/\.(vb|cs)proj$//')
   bin=$(dirname "$p")/bin/Debug/net48
@@ -37,6 +38,8 @@ for p in $PROJECTS; do
   (cd "$OUT/site" && tar --exclude=./bin -cf - .) | (cd "$root" && tar -xf -)
   cp -r "$bin" "$root/bin"
   (cd "$root/bin" && mono "$RUNNER" "$root/bin/$name.dll" -noshadow -nologo -xml "$RES/$name.xml" "$@")
+  # a runner that died wrote no results: that assembly counts as one failure
+  [ -f "$RES/$name.xml" ] || { echo "$name: no results" >&2; crashed=$((crashed + 1)); }
 done
 
 # xunit's XML: one <assembly … total= passed= failed= skipped= errors=> per test assembly.
@@ -49,6 +52,6 @@ for x in "$RES"/*.xml; do
     skipped=$((skipped + $(v skipped))); errors=$((errors + $(v errors)))
   done < <(grep -oE '<assembly [^>]*>' "$x")
 done
-failed=$((failed + errors))
+failed=$((failed + errors + crashed))
 if [ $skipped -gt 0 ]; then echo "$passed passed, $failed failed, $skipped skipped"; else echo "$passed passed, $failed failed"; fi
 [ $failed = 0 ] && [ $passed -gt 0 ]
