@@ -33,13 +33,151 @@ Namespace DataAccess
         ''' the caller's command.
         ''' </summary>
         Protected Sub DB_Behavior(ByVal dbCommand As IDbCommand, ByVal FieldValues As System.Web.UI.WebControls.Table, ByVal _GID As String, ByVal OperationType As String, Optional ByVal dtSchema As DataTable = Nothing)
+            RunBehavior(dbCommand, FieldValues, Nothing, _GID, OperationType)
         End Sub
 
         Protected Sub DB_Behavior(ByVal dbCommand As IDbCommand, ByVal FieldValues As NameValueCollection, ByVal _GID As String, ByVal OperationType As String, Optional ByVal dtSchema As DataTable = Nothing)
+            RunBehavior(dbCommand, Nothing, FieldValues, _GID, OperationType)
         End Sub
 
         Protected Sub DB_Behavior(ByVal dbCommand As IDbCommand, ByVal FieldValues As iPanel, ByVal _GID As String, ByVal OperationType As String, Optional ByVal dtSchema As DataTable = Nothing)
+            RunBehavior(dbCommand, FieldValues, Nothing, _GID, OperationType)
         End Sub
+
+        ''' <summary>
+        ''' The before hooks check the condition that apmodelg holds for the gid, as ConSave does:
+        ''' "bi" addcondition, "bu" editcondition, "bd" delcondition. The condition is SQL whose
+        ''' @@fid#r@@ takes the record's value of fid and @@key#s@@ the signed-in user's value. It runs
+        ''' on the caller's command, inside its transaction. For insert and update, a result "0" stops
+        ''' the save with the standard message and any other result but "1" or empty stops it with that
+        ''' text; for delete, any result but "1" or empty stops it with that text. A gid without a
+        ''' condition runs nothing. The after hooks ("ai", "au", "ad") run nothing here: the after
+        ''' Behaviors of apmodelg (insertsql, deletesql) are database triggers that gen01modelg makes.
+        ''' </summary>
+        Private Sub RunBehavior(ByVal dbCommand As IDbCommand, ByVal Container As System.Web.UI.Control, ByVal Values As NameValueCollection, ByVal _GID As String, ByVal OperationType As String)
+            Dim ConditionColumn, FailMessage, Condition, RealSQL, RetValue As String
+            Select Case OperationType
+                Case "bi"
+                    ConditionColumn = "addcondition"
+                    FailMessage = "不符合新增條件,不能新增!"
+                Case "bu"
+                    ConditionColumn = "editcondition"
+                    FailMessage = "不符合修改條件,不能修改!"
+                Case "bd"
+                    ConditionColumn = "delcondition"
+                    FailMessage = ""
+                Case Else
+                    Exit Sub
+            End Select
+            If String.IsNullOrEmpty(_GID) Then Exit Sub
+
+            Dim Dr As DataRow = iXmlProvider.SelectSingleRecordRunTime("apmodelg", ModularService.GetPgid(_GID), _GID)
+            If Dr Is Nothing OrElse Not Dr.Table.Columns.Contains(ConditionColumn) Then Exit Sub
+            If IsDBNull(Dr(ConditionColumn)) Then Exit Sub
+            Condition = CType(Dr(ConditionColumn), String)
+            If Trim(Condition) = "" Then Exit Sub
+
+            RealSQL = ""
+            For Each str As String In Split(Condition, "@@")
+                If str.ToLower.EndsWith("#r") Then
+                    RealSQL &= Replace(GetFieldValue(Container, Values, Split(str, "#")(0)), "'", "''")
+                ElseIf str.ToLower.EndsWith("#s") Then
+                    RealSQL &= GetUserValue(Split(str, "#")(0))
+                ElseIf str <> "" Then
+                    RealSQL &= str
+                End If
+            Next
+
+            If dbCommand Is Nothing Then
+                Dim dp As BaseDataProvider = DbSelector.GetDbClass()
+                Try
+                    RetValue = Convert.ToString(dp.ExecuteScalar(RealSQL))
+                Finally
+                    dp.Disconnect()
+                    dp.Dispose()
+                End Try
+            Else
+                If dbCommand.Connection.State = ConnectionState.Closed Then
+                    dbCommand.Connection.Open()
+                End If
+                dbCommand.CommandText = RealSQL
+                RetValue = Convert.ToString(dbCommand.ExecuteScalar())
+            End If
+            RetValue = Trim(RetValue)
+
+            If OperationType = "bd" Then
+                If RetValue <> "1" And RetValue <> "" Then
+                    Throw New Exception(RetValue)
+                End If
+            Else
+                If RetValue = "0" Then
+                    Throw New Exception(FailMessage)
+                ElseIf RetValue <> "" And RetValue <> "1" Then
+                    Throw New Exception(RetValue)
+                End If
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The record's value of a field: from the name/value pairs, or from the control with that ID
+        ''' in the form. A field the record does not hold gives empty text.
+        ''' </summary>
+        Private Shared Function GetFieldValue(ByVal Container As System.Web.UI.Control, ByVal Values As NameValueCollection, ByVal Fid As String) As String
+            If Values IsNot Nothing Then
+                Return Convert.ToString(Values(Fid))
+            End If
+            Dim ctl As iWebControl = FindField(Container, Fid)
+            If ctl Is Nothing Then
+                Return ""
+            End If
+            Return ctl.iValue
+        End Function
+
+        ''' <summary>
+        ''' The signed-in user's value for @@key#s@@: the user, company and group fields named in
+        ''' SystemSettings, and the store as applicationid, storeid or apid.
+        ''' </summary>
+        Private Shared Function GetUserValue(ByVal Key As String) As String
+            Dim tmpkey As String = LCase(Key)
+            If tmpkey = LCase(Utility.SystemSettings.UserField) Then
+                Return iUserInfo.Userid
+            ElseIf tmpkey = LCase(Utility.SystemSettings.CompField) Then
+                Return iUserInfo.Compid
+            ElseIf tmpkey = LCase(Utility.SystemSettings.GroupField) Then
+                Return iUserInfo.Groupid
+            ElseIf tmpkey = "applicationid" OrElse tmpkey = "storeid" OrElse tmpkey = "apid" Then
+                Return iUserInfo.ApplicationId
+            End If
+            Return ""
+        End Function
+
+        ''' <summary>
+        ''' The control whose ID is the column name. PostgreSQL gives unquoted names in lower case,
+        ''' so when FindControl misses, the controls inside Container are searched by ID without
+        ''' regard to case: column "userid" finds the control "UserID".
+        ''' </summary>
+        Protected Shared Function FindField(ByVal Container As System.Web.UI.Control, ByVal ID As String) As iWebControl
+            Dim ctl As System.Web.UI.Control = Container.FindControl(ID)
+            If ctl Is Nothing Then
+                ctl = FindControlIgnoreCase(Container, ID)
+            End If
+            Return ctl
+        End Function
+
+        Private Shared Function FindControlIgnoreCase(ByVal Container As System.Web.UI.Control, ByVal ID As String) As System.Web.UI.Control
+            For Each child As System.Web.UI.Control In Container.Controls
+                If String.Compare(child.ID, ID, True) = 0 Then
+                    Return child
+                End If
+                If child.HasControls Then
+                    Dim found As System.Web.UI.Control = FindControlIgnoreCase(child, ID)
+                    If found IsNot Nothing Then
+                        Return found
+                    End If
+                End If
+            Next
+            Return Nothing
+        End Function
 
         ''' <summary>
         ''' Sets every control in keyHash read-only, then clears the table.

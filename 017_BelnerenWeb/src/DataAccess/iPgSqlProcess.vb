@@ -45,34 +45,6 @@ Namespace DataAccess
         End Function
 
         ''' <summary>
-        ''' The control whose ID is the column name. PostgreSQL gives unquoted names in lower case,
-        ''' so when FindControl misses, the controls inside Container are searched by ID without
-        ''' regard to case: column "userid" finds the control "UserID".
-        ''' </summary>
-        Private Shared Function FindField(ByVal Container As Control, ByVal ID As String) As iWebControl
-            Dim ctl As Control = Container.FindControl(ID)
-            If ctl Is Nothing Then
-                ctl = FindControlIgnoreCase(Container, ID)
-            End If
-            Return ctl
-        End Function
-
-        Private Shared Function FindControlIgnoreCase(ByVal Container As Control, ByVal ID As String) As Control
-            For Each child As Control In Container.Controls
-                If String.Compare(child.ID, ID, True) = 0 Then
-                    Return child
-                End If
-                If child.HasControls Then
-                    Dim found As Control = FindControlIgnoreCase(child, ID)
-                    If found IsNot Nothing Then
-                        Return found
-                    End If
-                End If
-            Next
-            Return Nothing
-        End Function
-
-        ''' <summary>
         ''' Npgsql 4 sends a String as text, and PostgreSQL does not put text into a number, date,
         ''' boolean or uuid column, nor compare it with one. Text bound to such a column is therefore
         ''' converted to the column's type first: "2026/12/14" gives a DateTime, "1" or "true" gives
