@@ -62,6 +62,7 @@ Namespace DataAccess
                 Dim ex As oException = Assert.Throws(Of oException)(Function() db.NV_Insert(NewFavorite(userid), "apfavorates"))
                 Dim pg As Npgsql.PostgresException = Assert.IsType(Of Npgsql.PostgresException)(ex.InnerException)
                 Assert.Equal("23505", pg.SqlState)
+                Assert.Equal(Belneren.Web.Utility.iMessage.GetString("RecordExists"), ex.Message)
             Finally
                 Scalar("delete from apfavorates where userid='" & userid & "'")
             End Try
