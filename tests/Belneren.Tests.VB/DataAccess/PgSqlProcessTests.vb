@@ -6,7 +6,7 @@ Imports Xunit
 Namespace DataAccess
     ''' <summary>
     ''' The PostgreSQL data process as DbSelector.GetDbProcess() hands it out (DatabaseType pgsql),
-    ''' against the started database: apfavorates (005/006/011) through NV_*.
+    ''' against the started database: apfavorates (005/006/011) and crmmails (003) through NV_*.
     ''' </summary>
     Public Class PgSqlProcessTests
 
@@ -51,6 +51,35 @@ Namespace DataAccess
             keys.Add("PGID", "EIS0101")
             Assert.True(db.NV_Delete(keys, "apfavorates"))
             Assert.Equal("0", Scalar("select count(*)" & where))
+        End Sub
+
+        ' Text goes into a timestamp column and a bigint key, as 003 sends its mails: Npgsql 4 would
+        ' send text, so the values are converted by column type.
+        <Fact>
+        Public Sub TextIsConvertedByColumnType()
+            Dim sessionid As String = Guid.NewGuid().ToString()
+            Dim db As BaseDataProcess = DbSelector.GetDbProcess()
+            Dim mail As New NameValueCollection
+            mail.Add("title", "hello")
+            mail.Add("senduser", "admin")
+            mail.Add("rcuser", "admin")
+            mail.Add("sessionid", sessionid)
+            db.NV_Insert(mail, "crmmails")
+            Dim mailid As String = Scalar("select mailid from crmmails where sessionid='" & sessionid & "'")
+            Try
+                Dim where As New NameValueCollection
+                where.Add("MailID", mailid)
+                Dim upd As New NameValueCollection
+                upd.Add("DDateTime", "2026/12/14")
+                upd.Add("isreader", "1")
+                db.NV_Update(upd, "crmmails", where)
+                Assert.Equal("2026/12/14|1", Scalar("select to_char(ddatetime,'YYYY/MM/DD')||'|'||isreader from crmmails where mailid=" & mailid))
+            Finally
+                Dim keys As New NameValueCollection
+                keys.Add("mailid", mailid)
+                db.NV_Delete(keys, "crmmails")
+            End Try
+            Assert.Equal("0", Scalar("select count(*) from crmmails where sessionid='" & sessionid & "'"))
         End Sub
 
         <Fact>
