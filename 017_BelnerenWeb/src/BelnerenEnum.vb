@@ -4,22 +4,6 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
 ''' <summary>
-''' 排除条件
-''' </summary>
-''' <remarks></remarks>
-Public Enum ExcludeType
-    ''' <summary>
-    ''' Because NoLimited is -1, an unset field defaults to 0, which is OnlyWords.
-    ''' </summary>
-    NoLimited = -1 'NoLimited 无限制
-    OnlyWords = 0 'OnlyWords 只允许文字
-    ExcludeWords = 1 'ExcludeWords 不允许文字
-    ExcludeChinese = 2 'ExcludeChinese 不允许中文
-    OnlyNumeric = 3 'OnlyNumeric 只允许数字
-    OnlyNormal = 4 'OnlyNormal 只能输入数字和文字
-End Enum
-
-''' <summary>
 ''' 页面类型
 ''' </summary>
 ''' <remarks></remarks>
@@ -149,6 +133,61 @@ Public Enum iItemType
     ''' </summary>
     ItemIsIntegerMoney = 5 '数值实际上是分(*100倍，1000代表10.00)
     ItemIsMonth = 6 '月份
+
+    ''' <summary>
+    ''' Other names the callers give the same data types (DropDownList.DataBind, iTextBox.ItemType,
+    ''' iTextBoxNumeric.NumericType). Each is the value of the type it names; a list bound without a
+    ''' data type is a list of strings.
+    ''' </summary>
+    None = ItemIsString
+    iNone = ItemIsString
+    Normal = ItemIsString
+    NormalItem = ItemIsString
+    Ordinary = ItemIsString
+    GeneralText = ItemIsString
+    Text = ItemIsString
+    iText = ItemIsString
+    NoSpanType = ItemIsString
+    Bind = ItemIsString
+    Drop = ItemIsString
+    ListItem = ItemIsString
+    RowControl = ItemIsString
+    iOther = ItemIsString
+    UserDefined = ItemIsString
+    NoAssign = ItemIsString
+    Empty = ItemIsString
+    EmptyItem = ItemIsString
+    NullItem = ItemIsString
+    Blank = ItemIsString
+    ItemType_首项空 = ItemIsString
+    [Select] = ItemIsString
+    selectItem = ItemIsString
+    NoticeSelect = ItemIsString
+    All = ItemIsString
+    i_Both = ItemIsString
+    Text_Value = ItemIsString
+    Code_Name = ItemIsString
+    iCode = ItemIsString
+    Value = ItemIsString
+    Numeric = ItemIsNumeric
+    DoubleType = ItemIsNumeric
+    iDecimal = ItemIsNumeric
+    iFVP = ItemIsNumeric
+    iPer = ItemIsNumeric
+    ipercentage = ItemIsNumeric
+    iDate = ItemIsDate
+    Money = ItemIsMoney
+    CurrencyType = ItemIsMoney
+    iMoney = ItemIsMoney
+    iCurrency = ItemIsMoney
+    CNYMoney = ItemIsMoney
+    Int = ItemIsInt
+    IntType = ItemIsInt
+    [Integer] = ItemIsInt
+    iInteger = ItemIsInt
+    IntMoney = ItemIsIntegerMoney
+    IntCurrencyType = ItemIsIntegerMoney
+    iMonth = ItemIsMonth
 End Enum
 
 ''' <summary>
@@ -158,6 +197,16 @@ End Enum
 Public Enum iDateType
     ItemIsMonth = 0 '设定为月份
     ItemIsDate = 1 '设定为日期
+
+    'Other names the callers give the same two settings
+    Month = ItemIsMonth
+    MonthType = ItemIsMonth
+    YearMonth = ItemIsMonth
+    [Date] = ItemIsDate
+    DateType = ItemIsDate
+    DefaultType = ItemIsDate
+    full = ItemIsDate
+    Normal = ItemIsDate
 End Enum
 
 ''' <summary>
@@ -174,6 +223,12 @@ Public Enum iDisplayType
     OnlyText = 0 '显示文本 
     OnlyValue = 1 '显示值
     TextAndValue = 2 '显示文本和值
+
+    'Other names the callers give the same settings
+    OnlyInputChangeByInputName = OnlyValue
+    InputAndTextShowInText = TextAndValue
+    TextValueCombin = TextAndValue
+    TextWithValue = TextAndValue
 End Enum
 
 ''' <summary>
@@ -210,6 +265,19 @@ Public Enum iValueType
     OnOff = 3 'On和Off
     TrueFalse = 4 'True和False
     OpenClose = 5 'Open和Close
+
+    'Other names the callers give the same formats
+    Digit = l0
+    Binary = l0
+    OneZero = l0
+    Num = l0
+    Normal = l0
+    YesOrNo = YesNo
+    TF = TrueFalse
+    TrueAndFalse = TrueFalse
+    OpenColse = OpenClose
+    OpenORClose = OpenClose
+    STATE = OpenClose
 End Enum
 
 ''' <summary>

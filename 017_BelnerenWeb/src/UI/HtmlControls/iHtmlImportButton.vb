@@ -27,7 +27,7 @@ Namespace UI.HtmlControls
         ''' <summary>
         ''' ReadOnly is just Disabled, which decides which branch Render takes.
         ''' </summary>
-        Public Overridable Shadows Property [ReadOnly]() As Boolean
+        Public Overridable Shadows Property [ReadOnly]() As Boolean Implements iWebControl.ReadOnly
             Get
                 Return Disabled
             End Get
@@ -72,6 +72,24 @@ Namespace UI.HtmlControls
             End Set
         End Property
 
+        Private ReadOnly Property iWebControl_ID() As String Implements iWebControl.ID
+            Get
+                Return Me.ID
+            End Get
+        End Property
+
+        Private ReadOnly Property iWebControl_ClientID() As String Implements iWebControl.ClientID
+            Get
+                Return Me.ClientID
+            End Get
+        End Property
+
+        Private ReadOnly Property iWebControl_Page() As Page Implements iWebControl.Page
+            Get
+                Return Me.Page
+            End Get
+        End Property
+
         Public Sub RegisterScript() Implements iWebControl.RegisterScript
         End Sub
         Public Sub RegisterClientScriptBlock(ByVal id As String, ByVal ScriptContent As String) Implements iWebControl.RegisterClientScriptBlock
@@ -101,7 +119,7 @@ Namespace UI.HtmlControls
                         ' Without an update panel, a key already on the page raises an exception
                         ' rather than being silently ignored.
                         If .IsClientScriptBlockRegistered(Scripting.Key) Then
-                            Throw New Exception("'" & Scripting.Key & "'" & Utility.iMessage.GetString("Script_Registered"))
+                            Throw New Exception("'" & Scripting.Key & "'" & Belneren.Web.Utility.iMessage.GetString("Script_Registered"))
                         Else
                             .RegisterClientScriptBlock(Page.GetType, Scripting.Key, Scripting.Value)
                         End If
@@ -109,7 +127,7 @@ Namespace UI.HtmlControls
                     Scripting = StartupScript.GetEnumerator
                     While Scripting.MoveNext
                         If .IsStartupScriptRegistered(Scripting.Key) Then
-                            Throw New Exception("'" & Scripting.Key & "'" & Utility.iMessage.GetString("Script_Registered"))
+                            Throw New Exception("'" & Scripting.Key & "'" & Belneren.Web.Utility.iMessage.GetString("Script_Registered"))
                         Else
                             .RegisterStartupScript(Page.GetType, Scripting.Key, Scripting.Value)
                         End If

@@ -58,7 +58,7 @@ Public Class iCheckBoxList
         End Set
     End Property
 
-    Public Overridable Property [ReadOnly]() As Boolean
+    Public Overridable Property [ReadOnly]() As Boolean Implements iWebControl.ReadOnly
         Get
             Return _readonly
         End Get
@@ -414,9 +414,28 @@ Public Class iCheckBoxList
         MyBase.OnPreRender(e)
     End Sub
 
+    Private ReadOnly Property iWebControl_ID() As String Implements iWebControl.ID
+        Get
+            Return Me.ID
+        End Get
+    End Property
+
+    Private ReadOnly Property iWebControl_ClientID() As String Implements iWebControl.ClientID
+        Get
+            Return Me.ClientID
+        End Get
+    End Property
+
+    Private ReadOnly Property iWebControl_Page() As Page Implements iWebControl.Page
+        Get
+            Return Me.Page
+        End Get
+    End Property
+
     Public Enum iLayOutMode
         Table = 0
         DropDown = 1
+        DropDownList = DropDown
     End Enum
 
 End Class

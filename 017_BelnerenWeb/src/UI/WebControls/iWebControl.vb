@@ -58,6 +58,13 @@ Public Interface iWebControl
     ''' <remarks></remarks>
     Sub RegisterScript()
 
+    ''' <summary>
+    ''' The control's own ID, ClientID and Page, for callers that hold only the interface.
+    ''' </summary>
+    ReadOnly Property ID() As String
+    ReadOnly Property ClientID() As String
+    ReadOnly Property Page() As Page
+
 
 End Interface
 End Namespace

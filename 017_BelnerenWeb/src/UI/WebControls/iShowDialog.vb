@@ -1,0 +1,249 @@
+Imports System.ComponentModel
+Imports System.Web
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+Imports Belneren.Web.Utility
+
+Namespace UI.WebControls
+''' <summary>
+''' Button that opens a dialog (DialogMode Dialog or Open) on DialogUrl with the query string built
+''' from Parameters: a Const parameter gives ParameterValue, a ControlValue one the value of the input
+''' whose id is ParameterValue; ReturnValue parameters name the inputs the dialog's return value is
+''' written to (BelnerenScript.WebControls.ShowDialog). iValue is the last value returned.
+''' </summary>
+Public Class iShowDialog
+    Inherits WebControl
+    Implements iWebControl
+
+    Private _Parameters As New iShowDialogParameterCollection
+
+    Public Sub New()
+        MyBase.New(HtmlTextWriterTag.Input)
+    End Sub
+
+    <Category("Belneren"), PersistenceMode(PersistenceMode.InnerProperty), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
+    Public ReadOnly Property Parameters() As iShowDialogParameterCollection
+        Get
+            Return _Parameters
+        End Get
+    End Property
+
+    <Category("Belneren")> _
+    Public Property DialogMode() As iDialogMode
+        Get
+            If ViewState("_DialogMode") Is Nothing Then Return iDialogMode.Dialog
+            Return CType(ViewState("_DialogMode"), iDialogMode)
+        End Get
+        Set(ByVal value As iDialogMode)
+            ViewState("_DialogMode") = value
+        End Set
+    End Property
+
+    <Category("Belneren")> _
+    Public Property DialogType() As iDialogType
+        Get
+            If ViewState("_DialogType") Is Nothing Then Return iDialogType.Style
+            Return CType(ViewState("_DialogType"), iDialogType)
+        End Get
+        Set(ByVal value As iDialogType)
+            ViewState("_DialogType") = value
+        End Set
+    End Property
+
+    <Category("Belneren")> _
+    Public Property DialogUrl() As String
+        Get
+            Return CStr(ViewState("_DialogUrl"))
+        End Get
+        Set(ByVal value As String)
+            ViewState("_DialogUrl") = value
+        End Set
+    End Property
+
+    <Category("Belneren")> _
+    Public Property DialogWidth() As Integer
+        Get
+            If ViewState("_DialogWidth") Is Nothing Then Return 600
+            Return CInt(ViewState("_DialogWidth"))
+        End Get
+        Set(ByVal value As Integer)
+            ViewState("_DialogWidth") = value
+        End Set
+    End Property
+
+    <Category("Belneren")> _
+    Public Property DialogHeight() As Integer
+        Get
+            If ViewState("_DialogHeight") Is Nothing Then Return 400
+            Return CInt(ViewState("_DialogHeight"))
+        End Get
+        Set(ByVal value As Integer)
+            ViewState("_DialogHeight") = value
+        End Set
+    End Property
+
+    <Category("Belneren")> _
+    Public Property Text() As String
+        Get
+            If ViewState("_Text") Is Nothing Then Return "..."
+            Return CStr(ViewState("_Text"))
+        End Get
+        Set(ByVal value As String)
+            ViewState("_Text") = value
+        End Set
+    End Property
+
+    <Category("Belneren"), Description("iValue")> _
+    Public Overridable Property iValue() As String Implements iWebControl.iValue
+        Get
+            Return CStr(ViewState("_iValue"))
+        End Get
+        Set(ByVal value As String)
+            ViewState("_iValue") = value
+        End Set
+    End Property
+
+    Friend Overridable Sub QueueChecks(ByVal Script As iScriptQueue)
+    End Sub
+
+    Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
+        Dim args As String = ""
+        For Each p As iShowDialogParameter In _Parameters
+            args &= IIf(args = "", "", ",") & "{type:" & CInt(p.ParameterType) & ",name:""" & iScriptQueue.JsText(p.ParameterHeader) & """,value:""" & iScriptQueue.JsText(p.ParameterValue) & """}"
+        Next
+        writer.AddAttribute(HtmlTextWriterAttribute.Type, "button")
+        writer.AddAttribute(HtmlTextWriterAttribute.Value, Text)
+        If [ReadOnly] Then writer.AddAttribute(HtmlTextWriterAttribute.Disabled, "disabled")
+        writer.AddAttribute(HtmlTextWriterAttribute.Onclick, "BelnerenScript.WebControls.ShowDialog(this,""" & iScriptQueue.JsText(ResolveUrl(DialogUrl)) & """," & CInt(DialogMode) & "," & DialogWidth & "," & DialogHeight & ",[" & args & "]);")
+        MyBase.AddAttributesToRender(writer)
+    End Sub
+
+#Region "iWebControl"
+    Private _Script As New iScriptQueue
+    Private _iUpdatePanel As UpdatePanel = Nothing
+    Private _FocusOnPageLoad As Boolean = False
+    Private _itemisvisible As Boolean = True
+
+    Public Property iUpdatePanel() As UpdatePanel Implements iWebControl.iUpdatePanel
+        Get
+            Return _iUpdatePanel
+        End Get
+        Set(ByVal value As UpdatePanel)
+            _iUpdatePanel = value
+        End Set
+    End Property
+
+    <Category("Belneren"), Description("Title")> _
+    Public Overridable Property Title() As String Implements iWebControl.Title
+        Get
+            If ViewState("_Title") Is Nothing Then Return String.Empty
+            Return CStr(ViewState("_Title"))
+        End Get
+        Set(ByVal value As String)
+            ViewState("_Title") = value
+        End Set
+    End Property
+
+    <Category("Belneren"), Description("ReadOnly")> _
+    Public Overridable Property [ReadOnly]() As Boolean Implements iWebControl.ReadOnly
+        Get
+            If ViewState("_ReadOnly") Is Nothing Then Return False
+            Return CBool(ViewState("_ReadOnly"))
+        End Get
+        Set(ByVal value As Boolean)
+            ViewState("_ReadOnly") = value
+        End Set
+    End Property
+
+    <Category("Belneren"), Description("設置或獲取資料是否允許為空")> _
+    Public Overridable Property AllowNull() As Boolean
+        Get
+            If ViewState("_AllowNull") Is Nothing Then Return True
+            Return CBool(ViewState("_AllowNull"))
+        End Get
+        Set(ByVal value As Boolean)
+            ViewState("_AllowNull") = value
+        End Set
+    End Property
+
+    <Category("Belneren"), Browsable(True), Description("設置Style")> _
+    Public Property cssStyle() As String
+        Get
+            Return CStr(ViewState("cssStyle"))
+        End Get
+        Set(ByVal value As String)
+            ViewState("cssStyle") = value
+        End Set
+    End Property
+
+    <Category("Belneren"), Description("FocusOnPageLoad")> _
+    Public Overridable Property FocusOnPageLoad(Optional ByVal ItemIsVisible As Boolean = True) As Boolean
+        Get
+            Return _FocusOnPageLoad
+        End Get
+        Set(ByVal value As Boolean)
+            _itemisvisible = ItemIsVisible
+            _FocusOnPageLoad = value
+        End Set
+    End Property
+
+    Public Sub RegisterClientScriptBlock(ByVal id As String, ByVal ScriptContent As String) Implements iWebControl.RegisterClientScriptBlock
+        _Script.RegisterClientScriptBlock(id, ScriptContent)
+    End Sub
+
+    Public Sub RemoveClientScriptBlock(ByVal id As String) Implements iWebControl.RemoveClientScriptBlock
+        _Script.RemoveClientScriptBlock(id)
+    End Sub
+
+    Public Sub RegisterStartupScript(ByVal id As String, ByVal ScriptContent As String) Implements iWebControl.RegisterStartupScript
+        _Script.RegisterStartupScript(id, ScriptContent)
+    End Sub
+
+    Public Sub RemoveStartupScript(ByVal id As String) Implements iWebControl.RemoveStartupScript
+        _Script.RemoveStartupScript(id)
+    End Sub
+
+    ''' <summary>
+    ''' Queues the client checks of the control and hands every queued script to the page (or
+    ''' to iUpdatePanel). Runs again at PreRender, so settings made after Load count.
+    ''' </summary>
+    Public Sub RegisterScript() Implements iWebControl.RegisterScript
+        _Script.AllowNull(Me, Me.ClientID, AllowNull, Title)
+        QueueChecks(_Script)
+        _Script.Focus(Me, Me.ClientID, _FocusOnPageLoad, _itemisvisible)
+        _Script.Express(Me, iUpdatePanel)
+    End Sub
+
+    ''' <summary>
+    ''' The queued startup script of the given id suffix (after ClientID), or Nothing.
+    ''' </summary>
+    Friend Function QueuedScript(ByVal suffix As String) As String
+        Return _Script.GetStartupScript(Me.ClientID & suffix)
+    End Function
+
+    Private ReadOnly Property iWebControl_ID() As String Implements iWebControl.ID
+        Get
+            Return Me.ID
+        End Get
+    End Property
+
+    Private ReadOnly Property iWebControl_ClientID() As String Implements iWebControl.ClientID
+        Get
+            Return Me.ClientID
+        End Get
+    End Property
+
+    Private ReadOnly Property iWebControl_Page() As Page Implements iWebControl.Page
+        Get
+            Return Me.Page
+        End Get
+    End Property
+
+    Protected Overrides Sub OnPreRender(ByVal e As System.EventArgs)
+        iScriptQueue.RegisterVerify(Me)
+        RegisterScript()
+        MyBase.OnPreRender(e)
+    End Sub
+#End Region
+End Class
+End Namespace
