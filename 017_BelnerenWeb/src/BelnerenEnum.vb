@@ -72,6 +72,10 @@ Public Enum PageMode
     NoSet = 0 '未设定
     Add = 1 '新增
     Edit = 2 '修改/查看
+    '呼叫端所用的別名(同一個值)
+    None = NoSet : Normal = NoSet : Browse = NoSet : Browser = NoSet : Grid = NoSet : View_Mode = NoSet : PreQuery = NoSet : QueryOnly = NoSet
+    Insert = Add : Create = Add : [New] = Add : NewMode = Add : NewInsert = Add : AddMode = Add : Add_Mode = Add : AddNew = Add : Add_New = Add : iAdd = Add : Append = Add : PreAdd = Add : newload = Add
+    Update = Edit : Modify = Edit : EditMode = Edit : Edit_Mode = Edit : Edit_Modify = Edit : iEdit = Edit : Query = Edit : QueryMode = Edit : AfterQuery = Edit
 End Enum
 
 '设定时统计方式为一个枚举，包含None、Sum、Avg、Count
@@ -108,6 +112,17 @@ Public Enum iButtonID
     ExportExcel = 13 '导出excel ImageButton->ImageButtonExportExcel
     ExportWord = 14 '导出word ImageButton->ImageButtonExportWord
 
+    '呼叫端所用的別名(同一個值); 工具列的動作鈕(批次的執行、報表的轉頁)都是 Run
+    iQuery = Query : bQuery = Query : btnQuery = Query : View = Query : View_Query = Query : SearchButton = Query : iButtonID_查询 = Query
+    iSave = Save : btnSave = Save : Save_Click = Save : Submit = Save : btnInsert = Save : InsertData = Save : btnCreate = Save : iButtonID_Save = Save
+    Execute = Run : iExecute = Run : Process = Run : iModify = Run : [Goto] = Run : GotoPage = Run : iGotoPage = Run : Go = Run : PageGo = Run : ToPage = Run : PageMove_GoPage = Run : Refresh = Run : ReLocation = Run : iButtonID_转页 = Run
+    Delete = ConfirmDel : iDelete = ConfirmDel : Del = ConfirmDel : bDelete = ConfirmDel : btnDelete = ConfirmDel : DelButton = ConfirmDel : Delete_Click = ConfirmDel : iButtonID_Delete = ConfirmDel
+    First = FirstPage : First_Page = FirstPage : iFirstPage = FirstPage : ToFisrtPage = FirstPage : MoveFirst = FirstPage : PageMove_First = FirstPage : iButtonID_首页 = FirstPage
+    Previous = PreviousPage : Pre = PreviousPage : PrevPage = PreviousPage : Previous_Page = PreviousPage : iPreviousPage = PreviousPage : ToPreviousPage = PreviousPage : MovePrevious = PreviousPage : PageMove_Previous = PreviousPage : iButtonID_上一页 = PreviousPage
+    [Next] = NextPage : Next_Page = NextPage : iNextPage = NextPage : ToNextPage = NextPage : MoveNext = NextPage : PageMove_Next = NextPage : iButtonID_下一页 = NextPage
+    Last = LastPage : Last_Page = LastPage : iLastPage = LastPage : ToLastPage = LastPage : MoveLast = LastPage : PageMove_Last = LastPage : iButtonID_末页 = LastPage
+    PDF = ExportPDF : Word = ExportWord
+    Excel = ExportExcel : Export = ExportExcel : iExport = ExportExcel : Export_Excel = ExportExcel : ExportButton = ExportExcel : XlsPreview = ExportExcel : PrintView = ExportExcel : iToPDF = ExportExcel : iButtonID_报表导出 = ExportExcel
 End Enum
 
 ''' <summary>
