@@ -1,0 +1,116 @@
+Imports System.Web.UI
+Imports System.Web.UI.HtmlControls
+Imports Belneren.Web
+Imports Belneren.Web.UI.WebControls
+
+Namespace Toolbar
+    ''' <summary>
+    ''' Pages as the program joins a toolbar to its panel, built in code (the hosted test site
+    ''' compiles no markup). FormPage does what INC010106f (014) does with its sMasterFormToolBar.
+    ''' </summary>
+    Public Class ToolbarPageBase
+        Inherits Page
+
+        Protected Form1 As New HtmlForm
+        Protected Panel1 As New iPanel
+
+        Protected Overrides Sub FrameworkInitialize()
+            MyBase.FrameworkInitialize()
+            Form1.ID = "Form1"
+            Panel1.ID = "Panel1"
+            Controls.Add(Form1)
+        End Sub
+
+        Protected Function Field(ByVal id As String) As iTextBox
+            Dim box As New iTextBox
+            box.ID = id
+            Panel1.Controls.Add(box)
+            Return box
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' incrpth (014 INC010106f): compid + hid are the key.
+    ''' </summary>
+    Public Class FormPage
+        Inherits ToolbarPageBase
+
+        Protected WithEvents btn As New iMasterFormToolBar
+
+        Protected Overrides Sub FrameworkInitialize()
+            MyBase.FrameworkInitialize()
+            btn.ID = "btn"
+            Form1.Controls.Add(btn)
+            Form1.Controls.Add(Panel1)
+            For Each id As String In New String() {"compid", "hid", "pagesize", "memo1"}
+                Field(id)
+            Next
+        End Sub
+
+        Private Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+            btn.DataContainer = Panel1
+            btn.IsDisplay = False
+            If Not IsPostBack Then
+                btn.DataSchema = "INC010106f"
+                btn.QueryAction()
+            End If
+        End Sub
+
+        Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As EventArgs) Handles btn.ToolBarClick
+            btn.BtnClick()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' incrpth list (014 INC010106g): Delete removes the ticked rows and rebinds the grid.
+    ''' </summary>
+    Public Class GridPage
+        Inherits ToolbarPageBase
+
+        Protected WithEvents btn As New iMasterGridToolBar
+        Protected Grid1 As New System.Web.UI.WebControls.DataGrid
+
+        Protected Overrides Sub FrameworkInitialize()
+            MyBase.FrameworkInitialize()
+            btn.ID = "btn"
+            Grid1.ID = "Grid1"
+            Form1.Controls.Add(btn)
+            Form1.Controls.Add(Grid1)
+        End Sub
+
+        Private Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+            If Not IsPostBack Then
+                btn.DataSchema = "INC010106g"
+                btn.IsDisplay = False
+            End If
+        End Sub
+
+        Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As EventArgs) Handles btn.ToolBarClick
+            Dim sql As String = "select hid, 'compid='||compid||'&hid='||hid as hpstr from incrpth where hid like '" & Request.QueryString("prefix") & "%' order by hid"
+            Select Case btn.ButtonID
+                Case iButtonID.Delete
+                    btn.DeleteAction(Grid1, sql)
+            End Select
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' A form toolbar given rights without insert (ButtonsRight, as AccessRight.SetUserRight sets it).
+    ''' </summary>
+    Public Class RightsPage
+        Inherits ToolbarPageBase
+
+        Protected btn As New iMasterFormToolBar
+
+        Protected Overrides Sub FrameworkInitialize()
+            MyBase.FrameworkInitialize()
+            btn.ID = "btn"
+            Form1.Controls.Add(btn)
+        End Sub
+
+        Private Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+            btn.PgMode = PageMode.Add
+            btn.ButtonsRight = New Belneren.Web.Access.AccessWork(Request.QueryString("right"))
+        End Sub
+    End Class
+End Namespace

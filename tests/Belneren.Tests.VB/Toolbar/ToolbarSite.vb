@@ -1,0 +1,148 @@
+Imports System.IO
+Imports System.Text
+Imports System.Web
+Imports System.Web.Hosting
+
+Namespace Toolbar
+    ''' <summary>
+    ''' A hosted ASP.NET application for the toolbar tests. Under Mono the first use of System.Web
+    ''' in a plain process swaps its configuration for one that reads no settings, so the pages run
+    ''' here, in an AppDomain made by ApplicationHost: bin holds the test's assemblies, web.config
+    ''' the test's settings, xmldata the framework's metadata store (028's, when the repo has it).
+    ''' </summary>
+    Public NotInheritable Class ToolbarSite
+        Private Shared _Host As ToolbarWorker
+
+        Public Shared ReadOnly Property Host() As ToolbarWorker
+            Get
+                If _Host Is Nothing Then
+                    Dim dir As String = Path.GetDirectoryName(New Uri(GetType(ToolbarSite).Assembly.CodeBase).LocalPath)
+                    Dim site As String = Path.Combine(Path.GetTempPath(), "belneren-toolbar-" & Process.GetCurrentProcess().Id)
+                    Directory.CreateDirectory(Path.Combine(site, "bin"))
+                    Directory.CreateDirectory(Path.Combine(site, "xmldata"))
+                    For Each f As String In Directory.GetFiles(dir, "*.dll")
+                        File.Copy(f, Path.Combine(site, "bin", Path.GetFileName(f)), True)
+                    Next
+                    File.Copy(GetType(ToolbarSite).Assembly.Location & ".config", Path.Combine(site, "web.config"), True)
+                    ' the repo root is the first folder above the test that holds Belneren.sln
+                    Dim root As String = dir
+                    Do While root IsNot Nothing AndAlso Not File.Exists(Path.Combine(root, "Belneren.sln"))
+                        root = Path.GetDirectoryName(root)
+                    Loop
+                    If root IsNot Nothing Then
+                        For Each folder As String In New String() {"xmldata", "Language"}
+                            CopyTree(Path.Combine(root, "028_BelnerenEngineSln", "src", folder), Path.Combine(site, folder))
+                        Next
+                    End If
+                    _Host = CType(ApplicationHost.CreateApplicationHost(GetType(ToolbarWorker), "/", site), ToolbarWorker)
+                End If
+                Return _Host
+            End Get
+        End Property
+
+        Private Shared Sub CopyTree(ByVal from As String, ByVal [to] As String)
+            If Not Directory.Exists(from) Then Return
+            Directory.CreateDirectory([to])
+            For Each f As String In Directory.GetFiles(from)
+                File.Copy(f, Path.Combine([to], Path.GetFileName(f)), True)
+            Next
+            For Each d As String In Directory.GetDirectories(from)
+                CopyTree(d, Path.Combine([to], Path.GetFileName(d)))
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' The value of a hidden field (__VIEWSTATE …) in a rendered page.
+        ''' </summary>
+        Public Shared Function Hidden(ByVal html As String, ByVal name As String) As String
+            Dim m As RegularExpressions.Match = RegularExpressions.Regex.Match(html, "name=""" & name & """[^>]*value=""([^""]*)""")
+            Return HttpUtility.HtmlDecode(m.Groups(1).Value)
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' Runs one request of a page class inside the hosted application and returns what it wrote.
+    ''' </summary>
+    Public Class ToolbarWorker
+        Inherits MarshalByRefObject
+
+        Public Overrides Function InitializeLifetimeService() As Object
+            Return Nothing
+        End Function
+
+        ''' <param name="form">urlencoded post body; Nothing for a GET</param>
+        Public Function Run(ByVal pageType As String, ByVal query As String, ByVal form As String) As String
+            Dim output As New StringWriter
+            Dim wr As New FormRequest("toolbar.aspx", query, output, form)
+            Dim context As New HttpContext(wr)
+            HttpContext.Current = context
+            Try
+                Dim page As System.Web.UI.Page = Activator.CreateInstance(Type.GetType(pageType, True))
+                page.ProcessRequest(context)
+                context.Response.Flush()
+                Return "Location: " & context.Response.RedirectLocation & vbLf & output.ToString
+            Catch ex As Exception
+                ' only serializable exceptions cross back to the test's AppDomain
+                Throw New ApplicationException(ex.ToString)
+            Finally
+                HttpContext.Current = Nothing
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' One SQL scalar on the framework's own connection (to read back what a toolbar wrote).
+        ''' </summary>
+        Public Function Scalar(ByVal sql As String) As String
+            Dim db As Belneren.Web.DataAccess.BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass()
+            Try
+                Return Convert.ToString(db.ExecuteScalar(sql))
+            Catch ex As Exception
+                Throw New ApplicationException(ex.ToString)
+            Finally
+                db.Dispose()
+            End Try
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' A request that can carry a posted form.
+    ''' </summary>
+    Friend Class FormRequest
+        Inherits SimpleWorkerRequest
+
+        Private ReadOnly _Body() As Byte
+
+        Public Sub New(ByVal page As String, ByVal query As String, ByVal output As TextWriter, ByVal form As String)
+            MyBase.New(page, query, output)
+            If form IsNot Nothing Then _Body = Encoding.UTF8.GetBytes(form)
+        End Sub
+
+        Public Overrides Function GetHttpVerbName() As String
+            Return If(_Body Is Nothing, "GET", "POST")
+        End Function
+
+        Public Overrides Function GetKnownRequestHeader(ByVal index As Integer) As String
+            If _Body IsNot Nothing Then
+                If index = HeaderContentType Then Return "application/x-www-form-urlencoded"
+                If index = HeaderContentLength Then Return _Body.Length.ToString
+            End If
+            Return MyBase.GetKnownRequestHeader(index)
+        End Function
+
+        Public Overrides Function GetPreloadedEntityBody() As Byte()
+            Return _Body
+        End Function
+
+        Public Overrides Function GetPreloadedEntityBodyLength() As Integer
+            Return If(_Body Is Nothing, 0, _Body.Length)
+        End Function
+
+        Public Overrides Function GetTotalEntityBodyLength() As Integer
+            Return GetPreloadedEntityBodyLength()
+        End Function
+
+        Public Overrides Function IsEntireEntityBodyIsPreloaded() As Boolean
+            Return True
+        End Function
+    End Class
+End Namespace
