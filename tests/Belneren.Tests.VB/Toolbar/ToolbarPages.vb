@@ -1,12 +1,13 @@
 Imports System.Web.UI
 Imports System.Web.UI.HtmlControls
 Imports Belneren.Web
+Imports Belneren.Web.Business
 Imports Belneren.Web.UI.WebControls
 
 Namespace Toolbar
     ''' <summary>
     ''' Pages as the program joins a toolbar to its panel, built in code (the hosted test site
-    ''' compiles no markup). FormPage does what INC010106f (014) does with its sMasterFormToolBar.
+    ''' compiles no markup): FormPage and GridPage do what INC010106f / INC010106g (014) do.
     ''' </summary>
     Public Class ToolbarPageBase
         Inherits Page
@@ -35,7 +36,7 @@ Namespace Toolbar
     Public Class FormPage
         Inherits ToolbarPageBase
 
-        Protected WithEvents btn As New iMasterFormToolBar
+        Protected WithEvents btn As New sMasterFormToolBar
 
         Protected Overrides Sub FrameworkInitialize()
             MyBase.FrameworkInitialize()
@@ -52,7 +53,10 @@ Namespace Toolbar
             btn.IsDisplay = False
             If Not IsPostBack Then
                 btn.DataSchema = "INC010106f"
-                btn.QueryAction()
+                AccessRight.SetUserRight(btn)
+                If Request.QueryString("npg") <> "newload" Then
+                    btn.QueryAction()
+                End If
             End If
         End Sub
 
@@ -67,7 +71,7 @@ Namespace Toolbar
     Public Class GridPage
         Inherits ToolbarPageBase
 
-        Protected WithEvents btn As New iMasterGridToolBar
+        Protected WithEvents btn As New sMasterGridToolBar
         Protected Grid1 As New System.Web.UI.WebControls.DataGrid
 
         Protected Overrides Sub FrameworkInitialize()

@@ -35,6 +35,8 @@ Namespace Toolbar
                         Next
                     End If
                     _Host = CType(ApplicationHost.CreateApplicationHost(GetType(ToolbarWorker), "/", site), ToolbarWorker)
+                    ' the seeded administrator (028 seed.sql)
+                    If Not _Host.Login("admin", "admin") Then Throw New InvalidOperationException("admin could not log in")
                 End If
                 Return _Host
             End Get
@@ -66,8 +68,27 @@ Namespace Toolbar
     Public Class ToolbarWorker
         Inherits MarshalByRefObject
 
+        Private _Ticket As System.Web.Security.FormsAuthenticationTicket
+
         Public Overrides Function InitializeLifetimeService() As Object
             Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' Logs in through LoginUser.Login, as the login page does; later requests carry its ticket.
+        ''' </summary>
+        Public Function Login(ByVal user As String, ByVal password As String) As Boolean
+            Dim context As New HttpContext(New FormRequest("Login.aspx", "", New StringWriter, Nothing))
+            HttpContext.Current = context
+            Try
+                If Not Belneren.Web.Business.LoginUser.Login(user, password, "zh-tw", False) Then Return False
+                _Ticket = System.Web.Security.FormsAuthentication.Decrypt(context.Response.Cookies(System.Web.Security.FormsAuthentication.FormsCookieName).Value)
+                Return True
+            Catch ex As Exception
+                Throw New ApplicationException(ex.ToString)
+            Finally
+                HttpContext.Current = Nothing
+            End Try
         End Function
 
         ''' <param name="form">urlencoded post body; Nothing for a GET</param>
@@ -77,6 +98,10 @@ Namespace Toolbar
             Dim context As New HttpContext(wr)
             HttpContext.Current = context
             Try
+                ' what FormsAuthenticationModule does with the login cookie
+                If _Ticket IsNot Nothing Then
+                    context.User = New System.Security.Principal.GenericPrincipal(New System.Web.Security.FormsIdentity(_Ticket), New String() {})
+                End If
                 Dim page As System.Web.UI.Page = Activator.CreateInstance(Type.GetType(pageType, True))
                 page.ProcessRequest(context)
                 context.Response.Flush()

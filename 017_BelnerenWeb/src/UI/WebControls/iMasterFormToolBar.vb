@@ -139,13 +139,7 @@ Namespace UI.WebControls
         Public Overridable Sub QueryAction()
             Dim Request As HttpRequest = HttpContext.Current.Request
             If Request.QueryString("npg") = "newload" Then
-                PgMode = PageMode.Add
-                For Each key As String In Request.QueryString.Keys
-                    If key IsNot Nothing Then
-                        Dim ctl As iWebControl = TryCast(DataContainer.FindControl(key), iWebControl)
-                        If ctl IsNot Nothing Then ctl.iValue = Request.QueryString(key)
-                    End If
-                Next
+                PasteQueryString()
             Else
                 Try
                     Dim params() As NameValueCollection = DbSelector.GetDbProcess().db_Query(DataContainer, DataSchema, Request.QueryString)
@@ -157,6 +151,30 @@ Namespace UI.WebControls
                 Catch ex As Exception
                     MsgBox(ex.Message)
                 End Try
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' 新增模式, 把網址參數貼到同名控制項
+        ''' </summary>
+        Private Sub PasteQueryString()
+            Dim Request As HttpRequest = HttpContext.Current.Request
+            PgMode = PageMode.Add
+            For Each key As String In Request.QueryString.Keys
+                If key IsNot Nothing Then
+                    Dim ctl As iWebControl = TryCast(DataContainer.FindControl(key), iWebControl)
+                    If ctl IsNot Nothing Then ctl.iValue = Request.QueryString(key)
+                End If
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' 頁面沒有呼叫 QueryAction 時, npg=newload 的第一次載入也是新增模式
+        ''' </summary>
+        Private Sub iMasterFormToolBar_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+            If Not Page.IsPostBack AndAlso PgMode = PageMode.NoSet AndAlso DataContainer IsNot Nothing _
+               AndAlso HttpContext.Current.Request.QueryString("npg") = "newload" Then
+                PasteQueryString()
             End If
         End Sub
 
