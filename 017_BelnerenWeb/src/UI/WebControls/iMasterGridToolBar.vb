@@ -64,7 +64,7 @@ Namespace UI.WebControls
         End Sub
 
         ''' <summary>
-        ''' 刪除勾選的資料: delRecord 為逗號分隔的 "k1=v1&amp;k2=v2" 主鍵值, 刪除後以 sql 重新繫結 Grid
+        ''' 刪除勾選的資料: delRecord 為逗號分隔的 "k1=v1&amp;k2=v2" 主鍵值(刪除前後執行 DataSchema 的 bd/ad 行為), 刪除後以 sql 重新繫結 Grid
         ''' </summary>
         Public Sub DeleteAction(ByVal Grid As DataGrid, ByVal sql As String)
             Dim delRecord As String = HttpContext.Current.Request("delRecord")
@@ -79,7 +79,7 @@ Namespace UI.WebControls
                             If kv.Length = 2 Then keys.Add(kv(0), HttpUtility.UrlDecode(kv(1)))
                         Next
                         Try
-                            dbProcess.NV_Delete(keys, TableName)
+                            dbProcess.NV_Delete(keys, TableName, DataSchema)
                         Catch ex As Exception
                             MsgBox(ex.Message)
                             Exit For
