@@ -40,13 +40,13 @@ Namespace UI.Design.WebControls
                 Dim table1 As Table
                 Dim cell2 As TableCell
                 Dim row1 As TableRow
-                Dim image1 As HtmlControls.HtmlImage
-                Dim button1 As HtmlControls.HtmlInputButton
+                Dim image1 As System.Web.UI.HtmlControls.HtmlImage
+                Dim button1 As System.Web.UI.HtmlControls.HtmlInputButton
                 Dim text1 As iTextBox
-                Dim img1, img As HtmlControls.HtmlImage
-                Dim inputbutton As HtmlControls.HtmlInputButton
+                Dim img1, img As System.Web.UI.HtmlControls.HtmlImage
+                Dim inputbutton As System.Web.UI.HtmlControls.HtmlInputButton
                 Dim textbox As iTextBox
-                Dim imageDDL As HtmlControls.HtmlImage
+                Dim imageDDL As System.Web.UI.HtmlControls.HtmlImage
 
                 ' Disabling the outer cell also covers every control nested in it, including the
                 ' title table.
@@ -64,7 +64,7 @@ Namespace UI.Design.WebControls
                     cell2.HorizontalAlign = HorizontalAlign.Center
                     Select Case TL.ItemType
                         Case ToolBarItemType.eToolBarImage
-                            image1 = New HtmlControls.HtmlImage()
+                            image1 = New System.Web.UI.HtmlControls.HtmlImage()
                             If TL.Enabled = True Then
                                 image1.Src = TL.BackImageUrl
                                 ' The mouse-down swap is only wired when a down image exists.
@@ -87,7 +87,7 @@ Namespace UI.Design.WebControls
                             End If
                             cell2.Controls.Add(image1)
                         Case ToolBarItemType.eToolBarButton
-                            button1 = New HtmlControls.HtmlInputButton()
+                            button1 = New System.Web.UI.HtmlControls.HtmlInputButton()
                             button1.ID = TL.Tag
                             ' In title mode the button shows TL.Title. Without titles it shows
                             ' TL.Tag instead.
@@ -117,7 +117,7 @@ Namespace UI.Design.WebControls
                             text1.Width = TL.Width
                             cell2.Controls.Add(text1)
                         Case ToolBarItemType.eToolBarDDL
-                            img1 = New HtmlControls.HtmlImage()
+                            img1 = New System.Web.UI.HtmlControls.HtmlImage()
                             If TL.Enabled = True Then
                                 img1.Src = TL.BackImageUrl
                                 If TL.DownImageUrl <> "" Then
@@ -137,7 +137,7 @@ Namespace UI.Design.WebControls
                             cell2.Controls.Add(img1)
                             ' A drop-down item is drawn as two images: the item's own image, then
                             ' the fixed arrow image after it.
-                            img1 = New HtmlControls.HtmlImage()
+                            img1 = New System.Web.UI.HtmlControls.HtmlImage()
                             img1.Src = "../common/images/sub2/but-ddl.gif"
                             cell2.Controls.Add(img1)
                         Case ToolBarItemType.eToolBarSeparator
@@ -164,7 +164,7 @@ Namespace UI.Design.WebControls
                         Case ToolBarItemType.eToolBarImage
                             ' Without titles the image always uses BackImageUrl. Here Enabled only
                             ' affects the cell, and no down or disabled image is used.
-                            img = New HtmlControls.HtmlImage()
+                            img = New System.Web.UI.HtmlControls.HtmlImage()
                             img.ID = TL.Tag
                             img.Src = TL.BackImageUrl
                             If TL.Width.Value > 0 Then
@@ -175,7 +175,7 @@ Namespace UI.Design.WebControls
                             End If
                             cell1.Controls.Add(img)
                         Case ToolBarItemType.eToolBarButton
-                            inputbutton = New HtmlControls.HtmlInputButton()
+                            inputbutton = New System.Web.UI.HtmlControls.HtmlInputButton()
                             inputbutton.ID = TL.Tag
                             inputbutton.Attributes("value") = TL.Tag
                             If TL.Width.Value > 0 Then
@@ -196,7 +196,7 @@ Namespace UI.Design.WebControls
                             textbox.Width = TL.Width
                             cell1.Controls.Add(textbox)
                         Case ToolBarItemType.eToolBarDDL
-                            imageDDL = New HtmlControls.HtmlImage()
+                            imageDDL = New System.Web.UI.HtmlControls.HtmlImage()
                             If TL.Enabled = True Then
                                 imageDDL.Src = TL.BackImageUrl
                                 If TL.DownImageUrl <> "" Then
@@ -214,7 +214,7 @@ Namespace UI.Design.WebControls
                                 imageDDL.Height = TL.Height.Value
                             End If
                             cell1.Controls.Add(imageDDL)
-                            imageDDL = New HtmlControls.HtmlImage()
+                            imageDDL = New System.Web.UI.HtmlControls.HtmlImage()
                             imageDDL.Src = "../common/images/sub2/but-ddl.gif"
                             cell1.Controls.Add(imageDDL)
                         Case ToolBarItemType.eToolBarSpace
