@@ -1,3 +1,4 @@
+Imports System.Web
 Imports Xunit
 
 Namespace Toolbar
@@ -6,15 +7,19 @@ Namespace Toolbar
     ''' </summary>
     Public Class ToolBarRightTests
 
+        Private Shared Function Render(ByVal right As String) As String
+            Return HttpUtility.HtmlDecode(ToolbarSite.Host.Run(GetType(RightsPage).AssemblyQualifiedName, "right=" & right, Nothing))
+        End Function
+
         <Fact>
         Public Sub ButtonsRightWithoutInsertRightDisablesNewAndSave()
-            ' query, insert, edit, delete, … (AccessWork)
-            Dim html As String = ToolbarSite.Host.Run(GetType(RightsPage).AssemblyQualifiedName, "right=1011111111", Nothing)
+            ' AccessWork: query, insert, edit, delete, …
+            Dim html As String = Render("1011111111")
             Assert.Contains("but-New-e.gif", html)
             Assert.Contains("but-Save-e.gif", html)
-            Assert.DoesNotContain("'btn','Save'", html)
+            Assert.DoesNotContain("__doPostBack('btn','Save')", html)
 
-            html = ToolbarSite.Host.Run(GetType(RightsPage).AssemblyQualifiedName, "right=1111111111", Nothing)
+            html = Render("1111111111")
             Assert.Contains("but-Save.gif", html)
             Assert.Contains("__doPostBack('btn','Save')", html)
         End Sub

@@ -7,8 +7,8 @@ Namespace Toolbar
     ''' <summary>
     ''' A hosted ASP.NET application for the toolbar tests. Under Mono the first use of System.Web
     ''' in a plain process swaps its configuration for one that reads no settings, so the pages run
-    ''' here, in an AppDomain made by ApplicationHost: bin holds the test's assemblies, web.config
-    ''' the test's settings, xmldata the framework's metadata store (028's, when the repo has it).
+    ''' in an AppDomain made by ApplicationHost, rooted (as scripts/test.sh lays it out) at the site
+    ''' copy above the test's bin: its web.config, xmldata and Language, the test build as bin.
     ''' </summary>
     Public NotInheritable Class ToolbarSite
         Private Shared _Host As ToolbarWorker
@@ -16,42 +16,14 @@ Namespace Toolbar
         Public Shared ReadOnly Property Host() As ToolbarWorker
             Get
                 If _Host Is Nothing Then
-                    Dim dir As String = Path.GetDirectoryName(New Uri(GetType(ToolbarSite).Assembly.CodeBase).LocalPath)
-                    Dim site As String = Path.Combine(Path.GetTempPath(), "belneren-toolbar-" & Process.GetCurrentProcess().Id)
-                    Directory.CreateDirectory(Path.Combine(site, "bin"))
-                    Directory.CreateDirectory(Path.Combine(site, "xmldata"))
-                    For Each f As String In Directory.GetFiles(dir, "*.dll")
-                        File.Copy(f, Path.Combine(site, "bin", Path.GetFileName(f)), True)
-                    Next
-                    File.Copy(GetType(ToolbarSite).Assembly.Location & ".config", Path.Combine(site, "web.config"), True)
-                    ' the repo root is the first folder above the test that holds Belneren.sln
-                    Dim root As String = dir
-                    Do While root IsNot Nothing AndAlso Not File.Exists(Path.Combine(root, "Belneren.sln"))
-                        root = Path.GetDirectoryName(root)
-                    Loop
-                    If root IsNot Nothing Then
-                        For Each folder As String In New String() {"xmldata", "Language"}
-                            CopyTree(Path.Combine(root, "028_BelnerenEngineSln", "src", folder), Path.Combine(site, folder))
-                        Next
-                    End If
-                    _Host = CType(ApplicationHost.CreateApplicationHost(GetType(ToolbarWorker), "/", site), ToolbarWorker)
+                    Dim bin As String = Path.GetDirectoryName(New Uri(GetType(ToolbarSite).Assembly.CodeBase).LocalPath)
+                    _Host = CType(ApplicationHost.CreateApplicationHost(GetType(ToolbarWorker), "/", Path.GetDirectoryName(bin)), ToolbarWorker)
                     ' the seeded administrator (028 seed.sql)
                     If Not _Host.Login("admin", "admin") Then Throw New InvalidOperationException("admin could not log in")
                 End If
                 Return _Host
             End Get
         End Property
-
-        Private Shared Sub CopyTree(ByVal from As String, ByVal [to] As String)
-            If Not Directory.Exists(from) Then Return
-            Directory.CreateDirectory([to])
-            For Each f As String In Directory.GetFiles(from)
-                File.Copy(f, Path.Combine([to], Path.GetFileName(f)), True)
-            Next
-            For Each d As String In Directory.GetDirectories(from)
-                CopyTree(d, Path.Combine([to], Path.GetFileName(d)))
-            Next
-        End Sub
 
         ''' <summary>
         ''' The value of a hidden field (__VIEWSTATE …) in a rendered page.
