@@ -51,12 +51,12 @@ Public Class ExportData
         _NewDataGrid.AutoGenerateColumns = False
         AddHandler _NewDataGrid.ItemDataBound, AddressOf DG_ItemDataBound
         For Each c As DataGridColumn In DataGridSource.Columns
-            If c.GetType.ToString = "System.Web.UI.WebControls.HyperLinkColumn" Then
+            If TypeOf c Is HyperLinkColumn Then
                 Dim _NewBoundColumn As New BoundColumn
                 _NewBoundColumn.DataField = CType(c, HyperLinkColumn).DataTextField
                 _NewBoundColumn.HeaderText = c.HeaderText
                 _NewDataGrid.Columns.Add(_NewBoundColumn)
-            ElseIf c.GetType.ToString = "System.Web.UI.WebControls.BoundColumn" Then
+            ElseIf TypeOf c Is BoundColumn AndAlso CType(c, BoundColumn).DataField <> "" Then
                 Dim _NewBoundColumn As New BoundColumn
                 _NewBoundColumn.DataField = CType(c, BoundColumn).DataField
                 _NewBoundColumn.HeaderText = c.HeaderText

@@ -2,6 +2,7 @@ Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.ComponentModel
+Imports Belneren.Web.DataAccess
 
 Namespace UI.WebControls
     ''' <summary>
@@ -235,6 +236,93 @@ Namespace UI.WebControls
                 End Select
             End If
 
+        End Sub
+
+    End Class
+
+    ''' <summary>
+    ''' 查詢表格: DataGrid bound to a query (BindGrid), paged by the page's PageIndexChanged handler.
+    ''' With ShowCheckBox each data row gets a tick box named delRecord whose value is the row's hpstr
+    ''' (key string like "compid=01&amp;hid=A1"); the grid toolbar's DeleteAction reads them from
+    ''' Request("delRecord"). SearchData is raised by a postback to the grid with argument "SearchData".
+    ''' </summary>
+    <ToolboxData("<{0}:iDataGrid runat=server></{0}:iDataGrid>")> _
+    Public Class iDataGrid
+        Inherits System.Web.UI.WebControls.DataGrid
+        Implements IPostBackEventHandler
+
+        Public Event SearchData As EventHandler
+
+        Public Sub New()
+            ' Columns always come from markup or code (iBoundColumn, iHyperLinkColumn, iDentityColumn).
+            MyBase.AutoGenerateColumns = False
+            MyBase.AllowPaging = True
+        End Sub
+
+        <Category("Belneren"), DefaultValue(False)> _
+        Public Property ShowCheckBox() As Boolean
+            Get
+                If ViewState("_ShowCheckBox") Is Nothing Then Return False
+                Return ViewState("_ShowCheckBox")
+            End Get
+            Set(ByVal value As Boolean)
+                ViewState("_ShowCheckBox") = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Runs the query and binds it. The page index is kept (PageIndexChanged sets it before
+        ''' BindGrid); only when the rows no longer reach it (after a delete) it falls to the last page.
+        ''' </summary>
+        Public Sub BindGrid(ByVal SqlStr As String)
+            Dim db As BaseDataProvider = DbSelector.GetDbClass()
+            Try
+                Dim dv As DataView = db.GetDataView(SqlStr)
+                If AllowPaging And CurrentPageIndex * PageSize >= dv.Count Then
+                    CurrentPageIndex = IIf(dv.Count = 0, 0, (dv.Count - 1) \ PageSize)
+                End If
+                DataSource = dv
+                DataBind()
+            Finally
+                db.Disconnect()
+                db.Dispose()
+            End Try
+        End Sub
+
+        Protected Overrides Sub OnItemCreated(ByVal e As DataGridItemEventArgs)
+            If ShowCheckBox Then
+                Select Case e.Item.ItemType
+                    Case ListItemType.Pager
+                        If e.Item.Cells.Count > 0 Then e.Item.Cells(0).ColumnSpan += 1
+                    Case Else
+                        ' A leading cell on every other row; the header one ticks all boxes.
+                        Dim cell As New TableCell
+                        cell.HorizontalAlign = HorizontalAlign.Center
+                        If e.Item.ItemType = ListItemType.Header Then
+                            cell.Text = "<input type='checkbox' onclick=""var a=document.getElementsByName('delRecord');for(var i=0;i<a.length;i++){a[i].checked=this.checked;}"" />"
+                        End If
+                        e.Item.Cells.AddAt(0, cell)
+                End Select
+            End If
+            MyBase.OnItemCreated(e)
+        End Sub
+
+        Protected Overrides Sub OnItemDataBound(ByVal e As DataGridItemEventArgs)
+            If ShowCheckBox And (e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem) Then
+                Dim hpstr As Object = Nothing
+                If TypeOf e.Item.DataItem Is DataRowView Then
+                    If CType(e.Item.DataItem, DataRowView).DataView.Table.Columns.Contains("hpstr") Then hpstr = DataBinder.Eval(e.Item.DataItem, "hpstr")
+                End If
+                If Not hpstr Is Nothing AndAlso Not IsDBNull(hpstr) Then
+                    ' Cell.Text is kept in view state, so the box survives postbacks without a rebind.
+                    e.Item.Cells(0).Text = "<input type='checkbox' name='delRecord' value='" & HttpUtility.HtmlAttributeEncode(hpstr.ToString) & "' />"
+                End If
+            End If
+            MyBase.OnItemDataBound(e)
+        End Sub
+
+        Public Sub RaisePostBackEvent(ByVal eventArgument As String) Implements IPostBackEventHandler.RaisePostBackEvent
+            If eventArgument = "SearchData" Then RaiseEvent SearchData(Me, EventArgs.Empty)
         End Sub
 
     End Class
