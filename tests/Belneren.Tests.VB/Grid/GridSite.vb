@@ -16,8 +16,11 @@ Namespace Grid
         Private Shared _Host As GridHost
         Public Shared Root As String
 
+        Private Shared ReadOnly Lock As New Object
+
         Public Shared ReadOnly Property Host() As GridHost
             Get
+              SyncLock Lock
                 If _Host Is Nothing Then
                     Dim repo As String = Path.GetDirectoryName(GetType(GridSite).Assembly.Location)
                     Do Until File.Exists(Path.Combine(repo, "Belneren.sln"))
@@ -42,6 +45,7 @@ Namespace Grid
                     _Host = CType(ApplicationHost.CreateApplicationHost(GetType(GridHost), "/", Root), GridHost)
                 End If
                 Return _Host
+              End SyncLock
             End Get
         End Property
 
