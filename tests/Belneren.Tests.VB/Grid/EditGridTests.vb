@@ -76,20 +76,21 @@ Namespace Grid
                 Assert.Contains("iEditGridView_AddNewRow()", html)
                 Assert.Contains("RowState=""RowState.Add""", html)
 
-                ' What iEditGridView_AddNewRow/iEditGridView_Keep leave in Grid1_Data after two new lines
-                ' and a deleted new one.
+                ' What iEditGridView_AddNewRow / iEditGridView_Keep leave in Grid1_Data after two new lines.
                 Dim data As String = "[{""RowState"":""RowState.Add"",""Values"":{""pgid"":""ACT010101"",""qrycheck"":""1""}}," & _
                                      "{""RowState"":""RowState.Add"",""Values"":{""pgid"":""ACT010102"",""qrycheck"":""0""}}]"
                 html = host.Request(page, "ACT/userright.aspx", GridSite.PostBack(html, "userid=" & user & "&userid_ParentKey=&Grid1_Data=" & HttpUtility.UrlEncode(data) & "&__EVENTTARGET=Grid1&__EVENTARGUMENT=Save"))
                 Assert.DoesNotContain("EXCEPTION", html)
                 Assert.Equal("ACT010101:1,ACT010102:0", host.Scalar("select string_agg(pgid||':'||qrycheck, ',' order by pgid) from apuserright where userid='" & user & "'"))
 
-                ' A saved line deleted on the client goes from the table.
-                data = "[{""RowState"":""RowState.Delete"",""Values"":{""userid"":""" & user & """,""pgid"":""ACT010101"",""qrycheck"":""1""}}]"
+                ' A saved line deleted on the client goes, by the head key too: another user's line stays.
+                host.Execute("insert into apuserright (userid, pgid) values ('" & user & "z','ACT010101')")
+                data = "[{""RowState"":""RowState.Delete"",""Values"":{""pgid"":""ACT010101"",""qrycheck"":""1""}}]"
                 html = host.Request(page, "ACT/userright.aspx", GridSite.PostBack(html, "userid=" & user & "&userid_ParentKey=&Grid1_Data=" & HttpUtility.UrlEncode(data) & "&__EVENTTARGET=Grid1&__EVENTARGUMENT=Save"))
                 Assert.Equal("ACT010102:0", host.Scalar("select string_agg(pgid||':'||qrycheck, ',' order by pgid) from apuserright where userid='" & user & "'"))
+                Assert.Equal("1", host.Scalar("select count(*) from apuserright where userid='" & user & "z'"))
             Finally
-                host.Execute("delete from apuserright where userid='" & user & "'")
+                host.Execute("delete from apuserright where userid like '" & user & "%'")
             End Try
         End Sub
     End Class

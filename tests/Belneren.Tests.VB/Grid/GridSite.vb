@@ -43,6 +43,8 @@ Namespace Grid
                     Next
                     File.WriteAllText(Path.Combine(Root, "web.config"), config)
                     _Host = CType(ApplicationHost.CreateApplicationHost(GetType(GridHost), "/", Root), GridHost)
+                    AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf RemoveSite
+                    AddHandler AppDomain.CurrentDomain.ProcessExit, AddressOf RemoveSite
                 End If
                 Return _Host
               End SyncLock
@@ -55,6 +57,13 @@ Namespace Grid
         Public Shared Function PostBack(ByVal html As String, ByVal fields As String) As String
             Return "__VIEWSTATE=" & HttpUtility.UrlEncode(Hidden(html, "__VIEWSTATE")) & "&__EVENTVALIDATION=" & HttpUtility.UrlEncode(Hidden(html, "__EVENTVALIDATION")) & "&" & fields
         End Function
+
+        Private Shared Sub RemoveSite(ByVal sender As Object, ByVal e As EventArgs)
+            Try
+                If Directory.Exists(Root) Then Directory.Delete(Root, True)
+            Catch ex As Exception
+            End Try
+        End Sub
 
         Private Shared Sub CopyTree(ByVal from As String, ByVal [to] As String)
             Directory.CreateDirectory([to])
@@ -146,6 +155,16 @@ Namespace Grid
             MyBase.New(url.Split("?"c)(0), IIf(url.Contains("?"), url.Substring(url.IndexOf("?") + 1), ""), output)
             If Not form Is Nothing Then _form = Encoding.UTF8.GetBytes(form)
         End Sub
+
+        ' The page's own path (SimpleWorkerRequest on Mono takes its folder for the file and the
+        ' rest for path info, which moves MapPath and the form's action one folder up).
+        Public Overrides Function GetFilePath() As String
+            Return GetUriPath()
+        End Function
+
+        Public Overrides Function GetPathInfo() As String
+            Return ""
+        End Function
 
         Public Overrides Function GetHttpVerbName() As String
             Return IIf(_form Is Nothing, "GET", "POST")

@@ -168,11 +168,9 @@ Namespace UI.WebControls
                     row(v.Key) = IIf(v.Value Is Nothing, "", v.Value)
                 Next
                 Dim state As String = item("RowState")
-                If state <> "RowState.Delete" Then
-                    For Each k As String In keys.AllKeys
-                        row(k) = keys(k)
-                    Next
-                End If
+                For Each k As String In keys.AllKeys
+                    row(k) = keys(k)
+                Next
                 dt.Rows.Add(row)
                 Select Case state
                     Case "RowState.Edit"
@@ -223,11 +221,12 @@ Namespace UI.WebControls
             db.Dispose()
             For Each row As DataRow In dt.Rows
                 If row.RowState = DataRowState.Deleted Then
+                    ' Only by the whole key: a line without one of its key columns is not deleted.
                     Dim where As New NameValueCollection
                     For Each k As DataColumn In schema.PrimaryKey
-                        If dt.Columns.Contains(k.ColumnName) Then where(k.ColumnName) = row(k.ColumnName, DataRowVersion.Original)
+                        If dt.Columns.Contains(k.ColumnName) Then where(k.ColumnName) = Convert.ToString(row(k.ColumnName, DataRowVersion.Original))
                     Next
-                    proc.NV_Delete(where, dt.TableName)
+                    If where.Count = schema.PrimaryKey.Length And where.Count > 0 Then proc.NV_Delete(where, dt.TableName)
                 End If
             Next
             proc.DB_SaveDataTable(dt, dt.TableName)
@@ -241,7 +240,7 @@ Namespace UI.WebControls
             "if(!s||(s=='RowState.Add'&&r.style.display=='none'))continue;var v={},c=iEditGridView_Cells(r);for(var j=0;j<c.length;j++){v[c[j].getAttribute('ColumnName')]=c[j].getAttribute('iValue')||'';}" & _
             "o.push({RowState:s,Values:v});}document.getElementById(id+'_Data').value=JSON.stringify(o);}" & vbCrLf & _
             "function iEditGridView_Editable(id,r){var c=iEditGridView_Cells(r);for(var j=0;j<c.length;j++){var col=iEditGridView_Column(id,c[j].getAttribute('ColumnName'));" & _
-            "if(col&&(col.ReadOnly=='True'||col.ControlType=='ScriptButton'||col.ControlType=='CheckBox'))continue;c[j].contentEditable='true';" & _
+            "if(col&&(col.ReadOnly=='True'||col.ControlType=='ScriptButton'||col.ControlType=='CheckBox'||(col.isPrimaryKey=='1'&&r.getAttribute('RowState')!='RowState.Add')))continue;c[j].contentEditable='true';" & _
             "c[j].oninput=function(){this.setAttribute('iValue',this.innerText);this.setAttribute('iText',this.innerText);var p=this.parentNode;" & _
             "if(p.getAttribute('RowState')!='RowState.Add')p.setAttribute('RowState','RowState.Edit');iEditGridView_Keep(id);};}}" & vbCrLf & _
             "function iEditGridView_Init(id){var t=document.getElementById(id);if(!t)return;for(var i=0;i<t.rows.length;i++){if(iEditGridView_Cells(t.rows[i]).length)iEditGridView_Editable(id,t.rows[i]);}}" & vbCrLf & _

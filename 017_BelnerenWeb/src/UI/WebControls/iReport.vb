@@ -173,8 +173,12 @@ Namespace UI.WebControls
             Grid.CurrentPageIndex = PageIndex
             Grid.DataSource = dv
             Grid.DataBind()
-            Dim model As DataRow = ModularService.GetApModel(gridRow("pgid"))
-            If Not model Is Nothing Then Title.Text = "<div class='reporttitle'>" & HttpUtility.HtmlEncode(iMessage.GetTitle(model("titlekey"), CStr(model("name")))) & "</div>"
+            ' The program's name as the title (as 008 iViewer sets CrReport_Title); none when it has no apmodel row.
+            Try
+                Dim model As DataRow = ModularService.GetApModel(gridRow("pgid"))
+                Title.Text = "<div class='reporttitle'>" & HttpUtility.HtmlEncode(iMessage.GetTitle(model("titlekey"), CStr(model("name")))) & "</div>"
+            Catch ex As Exception
+            End Try
             PageInfo.Text = "<div class='reportpage'>" & IIf(PageCount = 0, 0, PageIndex + 1) & " / " & PageCount & "</div>"
             If dv.Count = 0 And showEmpty Then LinkToolBar.MsgBox(iMessage.GetString("No_Data_Found"))
         End Sub
