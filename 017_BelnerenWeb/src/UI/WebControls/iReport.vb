@@ -221,8 +221,8 @@ Namespace UI.WebControls
                     values(id) = CType(ctl, iWebControl).iValue
                 ElseIf TypeOf ctl Is ITextControl Then
                     values(id) = CType(ctl, ITextControl).Text
-                ElseIf TypeOf ctl Is HtmlControls.HtmlInputControl Then
-                    values(id) = CType(ctl, HtmlControls.HtmlInputControl).Value
+                ElseIf TypeOf ctl Is System.Web.UI.HtmlControls.HtmlInputControl Then
+                    values(id) = CType(ctl, System.Web.UI.HtmlControls.HtmlInputControl).Value
                 Else
                     values(id) = Page.Request.Form(id)
                 End If
