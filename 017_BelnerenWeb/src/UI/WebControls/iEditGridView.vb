@@ -131,7 +131,9 @@ Namespace UI.WebControls
                 writer.Write("</div>")
             End If
             MyBase.Render(writer)
-            writer.Write("<input type='hidden' id='" & ClientID & "_Data' name='" & UniqueID & "_Data' value='" & HttpUtility.HtmlAttributeEncode(Page.Request.Form(UniqueID & "_Data")) & "' />")
+            ' The client's changes stay in the field across postbacks until SaveData has written them.
+            Dim data As String = IIf(_Saved, "", Page.Request.Form(UniqueID & "_Data"))
+            writer.Write("<input type='hidden' id='" & ClientID & "_Data' name='" & UniqueID & "_Data' value='" & HttpUtility.HtmlAttributeEncode(data) & "' />")
         End Sub
 
         Private Function ButtonHtml(ByVal text As String, ByVal handler As String) As String
@@ -230,7 +232,10 @@ Namespace UI.WebControls
                 End If
             Next
             proc.DB_SaveDataTable(dt, dt.TableName)
+            _Saved = True
         End Sub
+
+        Private _Saved As Boolean = False
 
         Private Const ClientScriptText As String = _
             "var iEditGridView_Current='';var iEditGridView_Columns={};" & vbCrLf & _

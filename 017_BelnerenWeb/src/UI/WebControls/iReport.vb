@@ -234,7 +234,7 @@ Namespace UI.WebControls
         ''' Fills @name#r@ (value, quotes doubled), @name#e@ (value, or "zzz…" when empty, the open
         ''' end of a range) and @name#s@ (Session item) as 008 iViewer does.
         ''' </summary>
-        Public Shared Function GetRealSql(ByVal SqlString As String, ByVal values As NameValueCollection) As String
+        Private Shared Function GetRealSql(ByVal SqlString As String, ByVal values As NameValueCollection) As String
             Dim sql As String = ""
             For Each E As String In SqlString.Split("@"c)
                 Dim f As String() = E.Split("#"c)
