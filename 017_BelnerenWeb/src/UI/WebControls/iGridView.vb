@@ -29,12 +29,12 @@ Namespace UI.WebControls
             End Set
         End Property
 
-        Public Sub RegisterClientScriptBlock(ByVal id As String, ByVal ScriptContent As String)
+        Protected Sub RegisterClientScriptBlock(ByVal id As String, ByVal ScriptContent As String)
             ClientScript.Remove(id)
             ClientScript.Add(id, ScriptContent)
         End Sub
 
-        Public Sub RegisterStartupScript(ByVal id As String, ByVal ScriptContent As String)
+        Protected Sub RegisterStartupScript(ByVal id As String, ByVal ScriptContent As String)
             StartupScript.Remove(id)
             StartupScript.Add(id, ScriptContent)
         End Sub
