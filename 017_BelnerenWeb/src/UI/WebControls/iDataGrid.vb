@@ -271,6 +271,20 @@ Namespace UI.WebControls
         End Property
 
         ''' <summary>
+        ''' Background image of the header cells (021 Hdb gives its batch table's header the same).
+        ''' </summary>
+        <Category("Belneren")> _
+        Public Property HeaderBackgroundImage() As String
+            Get
+                If ViewState("_HeaderBackgroundImage") Is Nothing Then Return String.Empty
+                Return ViewState("_HeaderBackgroundImage")
+            End Get
+            Set(ByVal value As String)
+                ViewState("_HeaderBackgroundImage") = value
+            End Set
+        End Property
+
+        ''' <summary>
         ''' Runs the query and binds it. The page index is kept (PageIndexChanged sets it before
         ''' BindGrid); only when the rows no longer reach it (after a delete) it falls to the last page.
         ''' </summary>
@@ -303,6 +317,11 @@ Namespace UI.WebControls
                         End If
                         e.Item.Cells.AddAt(0, cell)
                 End Select
+            End If
+            If e.Item.ItemType = ListItemType.Header And HeaderBackgroundImage <> "" Then
+                For Each cell As TableCell In e.Item.Cells
+                    cell.Attributes("background") = HeaderBackgroundImage
+                Next
             End If
             MyBase.OnItemCreated(e)
         End Sub
