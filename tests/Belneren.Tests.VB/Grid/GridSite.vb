@@ -2,65 +2,69 @@ Imports System.IO
 Imports System.Text
 Imports System.Web
 Imports System.Web.Hosting
+Imports System.Web.Security
 Imports System.Configuration
 Imports Belneren.Web.DataAccess
 
 Namespace Grid
     ''' <summary>
-    ''' A throw-away copy of the site root (028: web.config, xmldata, Language; the test's DLLs in
-    ''' bin; common/tmp) hosted in-process by ASP.NET, so the grid pages below run the whole page
-    ''' life cycle (view state, postback data, events) as the site runs them. The database is the one
-    ''' of the tests' own settings (DatabaseType, ConnectString), else that of 028's web.config.
+    ''' The site hosted in-process by ASP.NET, so the grid pages below run the whole page life cycle
+    ''' (view state, postback data, events) as the site runs them, behind the login (admin, through
+    ''' LoginUser.Login as the login page does). The site is the copy the tests run in (scripts/test.sh:
+    ''' the folder above bin, with web.config and xmldata); else a throw-away copy of 028's web.config,
+    ''' xmldata and Language with the test's DLLs in bin and the test's DatabaseType/ConnectString.
     ''' </summary>
     Public Class GridSite
         Private Shared _Host As GridHost
-        Public Shared Root As String
-
         Private Shared ReadOnly Lock As New Object
+        Private Shared _Temporary As Boolean = False
+        Public Shared Root As String
 
         Public Shared ReadOnly Property Host() As GridHost
             Get
-              SyncLock Lock
-                If _Host Is Nothing Then
-                    Dim repo As String = Path.GetDirectoryName(GetType(GridSite).Assembly.Location)
-                    Do Until File.Exists(Path.Combine(repo, "Belneren.sln"))
-                        repo = Path.GetDirectoryName(repo)
-                    Loop
-                    Dim site028 As String = Path.Combine(repo, "028_BelnerenEngineSln", "src")
-                    Root = Path.Combine(Path.GetTempPath(), "belneren-grid-" & Guid.NewGuid().ToString("N").Substring(0, 8))
-                    CopyTree(Path.Combine(site028, "xmldata"), Path.Combine(Root, "xmldata"))
-                    CopyTree(Path.Combine(site028, "Language"), Path.Combine(Root, "Language"))
-                    Directory.CreateDirectory(Path.Combine(Root, "common", "tmp"))
-                    Directory.CreateDirectory(Path.Combine(Root, "bin"))
-                    Dim here As String = Path.GetDirectoryName(GetType(GridSite).Assembly.Location)
-                    For Each f As String In Directory.GetFiles(here, "*.dll")
-                        File.Copy(f, Path.Combine(Root, "bin", Path.GetFileName(f)), True)
-                    Next
-                    Dim config As String = File.ReadAllText(Path.Combine(site028, "web.config"))
-                    For Each key As String In New String() {"DatabaseType", "ConnectString"}
-                        Dim value As String = ConfigurationManager.AppSettings(key)
-                        If value <> "" Then config = Text.RegularExpressions.Regex.Replace(config, "(<add key=""" & key & """ value="")[^""]*", "${1}" & value.Replace("$", "$$"))
-                    Next
-                    File.WriteAllText(Path.Combine(Root, "web.config"), config)
-                    _Host = CType(ApplicationHost.CreateApplicationHost(GetType(GridHost), "/", Root), GridHost)
-                    AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf RemoveSite
-                    AddHandler AppDomain.CurrentDomain.ProcessExit, AddressOf RemoveSite
-                End If
-                Return _Host
-              End SyncLock
+                SyncLock Lock
+                    If _Host Is Nothing Then
+                        Dim here As String = Path.GetDirectoryName(GetType(GridSite).Assembly.Location)
+                        Root = Path.GetDirectoryName(here)
+                        If Not (Path.GetFileName(here) = "bin" AndAlso File.Exists(Path.Combine(Root, "web.config")) AndAlso Directory.Exists(Path.Combine(Root, "xmldata"))) Then
+                            MakeSite(here)
+                        End If
+                        Directory.CreateDirectory(Path.Combine(Root, "common", "tmp"))
+                        _Host = CType(ApplicationHost.CreateApplicationHost(GetType(GridHost), "/", Root), GridHost)
+                        If Not _Host.Login("admin", "admin") Then Throw New InvalidOperationException("admin could not log in")
+                    End If
+                    Return _Host
+                End SyncLock
             End Get
         End Property
 
-        ''' <summary>
-        ''' The form of a postback from a rendered page: its view state and event validation plus fields.
-        ''' </summary>
-        Public Shared Function PostBack(ByVal html As String, ByVal fields As String) As String
-            Return "__VIEWSTATE=" & HttpUtility.UrlEncode(Hidden(html, "__VIEWSTATE")) & "&__EVENTVALIDATION=" & HttpUtility.UrlEncode(Hidden(html, "__EVENTVALIDATION")) & "&" & fields
-        End Function
+        Private Shared Sub MakeSite(ByVal here As String)
+            Dim repo As String = here
+            Do Until File.Exists(Path.Combine(repo, "Belneren.sln"))
+                repo = Path.GetDirectoryName(repo)
+            Loop
+            Dim site028 As String = Path.Combine(repo, "028_BelnerenEngineSln", "src")
+            Root = Path.Combine(Path.GetTempPath(), "belneren-grid-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+            _Temporary = True
+            CopyTree(Path.Combine(site028, "xmldata"), Path.Combine(Root, "xmldata"))
+            CopyTree(Path.Combine(site028, "Language"), Path.Combine(Root, "Language"))
+            Directory.CreateDirectory(Path.Combine(Root, "bin"))
+            For Each f As String In Directory.GetFiles(here, "*.dll")
+                File.Copy(f, Path.Combine(Root, "bin", Path.GetFileName(f)), True)
+            Next
+            Dim config As String = File.ReadAllText(Path.Combine(site028, "web.config"))
+            For Each key As String In New String() {"DatabaseType", "ConnectString"}
+                Dim value As String = ConfigurationManager.AppSettings(key)
+                If value <> "" Then config = Text.RegularExpressions.Regex.Replace(config, "(<add key=""" & key & """ value="")[^""]*", "${1}" & value.Replace("$", "$$"))
+            Next
+            File.WriteAllText(Path.Combine(Root, "web.config"), config)
+            AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf RemoveSite
+            AddHandler AppDomain.CurrentDomain.ProcessExit, AddressOf RemoveSite
+        End Sub
 
         Private Shared Sub RemoveSite(ByVal sender As Object, ByVal e As EventArgs)
             Try
-                If Directory.Exists(Root) Then Directory.Delete(Root, True)
+                If _Temporary AndAlso Directory.Exists(Root) Then Directory.Delete(Root, True)
             Catch ex As Exception
             End Try
         End Sub
@@ -83,17 +87,40 @@ Namespace Grid
             Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(html, "name=""" & name & """[^>]*value=""([^""]*)""")
             Return HttpUtility.HtmlDecode(m.Groups(1).Value)
         End Function
+
+        ''' <summary>
+        ''' The form of a postback from a rendered page: its view state and event validation plus fields.
+        ''' </summary>
+        Public Shared Function PostBack(ByVal html As String, ByVal fields As String) As String
+            Return "__VIEWSTATE=" & HttpUtility.UrlEncode(Hidden(html, "__VIEWSTATE")) & "&__EVENTVALIDATION=" & HttpUtility.UrlEncode(Hidden(html, "__EVENTVALIDATION")) & "&" & fields
+        End Function
     End Class
 
     ''' <summary>
-    ''' Runs in the site's application domain: requests a page class (GET, or POST of form fields)
-    ''' and runs SQL on the site's database.
+    ''' Runs in the site's application domain: logs in, requests a page class (GET, or POST of form
+    ''' fields) with the login's ticket, and runs SQL on the site's database.
     ''' </summary>
     Public Class GridHost
         Inherits MarshalByRefObject
 
+        Private _Ticket As FormsAuthenticationTicket
+
         Public Overrides Function InitializeLifetimeService() As Object
             Return Nothing
+        End Function
+
+        Public Function Login(ByVal user As String, ByVal password As String) As Boolean
+            Dim ctx As New HttpContext(New FormWorkerRequest("EIPFREE/Login.aspx", Nothing, New StringWriter))
+            HttpContext.Current = ctx
+            Try
+                If Not Belneren.Web.Business.LoginUser.Login(user, password, "zh-tw", False) Then Return False
+                _Ticket = FormsAuthentication.Decrypt(ctx.Response.Cookies(FormsAuthentication.FormsCookieName).Value)
+                Return True
+            Catch ex As Exception
+                Throw New ApplicationException(ex.ToString)
+            Finally
+                HttpContext.Current = Nothing
+            End Try
         End Function
 
         Public Function Request(ByVal pageType As String, ByVal url As String, ByVal form As String) As String
@@ -102,12 +129,16 @@ Namespace Grid
                 Dim wr As New FormWorkerRequest(url, form, sw)
                 Dim ctx As New HttpContext(wr)
                 HttpContext.Current = ctx
+                ' What FormsAuthenticationModule makes of the login cookie.
+                If Not _Ticket Is Nothing Then ctx.User = New System.Security.Principal.GenericPrincipal(New FormsIdentity(_Ticket), New String() {})
                 Dim page As System.Web.UI.Page = Activator.CreateInstance(Type.GetType(pageType, True))
                 page.ProcessRequest(ctx)
                 ctx.Response.Flush()
                 Return sw.ToString
             Catch ex As Exception
                 Return "EXCEPTION " & ex.ToString
+            Finally
+                HttpContext.Current = Nothing
             End Try
         End Function
 
@@ -132,7 +163,7 @@ Namespace Grid
         End Sub
 
         ''' <summary>
-        ''' Adds a row to a table of the XML metadata store (of this site copy only).
+        ''' Adds a row to a table of the XML metadata store (in memory: the test site's store).
         ''' </summary>
         Public Sub AddMetadata(ByVal table As String, ByVal values As String(,))
             iXmlProvider.SelectRecords(table, "")
