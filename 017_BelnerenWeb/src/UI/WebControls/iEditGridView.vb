@@ -237,6 +237,20 @@ Namespace UI.WebControls
 
         Private _Saved As Boolean = False
 
+        ''' <summary>
+        ''' Saves the lines of every edit grid under container (a form toolbar's page after its head
+        ''' record is written).
+        ''' </summary>
+        Public Shared Sub SaveAll(ByVal container As Control)
+            For Each c As Control In container.Controls
+                If TypeOf c Is iEditGridView Then
+                    CType(c, iEditGridView).SaveData()
+                ElseIf c.HasControls Then
+                    SaveAll(c)
+                End If
+            Next
+        End Sub
+
         Private Const ClientScriptText As String = _
             "var iEditGridView_Current='';var iEditGridView_Columns={};" & vbCrLf & _
             "function iEditGridView_Cells(r){var a=[];for(var j=0;j<r.cells.length;j++){if(r.cells[j].getAttribute('ColumnName'))a.push(r.cells[j]);}return a;}" & vbCrLf & _
