@@ -84,6 +84,12 @@ Namespace UI.WebControls
             End Set
         End Property
 
+        Protected Overrides ReadOnly Property TagKey() As HtmlTextWriterTag
+            Get
+                Return HtmlTextWriterTag.Div
+            End Get
+        End Property
+
         Protected Overrides Sub CreateChildControls()
             Controls.Clear()
             Title = New Literal
