@@ -65,6 +65,7 @@ Namespace Grid
         End Sub
     End Class
 
+    <Collection("GridSite")>
     Public Class EditGridTests
         <Fact>
         Public Sub RowsAddedOnTheClientAreSavedUnderTheHeadKey()

@@ -57,6 +57,7 @@ Namespace Grid
         End Sub
     End Class
 
+    <Collection("GridSite")>
     Public Class GridPageTests
         <Fact>
         Public Sub GridListsTheRowsOfItsQueryControlPageByPageAndLinksEachToItsForm()

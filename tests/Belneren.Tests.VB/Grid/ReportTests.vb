@@ -61,6 +61,7 @@ Namespace Grid
         End Sub
     End Class
 
+    <Collection("GridSite")>
     Public Class ReportTests
         <Fact>
         Public Sub ReportShowsTheRowsOfItsQueryForTheCriteriaPageByPageAndExportsThem()
