@@ -66,12 +66,7 @@ Public Class Activate
 
 
     Private Function GetMACAddress() As String
-        Dim query As ManagementObjectSearcher = New ManagementObjectSearcher("select * from Win32_NetworkAdapter")
-        Dim queryCollection As ManagementObjectCollection = query.Get
-        Dim [mo] As ManagementObject
-        For Each [mo] In queryCollection
-            Return CStr([mo].Item("MACAddress"))
-        Next
-
+        ' The machine id the licence check compares (017 SystemSettings.GetMACAddress).
+        Return Utility.SystemSettings.GetMACAddress()
     End Function
 End Class

@@ -19,7 +19,12 @@ Namespace ActivateService
         '''<remarks/>
         Public Sub New()
             MyBase.New
-            Me.Url = "http://www.activation.example/activate/activatemodular.asmx"
+            Dim urlSetting As String = System.Configuration.ConfigurationManager.AppSettings("Belneren.Web.Activate.ActivateService.ActivateModular")
+            If (Not (urlSetting) Is Nothing) Then
+                Me.Url = urlSetting
+            Else
+                Me.Url = "http://www.activation.example/activate/activatemodular.asmx"
+            End If
         End Sub
         
         '''<remarks/>

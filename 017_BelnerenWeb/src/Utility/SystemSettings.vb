@@ -18,7 +18,13 @@ Public Class SystemSettings
     ''' </summary>
     Public Shared Function GetMACAddress() As String
 
-        Dim mc As New System.Management.ManagementClass("Win32_NetworkAdapter")
+        Dim mc As System.Management.ManagementClass
+        Try
+            mc = New System.Management.ManagementClass("Win32_NetworkAdapter")
+        Catch ex As NotImplementedException
+            ' WMI is missing (Mono): the network cards are read through System.Net.NetworkInformation.
+            Return GetNetworkCardsMACAddress()
+        End Try
 
 
         ' The starting value compares greater than or equal to any real MAC string. If it is still
@@ -42,6 +48,27 @@ Public Class SystemSettings
         Return MACstr
 
 
+    End Function
+
+    ''' <summary>
+    ''' The same choice as GetMACAddress where WMI is missing: the lexically smallest MAC, written
+    ''' like WMI's MACAddress ("AA:BB:CC:DD:EE:FF"), among the network cards that have one; "" if none.
+    ''' </summary>
+    Private Shared Function GetNetworkCardsMACAddress() As String
+        Dim MACstr As String = "FF:FF:FF:FF:FF:FF"
+        For Each nic As System.Net.NetworkInformation.NetworkInterface In System.Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces()
+            Dim address() As Byte = nic.GetPhysicalAddress().GetAddressBytes()
+            If address.Length > 0 Then
+                Dim MACtmp As String = BitConverter.ToString(address).Replace("-", ":")
+                If MACstr > MACtmp Then
+                    MACstr = MACtmp
+                End If
+            End If
+        Next
+
+        If MACstr = "FF:FF:FF:FF:FF:FF" Then MACstr = ""
+
+        Return MACstr
     End Function
 
     ''' <summary>
