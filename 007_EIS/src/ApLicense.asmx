@@ -1,0 +1,1 @@
+<%@ WebService Language="C#" CodeBehind="ApLicense.asmx.cs" Class="EIS.ApLicense" %>
