@@ -417,6 +417,10 @@ Public Class DataSchema
     End Function
 
 
+    Public Sub New()
+        GetDataSchemaAndData()
+    End Sub
+
     Private Sub GetDataSchemaAndData()
         Dim mT As DataTable
         Dim WebSite As DataColumn, ProjectID As DataColumn

@@ -474,13 +474,13 @@ Public Class FTPClient
                         j = j + 1
                         k = strpath.IndexOf(" ")
                     End While
-                    If Not IsInsideFolder(P_localPath & P_remoteFolder & "\", strpath) Then
+                    If Not IsInsideFolder(P_localPath & P_remoteFolder & "/", strpath) Then
                         Continue For
                     End If
                     If (strall(0).Substring(0, 1).ToUpper() = "D") Then
-                        Download(strpath, P_localPath & P_remoteFolder & "\")
+                        Download(strpath, P_localPath & P_remoteFolder & "/")
                     Else
-                        Download(strpath, P_localPath & P_remoteFolder & "\", "", False)
+                        Download(strpath, P_localPath & P_remoteFolder & "/", "", False)
 
                     End If
 

@@ -101,7 +101,7 @@ Public Class SystemSettings
         Get
             Dim spath As String = My.Application.Info.DirectoryPath
             If Not spath.EndsWith("/") And Not spath.EndsWith("\") Then
-                spath &= "\"
+                spath &= "/"
             End If
             Return spath
         End Get
@@ -113,7 +113,7 @@ Public Class SystemSettings
                 Directory.CreateDirectory(uploadpath)
             End If
             If Not uploadpath.EndsWith("/") And Not uploadpath.EndsWith("\") Then
-                uploadpath &= "\"
+                uploadpath &= "/"
             End If
             Return uploadpath
         End Get
@@ -125,7 +125,7 @@ Public Class SystemSettings
                 Directory.CreateDirectory(planpath)
             End If
             If Not planpath.EndsWith("/") And Not planpath.EndsWith("\") Then
-                planpath &= "\"
+                planpath &= "/"
             End If
             Return planpath
         End Get

@@ -154,19 +154,19 @@ Public Class iXmlProvider
 
 
             '读取xml的Schema
-            ReadXmlSchema(SavePath & "xmldata\oismodular.xsd")
+            ReadXmlSchema(SavePath & "xmldata/oismodular.xsd")
             ' From here on, a merge that breaks a key or unique constraint throws
             ' ConstraintException.
             _ModularDataSet.EnforceConstraints = True
 
             '将作为初始化加载的DataTable添加到Dataset，这些DataTable必须是系统必显数据，不能多，可分布在不同的xml文件，一定要小
-            AddDataTable("approcess", SavePath & "xmldata\approcess.xml")
-            AddDataTable("apmodel", SavePath & "xmldata\apmodel.xml")
-            AddDataTable("apmodelg", SavePath & "xmldata\apmodelg.xml")
-            AddDataTable("apfield", SavePath & "xmldata\apfield.xml")
-            AddDataTable("apfieldquery", SavePath & "xmldata\apfieldquery.xml")
-            AddDataTable("apkey", SavePath & "xmldata\apkey.xml")
-            AddDataTable("apmenu", SavePath & "xmldata\apmenu.xml")
+            AddDataTable("approcess", SavePath & "xmldata/approcess.xml")
+            AddDataTable("apmodel", SavePath & "xmldata/apmodel.xml")
+            AddDataTable("apmodelg", SavePath & "xmldata/apmodelg.xml")
+            AddDataTable("apfield", SavePath & "xmldata/apfield.xml")
+            AddDataTable("apfieldquery", SavePath & "xmldata/apfieldquery.xml")
+            AddDataTable("apkey", SavePath & "xmldata/apkey.xml")
+            AddDataTable("apmenu", SavePath & "xmldata/apmenu.xml")
 
         Catch ex As Exception
             LogErr(ex.Message & vbCrLf & ex.StackTrace)
@@ -189,7 +189,7 @@ Public Class iXmlProvider
         '在查询DataTable时，先查看是否已加载
         Dim ResultRows() As DataRow = _DataTableMap.Select("TableName='" & TableName & "'")
         If ResultRows.Length = 0 Then '如果还没有加载，执行加载
-            AddDataTable(TableName, SavePath & "xmldata\" & TableName & ".xml")
+            AddDataTable(TableName, SavePath & "xmldata/" & TableName & ".xml")
         End If
     End Sub
 
