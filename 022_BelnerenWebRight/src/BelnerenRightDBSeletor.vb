@@ -6,7 +6,7 @@ Public Class BelnerenRightDBSeletor
     Public Shared Function GetRightDB() As BelnerenRight
         Dim oDB As BelnerenRight = Nothing
         Select Case Belneren.Web.DataAccess.DbSelector.DataBaseType
-            Case Belneren.Web.DataAccess.DbSelector.DBType.MSSQL
+            Case Belneren.Web.DataAccess.DbSelector.DBType.SQLServer
                 oDB = New SqlRight
             Case Belneren.Web.DataAccess.DbSelector.DBType.Oracle
                 oDB = New OracleRight
@@ -26,7 +26,7 @@ Public Class BelnerenRightDBSeletor
     Public Shared Function GetRightDB(ByVal iDataBaseType As System.Data.DbType) As BelnerenRight
         Dim oDB As BelnerenRight = Nothing
         Select Case iDataBaseType
-            Case Belneren.Web.DataAccess.DbSelector.DBType.MSSQL
+            Case Belneren.Web.DataAccess.DbSelector.DBType.SQLServer
                 oDB = New SqlRight
             Case Belneren.Web.DataAccess.DbSelector.DBType.Oracle
                 oDB = New OracleRight
