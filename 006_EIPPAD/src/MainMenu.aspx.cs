@@ -511,10 +511,10 @@ namespace EIPPAD
             string sql = "";
             switch (DbSelector.DataBaseType)
             {
-                case DbSelector.DBType.Npgsql:
+                case DbSelector.DBType.PgSql:
                     sql = "select ap_beforepgload('" + EscapeSql(pgid) + "','" + EscapeSql(Business.Userid) + "','" + EscapeSql(Business.Compid) + "','" + EscapeSql(LoginUser.LanguageType) + "')";
                     break;
-                case DbSelector.DBType.MSSql:
+                case DbSelector.DBType.SQLServer:
                     sql = "exec ap_beforepgload '" + EscapeSql(pgid) + "','" + EscapeSql(Business.Userid) + "','" + EscapeSql(Business.Compid) + "','" + EscapeSql(LoginUser.LanguageType) + "'";
                     break;
                 case DbSelector.DBType.Oracle:

@@ -39,19 +39,19 @@ namespace Belneren.Web.WorkFlow
 
                 switch (Belneren.Web.DataAccess.DbSelector.DataBaseType)
                 {
-                    case DataAccess.DbSelector.DBType.MSSQL:
+                    case DataAccess.DbSelector.DBType.SQLServer:
                         sql = @"select isnull(codek,''),isnull(codekc,''),isnull(memo,''),isnull(userid,''),bodyno from apappnext
                                     where bodyno=" + SqlNumber(Request.QueryString["bodyno"]);
                         break;
-                    case DataAccess.DbSelector.DBType.POSTGRESQL:
+                    case DataAccess.DbSelector.DBType.PgSql:
                         sql = @"select coalesce(codek,''),coalesce(codekc,''),coalesce(memo,''),coalesce(userid,''),bodyno from apappnext
                                where bodyno=" + SqlNumber(Request.QueryString["bodyno"]);
                         break;
-                    case DataAccess.DbSelector.DBType.MYSQL:
+                    case DataAccess.DbSelector.DBType.MySql:
                         sql = @"select ifnull(codek,''),ifnull(codekc,''),ifnull(memo,''),ifnull(userid,''),bodyno from apappnext
                                 where bodyno=" + SqlNumber(Request.QueryString["bodyno"]);
                         break;
-                    case DataAccess.DbSelector.DBType.ORACLE:
+                    case DataAccess.DbSelector.DBType.Oracle:
                         sql = @"select NVL(codek,''),NVL(codekc,''),NVL(memo,''),NVL(userid,''),bodyno from apappnext
                                 where bodyno=" + SqlNumber(Request.QueryString["bodyno"]);
                         break;
@@ -101,24 +101,24 @@ namespace Belneren.Web.WorkFlow
 
             switch (Belneren.Web.DataAccess.DbSelector.DataBaseType)
             {
-                case DataAccess.DbSelector.DBType.MSSQL:
+                case DataAccess.DbSelector.DBType.SQLServer:
                     sql = "select n.stepno,u." + UserNameField + " as uname,n.ddate,b.othername as codek,n.memo from apappnext n ";
                     sql = sql + " left join " + UserTableName + " u on u." + UserIDField + "=n.userid ";
                     sql = sql + " left join apcodeb b on b.otherid='k' and b.code=n.codek \r\n                           where n.prg_name='" + SqlText(Request.QueryString["programid"]) + "' and n.hid='" + SqlText(Request.QueryString["hid"]) + "' and n.compid='" + SqlText(Request.QueryString["compid"]) + "' and isnull(n.codek,'0')<>'0' order by n.bodyno";
                     break;
-                case DataAccess.DbSelector.DBType.POSTGRESQL:
+                case DataAccess.DbSelector.DBType.PgSql:
                     sql = "select n.stepno,u." + UserNameField + " as uname,n.ddate,b.othername as codek,n.memo from apappnext n ";
                     sql = sql + " left join " + UserTableName + " u on u." + UserIDField + "=n.userid ";
                     sql = sql + " left join apcodeb b on b.otherid='k' and b.code=n.codek \r\n                            where n.prg_name='" + SqlText(Request.QueryString["programid"]) + "' and n.hid='" + SqlText(Request.QueryString["hid"]) + "' and n.compid='" + SqlText(Request.QueryString["compid"]) + "' and coalesce(n.codek,'0')<>'0' order by n.bodyno";
                     break;
-                case DataAccess.DbSelector.DBType.MYSQL:
+                case DataAccess.DbSelector.DBType.MySql:
                     sql = @"select n.stepno,u.uname,n.ddate,b.othername as codek,n.memo
                            from apappnext n 
                            left join apuser u on u.userid=n.userid
                            left join apcodeb b on b.otherid='k' and b.code=n.codek 
                            where n.prg_name='" + SqlText(Request.QueryString["programid"]) + "' and n.hid='" + SqlText(Request.QueryString["hid"]) + "' and n.compid='" + SqlText(Request.QueryString["compid"]) + "' and ifnull(n.codek,'0')<>'0' order by n.bodyno";
                     break;
-                case DataAccess.DbSelector.DBType.ORACLE:
+                case DataAccess.DbSelector.DBType.Oracle:
                     sql = @"select n.stepno,u.uname,n.ddate,b.othername as codek,n.memo
                            from apappnext n 
                            left join apuser u on u.userid=n.userid
@@ -153,7 +153,7 @@ namespace Belneren.Web.WorkFlow
             string sql = "";
             switch (Belneren.Web.DataAccess.DbSelector.DataBaseType)
             {
-                case DataAccess.DbSelector.DBType.POSTGRESQL:
+                case DataAccess.DbSelector.DBType.PgSql:
                     sql = "select count(*) from pg_tables where tablename='apbrancb'";
                     break;
                 default:
@@ -194,7 +194,7 @@ namespace Belneren.Web.WorkFlow
                 return "";
             }
             string text = value;
-            if (Belneren.Web.DataAccess.DbSelector.DataBaseType == DataAccess.DbSelector.DBType.MYSQL)
+            if (Belneren.Web.DataAccess.DbSelector.DataBaseType == DataAccess.DbSelector.DBType.MySql)
             {
                 text = text.Replace("\\", "\\\\");
             }

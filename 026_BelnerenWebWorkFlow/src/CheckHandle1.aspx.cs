@@ -24,7 +24,7 @@ namespace Belneren.Web.WorkFlow
             string sql = "";
             switch (Belneren.Web.DataAccess.DbSelector.DataBaseType)
             {
-                case DataAccess.DbSelector.DBType.MSSQL:
+                case DataAccess.DbSelector.DBType.SQLServer:
                     sql = @"select top 1 isnull(h.key1,'') as key1,
 		                            isnull(h.key2,'') as key2,
 		                            isnull(h.key3,'') as key3,
@@ -40,7 +40,7 @@ namespace Belneren.Web.WorkFlow
                              from apapproveh h 
                              where h.prg_name='" + SqlText(programid) + "' and h.hid='" + SqlText(Hid) + "' and h.compid='" + SqlText(compid) + "'";
                     break;
-                case DataAccess.DbSelector.DBType.POSTGRESQL:
+                case DataAccess.DbSelector.DBType.PgSql:
                     sql = @"select coalesce(h.key1,'') as key1,
 		                            coalesce(h.key2,'') as key2,
 		                            coalesce(h.key3,'') as key3,
@@ -56,7 +56,7 @@ namespace Belneren.Web.WorkFlow
                              from apapproveh h 
                              where h.prg_name='" + SqlText(programid) + "' and h.hid='" + SqlText(Hid) + "' and h.compid='" + SqlText(compid) + "'";
                     break;
-                case DataAccess.DbSelector.DBType.MYSQL:
+                case DataAccess.DbSelector.DBType.MySql:
                     sql = @"select ifnull(h.key1,'') as key1,
 		                            ifnull(h.key2,'') as key2,
 		                            ifnull(h.key3,'') as key3,
@@ -72,7 +72,7 @@ namespace Belneren.Web.WorkFlow
                              from apapproveh h 
                              where h.prg_name='" + SqlText(programid) + "' and h.hid='" + SqlText(Hid) + "' and h.compid='" + SqlText(compid) + "'";
                     break;
-                case DataAccess.DbSelector.DBType.ORACLE:
+                case DataAccess.DbSelector.DBType.Oracle:
                     sql = @"select NVL(h.key1,'') as key1,
 		                            NVL(h.key2,'') as key2,
 		                            NVL(h.key3,'') as key3,
@@ -203,7 +203,7 @@ namespace Belneren.Web.WorkFlow
                 return "";
             }
             string text = value;
-            if (Belneren.Web.DataAccess.DbSelector.DataBaseType == DataAccess.DbSelector.DBType.MYSQL)
+            if (Belneren.Web.DataAccess.DbSelector.DataBaseType == DataAccess.DbSelector.DBType.MySql)
             {
                 text = text.Replace("\\", "\\\\");
             }

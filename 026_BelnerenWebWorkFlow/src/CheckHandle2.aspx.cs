@@ -26,7 +26,7 @@ namespace Belneren.Web.WorkFlow
             switch (Belneren.Web.DataAccess.DbSelector.DataBaseType)
             {
 
-                case DataAccess.DbSelector.DBType.MSSQL:
+                case DataAccess.DbSelector.DBType.SQLServer:
                     sql = @"select top 1 isnull(h.key1,'') as key1,
 		                            isnull(h.key2,'') as key2,
 		                            isnull(h.key3,'') as key3,
@@ -42,7 +42,7 @@ namespace Belneren.Web.WorkFlow
                              from apapproveh h 
                              where h.prg_name='" + SqlText(programid) + "' and h.hid='" + SqlText(Hid) + "' and h.compid='" + SqlText(compid) + "'";
                     break;
-                case DataAccess.DbSelector.DBType.POSTGRESQL:
+                case DataAccess.DbSelector.DBType.PgSql:
                     sql = @"select coalesce(h.key1,'') as key1,
 		                            coalesce(h.key2,'') as key2,
 		                            coalesce(h.key3,'') as key3,
@@ -58,7 +58,7 @@ namespace Belneren.Web.WorkFlow
                              from apapproveh h 
                              where h.prg_name='" + SqlText(programid) + "' and h.hid='" + SqlText(Hid) + "' and h.compid='" + SqlText(compid) + "'";
                     break;
-                case DataAccess.DbSelector.DBType.MYSQL:
+                case DataAccess.DbSelector.DBType.MySql:
                     sql = @"select ifnull(h.key1,'') as key1,
 		                            ifnull(h.key2,'') as key2,
 		                            ifnull(h.key3,'') as key3,
@@ -74,7 +74,7 @@ namespace Belneren.Web.WorkFlow
                              from apapproveh h 
                              where h.prg_name='" + SqlText(programid) + "' and h.hid='" + SqlText(Hid) + "' and h.compid='" + SqlText(compid) + "'";
                     break;
-                case DataAccess.DbSelector.DBType.ORACLE:
+                case DataAccess.DbSelector.DBType.Oracle:
                     sql = @"select NVL(h.key1,'') as key1,
 		                            NVL(h.key2,'') as key2,
 		                            NVL(h.key3,'') as key3,
@@ -205,7 +205,7 @@ namespace Belneren.Web.WorkFlow
                 return "";
             }
             string text = value;
-            if (Belneren.Web.DataAccess.DbSelector.DataBaseType == DataAccess.DbSelector.DBType.MYSQL)
+            if (Belneren.Web.DataAccess.DbSelector.DataBaseType == DataAccess.DbSelector.DBType.MySql)
             {
                 text = text.Replace("\\", "\\\\");
             }
