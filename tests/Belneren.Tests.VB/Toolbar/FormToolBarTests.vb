@@ -1,39 +1,43 @@
-Imports System.Web
+Imports Belneren.Tests.Grid
 Imports Xunit
 
 Namespace Toolbar
     ''' <summary>
-    ''' A master form toolbar on INC010106f's page (table incrpth) on PostgreSQL: Save on a newload
-    ''' page inserts, the page reloads the record by its keys, Delete removes it and goes back to
-    ''' newload. Requests run as the browser sends them: the toolbar's __doPostBack(btn, Tag).
+    ''' A master form toolbar on PostgreSQL: Save on a newload page inserts, the page reloads the
+    ''' record by its key, Delete removes it and goes back to newload. Requests are what the browser
+    ''' sends: the toolbar's __doPostBack(btn, Tag).
     ''' </summary>
+    <Collection("GridSite")>
     Public Class FormToolBarTests
 
         Private Shared ReadOnly PageType As String = GetType(FormPage).AssemblyQualifiedName
 
-        Private Shared Function PostBack(ByVal html As String, ByVal tag As String, ByVal fields As String) As String
-            Return "__EVENTTARGET=btn&__EVENTARGUMENT=" & tag & _
-                "&__VIEWSTATE=" & HttpUtility.UrlEncode(ToolbarSite.Hidden(html, "__VIEWSTATE")) & "&" & fields
+        Private Shared Function Click(ByVal html As String, ByVal tag As String, ByVal fields As String) As String
+            Return GridSite.PostBack(html, "__EVENTTARGET=btn&__EVENTARGUMENT=" & tag & "&" & fields)
         End Function
 
         <Fact>
         Public Sub SaveNewRecordReloadItAndDeleteIt()
-            Dim site As ToolbarWorker = ToolbarSite.Host
-            Dim hid As String = "T" & Guid.NewGuid().ToString("N").Substring(0, 8)
-            Dim row As String = " from incrpth where compid='01' and hid='" & hid & "'"
+            Dim host As GridHost = ToolbarProgram.Host()
+            Dim comp As String = "T" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim row As String = " from comp where compid='" & comp & "'"
+            Dim fields As String = "compid=" & comp & "&shortname=short&longname=first"
+            Try
+                Dim html As String = host.Request(PageType, "ACT/TBT01f.aspx?npg=newload&compid=" & comp, Nothing)
+                Assert.Contains("value=""" & comp & """", html)      ' the query-string value pasted into its control
+                html = host.Request(PageType, "ACT/TBT01f.aspx?npg=newload&compid=" & comp, Click(html, "Save", fields))
+                Assert.Equal("first", host.Scalar("select longname" & row))
 
-            Dim html As String = site.Run(PageType, "npg=newload&compid=01", Nothing)
-            Assert.Contains("value=""01""", html)      ' query-string value pasted into its control
-            html = site.Run(PageType, "npg=newload&compid=01", PostBack(html, "Save", "compid=01&hid=" & hid & "&pagesize=A4&memo1=first"))
-            Assert.Equal("first", site.Scalar("select memo1" & row))
+                html = host.Request(PageType, "ACT/TBT01f.aspx?compid=" & comp, Nothing)
+                Assert.Contains("value=""first""", html)
+                Assert.Contains("value=""short""", html)
 
-            html = site.Run(PageType, "compid=01&hid=" & hid, Nothing)
-            Assert.Contains("value=""first""", html)
-            Assert.Contains("value=""A4""", html)
-
-            html = site.Run(PageType, "compid=01&hid=" & hid, PostBack(html, "Del", "compid=01&hid=" & hid & "&pagesize=A4&memo1=first"))
-            Assert.Equal("0", site.Scalar("select count(*)" & row))
-            Assert.Contains("npg=newload", html.Split(ChrW(10))(0))
+                html = host.Request(PageType, "ACT/TBT01f.aspx?compid=" & comp, Click(html, "Del", fields))
+                Assert.Equal("0", host.Scalar("select count(*)" & row))
+                Assert.Contains("TBT01f.aspx?npg=newload", html)
+            Finally
+                host.Execute("delete" & row)
+            End Try
         End Sub
 
     End Class

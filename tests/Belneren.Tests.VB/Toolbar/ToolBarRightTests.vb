@@ -1,14 +1,16 @@
 Imports System.Web
+Imports Belneren.Tests.Grid
 Imports Xunit
 
 Namespace Toolbar
     ''' <summary>
     ''' The rights a toolbar is given decide which of its buttons render enabled.
     ''' </summary>
+    <Collection("GridSite")>
     Public Class ToolBarRightTests
 
         Private Shared Function Render(ByVal right As String) As String
-            Return HttpUtility.HtmlDecode(ToolbarSite.Host.Run(GetType(RightsPage).AssemblyQualifiedName, "right=" & right, Nothing))
+            Return HttpUtility.HtmlDecode(GridSite.Host.Request(GetType(RightsPage).AssemblyQualifiedName, "INC/rights.aspx?right=" & right, Nothing))
         End Function
 
         <Fact>

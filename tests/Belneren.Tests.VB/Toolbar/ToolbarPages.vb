@@ -7,7 +7,8 @@ Imports Belneren.Web.UI.WebControls
 Namespace Toolbar
     ''' <summary>
     ''' Pages as the program joins a toolbar to its panel, built in code (the hosted test site
-    ''' compiles no markup): FormPage and GridPage do what INC010106f / INC010106g (014) do.
+    ''' compiles no markup): FormPage and GridPage do what INC010106f / INC010106g (014) do, on the
+    ''' company table comp (011) under the test program TBT01 (its gids TBT01f / TBT01g).
     ''' </summary>
     Public Class ToolbarPageBase
         Inherits Page
@@ -31,7 +32,7 @@ Namespace Toolbar
     End Class
 
     ''' <summary>
-    ''' incrpth (014 INC010106f): compid + hid are the key.
+    ''' The company form: compid is the key.
     ''' </summary>
     Public Class FormPage
         Inherits ToolbarPageBase
@@ -43,7 +44,7 @@ Namespace Toolbar
             btn.ID = "btn"
             Form1.Controls.Add(btn)
             Form1.Controls.Add(Panel1)
-            For Each id As String In New String() {"compid", "hid", "pagesize", "memo1"}
+            For Each id As String In New String() {"compid", "shortname", "longname"}
                 Field(id)
             Next
         End Sub
@@ -52,7 +53,7 @@ Namespace Toolbar
             btn.DataContainer = Panel1
             btn.IsDisplay = False
             If Not IsPostBack Then
-                btn.DataSchema = "INC010106f"
+                btn.DataSchema = "TBT01f"
                 AccessRight.SetUserRight(btn)
                 If Request.QueryString("npg") <> "newload" Then
                     btn.QueryAction()
@@ -66,7 +67,7 @@ Namespace Toolbar
     End Class
 
     ''' <summary>
-    ''' incrpth list (014 INC010106g): Delete removes the ticked rows and rebinds the grid.
+    ''' The company list: Delete removes the ticked rows and rebinds the grid.
     ''' </summary>
     Public Class GridPage
         Inherits ToolbarPageBase
@@ -84,13 +85,13 @@ Namespace Toolbar
 
         Private Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
             If Not IsPostBack Then
-                btn.DataSchema = "INC010106g"
+                btn.DataSchema = "TBT01g"
                 btn.IsDisplay = False
             End If
         End Sub
 
         Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As EventArgs) Handles btn.ToolBarClick
-            Dim sql As String = "select hid, 'compid='||compid||'&hid='||hid as hpstr from incrpth where hid like '" & Request.QueryString("prefix") & "%' order by hid"
+            Dim sql As String = "select compid, 'compid='||compid as hpstr from comp where compid like '" & Request.QueryString("prefix") & "%' order by compid"
             Select Case btn.ButtonID
                 Case iButtonID.Delete
                     btn.DeleteAction(Grid1, sql)

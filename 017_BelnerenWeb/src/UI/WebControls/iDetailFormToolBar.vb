@@ -48,6 +48,10 @@ Namespace UI.WebControls
             End Set
         End Property
 
+        Protected Overrides Sub DefaultClick()
+            btnclick()
+        End Sub
+
         ''' <summary>
         ''' 預設動作(呼叫端以 btnclick 呼叫)
         ''' </summary>

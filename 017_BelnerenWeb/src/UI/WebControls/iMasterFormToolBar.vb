@@ -194,6 +194,13 @@ Namespace UI.WebControls
             End Select
         End Sub
 
+        Protected Overrides Sub DefaultClick()
+            BtnClick()
+        End Sub
+
+        ''' <summary>
+        ''' 存檔: 新增模式 db_Insert, 修改模式 db_Update, 之後存頁面上編輯表格(iEditGridView)的明細
+        ''' </summary>
         Protected Function SaveAction() As Boolean
             Try
                 If PgMode = PageMode.Add Then
@@ -203,6 +210,7 @@ Namespace UI.WebControls
                 Else
                     Return False
                 End If
+                If Page IsNot Nothing Then iEditGridView.SaveAll(Page)
                 MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                 Return True
             Catch ex As Exception

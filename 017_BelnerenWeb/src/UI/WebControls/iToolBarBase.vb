@@ -240,8 +240,21 @@ Namespace UI.WebControls
             OnToolBarClick(EventArgs.Empty)
         End Sub
 
+        ''' <summary>
+        ''' 頁面沒有處理 ToolBarClick 時執行工具列的預設動作
+        ''' </summary>
         Protected Overridable Sub OnToolBarClick(ByVal e As EventArgs)
-            RaiseEvent ToolBarClick(Me, e)
+            If ToolBarClickEvent Is Nothing Then
+                DefaultClick()
+            Else
+                RaiseEvent ToolBarClick(Me, e)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' 預設動作(表單工具列: 存檔/刪除/新增/查詢)
+        ''' </summary>
+        Protected Overridable Sub DefaultClick()
         End Sub
 
         ''' <summary>
