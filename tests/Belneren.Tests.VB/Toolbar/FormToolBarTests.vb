@@ -40,5 +40,30 @@ Namespace Toolbar
             End Try
         End Sub
 
+        ' A page without a ToolBarClick handler saves through the toolbar itself; a second new
+        ' record with the same key shows the database's refusal and leaves the page in Add mode.
+        <Fact>
+        Public Sub WithoutHandlerSaveInsertsAndADuplicateKeyShowsTheError()
+            Dim host As GridHost = ToolbarProgram.Host()
+            Dim page As String = GetType(FormPageWithoutHandler).AssemblyQualifiedName
+            Dim comp As String = "T" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim url As String = "ACT/TBT01f.aspx?npg=newload"
+            Dim fields As String = "compid=" & comp & "&shortname=short&longname=first"
+            Try
+                Dim html As String = host.Request(page, url, Nothing)
+                host.Request(page, url, Click(html, "Save", fields))
+                Assert.Equal("1", host.Scalar("select count(*) from comp where compid='" & comp & "'"))
+
+                html = host.Request(page, url, Nothing)
+                html = host.Request(page, url, Click(html, "Save", fields.Replace("first", "second")))
+                Assert.Equal("first", host.Scalar("select longname from comp where compid='" & comp & "'"))
+                Assert.Matches("id=""btn_Message""[^>]*>[^<]+<", html)
+                Assert.Contains("but-Save.gif", html)           ' still Add mode: Save stays enabled
+                Assert.Contains("but-Del-e.gif", html)
+            Finally
+                host.Execute("delete from comp where compid='" & comp & "'")
+            End Try
+        End Sub
+
     End Class
 End Namespace

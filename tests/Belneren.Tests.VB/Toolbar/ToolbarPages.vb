@@ -67,6 +67,33 @@ Namespace Toolbar
     End Class
 
     ''' <summary>
+    ''' The company form with no ToolBarClick handler (as ACT010106f, PurchaseOrderFormPage): the
+    ''' toolbar runs its own actions.
+    ''' </summary>
+    Public Class FormPageWithoutHandler
+        Inherits ToolbarPageBase
+
+        Protected btn As New sMasterFormToolBar
+
+        Protected Overrides Sub FrameworkInitialize()
+            MyBase.FrameworkInitialize()
+            btn.ID = "btn"
+            Form1.Controls.Add(btn)
+            Form1.Controls.Add(Panel1)
+            For Each id As String In New String() {"compid", "shortname", "longname"}
+                Field(id)
+            Next
+        End Sub
+
+        Private Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+            btn.DataContainer = Panel1
+            If Not IsPostBack Then
+                btn.DataSchema = "TBT01f"
+            End If
+        End Sub
+    End Class
+
+    ''' <summary>
     ''' The company list: Delete removes the ticked rows and rebinds the grid.
     ''' </summary>
     Public Class GridPage
