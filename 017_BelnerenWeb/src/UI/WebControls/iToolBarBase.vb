@@ -375,6 +375,8 @@ Namespace UI.WebControls
             writer.AddAttribute(HtmlTextWriterAttribute.Cellpadding, "0")
             writer.AddAttribute(HtmlTextWriterAttribute.Cellspacing, "0")
             writer.AddAttribute(HtmlTextWriterAttribute.Border, "0")
+            ' 必填/格式檢查由各按鈕自己決定(GetClickScript), Verify.js 的 __doPostBack 不再檢查一次
+            writer.AddAttribute("novalidate", "novalidate")
         End Sub
 
         ''' <summary>
