@@ -4,7 +4,7 @@ Imports Belneren.Web.UI.WebControls
 ''' <summary>
 ''' 批次作業工具列: 頁面沒有設定權限時, 第一次載入依使用者與程式代號套用權限(AccessRight.SetUserRight)
 ''' </summary>
-<Designer("Belneren.Web.Business.sBatchToolBarDesigner, Belneren.Web.Business")> _
+<Designer(GetType(sBatchToolBarDesigner))> _
 Public Class sBatchToolBar
     Inherits iBatchToolBar
 

@@ -4,7 +4,7 @@ Imports Belneren.Web.UI.WebControls
 ''' <summary>
 ''' 報表工具列: 頁面沒有設定權限時, 第一次載入依使用者與程式代號套用權限(AccessRight.SetUserRight)
 ''' </summary>
-<Designer("Belneren.Web.Business.sReportToolBarDesigner, Belneren.Web.Business")> _
+<Designer(GetType(sReportToolBarDesigner))> _
 Public Class sReportToolBar
     Inherits iReportToolBar
 

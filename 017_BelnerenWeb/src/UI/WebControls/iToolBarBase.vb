@@ -12,7 +12,7 @@ Namespace UI.WebControls
     ''' 按下按鈕時以按鈕的 Tag 回傳(__doPostBack), RaisePostBackEvent 設定 Tag 並引發 ToolBarClick。
     ''' </summary>
     <ParseChildren(True), PersistChildren(False)> _
-    <Designer("Belneren.Web.UI.Design.WebControls.iToolBarDesigner, Belneren.Web")> _
+    <Designer(GetType(Belneren.Web.UI.Design.WebControls.iToolBarDesigner))> _
     Public Class iToolBar
         Inherits WebControl
         Implements IPostBackEventHandler
@@ -41,7 +41,7 @@ Namespace UI.WebControls
         ''' 頁面加入的按鈕
         ''' </summary>
         <PersistenceMode(PersistenceMode.InnerProperty), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
-        <Editor("Belneren.Web.UI.WebControls.iToolBarItemsEditor, Belneren.Web", GetType(System.Drawing.Design.UITypeEditor))> _
+        <Editor(GetType(iToolBarItemsEditor), GetType(System.Drawing.Design.UITypeEditor))> _
         Public ReadOnly Property Items() As iToolBarItemCollection
             Get
                 Return _Items
