@@ -12,7 +12,7 @@ Namespace UI.WebControls
     ''' 按下按鈕時以按鈕的 Tag 回傳(__doPostBack), RaisePostBackEvent 設定 Tag 並引發 ToolBarClick。
     ''' </summary>
     <ParseChildren(True), PersistChildren(False)> _
-    <Designer("Belneren.Web.UI.Design.WebControls.iToolBarDesigner, Belneren.Web")> _
+    <Designer(GetType(Belneren.Web.UI.Design.WebControls.iToolBarDesigner))> _
     Public Class iToolBar
         Inherits WebControl
         Implements IPostBackEventHandler
@@ -41,7 +41,7 @@ Namespace UI.WebControls
         ''' 頁面加入的按鈕
         ''' </summary>
         <PersistenceMode(PersistenceMode.InnerProperty), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
-        <Editor("Belneren.Web.UI.WebControls.iToolBarItemsEditor, Belneren.Web", GetType(System.Drawing.Design.UITypeEditor))> _
+        <Editor(GetType(iToolBarItemsEditor), GetType(System.Drawing.Design.UITypeEditor))> _
         Public ReadOnly Property Items() As iToolBarItemCollection
             Get
                 Return _Items
@@ -240,8 +240,21 @@ Namespace UI.WebControls
             OnToolBarClick(EventArgs.Empty)
         End Sub
 
+        ''' <summary>
+        ''' 頁面沒有處理 ToolBarClick 時執行工具列的預設動作
+        ''' </summary>
         Protected Overridable Sub OnToolBarClick(ByVal e As EventArgs)
-            RaiseEvent ToolBarClick(Me, e)
+            If ToolBarClickEvent Is Nothing Then
+                DefaultClick()
+            Else
+                RaiseEvent ToolBarClick(Me, e)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' 預設動作(表單工具列: 存檔/刪除/新增/查詢)
+        ''' </summary>
+        Protected Overridable Sub DefaultClick()
         End Sub
 
         ''' <summary>
@@ -362,6 +375,8 @@ Namespace UI.WebControls
             writer.AddAttribute(HtmlTextWriterAttribute.Cellpadding, "0")
             writer.AddAttribute(HtmlTextWriterAttribute.Cellspacing, "0")
             writer.AddAttribute(HtmlTextWriterAttribute.Border, "0")
+            ' 必填/格式檢查由各按鈕自己決定(GetClickScript), Verify.js 的 __doPostBack 不再檢查一次
+            writer.AddAttribute("novalidate", "novalidate")
         End Sub
 
         ''' <summary>
