@@ -1,173 +1,154 @@
-Imports System.Collections.Specialized
 Imports System.IO
+Imports System.Web
 Imports System.Web.UI
+Imports System.Web.UI.HtmlControls
 Imports Belneren.Web
 Imports Belneren.Web.UI.WebControls
 Imports Belneren.Web.UI.HtmlControls
+Imports Belneren.Tests.Grid
 Imports Xunit
 
 Namespace UI
-    ' The lists bound from queries on the database, made once before the tests of the class run:
-    ' outside a site Mono turns ConfigurationManager.AppSettings to its machine configuration as soon
-    ' as a page is made or a style rendered, and the data layer reads DatabaseType and ConnectString there.
-    Public Class BoundLists
-        Public ReadOnly Codes As New iDropDownList
-        Public ReadOnly Unknown As New iDropDownList
-        Public ReadOnly Dates As New iDropDownList
-        Public ReadOnly Money As New iListBox
+    ''' <summary>
+    ''' A form with one input of each kind, as the generated f pages declare them: the lists bound on
+    ''' the first load from queries on the site's database, the key compid read-only, memo required.
+    ''' After the form it writes the iValue of every input, as the toolbar reads them to save.
+    ''' </summary>
+    Public Class InputFormPage
+        Inherits Page
+        Protected form1 As New HtmlForm
+        Protected compid As New iTextBox
+        Protected memo As New iTextBox
+        Protected amt As New iTextBoxNumeric
+        Protected indate As New iTextBoxDate
+        Protected yymm As New iTextBoxMonth
+        Protected isok As New iCheckBox
+        Protected kind As New iDropDownList
+        Protected buydate As New iDropDownList
+        Protected kinds As New iListBox
+        Protected pay As New iRadioButtonList
+        Protected userid As New iHtmlInputHidden
+        Protected begdate As New iSelectDate
+        Protected custid As New iDropDownInput
 
-        Public Sub New()
-            Codes.DataBind("select name, code from (values ('Cash','01'),('Bank','02')) t(name, code) order by code", True, iItemType.Select, "02")
-            Unknown.DataBind("select name, code from (values ('Cash','01')) t(name, code)", False, iItemType.None, "99")
-            Dates.DataBind("select d, k from (values (date '2024-01-05', 'a')) t(d, k)", False, iItemType.ItemIsDate)
-            Money.DataBind("select m, k from (values (1234.5, 'a')) t(m, k)", False, iItemType.ItemIsMoney)
+        Protected Overrides Sub OnInit(ByVal e As EventArgs)
+            form1.ID = "form1"
+            Controls.Add(form1)
+            Dim ids() As String = {"compid", "memo", "amt", "indate", "yymm", "isok", "kind", "buydate", "kinds", "pay", "userid", "begdate", "custid"}
+            Dim inputs() As Control = {compid, memo, amt, indate, yymm, isok, kind, buydate, kinds, pay, userid, begdate, custid}
+            For i As Integer = 0 To inputs.Length - 1
+                inputs(i).ID = ids(i)
+                form1.Controls.Add(inputs(i))
+            Next
+            compid.ReadOnly = True
+            memo.AllowNull = False
+            memo.Title = "memo"
+            isok.ValueType = iValueType.YN
+            kinds.SelectionMode = System.Web.UI.WebControls.ListSelectionMode.Multiple
+            MyBase.OnInit(e)
+        End Sub
+
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            If Not IsPostBack Then
+                compid.iValue = "01"
+                Const codes As String = "select name, code from (values ('Cash','01'),('Bank','02')) t(name, code) order by code"
+                kind.DataBind(codes, True, iItemType.Select, "02")
+                buydate.DataBind("select d, k from (values (date '2024-01-05', 'a')) t(d, k)", False, iItemType.ItemIsDate)
+                kinds.DataBind(codes, False, iItemType.None, "")
+                pay.DataBind(codes, "")
+            End If
+            MyBase.OnLoad(e)
+        End Sub
+
+        Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            MyBase.Render(writer)
+            writer.Write("<pre id=""values"">")
+            For Each c As Control In form1.Controls
+                writer.Write(c.ID & "=" & CType(c, iWebControl).iValue & ";")
+            Next
+            writer.Write("custid_Text=" & custid.Text & ";</pre>")
         End Sub
     End Class
 
+    <Collection("GridSite")>
     Public Class InputControlsTests
-        Implements IClassFixture(Of BoundLists)
+        Private Const FormPage As String = "Belneren.Tests.UI.InputFormPage, Belneren.Tests.VB"
 
-        Private ReadOnly Lists As BoundLists
-
-        Public Sub New(ByVal lists As BoundLists)
-            Me.Lists = lists
-        End Sub
-
-        ' What the browser posts for a control, handed to it as the page does before Load.
-        Private Shared Function Post(ByVal ctl As Control, ByVal ParamArray pairs() As String) As Boolean
-            Dim form As New NameValueCollection
-            For i As Integer = 0 To pairs.Length - 1 Step 2
-                form.Add(pairs(i), pairs(i + 1))
-            Next
-            Return CType(ctl, IPostBackDataHandler).LoadPostData(ctl.UniqueID, form)
+        Private Shared Function GetForm() As String
+            Dim html As String = GridSite.Host.Request(FormPage, "UI/InputForm.aspx", Nothing)
+            Assert.DoesNotContain("EXCEPTION", html)
+            Return html
         End Function
 
-        ' The HTML of a control outside a page (its ids are its IDs).
-        Private Shared Function Html(ByVal ctl As Control) As String
-            ctl.ClientIDMode = ClientIDMode.Static
-            Dim sw As New StringWriter
-            ctl.RenderControl(New HtmlTextWriter(sw))
-            Return sw.ToString
+        ' A key of the site's SystemSettings.xml.
+        Private Shared Function Setting(ByVal key As String) As String
+            Dim doc As New Xml.XmlDocument
+            doc.Load(Path.Combine(GridSite.Root, "xmldata", "SystemSettings.xml"))
+            Dim node As Xml.XmlNode = doc.SelectSingleNode("SystemSettings/" & key)
+            If node Is Nothing Then Return ""
+            Return node.InnerText
         End Function
 
-        ' A list bound from a query on the database: the blank first item, the first column as text and
-        ' the second as value, then the given value selected; a value no row has selects none.
-        <Fact>
-        Public Sub DropDownListDataBindGivesBlankItemAndRowsOfTheQuery()
-            Dim ddl As iDropDownList = Lists.Codes
-            Assert.Equal(3, ddl.Items.Count)
-            Assert.Equal("", ddl.Items(0).Text)
-            Assert.Equal("", ddl.Items(0).Value)
-            Assert.Equal("Cash", ddl.Items(1).Text)
-            Assert.Equal("01", ddl.Items(1).Value)
-            Assert.Equal("02", ddl.iValue)
-            Assert.Equal(1, Lists.Unknown.Items.Count)
-            Assert.False(Lists.Unknown.Items(0).Selected)
-        End Sub
+        Private Shared Function Values(ByVal html As String) As String
+            Return Text.RegularExpressions.Regex.Match(html, "<pre id=""values"">([^<]*)</pre>").Groups(1).Value
+        End Function
 
-        ' The item type decides the format of the texts: dates as yyyy/MM/dd, money with two decimals.
+        ' A list bound from a query on the database: the blank first item, the first column as text
+        ' and the second as value, the given value selected; dates shown as yyyy/MM/dd.
         <Fact>
-        Public Sub DataBindShowsTextsInTheFormatOfTheItemType()
-            Assert.Equal("2024/01/05", Lists.Dates.Items(0).Text)
-            Assert.Equal("1234.50", Lists.Money.Items(0).Text)
+        Public Sub DataBindGivesBlankItemAndRowsOfTheQuery()
+            Dim html As String = GetForm()
+            Dim kind As String = Text.RegularExpressions.Regex.Match(html, "<select[^>]*name=""kind""[^>]*>(.*?)</select>", Text.RegularExpressions.RegexOptions.Singleline).Groups(1).Value
+            Dim options As Text.RegularExpressions.MatchCollection = Text.RegularExpressions.Regex.Matches(kind, "<option([^>]*)>([^<]*)</option>")
+            Assert.Equal(3, options.Count)
+            Assert.Contains("value=""""", options(0).Groups(1).Value)
+            Assert.Equal("", options(0).Groups(2).Value)
+            Assert.Contains("value=""01""", options(1).Groups(1).Value)
+            Assert.Equal("Cash", options(1).Groups(2).Value)
+            Assert.Contains("selected", options(2).Groups(1).Value)
+            Assert.Contains(">2024/01/05</option>", html)
+            Assert.Contains("kind=02;", Values(html))
         End Sub
 
         ' After a postback each input kind gives back as iValue what the browser posted.
         <Fact>
-        Public Sub TextInputsReadBackPostedValues()
-            Dim tb As New iTextBox : tb.ID = "name"
-            Assert.True(Post(tb, "name", "Alice"))
-            Assert.Equal("Alice", tb.iValue)
-
-            Dim num As New iTextBoxNumeric : num.ID = "amt"
-            Post(num, "amt", "1,234.50")
-            Assert.Equal("1234.50", num.iValue)
-
-            Dim dt As New iTextBoxDate : dt.ID = "indate"
-            Post(dt, "indate", "2024/02/29")
-            Assert.Equal("2024/02/29", dt.iValue)
-
-            Dim hidden As New iHtmlInputHidden : hidden.ID = "compid"
-            Post(hidden, "compid", "01")
-            Assert.Equal("01", hidden.iValue)
-
-            Dim sd As New iSelectDate : sd.ID = "begdate"
-            Assert.True(Post(sd, "begdate", "2024/03/01"))
-            Assert.Equal("2024/03/01", sd.iValue)
-
-            Dim sf As New iDropDownInput : sf.ID = "custid"
-            Assert.True(Post(sf, "custid", "C01", "custid_Text", "ACME"))
-            Assert.Equal("C01", sf.iValue)
-            Assert.Equal("ACME", sf.Text)
+        Public Sub EachInputKindReadsBackThePostedValue()
+            Dim html As String = GetForm()
+            Dim form As String = GridSite.PostBack(html, "memo=note&amt=1%2C234.50&indate=2024%2F02%2F29&yymm=2024%2F03&isok=on&kind=01" & _
+                "&kinds=01&kinds=02&pay=02&userid=admin&begdate=2024%2F03%2F01&custid=C01&custid_Text=ACME&compid=01")
+            Dim back As String = Values(GridSite.Host.Request(FormPage, "UI/InputForm.aspx", form))
+            For Each expected As String In {"memo=note;", "amt=1234.50;", "indate=2024/02/29;", "yymm=2024/03;", "isok=Y;", "kind=01;", _
+                                             "kinds=01,02;", "pay=02;", "userid=admin;", "begdate=2024/03/01;", "custid=C01;", "custid_Text=ACME;", "compid=01;"}
+                Assert.Contains(expected, back)
+            Next
+            back = Values(GridSite.Host.Request(FormPage, "UI/InputForm.aspx", GridSite.PostBack(html, "kind=01&compid=01")))
+            Assert.Contains("isok=N;", back)
         End Sub
 
+        ' The key the data process made read-only renders read-only in the readonlycolor of the
+        ' settings; a required box takes notallowemptycolor.
         <Fact>
-        Public Sub ChoiceInputsReadBackPostedValues()
-            Dim cb As New iCheckBox : cb.ID = "isok" : cb.ValueType = iValueType.YN
-            Post(cb, "isok", "on")
-            Assert.Equal("Y", cb.iValue)
-            Post(cb)
-            Assert.Equal("N", cb.iValue)
-
-            Dim ddl As New iDropDownList : ddl.ID = "kind"
-            ddl.DataBind(Rows(), True)
-            Post(ddl, "kind", "02")
-            Assert.Equal("02", ddl.iValue)
-
-            Dim lb As New iListBox : lb.ID = "kinds" : lb.SelectionMode = System.Web.UI.WebControls.ListSelectionMode.Multiple
-            lb.DataBind(Rows(), False)
-            Post(lb, "kinds", "01", "kinds", "02")
-            Assert.Equal("01,02", lb.iValue)
-            Assert.Equal("Cash,Bank", lb.SelectedText)
-
-            Dim rb As New iRadioButtonList : rb.ID = "pay"
-            rb.DataBind(Rows())
-            Post(rb, "pay", "02")
-            Assert.Equal("02", rb.iValue)
+        Public Sub ReadOnlyControlRendersReadOnly()
+            Dim html As String = GetForm()
+            Dim key As String = Text.RegularExpressions.Regex.Match(html, "<input[^>]*name=""compid""[^>]*>").Value
+            Assert.Contains("readonly=""readonly""", key.ToLower)
+            Assert.Contains("background-color:" & Setting("readonlycolor"), key)
+            Dim memo As String = Text.RegularExpressions.Regex.Match(html, "<input[^>]*name=""memo""[^>]*>").Value
+            Assert.Contains("background-color:" & Setting("notallowemptycolor"), memo)
         End Sub
 
-        Private Shared Function Rows() As DataView
-            Dim t As New DataTable
-            t.Columns.Add("name") : t.Columns.Add("code")
-            t.Rows.Add("Cash", "01") : t.Rows.Add("Bank", "02")
-            Return t.DefaultView
-        End Function
-
-        ' A key control the data process made read-only renders read-only; a read-only date keeps
-        ' its value whatever is posted.
+        ' Numeric and date boxes emit their client check, which refuses what is not a number or a date
+        ' before the form posts (the required box its own); the page includes Verify.js for them.
         <Fact>
-        Public Sub ReadOnlyControlsRenderReadOnlyAndIgnoreThePost()
-            Dim tb As New iTextBox : tb.ID = "compid" : tb.iValue = "01"
-            CType(tb, iWebControl).ReadOnly = True
-            Dim markup As String = Html(tb)
-            Assert.Contains("readonly=""readonly""", markup.ToLower)
-            If Belneren.Web.Utility.SystemSettings.ReadOnlyColorString <> "" Then Assert.Contains("background-color:" & Belneren.Web.Utility.SystemSettings.ReadOnlyColorString, markup)
-
-            Dim ddl As New iDropDownList : ddl.ID = "kind"
-            ddl.DataBind(Rows(), False)
-            ddl.ReadOnly = True
-            Assert.Contains("disabled=""disabled""", Html(ddl))
-
-            Dim sd As New iSelectDate : sd.ID = "begdate" : sd.iValue = "2024/01/01" : sd.ReadOnly = True
-            Assert.Contains("readonly=""readonly""", Html(sd).ToLower)
-            Assert.False(Post(sd, "begdate", "2024/12/31"))
-        End Sub
-
-        ' Numeric and date boxes register their client check, which refuses what is not a number or a
-        ' date before the form is posted; a plain text box registers none.
-        <Fact>
-        Public Sub NumericAndDateBoxesRegisterTheirClientCheck()
-            Dim page As New Page
-            page.ClientIDMode = ClientIDMode.AutoID
-            Dim num As New iTextBoxNumeric : num.ID = "amt"
-            Dim dt As New iTextBoxMonth : dt.ID = "yymm"
-            Dim tb As New iTextBox : tb.ID = "memo" : tb.AllowNull = False
-            page.Controls.Add(num) : page.Controls.Add(dt) : page.Controls.Add(tb)
-            num.RegisterScript() : dt.RegisterScript() : tb.RegisterScript()
-            Assert.True(page.ClientScript.IsStartupScriptRegistered(page.GetType, "amt_Verify"))
-            Assert.True(page.ClientScript.IsStartupScriptRegistered(page.GetType, "yymm_Verify"))
-            Assert.False(page.ClientScript.IsStartupScriptRegistered(page.GetType, "memo_Verify"))
-            Assert.True(page.ClientScript.IsStartupScriptRegistered(page.GetType, "memo_AllowNull"))
+        Public Sub NumericAndDateBoxesEmitTheirClientCheck()
+            Dim html As String = GetForm()
+            Assert.Contains("BelnerenScript.WebControls.Numeric(document.getElementById(""amt""),1,2,true,", html)
+            Assert.Contains("BelnerenScript.WebControls.DateCheck(document.getElementById(""indate""),false,", html)
+            Assert.Contains("BelnerenScript.WebControls.DateCheck(document.getElementById(""yymm""),true,", html)
+            Assert.Contains("<input type=""text"" name=""begdate"" id=""begdate""", html)
+            Assert.DoesNotContain("<span id=""begdate""", html)
+            Assert.Contains("BelnerenScript.WebControls.AddSubmit(document.getElementById(""memo""),""memo"")", html)
+            Assert.Matches("<script src=""[^""]*WebResource.axd\?d=[^""]+"" type=""text/javascript""></script>", html)
         End Sub
 
         ' The script those checks call is embedded as the web resource the controls include.

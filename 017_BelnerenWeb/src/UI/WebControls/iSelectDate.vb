@@ -82,9 +82,16 @@ Public Class iSelectDate
         writer.RenderEndTag()
     End Sub
 
+    ''' <summary>
+    ''' The inputs inside carry the ids, so the span around them has the style and class only.
+    ''' </summary>
     Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
         iScriptQueue.ApplyStyle(Me, [ReadOnly], AllowNull, cssStyle)
-        MyBase.Render(writer)
+        ControlStyle.AddAttributesToRender(writer, Me)
+        Attributes.AddAttributes(writer)
+        writer.RenderBeginTag(HtmlTextWriterTag.Span)
+        RenderContents(writer)
+        writer.RenderEndTag()
     End Sub
 
 #Region "iWebControl"

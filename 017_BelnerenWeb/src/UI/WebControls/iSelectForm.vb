@@ -232,9 +232,16 @@ Public Class iSelectForm
             "BelnerenScript.WebControls.SelectForm('" & Me.ClientID & "','" & iScriptQueue.JsText(URL) & "?gid=" & HttpUtility.UrlEncode(DataSchema) & "&fid=" & iScriptQueue.JsText(FieldID) & iScriptQueue.JsText(Parameters) & "'," & DialogWidth & "," & DialogHeight & "," & IIf(AutoPostBack, "true", "false") & ");", True)
     End Sub
 
+    ''' <summary>
+    ''' The inputs inside carry the ids, so the span around them has the style and class only.
+    ''' </summary>
     Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
         iScriptQueue.ApplyStyle(Me, [ReadOnly], AllowNull, cssStyle)
-        MyBase.Render(writer)
+        ControlStyle.AddAttributesToRender(writer, Me)
+        Attributes.AddAttributes(writer)
+        writer.RenderBeginTag(HtmlTextWriterTag.Span)
+        RenderContents(writer)
+        writer.RenderEndTag()
     End Sub
 
 #Region "iWebControl"
