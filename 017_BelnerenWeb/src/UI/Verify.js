@@ -26,15 +26,8 @@ BelnerenScript.WebControls = BelnerenScript.WebControls || {};
         on(form, 'submit', function (e) {
             if (!W.OnSubmit()) { if (e.preventDefault) e.preventDefault(); e.returnValue = false; return false; }
         });
-        // __doPostBack submits the form without its submit event: check there too.
-        if (typeof window.__doPostBack == 'function') {
-            var post = window.__doPostBack;
-            window.__doPostBack = function (target, arg) {
-                var src = document.getElementById(target) || document.getElementsByName(target)[0];
-                if (src && src.getAttribute && src.getAttribute('novalidate') != null) return post(target, arg);
-                if (W.OnSubmit(src)) return post(target, arg);
-            };
-        }
+        // __doPostBack does not raise the submit event: the toolbar calls OnSubmit() itself before
+        // it posts Save, Query or Execute.
     }
     function add(el, title, test) {
         if (!el) return;
