@@ -114,7 +114,7 @@ Public Class iShowDialog
         writer.AddAttribute(HtmlTextWriterAttribute.Type, "button")
         writer.AddAttribute(HtmlTextWriterAttribute.Value, Text)
         If [ReadOnly] Then writer.AddAttribute(HtmlTextWriterAttribute.Disabled, "disabled")
-        writer.AddAttribute(HtmlTextWriterAttribute.Onclick, "BelnerenScript.WebControls.ShowDialog(this,""" & iScriptQueue.JsText(ResolveUrl(DialogUrl)) & """," & CInt(DialogMode) & "," & DialogWidth & "," & DialogHeight & ",[" & args & "]);")
+        writer.AddAttribute(HtmlTextWriterAttribute.Onclick, "BelnerenScript.WebControls.ShowDialog(this,""" & iScriptQueue.JsText(If(DialogUrl = "", "", ResolveUrl(DialogUrl))) & """," & CInt(DialogMode) & "," & DialogWidth & "," & DialogHeight & ",[" & args & "]);")
         MyBase.AddAttributesToRender(writer)
     End Sub
 
