@@ -48,6 +48,16 @@ Namespace DataAccess
             Assert.Equal("0", Worker.Scalar("select count(*)" & row))
         End Sub
 
+        ' DB_Behavior "bi": the gid's apmodelg.addcondition runs before the insert, with @@memo1#r@@
+        ' taken from the panel; a result "0" stops the save and nothing is written.
+        <Fact>
+        Public Sub AddConditionStopsTheInsert()
+            Dim hid As String = "P" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim condition As String = "select case when '@@memo1#r@@'='blocked' then '0' else '1' end"
+            Assert.Equal("不符合新增條件,不能新增!", Worker.InsertUnderAddCondition(condition, hid, "blocked"))
+            Assert.Equal("0", Worker.Scalar("select count(*) from incrpth where compid='01' and hid='" & hid & "'"))
+        End Sub
+
     End Class
 
     ''' <summary>
@@ -117,6 +127,30 @@ Namespace DataAccess
             Catch ex As Exception
                 Throw New ApplicationException(ex.ToString)
             Finally
+                HttpContext.Current = Nothing
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Inserts with the gid's addcondition set in the loaded metadata, then puts it back. Returns
+        ''' the message the save stopped with, or "" when it went through.
+        ''' </summary>
+        Public Function InsertUnderAddCondition(ByVal condition As String, ByVal hid As String, ByVal memo1 As String) As String
+            BeginRequest()
+            Dim model As DataRow = iXmlProvider.SelectSingleRecordRunTime("apmodelg", ModularService.GetPgid(Gid), Gid)
+            model("addcondition") = condition
+            Try
+                Dim panel As iPanel = NewPanel(hid)
+                Box(panel, "Memo1").iValue = memo1
+                DbSelector.GetDbProcess().db_Insert(panel, Gid)
+                Return ""
+            Catch ex As Belneren.Web.oException
+                Return ex.InnerException.Message
+            Catch ex As Exception
+                Throw New ApplicationException(ex.ToString)
+            Finally
+                model("addcondition") = DBNull.Value
+                model.AcceptChanges()
                 HttpContext.Current = Nothing
             End Try
         End Function
