@@ -13,7 +13,7 @@
     <asp:UpdatePanel ID="UpdatePanel1" runat="server">
         <ContentTemplate>
             <%-- the calendar of the chosen user (apsalecalendar) --%>
-            <belneren:iDropDownList ID="userid" runat="server" AutoPostBack="true" OnSelectedIndexChanged="userid_SelectedIndexChanged" />
+            <belneren:iDropDownList ID="userid" runat="server" DataTextField="uname" DataValueField="userid" AutoPostBack="true" OnSelectedIndexChanged="userid_SelectedIndexChanged" />
             <asp:Button ID="RefreshBtn" runat="server" Text="..." OnClick="RefreshBtn_Click" />
             <asp:Calendar ID="Calendar1" runat="server" CssClass="calendar" Width="100%" OnDayRender="Calendar1_DayRender" />
             <div id="daytitles"></div>
