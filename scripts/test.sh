@@ -37,7 +37,7 @@ for p in $PROJECTS; do
   mkdir -p "$root"
   (cd "$OUT/site" && tar --exclude=./bin -cf - .) | (cd "$root" && tar -xf -)
   cp -r "$bin" "$root/bin"
-  (cd "$root/bin" && mono "$RUNNER" "$root/bin/$name.dll" -noshadow -nologo -xml "$RES/$name.xml" "$@")
+  (cd "$root/bin" && mono "$RUNNER" "$root/bin/$name.dll" -noshadow -nologo -parallel none -xml "$RES/$name.xml" "$@")
   # a runner that died wrote no results: that assembly counts as one failure
   [ -f "$RES/$name.xml" ] || { echo "$name: no results" >&2; crashed=$((crashed + 1)); }
 done
