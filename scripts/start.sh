@@ -19,6 +19,7 @@ export MONO_IOMAP=all
 
 BUILD=1
 [ "${1:-}" = "--no-build" ] && BUILD=0
+BUILD_FAILED=0
 
 "$ROOT/scripts/stop.sh" >/dev/null 2>&1 || true
 mkdir -p "$OUT"
@@ -26,7 +27,8 @@ mkdir -p "$OUT"
 # ---------------------------------------------------------------- build
 if [ $BUILD = 1 ]; then
   echo "== build"
-  dotnet build "$ROOT/Belneren.sln" -nologo -v q -clp:"ErrorsOnly;NoSummary"
+  # A failed build still starts the site with the parts that built, and the script fails at the end.
+  dotnet build "$ROOT/Belneren.sln" -nologo -v q -clp:"ErrorsOnly;NoSummary" || BUILD_FAILED=1
 fi
 
 # ---------------------------------------------------------------- site
@@ -192,3 +194,7 @@ if [ "${code:-000}" = 000 ] || [ "$code" -ge 500 ]; then
   exit 1
 fi
 echo "http://$HTTP/"
+if [ $BUILD_FAILED = 1 ]; then
+  echo "the build failed (errors above): the site runs with the parts that built" >&2
+  exit 1
+fi
