@@ -37,9 +37,13 @@ for p in $PROJECTS; do
   mkdir -p "$root"
   (cd "$OUT/site" && tar --exclude=./bin -cf - .) | (cd "$root" && tar -xf -)
   cp -r "$bin" "$root/bin"
-  (cd "$root/bin" && mono "$RUNNER" "$root/bin/$name.dll" -noshadow -nologo -parallel none -xml "$RES/$name.xml" "$@")
-  # a runner that died wrote no results: that assembly counts as one failure
-  [ -f "$RES/$name.xml" ] || { echo "$name: no results" >&2; crashed=$((crashed + 1)); }
+  # one process per test folder (= namespace Belneren.Tests.<folder>): once a test hosts the site in
+  # its process, Mono's System.Web takes over the configuration and AppSettings read empty for the rest
+  for ns in $(cd "$(dirname "$p")" && ls -d */ | tr -d / | grep -vxE 'bin|obj'); do
+    (cd "$root/bin" && mono "$RUNNER" "$root/bin/$name.dll" -noshadow -nologo -parallel none -namespace "Belneren.Tests.$ns" -xml "$RES/$name.$ns.xml" "$@")
+    # a runner that died wrote no results: that folder counts as one failure
+    [ -f "$RES/$name.$ns.xml" ] || { echo "$name.$ns: no results" >&2; crashed=$((crashed + 1)); }
+  done
 done
 
 # xunit's XML: one <assembly … total= passed= failed= skipped= errors=> per test assembly.
