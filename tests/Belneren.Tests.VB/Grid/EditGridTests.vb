@@ -7,23 +7,29 @@ Imports Xunit
 
 Namespace Grid
     ''' <summary>
-    ''' A head/detail page as the f pages with an edit grid are made (ACT010106f): the head user in
-    ''' Panel1, its rights lines (apuserright) in Grid1 with the head key in iEditGridView_ParentRequest,
-    ''' an empty grid bound with one hidden "RowState.Add" row.
+    ''' A head/detail page as the f pages with an edit grid are made (ACT010106f): the head (a user)
+    ''' in Panel1 saved by the form toolbar, its lines (apuserright) in Grid1 with the head key in
+    ''' iEditGridView_ParentRequest, an empty grid bound with one hidden "RowState.Add" row.
     ''' </summary>
     Public Class UserRightEditPage
         Inherits Page
         Protected form1 As New HtmlForm
+        Protected btn As New iMasterFormToolBar
         Protected Panel1 As New iPanel
         Protected userid As New iTextBox
+        Protected uname As New iTextBox
+        Protected compid As New iTextBox
         Protected iEditGridView_ParentRequest As New iPanel
         Protected userid_ParentKey As New iTextBox
         Protected Grid1 As New iEditGridView
 
         Protected Overrides Sub OnInit(ByVal e As EventArgs)
             form1.ID = "form1"
+            btn.ID = "btn"
             Panel1.ID = "Panel1"
             userid.ID = "userid"
+            uname.ID = "uname"
+            compid.ID = "compid"
             iEditGridView_ParentRequest.ID = "iEditGridView_ParentRequest"
             userid_ParentKey.ID = "userid_ParentKey"
             Grid1.ID = "Grid1"
@@ -34,8 +40,11 @@ Namespace Grid
                 Grid1.Columns.Add(f)
             Next
             Controls.Add(form1)
+            form1.Controls.Add(btn)
             form1.Controls.Add(Panel1)
             Panel1.Controls.Add(userid)
+            Panel1.Controls.Add(uname)
+            Panel1.Controls.Add(compid)
             form1.Controls.Add(iEditGridView_ParentRequest)
             iEditGridView_ParentRequest.Controls.Add(userid_ParentKey)
             form1.Controls.Add(Grid1)
@@ -47,10 +56,12 @@ Namespace Grid
             Grid1.Columns(0).HeaderText = "Del"
             Grid1.ButtonItemLayOut.AllowAddNew = True
             Grid1.ButtonItemLayOut.AllowDelete = True
-            Grid1.ButtonItemLayOut.AllowSaveData = True
             Grid1.ScriptEvents.AddNewRowHandler = "iEditGridView_AddNewRow()"
             Grid1.ScriptEvents.DeleteRowHandler = "iEditGridView_DeleteRow()"
+            btn.DataContainer = Panel1
             If Not IsPostBack Then
+                btn.DataSchema = "GRIDT02f"
+                btn.QueryAction()
                 Grid1.TableName = "apuserright"
                 Dim db As Belneren.Web.DataAccess.BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass()
                 Dim dt As DataTable = db.GetDataTable("select * from apuserright where userid=''")
@@ -68,30 +79,35 @@ Namespace Grid
     <Collection("GridSite")>
     Public Class EditGridTests
         <Fact>
-        Public Sub RowsAddedOnTheClientAreSavedUnderTheHeadKey()
+        Public Sub LinesAddedAndDeletedOnTheClientAreSavedWithTheHeadRecord()
             Dim host As GridHost = GridSite.Host
+            host.AddMetadata("apmodel", New String(,) {{"pgid", "GRIDT02"}, {"pid", "ACT"}, {"name", "User form"}, {"qrycheck", "1"}, {"inscheck", "1"}, {"updcheck", "1"}, {"delcheck", "1"}})
+            host.AddMetadata("apmodelg", New String(,) {{"gid", "GRIDT02f"}, {"pgid", "GRIDT02"}, {"tbname", "apuser"}, {"formtype", "f"}})
             Dim user As String = "e" & Guid.NewGuid().ToString("N").Substring(0, 8)
             Dim page As String = GetType(UserRightEditPage).AssemblyQualifiedName
+            Dim url As String = "ACT/userright.aspx?npg=newload"
             Try
-                Dim html As String = host.Request(page, "ACT/userright.aspx", Nothing)
+                Dim html As String = host.Request(page, url, Nothing)
                 Assert.Contains("iEditGridView_AddNewRow()", html)
                 Assert.Contains("RowState=""RowState.Add""", html)
 
                 ' What iEditGridView_AddNewRow / iEditGridView_Keep leave in Grid1_Data after two new lines.
                 Dim data As String = "[{""RowState"":""RowState.Add"",""Values"":{""pgid"":""ACT010101"",""qrycheck"":""1""}}," & _
                                      "{""RowState"":""RowState.Add"",""Values"":{""pgid"":""ACT010102"",""qrycheck"":""0""}}]"
-                html = host.Request(page, "ACT/userright.aspx", GridSite.PostBack(html, "userid=" & user & "&userid_ParentKey=&Grid1_Data=" & HttpUtility.UrlEncode(data) & "&__EVENTTARGET=Grid1&__EVENTARGUMENT=Save"))
-                Assert.DoesNotContain("EXCEPTION", html)
+                html = host.Request(page, url, GridSite.PostBack(html, "userid=" & user & "&uname=U&compid=01&userid_ParentKey=&Grid1_Data=" & HttpUtility.UrlEncode(data) & "&__EVENTTARGET=btn&__EVENTARGUMENT=Save"))
+                Assert.Equal("U", host.Scalar("select uname from apuser where userid='" & user & "'"))
                 Assert.Equal("ACT010101:1,ACT010102:0", host.Scalar("select string_agg(pgid||':'||qrycheck, ',' order by pgid) from apuserright where userid='" & user & "'"))
 
                 ' A saved line deleted on the client goes, by the head key too: another user's line stays.
                 host.Execute("insert into apuserright (userid, pgid) values ('" & user & "z','ACT010101')")
                 data = "[{""RowState"":""RowState.Delete"",""Values"":{""pgid"":""ACT010101"",""qrycheck"":""1""}}]"
-                html = host.Request(page, "ACT/userright.aspx", GridSite.PostBack(html, "userid=" & user & "&userid_ParentKey=&Grid1_Data=" & HttpUtility.UrlEncode(data) & "&__EVENTTARGET=Grid1&__EVENTARGUMENT=Save"))
+                html = host.Request(page, url, GridSite.PostBack(html, "userid=" & user & "&uname=U2&compid=01&userid_ParentKey=&Grid1_Data=" & HttpUtility.UrlEncode(data) & "&__EVENTTARGET=btn&__EVENTARGUMENT=Save"))
+                Assert.Equal("U2", host.Scalar("select uname from apuser where userid='" & user & "'"))
                 Assert.Equal("ACT010102:0", host.Scalar("select string_agg(pgid||':'||qrycheck, ',' order by pgid) from apuserright where userid='" & user & "'"))
                 Assert.Equal("1", host.Scalar("select count(*) from apuserright where userid='" & user & "z'"))
             Finally
                 host.Execute("delete from apuserright where userid like '" & user & "%'")
+                host.Execute("delete from apuser where userid='" & user & "'")
             End Try
         End Sub
     End Class
