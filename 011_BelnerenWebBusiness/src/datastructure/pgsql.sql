@@ -117,7 +117,8 @@ create table if not exists apfavorates (
     isshortcut  varchar(1) default '0',
     isfavorates varchar(1) default '0',
     compid      varchar(50) default '',
-    porder      integer default 0
+    porder      integer default 0,
+    primary key (userid, pgid)
 );
 
 -- A user's own desktop tabs (the insert leaves tabid to the database) and the programs on them.
