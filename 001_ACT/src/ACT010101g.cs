@@ -9,6 +9,7 @@ using System.Web.UI.WebControls;
 using System.Xml.XPath;
 using System.Xml.Xsl;
 
+using Belneren.Web;
 using Belneren.Web.Business;
 using Belneren.Web.DataAccess;
 using Belneren.Web.Utility;

@@ -7,6 +7,7 @@ using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 
+using Belneren.Web;
 using Belneren.Web.DataAccess;
 using Belneren.Web.Business;
 using Belneren.Web.UI;

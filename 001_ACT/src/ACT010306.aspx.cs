@@ -71,7 +71,7 @@ namespace ACT
 				case iButtonID.LastPage:		//Last page button
 					iReport1.toLastPage();
 					break;
-				case iButtonID.GoTo:		//Goto page button
+				case iButtonID.Goto:		//Goto page button
 					iReport1.toGotoPage(btn.PageIndex);
 					break;
 				default:

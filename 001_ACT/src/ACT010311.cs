@@ -5,6 +5,7 @@ using System.Web;
 using System.Web.UI;
 using System.Web.UI.WebControls;
 
+using Belneren.Web;
 using Belneren.Web.Business;
 using Belneren.Web.DataAccess;
 using Belneren.Web.Utility;

@@ -8,6 +8,7 @@ using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Web.UI.HtmlControls;
 
+using Belneren.Web;
 using Belneren.Web.Business;
 using Belneren.Web.DataAccess;
 using Belneren.Web.Utility;
