@@ -34,7 +34,7 @@ namespace ACT
                 string sql = "select othername,code from apcodeb where otherid='cdit'";
                 this.cdit.DataBind(sql, false, iItemType.None, "0");
 
-                if (Request.QueryString["npg"] == "newload")
+                if (Request.QueryString["npg"] != "newload")
                 {
                     btn.QueryAction();
                 }

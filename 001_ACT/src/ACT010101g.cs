@@ -77,8 +77,8 @@ namespace ACT
                 WhereStr = " where " + WhereStr.Substring(0, WhereStr.Length - 5);
             }
 
-            SqlStr= " select actgroup.*  ,apcodeb.othername as apcodeb_othername,'groupid='+actgroup.groupid as hpstr  "+
-                    " from actgroup left join apcodeb on apcodeb.code=actgroup.cdit and apcodeb.otherid='CDIT' " + WhereStr;
+            SqlStr= " select actgroup.*  ,apcodeb.othername as apcodeb_othername,'groupid='||actgroup.groupid as hpstr  "+
+                    " from actgroup left join apcodeb on apcodeb.code=actgroup.cdit and apcodeb.otherid='cdit' " + WhereStr;
         }
 
 

@@ -61,7 +61,7 @@ namespace ACT
 			}
 
 
-			SqlStr=" select actpa.*  ,comp.shortname as comp_name,comp.longname as comp_longname,'compid='+actpa.compid as hpstr  from actpa  left join comp on actpa.compid = comp.compid "+SqlStr;
+			SqlStr=" select actpa.*  ,comp.shortname as comp_name,comp.longname as comp_longname,'compid='||actpa.compid as hpstr  from actpa  left join comp on actpa.compid = comp.compid "+SqlStr;
 
 		}
 

@@ -79,7 +79,7 @@ namespace ACT
 			} else {
 				SqlStr=" where "+ss;
 			}
-			SqlStr=" select actcourseh.*  ,actgroup.name as actgroup_name,'courseid='+actcourseh.courseid+'&compid='+actcourseh.compid as hpstr  from actcourseh left join actgroup on actgroup.groupid = actcourseh.groupid "+SqlStr;
+			SqlStr=" select actcourseh.*  ,actgroup.name as actgroup_name,'courseid='||actcourseh.courseid||'&compid='||actcourseh.compid as hpstr  from actcourseh left join actgroup on actgroup.groupid = actcourseh.groupid "+SqlStr;
 
 		}
 

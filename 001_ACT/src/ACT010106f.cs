@@ -96,7 +96,7 @@ namespace ACT
                     if (vscourseid.iValue != "")
                     {
                         BaseDataProvider BDP1 = DbSelector.GetDbClass();
-                        string SQL = "select [name] from actcourseh where courseid='" + SqlText(vscourseid.iValue) + "'";
+                        string SQL = "select name from actcourseh where courseid='" + SqlText(vscourseid.iValue) + "'";
                         vscourseid.Text = Convert.ToString(BDP1.ExecuteScalar(SQL));
                         BDP1.Disconnect();                        
                     }

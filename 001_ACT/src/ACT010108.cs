@@ -56,7 +56,7 @@ namespace ACT
             {
                 case iButtonID.Process:
                     string ActionSQL;
-                    ActionSQL = "exec sp_ACT010108 '" + SqlText(compid.iValue) + "','" + SqlText(tocompid.iValue) + "';";
+                    ActionSQL = "select sp_act010108('" + SqlText(compid.iValue) + "','" + SqlText(tocompid.iValue) + "');";
 
                     if (ActionSQL != "")
                     {

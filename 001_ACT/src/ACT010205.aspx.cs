@@ -36,7 +36,7 @@ namespace ACT
                     break;
                 case iButtonID.GotoPage:
                     strSql = "";
-                    strSql = "exec sp_act010205 '" + SqlText(Business.Compid) + "','" + SqlText(ddate.iValue) + "','zzzzzzzzzz'";
+                    strSql = "select sp_act010205('" + SqlText(Business.Compid) + "','" + SqlText(ddate.iValue) + "','zzzzzzzzzz')";
                     if (strSql != "")
                     {
                         BaseDataProvider myDb = DbSelector.GetDbClass();

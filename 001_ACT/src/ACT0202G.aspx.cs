@@ -89,7 +89,7 @@ namespace ACT
 			} else {
 				SqlStr=" where "+ss;
 			}
-			SqlStr=" select actprocessh.*  ,apcodeb.othername as apcodeb_othername,apuser.uname as apuser_uname,'compid='+actprocessh.compid+'&hid='+actprocessh.hid as hpstr  from actprocessh left join apcodeb on apcodeb.code=actprocessh.codeacc and apcodeb.otherid='acc' left join apuser on apuser.userid=actprocessh.empid "+SqlStr;
+			SqlStr=" select actprocessh.*  ,apcodeb.othername as apcodeb_othername,apuser.uname as apuser_uname,'compid='||actprocessh.compid||'&hid='||actprocessh.hid as hpstr  from actprocessh left join apcodeb on apcodeb.code=actprocessh.codeacc and apcodeb.otherid='acc' left join apuser on apuser.userid=actprocessh.empid "+SqlStr;
 
 		}
 

@@ -101,7 +101,7 @@ namespace ACT
                 string EmpidSql = "select uname,userid from apuser";
                 empid.DataBind(EmpidSql, true);
 
-                empid.iValue = compid.iValue;
+                empid.iValue = Business.Userid;
 
                 crval.iValue = "0";
                 deval.iValue = "0";
@@ -169,6 +169,21 @@ namespace ACT
         protected void QueryBtn_Click(object sender, EventArgs e)
         {
             BindGrid();
+        }
+
+        protected void btn_ToolBarClick(object sender, EventArgs e)
+        {
+            // 新增存檔時取號並回填(同 ass0201f), 下一張憑證才拿到下一個號碼
+            if (btn.PgMode == PageMode.Add && btn.ButtonID == iButtonID.Save)
+            {
+                iAutoID AutoRecord = new iAutoID();
+                AutoRecord.Hid = "TR";
+                AutoRecord.Pgid = this.btn.ProgramID;
+                AutoRecord.inDate = ddate.iValue;
+                hid.iValue = iAutoID.GetAutoID(AutoRecord).AutoID;
+                iAutoID.UpddateHid(AutoRecord);
+            }
+            btn.BtnClick();
         }
 
     }

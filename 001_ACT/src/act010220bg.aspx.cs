@@ -29,7 +29,7 @@ namespace ACT
                 if (Request.QueryString["npg"] == "newload")
                 {
                     strSql = " select actmainb.*  ,dept.name as  dept_name";
-                    strSql += ",'compid='+actmainb.compid+'&courseid='+actmainb.courseid+'&yymm='+actmainb.yymm+'&deptid='+actmainb.deptid as hpstr ";
+                    strSql += ",'compid='||actmainb.compid||'&courseid='||actmainb.courseid||'&yymm='||actmainb.yymm||'&deptid='||actmainb.deptid as hpstr ";
                     strSql +=" from actmainb";
                     strSql +=" left join dept on dept.deptid = actmainb.deptid";
                     strSql += " where courseid='" + SqlText(Request.QueryString["courseid"]) + "' and actmainb.compid='" + SqlText(Request.QueryString["compid"]) + "'";

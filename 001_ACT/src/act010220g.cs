@@ -84,7 +84,7 @@ namespace ACT
                 WhereStr = " where " + ComStr;
             }
                 
-            SqlStr= " select actcourseh.*  ,'courseid='+actcourseh.courseid+'&compid='+actcourseh.compid as hpstr  "+
+            SqlStr= " select actcourseh.*  ,'courseid='||actcourseh.courseid||'&compid='||actcourseh.compid as hpstr  "+
                     " from actcourseh " + WhereStr ;
 
         }

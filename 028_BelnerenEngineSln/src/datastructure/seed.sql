@@ -19,3 +19,36 @@ insert into apuserrole (userid, roleid) values ('admin', 'ADMIN');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'pop010101', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'pop010102', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+
+-- 001 ACT: the code lists its pages read (cdit debit/credit side of an account group, acs voucher
+-- system of a company (01 transfer vouchers), aci / acz the parameters' other choices, acc voucher
+-- kinds) and the role's rights on its programs.
+insert into apcodeb (otherid, code, othername)
+values ('cdit', '0', '借方'), ('cdit', '1', '貸方'),
+       ('acs', '01', '轉帳傳票'), ('acs', '02', '收支傳票'),
+       ('aci', '01', '永續盤存'), ('aci', '02', '定期盤存'),
+       ('acz', '01', '整數'), ('acz', '02', '二位小數'),
+       ('acc', '01', '收入傳票'), ('acc', '02', '支出傳票'), ('acc', '03', '轉帳傳票');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010101', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010102', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010105', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010106', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010108', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010205', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010209', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010210', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010214', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'act010220', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT0202', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010301', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010302', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010303', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010304', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010305', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010306', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010307', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010308', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010309', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010311', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010313', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010314', '1', '1', '1', '1', '1', '1', '1', '1', '1');
