@@ -1,0 +1,24 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="ACT.ACT010301" %>
+<%@ Register TagPrefix="Belneren" Namespace="Belneren.Web.Business" Assembly="Belneren.Web.Business" %>
+<!DOCTYPE html>
+<html xmlns="http://www.w3.org/1999/xhtml">
+<head runat="server">
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>ACT010301</title>
+</head>
+<body>
+    <form id="form1" runat="server">
+    <belneren:iReportToolBar ID="btn" runat="server" OnToolBarClick="btn_ToolBarClick" />
+    <belneren:iPanel ID="InputTable" runat="server">
+        <table>
+            <tr><td class="title">groupid</td><td><belneren:iTextBox ID="groupid" runat="server" /></td></tr>
+            <tr><td class="title">endgroupid</td><td><belneren:iTextBox ID="endgroupid" runat="server" /></td></tr>
+            <tr><td class="title">courseid</td><td><belneren:iTextBox ID="courseid" runat="server" /></td></tr>
+            <tr><td class="title">endcourseid</td><td><belneren:iTextBox ID="endcourseid" runat="server" /></td></tr>
+            <oish:iHtmlInputHidden ID="compid" runat="server" />
+        </table>
+    </belneren:iPanel>
+    <belneren:iReport ID="iReport1" runat="server" />
+    </form>
+</body>
+</html>
