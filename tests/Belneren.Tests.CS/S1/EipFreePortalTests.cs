@@ -13,9 +13,10 @@ namespace Belneren.Tests.S1
     // the rights of the POP programs pop010101 and pop010102.
     public class EipFreePortalTests
     {
-        const string Site = "http://127.0.0.1:8080";
+        // BELNEREN_SITE points the tests at another copy of the site (a helper's own ports).
+        internal static readonly string Site = Environment.GetEnvironmentVariable("BELNEREN_SITE") ?? "http://127.0.0.1:8080";
 
-        class Reply
+        internal class Reply
         {
             public int Status;
             public string Location = "";
@@ -23,7 +24,7 @@ namespace Belneren.Tests.S1
             public string Url = "";
         }
 
-        static Reply Send(string method, string path, string json, CookieContainer cookies, bool follow)
+        internal static Reply Send(string method, string path, string json, CookieContainer cookies, bool follow, string contentType = "application/json; charset=utf-8")
         {
             var req = (HttpWebRequest)WebRequest.Create(path.StartsWith("http") ? path : Site + path);
             req.Method = method;
@@ -33,7 +34,7 @@ namespace Belneren.Tests.S1
             if (json != null)
             {
                 byte[] data = Encoding.UTF8.GetBytes(json);
-                req.ContentType = "application/json; charset=utf-8";
+                req.ContentType = contentType;
                 req.ContentLength = data.Length;
                 using (Stream s = req.GetRequestStream()) s.Write(data, 0, data.Length);
             }
@@ -59,7 +60,7 @@ namespace Belneren.Tests.S1
             return Send("POST", "/EIPFREE/Login.aspx/LoginInSystem", json, cookies, false);
         }
 
-        static CookieContainer LoggedIn()
+        internal static CookieContainer LoggedIn()
         {
             var cookies = new CookieContainer();
             Reply r = LoginInSystem("admin", "admin", cookies);
@@ -73,7 +74,7 @@ namespace Belneren.Tests.S1
         }
 
         // The text of a resource key in the site's default culture (web.config BelnerenWeb DefaultCultureName).
-        static string Resource(string key)
+        internal static string Resource(string key)
         {
             string dir = AppDomain.CurrentDomain.BaseDirectory;
             while (!File.Exists(Path.Combine(dir, "Belneren.sln"))) dir = Path.GetDirectoryName(dir.TrimEnd('/', '\\'));

@@ -1,0 +1,174 @@
+using System;
+using System.Collections.Generic;
+using System.Net;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Web;
+using Belneren.Tests.S1;
+using Xunit;
+
+namespace Belneren.Tests.ACT
+{
+    // The accounting pages of /ACT/ (001) on the running site, opened by their own URL behind the login
+    // as the seeded admin (company 01, role ADMIN with the rights of the ACT programs). Each test posts
+    // back through the page's toolbar as its buttons do (__doPostBack('btn', tag)).
+    public class AccountingTests
+    {
+        readonly CookieContainer cookies = EipFreePortalTests.LoggedIn();
+        // Keys of this run, so that the rows of earlier runs do not meet them.
+        readonly string run = Guid.NewGuid().ToString("N").Substring(0, 6).ToUpperInvariant();
+
+        string Get(string path)
+        {
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("GET", path, null, cookies, false);
+            Assert.Equal(200, r.Status);
+            return r.Body;
+        }
+
+        // Posts the page back with its view state and the given fields; button = the toolbar item's tag.
+        string Click(string path, string html, string button, params string[] fields)
+        {
+            var form = new StringBuilder("__EVENTTARGET=btn&__EVENTARGUMENT=" + button);
+            foreach (Match m in Regex.Matches(html, "<input type=\"hidden\" name=\"(__\\w+)\" id=\"__\\w+\" value=\"([^\"]*)\""))
+                if (!m.Groups[1].Value.StartsWith("__EVENT"))
+                    form.Append("&" + m.Groups[1].Value + "=" + HttpUtility.UrlEncode(HttpUtility.HtmlDecode(m.Groups[2].Value)));
+            for (int i = 0; i < fields.Length; i += 2)
+                form.Append("&" + fields[i] + "=" + HttpUtility.UrlEncode(fields[i + 1]));
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", path, form.ToString(), cookies, false, "application/x-www-form-urlencoded");
+            Assert.Equal(200, r.Status);
+            return r.Body;
+        }
+
+        static string Alert(string html)
+        {
+            Match m = Regex.Match(html, "alert\\('((?:[^'\\\\]|\\\\.)*)'\\)");
+            return m.Success ? m.Groups[1].Value : "";
+        }
+
+        static string Value(string html, string id)
+        {
+            Match m = Regex.Match(html, "<input [^>]*value=\"([^\"]*)\"[^>]*id=\"" + id + "\"");
+            Assert.True(m.Success, id);
+            return m.Groups[1].Value;
+        }
+
+        // Lines of an edit grid as its client script leaves them in Grid1_Data.
+        static string Lines(params Dictionary<string, string>[] rows)
+        {
+            var s = new StringBuilder("[");
+            foreach (var row in rows)
+            {
+                if (s.Length > 1) s.Append(",");
+                s.Append("{\"RowState\":\"RowState.Add\",\"Values\":{");
+                bool first = true;
+                foreach (var kv in row) { s.Append((first ? "" : ",") + "\"" + kv.Key + "\":\"" + kv.Value + "\""); first = false; }
+                s.Append("}}");
+            }
+            return s.Append("]").ToString();
+        }
+
+        static Dictionary<string, string> VoucherLine(string bodyno, string courseid, string memo, string deval, string crval)
+        {
+            return new Dictionary<string, string> {
+                {"compid", ""}, {"hid", ""}, {"bodyno", bodyno}, {"porder", bodyno}, {"courseid", courseid}, {"coursebid", ""},
+                {"deptid", "D1"}, {"ddate", "2026/11/02"}, {"promemo", memo}, {"deval", deval}, {"crval", crval}, {"yymm", "2026/11"}, {"custid", ""} };
+        }
+
+        // Saves a voucher of 2026/11/02 with two lines on account courseid and returns the number it was
+        // saved under (taken when it is saved, by its date).
+        string SaveVoucher(string courseid, string amount)
+        {
+            const string page = "/ACT/ACT0202f.aspx?npg=newload";
+            string html = Get(page);
+            string hid = Value(html, "hid");
+            string lines = Lines(VoucherLine("1", courseid, "in " + run, amount, "0"), VoucherLine("2", courseid, "out " + run, "0", "30"));
+            html = Click(page, html, "Save", "compid", "01", "isprotr", "0", "ddate", "2026/11/02", "hid", hid, "codeacc", "03",
+                         "empid", "admin", "deval", amount, "crval", "30", "Grid1_Data", lines);
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+            return Value(html, "hid");
+        }
+
+        [Fact]
+        public void AccountGroupIsSavedListedAndADuplicateIsRefused()
+        {
+            const string form = "/ACT/ACT010101f.aspx?npg=newload";
+            string group = "G" + run;
+            string html = Click(form, Get(form), "Save", "groupid", group, "name", "Assets " + run, "cdit", "0");
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+
+            html = Click(form, Get(form), "Save", "groupid", group, "name", "Again", "cdit", "1");
+            Assert.Equal(EipFreePortalTests.Resource("RecordExists"), Alert(html));
+
+            // the list links the group to its form, with the name of its side from the code list
+            const string grid = "/ACT/ACT010101g.aspx";
+            html = Click(grid, Get(grid), "Query", "groupid", group, "endgroupid", group, "cdit", "");
+            Assert.Contains("href=\"ACT010101f.aspx?groupid=" + group + "\"", html);
+            Assert.Contains("借方", html);
+            Assert.Equal("Assets " + run, Value(Get("/ACT/ACT010101f.aspx?groupid=" + group), "name"));
+        }
+
+        [Fact]
+        public void AccountIsSavedWithItsSubAccounts()
+        {
+            const string form = "/ACT/ACT010106f.aspx?npg=newload";
+            string course = "A" + run;
+            string lines = Lines(new Dictionary<string, string> { { "coursebid", "01" }, { "name", "Bank " + run } },
+                                 new Dictionary<string, string> { { "coursebid", "02" }, { "name", "Till " + run } });
+            string html = Click(form, Get(form), "Save", "compid", "01", "courseid", course, "name", "Cash", "groupid", "",
+                                "shortname", "C", "engname", "Cash", "Grid1_Data", lines);
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+
+            html = Get("/ACT/ACT010106f.aspx?courseid=" + course + "&compid=01");
+            Assert.Equal("Cash", Value(html, "name"));
+            Assert.Contains("Bank " + run, html);
+            Assert.Contains("Till " + run, html);
+
+            const string grid = "/ACT/ACT010106g.aspx";
+            html = Click(grid, Get(grid), "Query", "courseid", course, "endcourseid", course, "groupid", "");
+            Assert.Contains("href=\"ACT010106f.aspx?courseid=" + course + "&amp;compid=01\"", html);
+        }
+
+        [Fact]
+        public void VoucherIsSavedWithItsLinesAndTheNextOneGetsTheNextNumber()
+        {
+            string hid = SaveVoucher("V" + run, "30");
+            Assert.Matches("^TR2611\\d{4}$", hid);
+
+            string next = SaveVoucher("V" + run, "30");
+            Assert.Equal(int.Parse(hid.Substring(6)) + 1, int.Parse(next.Substring(6)));
+
+            string html = Get("/ACT/ACT0202f.aspx?compid=01&hid=" + hid);
+            Assert.Contains("in " + run, html);
+            Assert.Contains("out " + run, html);
+        }
+
+        [Fact]
+        public void PostingToADateGivesTheBalancesByMonthAndDepartment()
+        {
+            string course = "P" + run;
+            SaveVoucher(course, "30");
+            const string batch = "/ACT/ACT010205.aspx";
+            Click(batch, Get(batch), "Execute", "ddate", "2026/11/30");
+
+            string html = Get("/ACT/act010220bg.aspx?npg=newload&courseid=" + course + "&compid=01");
+            Assert.Contains("href=\"act010220bf.aspx?compid=01&amp;courseid=" + course + "&amp;yymm=2026/11&amp;deptid=D1\"", html);
+            html = Get("/ACT/act010220bf.aspx?compid=01&courseid=" + course + "&yymm=2026/11&deptid=D1");
+            Assert.Equal("30.00", Value(html, "deval"));
+            Assert.Equal("30.00", Value(html, "crval"));
+        }
+
+        [Fact]
+        public void LinesMoveToAnotherAccountOnlyFromOneWithoutSubAccounts()
+        {
+            string from = "M" + run, to = "N" + run;
+            string hid = SaveVoucher(from, "30");
+            const string batch = "/ACT/ACT010210.aspx";
+            Click(batch, Get(batch), "Execute", "oldcourseid", from, "newcourseid", to, "ddate", "2026/11/01", "endddate", "2026/11/30");
+
+            const string report = "/ACT/ACT010305.aspx";
+            string html = Click(report, Get(report), "Query", "courseid", to, "endcourseid", to, "yymmdd", "2026/11/01", "endyymmdd", "2026/11/30");
+            Assert.Contains(hid, html);
+            Assert.Contains("in " + run, html);
+        }
+    }
+}
