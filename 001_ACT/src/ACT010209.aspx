@@ -24,7 +24,12 @@
     </belneren:iPanel>
         <belneren:iEditGridView ID="Grid1" runat="server" AutoGenerateColumns="false">
             <Columns>
+                <belneren:iBoundField DataValueField="hid" HeaderText="hid" />
                 <belneren:iBoundField DataValueField="ddate" HeaderText="ddate" />
+                <belneren:iBoundField DataValueField="codeacc" HeaderText="codeacc" />
+                <belneren:iBoundField DataValueField="deval" HeaderText="deval" />
+                <belneren:iBoundField DataValueField="crval" HeaderText="crval" />
+                <belneren:iBoundField DataValueField="copyddate" HeaderText="copyddate" />
             </Columns>
         </belneren:iEditGridView>
     </form>

@@ -170,5 +170,30 @@ namespace Belneren.Tests.ACT
             Assert.Contains(hid, html);
             Assert.Contains("in " + run, html);
         }
+        [Fact]
+        public void WithTransferVouchersSetNewVouchersAreListedAsTransferVouchers()
+        {
+            // the company's parameters: voucher system 01 (transfer vouchers); the form opens the saved
+            // parameters, or a blank one when the company has none yet
+            const string form = "/ACT/ACT010102f.aspx?compid=01";
+            string html = Click(form, Get(form), "Save", "compid", "01", "codeact", "01", "codeaci", "01", "codeacz", "01", "closeddate", "");
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+            Assert.Contains("name=\"isprotr\" id=\"isprotr\" type=\"hidden\" value=\"1\"", Get("/ACT/ACT0202f.aspx?npg=newload"));
+
+            const string page = "/ACT/ACT0202f.aspx?npg=newload";
+            html = Click(page, Get(page), "Save", "compid", "01", "isprotr", "1", "ddate", "2026/10/05", "hid", "", "codeacc", "03",
+                         "empid", "admin", "deval", "5", "crval", "5", "Grid1_Data", Lines(VoucherLine("1", "T" + run, "t", "5", "0")));
+            string hid = Value(html, "hid");
+
+            const string transfers = "/ACT/ACT010214.aspx";
+            html = Click(transfers, Get(transfers), "Query", "beghid", hid, "endhid", hid, "begddate", "2026/10/01", "endddate", "2026/10/31");
+            Assert.Contains(hid, html);
+            const string copies = "/ACT/ACT010209.aspx";
+            html = Click(copies, Get(copies), "Query", "hid", hid, "endhid", hid, "ddate", "2026/10/01", "endddate", "2026/10/31");
+            Assert.Contains(hid, html);
+            // a range with no voucher says so
+            html = Click(copies, Get(copies), "Query", "hid", "", "endhid", "", "ddate", "1990/01/01", "endddate", "1990/01/31");
+            Assert.Equal(EipFreePortalTests.Resource("No_Data_Found"), Alert(html));
+        }
     }
 }
