@@ -28,9 +28,9 @@
         <belneren:iTextBox ID="compid_GridViewEdit" runat="server" />
         <belneren:iTextBoxNumeric ID="porder_GridViewEdit" runat="server" />
         <belneren:iTextBox ID="hid_GridViewEdit" runat="server" />
-        <belneren:iDropDownInput ID="courseid_GridViewEdit" runat="server" />
+        <belneren:iDropDownInput ID="courseid_GridViewEdit" runat="server" DataSchema="ACT0202f" FieldID="courseid" />
         <belneren:iDropDownList ID="coursebid_GridViewEdit" runat="server" />
-        <belneren:iDropDownInput ID="deptid_GridViewEdit" runat="server" />
+        <belneren:iDropDownInput ID="deptid_GridViewEdit" runat="server" DataSchema="ACT0202f" FieldID="deptid" />
         <belneren:iTextBoxDate ID="ddate_GridViewEdit" runat="server" />
         <belneren:iTextBox ID="promemo_GridViewEdit" runat="server" />
         <belneren:iTextBoxNumeric ID="crval_GridViewEdit" runat="server" />
