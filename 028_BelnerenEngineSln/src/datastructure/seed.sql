@@ -52,3 +52,12 @@ insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, d
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010311', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010313', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'ACT010314', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+
+-- 001 ACT: a second company to copy an accounting setup to (ACT010108), and the template chart that
+-- ACT010105 offers by account group.
+insert into comp (compid, shortname, longname) values ('02', 'Belneren 2', 'Belneren 2');
+insert into actgroup (groupid, name, cdit)
+values ('1', '資產', '0'), ('2', '負債', '1'), ('3', '權益', '1'), ('4', '收入', '1'), ('5', '費用', '0');
+insert into actcoudefh (courseid, name, groupid)
+values ('1101', '現金', '1'), ('1102', '銀行存款', '1'), ('1141', '應收帳款', '1'),
+       ('2141', '應付帳款', '2'), ('3101', '股本', '3'), ('4101', '營業收入', '4'), ('5101', '薪資支出', '5');

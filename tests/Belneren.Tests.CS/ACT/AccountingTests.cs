@@ -195,5 +195,32 @@ namespace Belneren.Tests.ACT
             html = Click(copies, Get(copies), "Query", "hid", "", "endhid", "", "ddate", "1990/01/01", "endddate", "1990/01/31");
             Assert.Equal(EipFreePortalTests.Resource("No_Data_Found"), Alert(html));
         }
+        [Fact]
+        public void TemplateAccountsOfAGroupAreListedAndAnEmptyGroupSaysSo()
+        {
+            // seed: the template chart of group 1 (assets) holds 1101, 1102, 1141
+            const string page = "/ACT/ACT010105.aspx";
+            string html = Click(page, Get(page), "Query", "groupid", "1");
+            Assert.Contains("銀行存款", html);
+            Assert.DoesNotContain("營業收入", html);
+            html = Click(page, Get(page), "Query", "groupid", "none" + run);
+            Assert.Equal(EipFreePortalTests.Resource("No_Data_Found"), Alert(html));
+        }
+
+        [Fact]
+        public void AccountingSetupIsCopiedToAnotherCompany()
+        {
+            const string form = "/ACT/ACT010106f.aspx?npg=newload";
+            string course = "C" + run;
+            string html = Click(form, Get(form), "Save", "compid", "01", "courseid", course, "name", "Copied " + run, "groupid", "1",
+                                "Grid1_Data", Lines(new Dictionary<string, string> { { "coursebid", "01" }, { "name", "Sub " + run } }));
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+
+            const string batch = "/ACT/ACT010108.aspx";
+            Click(batch, Get(batch), "Execute", "compid", "01", "tocompid", "02");
+            html = Get("/ACT/ACT010106f.aspx?courseid=" + course + "&compid=02");
+            Assert.Equal("Copied " + run, Value(html, "name"));
+            Assert.Contains("Sub " + run, html);
+        }
     }
 }
