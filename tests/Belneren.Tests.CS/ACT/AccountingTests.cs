@@ -67,22 +67,22 @@ namespace Belneren.Tests.ACT
             return s.Append("]").ToString();
         }
 
-        static Dictionary<string, string> VoucherLine(string bodyno, string courseid, string memo, string deval, string crval)
+        static Dictionary<string, string> VoucherLine(string bodyno, string courseid, string memo, string deval, string crval, string ddate = "2026/11/02")
         {
             return new Dictionary<string, string> {
                 {"compid", ""}, {"hid", ""}, {"bodyno", bodyno}, {"porder", bodyno}, {"courseid", courseid}, {"coursebid", ""},
-                {"deptid", "D1"}, {"ddate", "2026/11/02"}, {"promemo", memo}, {"deval", deval}, {"crval", crval}, {"yymm", "2026/11"}, {"custid", ""} };
+                {"deptid", "D1"}, {"ddate", ddate}, {"promemo", memo}, {"deval", deval}, {"crval", crval}, {"yymm", ddate.Substring(0, 7)}, {"custid", ""} };
         }
 
         // Saves a voucher of 2026/11/02 with two lines on account courseid and returns the number it was
         // saved under (taken when it is saved, by its date).
-        string SaveVoucher(string courseid, string amount)
+        string SaveVoucher(string courseid, string amount, string ddate = "2026/11/02")
         {
             const string page = "/ACT/ACT0202f.aspx?npg=newload";
             string html = Get(page);
             string hid = Value(html, "hid");
-            string lines = Lines(VoucherLine("1", courseid, "in " + run, amount, "0"), VoucherLine("2", courseid, "out " + run, "0", "30"));
-            html = Click(page, html, "Save", "compid", "01", "isprotr", "0", "ddate", "2026/11/02", "hid", hid, "codeacc", "03",
+            string lines = Lines(VoucherLine("1", courseid, "in " + run, amount, "0", ddate), VoucherLine("2", courseid, "out " + run, "0", "30", ddate));
+            html = Click(page, html, "Save", "compid", "01", "isprotr", "0", "ddate", ddate, "hid", hid, "codeacc", "03",
                          "empid", "admin", "deval", amount, "crval", "30", "Grid1_Data", lines);
             Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
             return Value(html, "hid");
@@ -187,10 +187,10 @@ namespace Belneren.Tests.ACT
 
             const string transfers = "/ACT/ACT010214.aspx";
             html = Click(transfers, Get(transfers), "Query", "beghid", hid, "endhid", hid, "begddate", "2026/10/01", "endddate", "2026/10/31");
-            Assert.Contains(hid, html);
+            Assert.Contains("iValue=\"" + hid + "\"", html);
             const string copies = "/ACT/ACT010209.aspx";
             html = Click(copies, Get(copies), "Query", "hid", hid, "endhid", hid, "ddate", "2026/10/01", "endddate", "2026/10/31");
-            Assert.Contains(hid, html);
+            Assert.Contains("iValue=\"" + hid + "\"", html);
             // a range with no voucher says so
             html = Click(copies, Get(copies), "Query", "hid", "", "endhid", "", "ddate", "1990/01/01", "endddate", "1990/01/31");
             Assert.Equal(EipFreePortalTests.Resource("No_Data_Found"), Alert(html));
@@ -221,6 +221,52 @@ namespace Belneren.Tests.ACT
             html = Get("/ACT/ACT010106f.aspx?courseid=" + course + "&compid=02");
             Assert.Equal("Copied " + run, Value(html, "name"));
             Assert.Contains("Sub " + run, html);
+        }
+        // For the reports: an account of group 1 in the chart, a voucher on it on a day of its own in the
+        // 1990s (so that few other rows share its month) and the vouchers posted to that day.
+        static readonly Lazy<string[]> Reported = new Lazy<string[]>(() => new AccountingTests().PostForReports());
+
+        string[] PostForReports()
+        {
+            var rnd = new Random();
+            string ddate = string.Format("{0}/{1:00}/{2:00}", rnd.Next(1990, 2000), rnd.Next(1, 13), rnd.Next(1, 29));
+            string course = "R" + run;
+            const string form = "/ACT/ACT010106f.aspx?npg=newload";
+            Click(form, Get(form), "Save", "compid", "01", "courseid", course, "name", "Report " + run, "groupid", "1", "Grid1_Data", "");
+            string hid = SaveVoucher(course, "30", ddate);
+            const string batch = "/ACT/ACT010205.aspx";
+            Click(batch, Get(batch), "Execute", "ddate", ddate);
+            return new[] { course, hid, ddate, ddate.Substring(0, 7) };
+        }
+
+        // Each report page run with its filters ({0} the account, {1} the voucher, {2} its date, {3} its
+        // month) shows the account (A) or the voucher (V).
+        [Theory]
+        [InlineData("ACT010301", "A", "groupid=1&endgroupid=1&courseid={0}&endcourseid={0}")]
+        [InlineData("ACT010302", "V", "begddate={2}&endddate={2}&beghid={1}&endhid={1}")]
+        [InlineData("ACT010303", "V", "yymmdd={2}&endyymmdd={2}")]
+        [InlineData("ACT010304", "V", "hid={1}&endhid={1}&ddate={2}&endddate={2}&empid=")]
+        [InlineData("ACT010305", "V", "courseid={0}&endcourseid={0}&yymmdd={2}&endyymmdd={2}")]
+        [InlineData("ACT010306", "V", "courseid={0}&yymmdd={2}&endyymmdd={2}")]
+        [InlineData("ACT010307", "A", "yymm={3}")]
+        [InlineData("ACT010308", "A", "deptid=D1&yymm={3}&endyymm={3}")]
+        [InlineData("ACT010309", "A", "yymm={3}&endyymm={3}")]
+        [InlineData("ACT010311", "A", "endyymm={3}")]
+        [InlineData("ACT010313", "A", "yymm={3}&deptid=D1")]
+        [InlineData("ACT010314", "V", "bhid={1}&ehid={1}")]
+        public void ReportShowsThePostedVoucher(string report, string shows, string filter)
+        {
+            string[] d = Reported.Value;
+            var fields = new List<string>();
+            foreach (string pair in string.Format(filter, d).Split('&'))
+            {
+                fields.Add(pair.Split('=')[0]);
+                fields.Add(pair.Split('=')[1]);
+            }
+            string page = "/ACT/" + report + ".aspx";
+            string html = Click(page, Get(page), "Query", fields.ToArray());
+            // a cell of the report, not the filter's own input
+            Assert.Contains("<td>" + (shows == "A" ? d[0] : d[1]) + "</td>", html);
         }
     }
 }
