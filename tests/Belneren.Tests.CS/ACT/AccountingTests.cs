@@ -167,8 +167,18 @@ namespace Belneren.Tests.ACT
 
             const string report = "/ACT/ACT010305.aspx";
             string html = Click(report, Get(report), "Query", "courseid", to, "endcourseid", to, "yymmdd", "2026/11/01", "endyymmdd", "2026/11/30");
-            Assert.Contains(hid, html);
+            Assert.Contains("<td>" + hid + "</td>", html);
             Assert.Contains("in " + run, html);
+
+            // an account with sub-accounts keeps its lines
+            string parent = "S" + run;
+            const string form = "/ACT/ACT010106f.aspx?npg=newload";
+            Click(form, Get(form), "Save", "compid", "01", "courseid", parent, "name", "Parent", "groupid", "1",
+                  "Grid1_Data", Lines(new Dictionary<string, string> { { "coursebid", "01" }, { "name", "Sub" } }));
+            hid = SaveVoucher(parent, "30");
+            Click(batch, Get(batch), "Execute", "oldcourseid", parent, "newcourseid", to, "ddate", "2026/11/01", "endddate", "2026/11/30");
+            html = Click(report, Get(report), "Query", "courseid", parent, "endcourseid", parent, "yymmdd", "2026/11/01", "endyymmdd", "2026/11/30");
+            Assert.Contains("<td>" + hid + "</td>", html);
         }
         [Fact]
         public void WithTransferVouchersSetNewVouchersAreListedAsTransferVouchers()
