@@ -24,6 +24,7 @@ Public Class FTPClient
 
     Private buffer As Byte() = New Byte(BLOCK_SIZE - 1) {}
     Private _isLogin As Boolean
+    Private _replyBuffer As String = ""
 
     Private ASCII As Encoding = Encoding.Default
     Private ftpTcpClient As TcpClient
@@ -281,26 +282,16 @@ Public Class FTPClient
     End Sub
 
     Private Function readLine() As String
+        '一次收到的数据可能含多行回应(如 150 与 226 同时到达)，未读的行留给下一次
+        Do While _replyBuffer.IndexOf(ControlChars.Lf) < 0
+            bytes = myStream.Read(buffer, 0, buffer.Length)
+            If bytes <= 0 Then Exit Do
+            _replyBuffer &= ASCII.GetString(buffer, 0, bytes)
+        Loop
 
-        Do
-            bytes = ftpTcpClient.ReceiveBufferSize
-
-            buffer = New Byte(bytes) {}
-            myStream.Read(buffer, 0, bytes)
-
-            _msg &= ASCII.GetString(buffer, 0, bytes)
-        Loop While (bytes >= buffer.Length)
-
-        Dim mess() As String
-        mess = _msg.Split(New [Char]() {ControlChars.Lf})
-
-        '最后回答的一行信息
-        If _msg.Length > 2 Then
-            _msg = mess(mess.Length - 2)
-        Else
-            _msg = mess(0)
-        End If
-
+        Dim pos As Integer = _replyBuffer.IndexOf(ControlChars.Lf)
+        _msg = _replyBuffer.Substring(0, pos).TrimEnd(ControlChars.Cr)
+        _replyBuffer = _replyBuffer.Substring(pos + 1)
 
         If Not _msg.Substring(3, 1).Equals(" ") Then Return (readLine())
 
@@ -317,6 +308,7 @@ Public Class FTPClient
 
             myStream = Nothing
             ftpTcpClient = Nothing
+            _replyBuffer = ""
         End If
 
         _isLogin = False

@@ -1,0 +1,59 @@
+Imports System.Configuration
+Imports System.IO
+Imports Xunit
+Imports ZendaZa
+
+Namespace ZendaZa009
+    Public Class ZendaZaTests
+
+        ' 009's PostgreSQL provider reads the site's seeded administrator.
+        <Fact>
+        Public Sub PgSqlProviderRunsAQuery()
+            Dim db As New PgSqlProvider(ConfigurationManager.AppSettings("ConnectString"))
+            Dim dt As DataTable = db.GetDataTable("select userid from apuser where userid='admin'")
+            db.CloseConnection()
+            Assert.Equal(1, dt.Rows.Count)
+        End Sub
+
+        ' The FTP client downloads a folder with its sub-folder from the FTP server that .ci/run
+        ' starts on 127.0.0.1:2121 (pure-ftpd, user belneren, root /tmp/belneren-ftp/root).
+        <Fact>
+        Public Sub FtpClientDownloadsAFolder()
+            Dim remote As String = "/tmp/belneren-ftp/root/t009"
+            Directory.CreateDirectory(Path.Combine(remote, "sub"))
+            File.WriteAllText(Path.Combine(remote, "a.txt"), "hello")
+            File.WriteAllText(Path.Combine(remote, "sub/b.txt"), "world")
+            Dim local As String = Path.Combine(Path.GetTempPath(), "t009-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(local)
+            Try
+                Dim ftp As New FTPClient()
+                ftp.RemoteHost = "127.0.0.1"
+                ftp.RemotePort = 2121
+                ftp.RemoteUser = "belneren"
+                ftp.RemotePass = "belneren"
+                ftp.RemotePath = "/"
+                ftp.Download("t009", local & "/")
+                ftp.Quit()
+                Assert.Equal("hello", File.ReadAllText(Path.Combine(local, "t009/a.txt")))
+                Assert.Equal("world", File.ReadAllText(Path.Combine(local, "t009/sub/b.txt")))
+            Finally
+                Directory.Delete(local, True)
+                Directory.Delete(remote, True)
+            End Try
+        End Sub
+
+        ' A product added to the product list is saved to aplist.xml and read back by a new
+        ' DataSchema.
+        <Fact>
+        Public Sub DataSchemaKeepsTheProductList()
+            Dim ds As New DataSchema()
+            Dim dt As DataTable = ds.GetDataTable(Tables.APProduct)
+            If dt.Rows.Find("T009") Is Nothing Then dt.Rows.Add("T009", "1", "Test product")
+            ds.SaveXml()
+            Dim row As DataRow = New DataSchema().GetDataTable(Tables.APProduct).Rows.Find("T009")
+            Assert.NotNull(row)
+            Assert.Equal("Test product", row("ProductName"))
+        End Sub
+
+    End Class
+End Namespace
