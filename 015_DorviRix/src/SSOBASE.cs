@@ -402,7 +402,7 @@ namespace DorviRix
       MyPage.Response.Cookies.Add(cookie);
     }
 
-    internal class Security
+    public class Security
     {
       private const string k1 = "PH_KEY01";
       private const string k2 = "PH_IV_02";

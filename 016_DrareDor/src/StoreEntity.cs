@@ -4,6 +4,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Configuration;
 using System.Web.UI;
+using Security = DorviRix.SSOBASE.Security;
 
 namespace DrareDor
 {
