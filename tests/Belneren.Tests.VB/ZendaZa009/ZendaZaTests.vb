@@ -55,5 +55,15 @@ Namespace ZendaZa009
             Assert.Equal("Test product", row("ProductName"))
         End Sub
 
+        ' 009's XML provider loads the metadata tables from the xmldata folder of a site (here the copy
+        ' of the site the tests run in, one folder above bin/).
+        <Fact>
+        Public Sub XmlProviderLoadsTheSitesMetadata()
+            Dim xml As New iXmlProvider()
+            xml.SavePath = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..")) & "/"
+            xml.LoadXml()
+            Assert.NotNull(xml.SelectSingleRecord("approcess", "ACT"))
+        End Sub
+
     End Class
 End Namespace
