@@ -24,7 +24,7 @@ Public MustInherit Class BelnerenRight
     ''' password equals the DES code of Password, as LoginUser.LogVerify checks it.
     ''' </summary>
     Public Overridable Function LogInUser(ByVal Userid As String, ByVal Password As String) As Boolean
-        If Trim(Userid) = "" Or Userid.IndexOf("'") > -1 Then Return False
+        If Trim(Userid) = "" OrElse Userid.IndexOf("'") > -1 Then Return False
         Dim dt As DataTable = db.GetDataTable("select " & UserPwdField & " as pwd,loginuser from " & UserTable & " where " & UserIDField & "='" & Userid & "'")
         If dt.Rows.Count = 0 Then Return False
         Dim r As DataRow = dt.Rows(0)
