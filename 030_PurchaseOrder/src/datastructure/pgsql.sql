@@ -1,0 +1,128 @@
+-- 030 PurchaseOrder: the tables the POR / PurchaseOrder pages read and write. Dates are text
+-- 'yyyy/MM/dd', as the pages compare them as strings. Keys are the keys the pages' links carry
+-- (compid + hid, compid + productid); lines are keyed by their header and bodyno.
+
+-- Customers of a company (salesman empid, contact and phone fill an order's header).
+create table if not exists cust (
+    compid    varchar(50) not null,
+    custid    varchar(20) not null,
+    shortname varchar(100),
+    empid     varchar(50),
+    contack   varchar(50),
+    cmotel    varchar(50),
+    primary key (compid, custid)
+);
+
+-- Delivery addresses of a customer.
+create table if not exists custaddr (
+    compid varchar(50) not null default '',
+    custid varchar(20) not null,
+    addrid varchar(20) not null,
+    addr   varchar(200),
+    primary key (compid, custid, addrid)
+);
+
+-- Products (POR0101): codequo is the quotation kind (apcodeb 'quo').
+create table if not exists products (
+    compid      varchar(50) not null,
+    productid   varchar(20) not null,
+    productname varchar(100),
+    spec        varchar(100),
+    codequo     varchar(20),
+    stprice     numeric(18,4) default 0,
+    primary key (compid, productid)
+);
+
+-- Unit prices of a product by unit (apcodeb 'UNI') and date (POR0101 lines, gid por0101bg).
+create table if not exists prouniprice (
+    compid    varchar(50) not null,
+    productid varchar(20) not null,
+    bodyno    integer not null,
+    codeuni   varchar(20),
+    ddate     varchar(10),
+    uniprice  numeric(18,4) default 0,
+    primary key (compid, productid, bodyno)
+);
+
+-- Machines and their prices by colour (the default unit price of an order line).
+create table if not exists mrpmach (
+    compid   varchar(50) not null,
+    machid   varchar(20) not null,
+    machname varchar(100),
+    primary key (compid, machid)
+);
+create table if not exists mrpmacb (
+    compid   varchar(50) not null default '',
+    machid   varchar(20) not null,
+    codecol  varchar(20) not null,
+    uniprice numeric(18,4) default 0,
+    primary key (compid, machid, codecol)
+);
+
+-- Orders (POR0201): header and lines (gid por0201bg).
+create table if not exists pororderh (
+    compid     varchar(50) not null,
+    hid        varchar(20) not null,
+    ddate      varchar(10),
+    custid     varchar(20),
+    caseno     varchar(50),
+    userid     varchar(50),
+    ispreorder varchar(1) default '0',
+    addr       varchar(20),
+    codetx     varchar(20),
+    amt        numeric(18,4) default 0,
+    prepay     numeric(18,4) default 0,
+    codepz     varchar(20),
+    codetpa    varchar(20),
+    checkdate  numeric(18,4) default 0,
+    contack    varchar(50),
+    cmotel     varchar(50),
+    closed     varchar(1) default '0',
+    closedate  varchar(10),
+    memo       varchar(200),
+    orderman   varchar(50),
+    taxrate    numeric(10,4) default 0,
+    tel        varchar(50),
+    begdate    varchar(10),
+    enddate    varchar(10),
+    coderem    varchar(20),
+    total      numeric(18,4) default 0,
+    primary key (compid, hid)
+);
+create table if not exists pororderb (
+    compid    varchar(50) not null,
+    hid       varchar(20) not null,
+    bodyno    integer not null,
+    ddate     varchar(10),
+    productid varchar(20),
+    spec      varchar(100),
+    machid    varchar(20),
+    codecol   varchar(20),
+    codeuni   varchar(20),
+    num       numeric(18,4) default 0,
+    uniprice  numeric(18,4) default 0,
+    amt       numeric(18,4) default 0,
+    bkqty     numeric(18,4) default 0,
+    flag      varchar(1) default '0',
+    pdate     varchar(10),
+    iszg      varchar(1) default '0',
+    isjf      varchar(1) default '0',
+    coderem   varchar(20),
+    shid      varchar(20),
+    sbodyno   varchar(20),
+    primary key (compid, hid, bodyno)
+);
+
+-- Repairs (POR0205).
+create table if not exists reparations (
+    compid    varchar(50) not null,
+    hid       varchar(20) not null,
+    ddate     varchar(10),
+    empid     varchar(50),
+    custid    varchar(20),
+    productid varchar(20),
+    num       numeric(18,4) default 0,
+    amt       numeric(18,4) default 0,
+    reason    varchar(200),
+    primary key (compid, hid)
+);
