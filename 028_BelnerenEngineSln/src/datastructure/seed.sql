@@ -61,3 +61,24 @@ values ('1', '資產', '0'), ('2', '負債', '1'), ('3', '權益', '1'), ('4', '
 insert into actcoudefh (courseid, name, groupid)
 values ('1101', '現金', '1'), ('1102', '銀行存款', '1'), ('1141', '應收帳款', '1'),
        ('2141', '應付帳款', '2'), ('3101', '股本', '3'), ('4101', '營業收入', '4'), ('5101', '薪資支出', '5');
+
+-- 030 PurchaseOrder / 031 SOR: the code lists their pages read (quo quotation kind, UNI / COL units
+-- and colours of a line, tx tax kind, pz / tpa payment, rem remark of a line; col / spec / as / bsi
+-- the SOR versions) and the role's rights on their programs.
+insert into apcodeb (otherid, code, othername)
+values ('quo', '01', '一般報價'), ('quo', '02', '專案報價'),
+       ('UNI', 'PCS', '個'), ('UNI', 'SET', '組'),
+       ('COL', 'BK', '黑'), ('COL', 'WH', '白'),
+       ('tx', '1', '應稅外加'), ('tx', '2', '應稅內含'), ('tx', '3', '免稅'),
+       ('pz', '01', '現金'), ('pz', '02', '月結'),
+       ('tpa', '01', '貨到付款'), ('tpa', '02', '預付'),
+       ('rem', '01', '急件'), ('rem', '02', '一般'),
+       ('col', 'BK', '黑'), ('col', 'WH', '白'),
+       ('spec', 'S', '小'), ('spec', 'L', '大'),
+       ('as', '01', '主料'), ('as', '02', '配件');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'por0101', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'por0201', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'por0205', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'SYJ0102', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'SYJ0205', '1', '1', '1', '1', '1', '1', '1', '1', '1');

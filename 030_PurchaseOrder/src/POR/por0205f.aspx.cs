@@ -35,6 +35,7 @@ namespace POR
         if (!Page.IsPostBack)
         {
             btn.DataSchema="por0205f";
+            compid.iValue = Business.Compid;
             ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.TW);
 
             iAutoID ia = new iAutoID();
@@ -54,7 +55,7 @@ namespace POR
             productid.FieldID="productid";
 
 
-            if (Request.QueryString["npg"]=="newload")
+            if (Request.QueryString["npg"]!="newload")
             {
                btn.QueryAction();
             }

@@ -35,6 +35,7 @@ namespace POR
         if(!Page.IsPostBack)
         {
            Grid1.Attributes["bordercolor"] = "#666666";
+            compid.iValue = Business.Compid;
             btn.DataSchema="por0205g";
             btn.IsDisplay=false;
         }
@@ -85,7 +86,7 @@ namespace POR
   		    wh = " where " + wh1;
         }
 
-        SqlStr = " select reparations.*  ,cust.shortname as cust_shortname,products.productname as products_productname,'compid='+reparations.compid+'+hid='+reparations.hid as hpstr  from reparations left join cust on cust.custid=reparations.custid and cust.compid=reparations.compid  left join products on products.productid=reparations.productid and products.compid=reparations.compid " + wh;
+        SqlStr = " select reparations.*  ,cust.shortname as cust_shortname,products.productname as products_productname,'compid='||reparations.compid||'&hid='||reparations.hid as hpstr  from reparations left join cust on cust.custid=reparations.custid and cust.compid=reparations.compid  left join products on products.productid=reparations.productid and products.compid=reparations.compid " + wh;
      
         
     }

@@ -92,7 +92,7 @@ namespace PurchaseOrder
             }
             #endregion
 
-            SqlStr =  " select products.*  ,apcodeb.othername as apcodeb_othername,'productid='+products.productid+'&compid='+products.compid as hpstr";
+            SqlStr =  " select products.*  ,apcodeb.othername as apcodeb_othername,'productid='||products.productid||'&compid='||products.compid as hpstr";
             SqlStr += " from products";
             SqlStr += " left join apcodeb on apcodeb.code=products.codequo and otherid='quo'";
             SqlStr += SqlWhere;

@@ -67,7 +67,7 @@ namespace PurchaseOrder
 				ddate_GridViewEdit.iValue = iDateFunctions.Today();
 				compid.iValue      = Business.Compid;
 				//加入自動查詢程式
-				if (Request.QueryString["npg"] == "newload") btn.QueryAction();
+				if (Request.QueryString["npg"] != "newload") btn.QueryAction();
 				BindGrid();
 			}
 		}
