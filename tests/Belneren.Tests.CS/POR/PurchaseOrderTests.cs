@@ -1,0 +1,99 @@
+using System;
+using System.Net;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Web;
+using Belneren.Tests.S1;
+using Xunit;
+
+namespace Belneren.Tests.POR
+{
+    // The purchase order pages of /POR/ and /PurchaseOrder/ (030) on the running site, opened by their
+    // own URL behind the login as the seeded admin (company 01). Each test posts back through the
+    // page's toolbar as its buttons do (__doPostBack('btn', tag)).
+    public class PurchaseOrderTests
+    {
+        readonly CookieContainer cookies = EipFreePortalTests.LoggedIn();
+        // Keys of this run, so that the rows of earlier runs do not meet them.
+        readonly string run = Guid.NewGuid().ToString("N").Substring(0, 6).ToUpperInvariant();
+
+        string Get(string path)
+        {
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("GET", path, null, cookies, false);
+            Assert.Equal(200, r.Status);
+            return r.Body;
+        }
+
+        // Posts the page back with its view state and the given fields; button = the toolbar item's tag.
+        string Click(string path, string html, string button, params string[] fields)
+        {
+            var form = new StringBuilder("__EVENTTARGET=btn&__EVENTARGUMENT=" + button);
+            foreach (Match m in Regex.Matches(html, "<input type=\"hidden\" name=\"(__\\w+)\" id=\"__\\w+\" value=\"([^\"]*)\""))
+                if (!m.Groups[1].Value.StartsWith("__EVENT"))
+                    form.Append("&" + m.Groups[1].Value + "=" + HttpUtility.UrlEncode(HttpUtility.HtmlDecode(m.Groups[2].Value)));
+            for (int i = 0; i < fields.Length; i += 2)
+                form.Append("&" + fields[i] + "=" + HttpUtility.UrlEncode(fields[i + 1]));
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", path, form.ToString(), cookies, false, "application/x-www-form-urlencoded");
+            Assert.Equal(200, r.Status);
+            return r.Body;
+        }
+
+        static string Alert(string html)
+        {
+            Match m = Regex.Match(html, "alert\\('((?:[^'\\\\]|\\\\.)*)'\\)");
+            return m.Success ? m.Groups[1].Value : "";
+        }
+
+        static string Value(string html, string id)
+        {
+            Match m = Regex.Match(html, "<input [^>]*value=\"([^\"]*)\"[^>]*id=\"" + id + "\"");
+            Assert.True(m.Success, id);
+            return m.Groups[1].Value;
+        }
+
+        // POR0205: a repair saved under a fresh PA number of its date is listed by the grid of its
+        // customer and opens again from the grid's link; a customer with no repairs finds nothing.
+        [Fact]
+        public void RepairIsNumberedSavedListedAndOpened()
+        {
+            string form = "/POR/por0205f.aspx?npg=newload";
+            string html = Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/14", "empid", "admin",
+                "custid", "C" + run, "productid", "P" + run, "num", "2", "amt", "300", "reason", "broken " + run);
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+            string hid = Value(html, "hid");
+            Assert.Matches("^PA2612\\d{4}$", hid);
+
+            string grid = "/POR/por0205g.aspx";
+            html = Click(grid, Get(grid), "Query", "hid", "", "endhid", "", "custid", "C" + run);
+            Assert.Contains("por0205f.aspx?compid=01&amp;hid=" + hid + "\"", html);
+            Assert.Equal(EipFreePortalTests.Resource("No_Data_Found"),
+                Alert(Click(grid, Get(grid), "Query", "hid", "", "endhid", "", "custid", "X" + run)));
+
+            html = Get("/POR/por0205f.aspx?compid=01&hid=" + hid);
+            Assert.Equal("broken " + run, Value(html, "reason"));
+        }
+
+        // POR0101: a product saved with two unit prices comes back with its price lines, and the grid
+        // finds it by its number range.
+        [Fact]
+        public void ProductIsSavedWithItsUnitPrices()
+        {
+            string product = "T" + run;
+            string form = "/PurchaseOrder/por0101f.aspx?npg=newload";
+            string lines = "[{\"RowState\":\"RowState.Add\",\"Values\":{\"bodyno\":\"1\",\"codeuni\":\"PCS\",\"ddate\":\"2026/12/01\",\"uniprice\":\"12.5\"}}," +
+                           "{\"RowState\":\"RowState.Add\",\"Values\":{\"bodyno\":\"2\",\"codeuni\":\"SET\",\"ddate\":\"2026/12/02\",\"uniprice\":\"99\"}}]";
+            string html = Click(form, Get(form), "Save", "compid", "01", "productid", product, "productname", "Widget " + run,
+                "spec", "S", "stprice", "10", "Grid1_Data", lines);
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+
+            html = Get("/PurchaseOrder/por0101f.aspx?productid=" + product + "&compid=01");
+            Assert.Equal("Widget " + run, Value(html, "productname"));
+            Assert.Contains("iValue=\"12.5000\"", html);
+            Assert.Contains("iValue=\"99.0000\"", html);
+
+            string grid = "/PurchaseOrder/por0101g.aspx";
+            html = Click(grid, Get(grid), "Query", "productid", product, "endproductid", product, "codequo", "");
+            Assert.Contains("por0101f.aspx?productid=" + product + "&amp;compid=01", html);
+        }
+    }
+}
