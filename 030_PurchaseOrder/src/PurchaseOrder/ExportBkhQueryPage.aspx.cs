@@ -93,7 +93,7 @@ namespace PurchaseOrder
 				  }
 				  // hpstr is a per-row query-string fragment, e.g. compid A and hid 7 give
 				  // "compid=A&hid=7".
-				  SqlStr = " select porexportbkh.*  ,cust.shortname as cust_shortname,apuser.uname as apuser_uname,'compid='+porexportbkh.compid+'&hid='+porexportbkh.hid as hpstr  from porexportbkh left join cust on cust.custid = porexportbkh.custid and cust.compid=porexportbkh.compid left join apuser on apuser.userid = porexportbkh.userid " + mCond;			
+				  SqlStr = " select porexportbkh.*  ,cust.shortname as cust_shortname,apuser.uname as apuser_uname,'compid='||porexportbkh.compid||'&hid='||porexportbkh.hid as hpstr  from porexportbkh left join cust on cust.custid = porexportbkh.custid and cust.compid=porexportbkh.compid left join apuser on apuser.userid = porexportbkh.userid " + mCond;			
 		}
 		#endregion
 		#region 'btn_ToolBarClick'

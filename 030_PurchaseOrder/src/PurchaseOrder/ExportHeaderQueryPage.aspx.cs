@@ -100,7 +100,7 @@ namespace PurchaseOrder
 				  }
 				  // hpstr is a per-row query-string fragment, e.g. compid A and hid 7 give
 				  // "compid=A&hid=7".
-				  SqlStr = " select porexporth.*  ,cust.shortname as cust_shortname,'compid='+porexporth.compid+'&hid='+porexporth.hid as hpstr  from porexporth left join cust on cust.custid = porexporth.custid " + mCond;			
+				  SqlStr = " select porexporth.*  ,cust.shortname as cust_shortname,'compid='||porexporth.compid||'&hid='||porexporth.hid as hpstr  from porexporth left join cust on cust.custid = porexporth.custid " + mCond;			
 		}
 		#endregion
 		#region 'btn_ToolBarClick'

@@ -103,7 +103,7 @@ namespace PurchaseOrder
 				  }
 				  // hpstr is a per-row query-string fragment, e.g. compid A and hid 7 give
 				  // "compid=A&hid=7".
-				  SqlStr = " select pororderh.*  ,cust.shortname as cust_shortname,'compid='+pororderh.compid+'&hid='+pororderh.hid as hpstr  from pororderh left join cust on cust.custid=pororderh.custid and cust.compid=pororderh.compid " + mCond;			
+				  SqlStr = " select pororderh.*  ,cust.shortname as cust_shortname,'compid='||pororderh.compid||'&hid='||pororderh.hid as hpstr  from pororderh left join cust on cust.custid=pororderh.custid and cust.compid=pororderh.compid " + mCond;			
 		}
 		#endregion
 		#region 'btn_ToolBarClick'

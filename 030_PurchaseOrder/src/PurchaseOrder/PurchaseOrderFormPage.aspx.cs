@@ -192,26 +192,26 @@ namespace PurchaseOrder
                 scredit.iValue = "0";
                 closed.iValue = "0";
 
-                if (Request.QueryString["npg"] == "newload")
+                if (Request.QueryString["npg"] != "newload")
                 {
                     btn.QueryAction();
 
                     BaseDataProvider dp = DbSelector.GetDbClass();
 
                     //客戶
-                    string str = "select isnull((select shortname from cust where custid='" + SqlEscape(custid.iValue) + "'),'')";
+                    string str = "select coalesce((select shortname from cust where custid='" + SqlEscape(custid.iValue) + "'),'')";
                     custid.Text = dp.ExecuteScalar(str).ToString();
 
                     //業務
-                    str = "select isnull((select uname from apuser where userid='" + SqlEscape(userid.iValue) + "'),'')";
+                    str = "select coalesce((select uname from apuser where userid='" + SqlEscape(userid.iValue) + "'),'')";
                     userid.Text = dp.ExecuteScalar(str).ToString();
 
                     //訂單
-                    str = "select isnull((select hid+'('+ddate+')' as hname from pororderh where hid='" + SqlEscape(ordid.iValue) + "'),'')";
+                    str = "select coalesce((select hid||'('||ddate||')' as hname from pororderh where hid='" + SqlEscape(ordid.iValue) + "'),'')";
                     ordid.Text = dp.ExecuteScalar(str).ToString();
 
                     //地址
-                    str = "select isnull((select addr from custaddr where addrid='" + SqlEscape(addrid.iValue) + "' and custid='" + SqlEscape(custid.iValue) + "'),'')";
+                    str = "select coalesce((select addr from custaddr where addrid='" + SqlEscape(addrid.iValue) + "' and custid='" + SqlEscape(custid.iValue) + "'),'')";
                     addrid.Text = dp.ExecuteScalar(str).ToString();
 
                     if (scredit.iValue == "")
@@ -290,13 +290,13 @@ namespace PurchaseOrder
         {
             string SqlStr;
             BaseDataProvider dbindex = DbSelector.GetDbClass();
-            SqlStr = "select count( * ) from porexporth where hid='" + SqlEscape(hid.iValue) + "' and compid='" + SqlEscape(compid.iValue) + "'";
+            SqlStr = "select count( * )::int from porexporth where hid='" + SqlEscape(hid.iValue) + "' and compid='" + SqlEscape(compid.iValue) + "'";
 
             if ((int)dbindex.ExecuteScalar(SqlStr) > 0)
             {
                 if (ordid.iValue != "")
                 {
-                    SqlStr = "sp_por0203 '" + SqlEscape(compid.iValue) + "','" + SqlEscape(ordid.iValue) + "','" + SqlEscape(hid.iValue) + "'";
+                    SqlStr = "select sp_por0203('" + SqlEscape(compid.iValue) + "','" + SqlEscape(ordid.iValue) + "','" + SqlEscape(hid.iValue) + "')";
                     dbindex.ExecuteSQL(SqlStr);
 
                     string url = "../POR/por0203f.aspx?compid=" + compid.iValue + "&hid=" + hid.iValue;

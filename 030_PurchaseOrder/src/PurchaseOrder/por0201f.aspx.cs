@@ -179,7 +179,7 @@ namespace PurchaseOrder
                 BaseDataProvider dt2;
                 dt2 = DbSelector.GetDbClass();
                 string SqlStr2;
-                SqlStr2 = "select isnull(uniprice,0) from mrpmacb where machid='' and codecol=''";
+                SqlStr2 = "select coalesce(uniprice,0) from mrpmacb where machid='' and codecol=''";
                 object ss2 = dt2.ExecuteScalar(SqlStr2);
                 if (ss2 != null)
                 {
@@ -194,19 +194,19 @@ namespace PurchaseOrder
                 string SqlStrxm = "select rem.othername,rem.code from apcodeb rem where rem.otherid='rem'";
                 coderem_GridViewEdit.DataBind(SqlStrxm, false, iItemType.iOther, "0");
 
-                if (Request.QueryString["npg"] == "newload")
+                if (Request.QueryString["npg"] != "newload")
                 {
                     btn.QueryAction();
 
                     BaseDataProvider dt1cust;
                     dt1cust = DbSelector.GetDbClass();
-                    string SqlStr1cust = "select isnull(( select isnull(shortname,'') from cust where custid='" + SqlEscape(custid.iValue) + "'),'')";
+                    string SqlStr1cust = "select coalesce(( select coalesce(shortname,'') from cust where custid='" + SqlEscape(custid.iValue) + "'),'')";
                     custid.Text = (dt1cust.ExecuteScalar(SqlStr1cust)).ToString();
-                    string SqlStr1user = "select isnull((select isnull(uname,'') from apuser where userid='" + SqlEscape(userid.iValue) + "'),'')";
+                    string SqlStr1user = "select coalesce((select coalesce(uname,'') from apuser where userid='" + SqlEscape(userid.iValue) + "'),'')";
                     userid.Text = (dt1cust.ExecuteScalar(SqlStr1user)).ToString();
                     if ( addr.iValue != "")
                     {
-                        string SqlStr1addr = "select isnull((select isnull(addr,'') from custaddr where addrid='" + SqlEscape(addr.iValue) + "' and custid='" + SqlEscape(custid.iValue) + "'),'')";
+                        string SqlStr1addr = "select coalesce((select coalesce(addr,'') from custaddr where addrid='" + SqlEscape(addr.iValue) + "' and custid='" + SqlEscape(custid.iValue) + "'),'')";
                         addr.Text = (dt1cust.ExecuteScalar(SqlStr1addr)).ToString();
                     }
                     dt1cust.Disconnect();

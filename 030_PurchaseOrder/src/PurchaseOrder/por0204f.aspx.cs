@@ -108,7 +108,7 @@ namespace PurchaseOrder
                 codeuni_GridViewEdit.FieldID = "codeuni";
                 stkid_GridViewEdit.FieldID = "stkid";
 
-                string SqlstrexpohidF = "select hid,hid+'('+ddate+')' as hname  from porexporth where custid=''";
+                string SqlstrexpohidF = "select hid,hid||'('||ddate||')' as hname  from porexporth where custid=''";
                 exhid.DataBind(SqlstrexpohidF, true, iItemType.iOther, "0");
 
                 BaseDataProvider provider = DbSelector.GetDbClass();
@@ -134,16 +134,16 @@ namespace PurchaseOrder
                 scredit.iValue = "0";
                 closed.iValue = "0";
 
-                if (Request.QueryString["npg"] == "newload")
+                if (Request.QueryString["npg"] != "newload")
                 {
                     btn.QueryAction();
 
                     BaseDataProvider provider1 = DbSelector.GetDbClass();
 
-                    string SqlStrcustF = "select isnull((select shortname from cust where custid='" + SqlEscape(custid.iValue) + "'),'')";
+                    string SqlStrcustF = "select coalesce((select shortname from cust where custid='" + SqlEscape(custid.iValue) + "'),'')";
                     custid.Text = (provider1.ExecuteScalar(SqlStrcustF)).ToString();
 
-                    string SqlStrexpohidF = "select hid,hid+'('+ddate+')' as hname  from porexporth where custid='" + SqlEscape(custid.iValue) + "'";
+                    string SqlStrexpohidF = "select hid,hid||'('||ddate||')' as hname  from porexporth where custid='" + SqlEscape(custid.iValue) + "'";
                     exhid.DataBind(SqlStrexpohidF, true, iItemType.iOther, "0");
 
                     provider1.Disconnect();
@@ -191,13 +191,13 @@ namespace PurchaseOrder
 
         protected void inport_Click(object sender, EventArgs e)
         {
-            string SqlStr0 = "select count( * ) from porexportbkh where hid='" + SqlEscape(hid.iValue) + "' and compid='" + SqlEscape(compid.iValue) + "'";
+            string SqlStr0 = "select count( * )::int from porexportbkh where hid='" + SqlEscape(hid.iValue) + "' and compid='" + SqlEscape(compid.iValue) + "'";
             BaseDataProvider provider0 = DbSelector.GetDbClass();
             if ((int)provider0.ExecuteScalar(SqlStr0) > 0)
             {
                 if ( exhid.iValue != "")
                 {
-                    string SqlStr = "sp_por0204 '" + SqlEscape(compid.iValue) + "','" + SqlEscape(exhid.iValue) + "','" + SqlEscape(hid.iValue) + "'";
+                    string SqlStr = "select sp_por0204('" + SqlEscape(compid.iValue) + "','" + SqlEscape(exhid.iValue) + "','" + SqlEscape(hid.iValue) + "')";
                     provider0.ExecuteSQL(SqlStr);
 
                     string url = "../PurchaseOrder/por0204f.aspx?compid=" + compid.iValue + "&hid=" + hid.iValue;
@@ -219,7 +219,7 @@ namespace PurchaseOrder
 
         protected void custid_OnSelectedChange(object sender, EventArgs e)
         {
-            string SqlStrexpohid = "select hid,hid+'('+ddate+')' as hname  from porexporth where custid='" + SqlEscape(custid.iValue) + "'";
+            string SqlStrexpohid = "select hid,hid||'('||ddate||')' as hname  from porexporth where custid='" + SqlEscape(custid.iValue) + "'";
             exhid.DataBind(SqlStrexpohid, true, iItemType.iOther, "");
         }
     }
