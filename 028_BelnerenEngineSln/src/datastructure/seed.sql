@@ -82,3 +82,7 @@ values ('ADMIN', 'por0101', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'por0205', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'SYJ0102', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'SYJ0205', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- A customer of company 01 with a delivery address (an order's header is filled from it).
+insert into cust (compid, custid, shortname, empid, contack, cmotel)
+values ('01', 'C001', 'Belneren Trading', 'admin', 'Wang', '0912345678');
+insert into custaddr (compid, custid, addrid, addr) values ('01', 'C001', '01', 'Taipei');
