@@ -8,7 +8,7 @@
 </head>
 <body>
     <form id="form1" runat="server">
-    <Belneren:sMasterGridToolBar ID="btn" runat="server" OnToolBarClick="btn_ToolBarClick" />
+    <Belneren:sMasterGridToolBar ID="btn" runat="server" DataSchema="SYJ0205g" OnToolBarClick="btn_ToolBarClick" />
     <oish:iHtmlInputHidden ID="compid" runat="server" />
     <table>
             <tr><td class="title">matid</td><td><belneren:iTextBox ID="matid" runat="server" /></td></tr>

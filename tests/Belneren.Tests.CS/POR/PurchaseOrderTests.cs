@@ -95,5 +95,29 @@ namespace Belneren.Tests.POR
             html = Click(grid, Get(grid), "Query", "productid", product, "endproductid", product, "codequo", "");
             Assert.Contains("por0101f.aspx?productid=" + product + "&amp;compid=01", html);
         }
+            // POR0201: an order of the seeded customer is saved with its line under the number posted, is
+        // listed by the grid of its dates and customer, and the same number again is refused.
+        [Fact]
+        public void OrderIsSavedWithItsLineAndItsNumberOnlyOnce()
+        {
+            string hid = "PR" + run;
+            string form = "/PurchaseOrder/por0201f.aspx?npg=newload";
+            var line = new StringBuilder("[{\"RowState\":\"RowState.Add\",\"Values\":{");
+            foreach (string c in "compid ddate hid spec machid codecol bkqty pdate coderem shid sbodyno".Split(' '))
+                line.Append("\"" + c + "\":\"\",");
+            line.Append("\"bodyno\":\"1\",\"productid\":\"P" + run + "\",\"codeuni\":\"PCS\",\"num\":\"3\",\"uniprice\":\"12.5\",\"amt\":\"37.5\",\"flag\":\"0\",\"iszg\":\"0\",\"isjf\":\"1\"}}]");
+            string[] fields = { "compid", "01", "ddate", "2026/12/10", "hid", hid, "custid", "C001", "caseno", "K" + run, "userid", "admin",
+                "ispreorder", "0", "codetx", "1", "amt", "37.5", "memo", "order " + run, "Grid1_Data", line.ToString() };
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(Click(form, Get(form), "Save", fields)));
+            Assert.NotEqual(EipFreePortalTests.Resource("Save_Success"), Alert(Click(form, Get(form), "Save", fields)));
+
+            string html = Get("/PurchaseOrder/por0201f.aspx?compid=01&hid=" + hid);
+            Assert.Equal("order " + run, Value(html, "memo"));
+            Assert.Contains("iValue=\"P" + run + "\"", html);
+
+            string grid = "/PurchaseOrder/por0201g.aspx";
+            html = Click(grid, Get(grid), "Query", "ddate", "2026/12/10", "endddate", "2026/12/10", "custid", "C001", "userid", "");
+            Assert.Contains("por0201f.aspx?compid=01&amp;hid=" + hid + "\"", html);
+        }
     }
 }
