@@ -33,12 +33,14 @@ fi
 
 # ---------------------------------------------------------------- site
 # URL folder of each part (GUIDE, site layout). 028 is the root.
+# 027_oisengine is not copied: its only markup, default.aspx, belongs to an older engine and cannot
+# compile (see README); its code-behind assembly goes to bin/ like every other.
 declare -A URL=(
   [001_ACT]=ACT [002_Asset]=ASS [003_CRM]=CRM [005_EIPFREE]=EIPFREE [006_EIPPAD]=EIPPAD [007_EIS]=EIS
   [008_BelnerenWebCrReport]=CrReport [010_BelnerenWebHelp]=help [013_BelnerenWebActivate]=Activate
   [014_INC]=INC [018_ExReport]=ExReport [019_BelnerenWebGen]=gen [021_BelnerenWebModular]=common
   [022_BelnerenWebRight]=POP [023_BelnerenWebRsReport]=RsReport [024_BelnerenWebSta]=sta
-  [026_BelnerenWebWorkFlow]=WorkFlow [027_oisengine]=oisengine [028_BelnerenEngineSln]=.
+  [026_BelnerenWebWorkFlow]=WorkFlow [028_BelnerenEngineSln]=.
   [030_PurchaseOrder]=POR [031_SOR]=SOR
 )
 # A part that serves more than one folder keeps the others as sub-folders of its src/ of the same name.
@@ -139,6 +141,19 @@ if [ -f "$STUB/ActivationService.csproj" ]; then
   nohup mono "$STUB/bin/Debug/net48/ActivationService.exe" http://127.0.0.1:8091/ \
      >"$OUT/activation-stub.log" 2>&1 </dev/null &
   echo $! > "$OUT/activation-stub.pid"
+fi
+
+# ---------------------------------------------------------------- FTP server (009's FTPClient test)
+# pure-ftpd on 127.0.0.1:2121, one virtual user belneren/belneren with its root /tmp/belneren-ftp/root (the test writes its files there)
+FTP=/tmp/belneren-ftp
+if command -v pure-ftpd >/dev/null; then
+  [ -f "$FTP/pure-ftpd.pid" ] && kill "$(cat "$FTP/pure-ftpd.pid")" 2>/dev/null && sleep 0.5
+  mkdir -p "$FTP/root" && chmod 777 "$FTP/root"
+  rm -f "$FTP/passwd" "$FTP/passwd.pdb"
+  printf 'belneren\nbelneren\n' | pure-pw useradd belneren -u nobody -g nogroup -d "$FTP/root" -f "$FTP/passwd" >/dev/null
+  pure-pw mkdb "$FTP/passwd.pdb" -f "$FTP/passwd"
+  echo "== ftp 127.0.0.1:2121"
+  pure-ftpd -l puredb:"$FTP/passwd.pdb" -S 127.0.0.1,2121 -B -D -g "$FTP/pure-ftpd.pid" -p 30000:30050 >/dev/null
 fi
 
 # ---------------------------------------------------------------- fastcgi-mono-server4

@@ -29,6 +29,12 @@ if [ -f "$OUT/activation-stub.pid" ]; then
   echo "activation stand-in stopped"
 fi
 
+if [ -f "/tmp/belneren-ftp/pure-ftpd.pid" ]; then
+  kill "$(cat "/tmp/belneren-ftp/pure-ftpd.pid")" 2>/dev/null
+  rm -f "/tmp/belneren-ftp/pure-ftpd.pid"
+  echo "ftp stopped"
+fi
+
 if [ -f "$PGDATA/postmaster.pid" ]; then
   if [ "$(id -u)" = 0 ]; then
     runuser -u postgres -- /usr/lib/postgresql/15/bin/pg_ctl -D "$PGDATA" -m fast -w stop >/dev/null
