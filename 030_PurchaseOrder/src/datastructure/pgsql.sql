@@ -126,3 +126,73 @@ create table if not exists reparations (
     reason    varchar(200),
     primary key (compid, hid)
 );
+
+-- Specifications and stores of a shipment line.
+create table if not exists spec (
+    specid   varchar(20) not null primary key,
+    specname varchar(100)
+);
+create table if not exists minstock (
+    stkid   varchar(20) not null primary key,
+    stkname varchar(100)
+);
+
+-- Shipments (POR0203): header and lines (gid por0203bg); a line may come from an order line
+-- (ordid, ordbodyno, ordproductid).
+create table if not exists porexporth (
+    compid  varchar(50) not null,
+    hid     varchar(20) not null,
+    ddate   varchar(10),
+    custid  varchar(20),
+    ordid   varchar(20),
+    addrid  varchar(20),
+    userid  varchar(50),
+    codetx  varchar(20),
+    taxrate numeric(10,4) default 0,
+    taxval  numeric(18,4) default 0,
+    amt     numeric(18,4) default 0,
+    credit  numeric(18,4) default 0,
+    scredit numeric(18,4) default 0,
+    closed  varchar(1) default '0',
+    memo    varchar(200),
+    primary key (compid, hid)
+);
+create table if not exists porexportb (
+    compid       varchar(50) not null,
+    hid          varchar(20) not null,
+    bodyno       integer not null,
+    custid       varchar(20),
+    ddate        varchar(10),
+    ordid        varchar(20),
+    ordbodyno    integer,
+    ordproductid varchar(20),
+    productid    varchar(20),
+    spec         varchar(100),
+    machid       varchar(20),
+    codecol      varchar(20),
+    codeuni      varchar(20),
+    stkid        varchar(20),
+    qty          numeric(18,4) default 0,
+    jfnum        numeric(18,4) default 0,
+    uniprice     numeric(18,4) default 0,
+    amt          numeric(18,4) default 0,
+    iszg         varchar(1) default '0',
+    isjf         varchar(1) default '0',
+    memo         varchar(200),
+    primary key (compid, hid, bodyno)
+);
+
+-- POR0203 "import": the lines of order p_ordid become lines of the saved shipment p_hid, numbered
+-- after its last line.
+create or replace function sp_por0203(p_compid varchar, p_ordid varchar, p_hid varchar) returns void as $$
+    insert into porexportb (compid, hid, bodyno, custid, ddate, ordid, ordbodyno, ordproductid, productid,
+                            spec, machid, codecol, codeuni, qty, uniprice, amt, iszg, isjf)
+    select h.compid, h.hid,
+           coalesce((select max(bodyno) from porexportb x where x.compid = h.compid and x.hid = h.hid), 0)
+             + row_number() over (order by b.bodyno),
+           h.custid, h.ddate, b.hid, b.bodyno, b.productid, b.productid,
+           b.spec, b.machid, b.codecol, b.codeuni, b.num, b.uniprice, b.amt, b.iszg, b.isjf
+      from porexporth h
+      join pororderb b on b.compid = h.compid and b.hid = p_ordid
+     where h.compid = p_compid and h.hid = p_hid;
+$$ language sql;

@@ -1,0 +1,94 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="PurchaseOrder.PurchaseOrderFormPage" %>
+<%@ Register TagPrefix="Belneren" Namespace="Belneren.Web.Business" Assembly="Belneren.Web.Business" %>
+<!DOCTYPE html>
+<html xmlns="http://www.w3.org/1999/xhtml">
+<head runat="server">
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>por0203f</title>
+</head>
+<body>
+    <form id="form1" runat="server">
+    <asp:ScriptManager ID="ScriptManager1" runat="server" />
+    <Belneren:sMasterFormToolBar ID="btn" runat="server" />
+    <belneren:iPanel ID="Panel1" runat="server">
+        <oish:iHtmlInputHidden ID="compid" runat="server" />
+        <oish:iHtmlInputHidden ID="taxval" runat="server" />
+        <oish:iHtmlInputHidden ID="credit" runat="server" />
+        <oish:iHtmlInputHidden ID="scredit" runat="server" />
+        <oish:iHtmlInputHidden ID="closed" runat="server" />
+        <table>
+            <tr><td class="title">ddate</td><td><belneren:iSelectDate ID="ddate" runat="server" /></td>
+                <td class="title">hid</td><td><belneren:iTextBox ID="hid" runat="server" /></td></tr>
+            <tr><td class="title">custid</td><td><belneren:iDropDownInput ID="custid" runat="server" OnOnSelectedChange="custid_OnSelectedChange" /></td>
+                <td class="title">ordid</td><td><asp:UpdatePanel ID="UpdatePanel1" runat="server" UpdateMode="Conditional"><ContentTemplate><belneren:iDropDownInput ID="ordid" runat="server" /></ContentTemplate></asp:UpdatePanel></td></tr>
+            <tr><td class="title">addrid</td><td><asp:UpdatePanel ID="ParentUpdatePanel" runat="server" UpdateMode="Conditional"><ContentTemplate><belneren:iDropDownInput ID="addrid" runat="server" /></ContentTemplate></asp:UpdatePanel></td>
+                <td class="title">userid</td><td><belneren:iDropDownInput ID="userid" runat="server" /></td></tr>
+            <tr><td class="title">codetx</td><td><belneren:iDropDownList ID="codetx" runat="server" /></td>
+                <td class="title">taxrate</td><td><belneren:iTextBoxNumeric ID="taxrate" runat="server" /></td></tr>
+            <tr><td class="title">amt</td><td><belneren:iTextBoxNumeric ID="amt" runat="server" /></td>
+                <td class="title">memo</td><td><belneren:iTextBox ID="memo" runat="server" /></td></tr>
+        </table>
+    </belneren:iPanel>
+    <asp:Button ID="import" runat="server" Text="Import" OnClick="import_Click" />
+    <belneren:iPanel ID="iEditGridView_HiddenPanel" runat="server">
+        <belneren:iTextBox ID="compid_GridViewEdit" runat="server" />
+        <belneren:iTextBox ID="custid_GridViewEdit" runat="server" />
+        <belneren:iTextBox ID="ddate_GridViewEdit" runat="server" />
+        <belneren:iTextBox ID="hid_GridViewEdit" runat="server" />
+        <belneren:iDropDownInput ID="bodyno_GridViewEdit" runat="server" />
+        <belneren:iDropDownInput ID="ordid_GridViewEdit" runat="server" />
+        <belneren:iDropDownInput ID="ordbodyno_GridViewEdit" runat="server" />
+        <belneren:iTextBox ID="ordproductid_GridViewEdit" runat="server" />
+        <belneren:iDropDownInput ID="productid_GridViewEdit" runat="server" />
+        <belneren:iTextBox ID="spec_GridViewEdit" runat="server" />
+        <belneren:iDropDownInput ID="machid_GridViewEdit" runat="server" />
+        <belneren:iDropDownInput ID="codecol_GridViewEdit" runat="server" />
+        <belneren:iDropDownInput ID="codeuni_GridViewEdit" runat="server" />
+        <belneren:iDropDownInput ID="stkid_GridViewEdit" runat="server" />
+        <belneren:iTextBoxNumeric ID="qty_GridViewEdit" runat="server" />
+        <belneren:iTextBoxNumeric ID="jfnum_GridViewEdit" runat="server" />
+        <belneren:iTextBoxNumeric ID="uniprice_GridViewEdit" runat="server" />
+        <belneren:iTextBoxNumeric ID="amt_GridViewEdit" runat="server" />
+        <belneren:iCheckBox ID="iszg_GridViewEdit" runat="server" />
+        <belneren:iCheckBox ID="isjf_GridViewEdit" runat="server" />
+        <belneren:iTextBox ID="memo_GridViewEdit" runat="server" />
+    </belneren:iPanel>
+    <belneren:iPanel ID="iEditGridView_ParentRequest" runat="server">
+        <belneren:iTextBox ID="compid_ParentKey" runat="server" />
+        <belneren:iTextBox ID="ddate_ParentKey" runat="server" />
+        <belneren:iTextBox ID="hid_ParentKey" runat="server" />
+        <belneren:iTextBox ID="custid_ParentKey" runat="server" />
+    </belneren:iPanel>
+    <asp:UpdatePanel ID="iEditGridView_UpdatePanel1" runat="server" UpdateMode="Conditional">
+        <ContentTemplate>
+        <belneren:iEditGridView ID="Grid1" runat="server" AutoGenerateColumns="false" TableName="porexportb">
+            <Columns>
+                <belneren:iBoundField DataValueField="compid" HeaderText="compid" />
+                <belneren:iBoundField DataValueField="custid" HeaderText="custid" />
+                <belneren:iBoundField DataValueField="ddate" HeaderText="ddate" />
+                <belneren:iBoundField DataValueField="hid" HeaderText="hid" />
+                <belneren:iBoundField DataValueField="bodyno" HeaderText="bodyno" isPrimaryKey="true" />
+                <belneren:iBoundField DataValueField="ordid" HeaderText="ordid" />
+                <belneren:iBoundField DataValueField="ordbodyno" HeaderText="ordbodyno" />
+                <belneren:iBoundField DataValueField="ordproductid" HeaderText="ordproductid" />
+                <belneren:iBoundField DataValueField="productid" DataTextField="products_productname" HeaderText="productid" />
+                <belneren:iBoundField DataValueField="spec" DataTextField="spec_specname" HeaderText="spec" />
+                <belneren:iBoundField DataValueField="machid" DataTextField="mrpmach_machname" HeaderText="machid" />
+                <belneren:iBoundField DataValueField="codecol" DataTextField="u1_othername" HeaderText="codecol" />
+                <belneren:iBoundField DataValueField="codeuni" DataTextField="apcodeb_othername" HeaderText="codeuni" />
+                <belneren:iBoundField DataValueField="stkid" DataTextField="minstock_stkname" HeaderText="stkid" />
+                <belneren:iBoundField DataValueField="qty" HeaderText="qty" />
+                <belneren:iBoundField DataValueField="jfnum" HeaderText="jfnum" />
+                <belneren:iBoundField DataValueField="uniprice" HeaderText="uniprice" />
+                <belneren:iBoundField DataValueField="amt" HeaderText="amt" />
+                <belneren:iBoundField DataValueField="iszg" HeaderText="iszg" />
+                <belneren:iBoundField DataValueField="isjf" HeaderText="isjf" />
+                <belneren:iBoundField DataValueField="memo" HeaderText="memo" />
+            </Columns>
+        </belneren:iEditGridView>
+        </ContentTemplate>
+    </asp:UpdatePanel>
+    <asp:Button ID="QueryBtn" runat="server" Text="Query" OnClick="QueryBtn_Click" style="display:none" />
+    </form>
+</body>
+</html>
