@@ -95,21 +95,60 @@ namespace Belneren.Tests.POR
             html = Click(grid, Get(grid), "Query", "productid", product, "endproductid", product, "codequo", "");
             Assert.Contains("por0101f.aspx?productid=" + product + "&amp;compid=01", html);
         }
-            // POR0201: an order of the seeded customer is saved with its line under the number posted, is
-        // listed by the grid of its dates and customer, and the same number again is refused.
-        [Fact]
-        public void OrderIsSavedWithItsLineAndItsNumberOnlyOnce()
+            // Saves order hid of the seeded customer C001 with one line of product "P" + run; the page's message.
+        string SaveOrder(string hid)
         {
-            string hid = "PR" + run;
             string form = "/PurchaseOrder/por0201f.aspx?npg=newload";
             var line = new StringBuilder("[{\"RowState\":\"RowState.Add\",\"Values\":{");
             foreach (string c in "compid ddate hid spec machid codecol bkqty pdate coderem shid sbodyno".Split(' '))
                 line.Append("\"" + c + "\":\"\",");
             line.Append("\"bodyno\":\"1\",\"productid\":\"P" + run + "\",\"codeuni\":\"PCS\",\"num\":\"3\",\"uniprice\":\"12.5\",\"amt\":\"37.5\",\"flag\":\"0\",\"iszg\":\"0\",\"isjf\":\"1\"}}]");
-            string[] fields = { "compid", "01", "ddate", "2026/12/10", "hid", hid, "custid", "C001", "caseno", "K" + run, "userid", "admin",
-                "ispreorder", "0", "codetx", "1", "amt", "37.5", "memo", "order " + run, "Grid1_Data", line.ToString() };
-            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(Click(form, Get(form), "Save", fields)));
-            Assert.NotEqual(EipFreePortalTests.Resource("Save_Success"), Alert(Click(form, Get(form), "Save", fields)));
+            return Alert(Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/10", "hid", hid, "custid", "C001", "caseno", "K" + run,
+                "userid", "admin", "ispreorder", "0", "codetx", "1", "amt", "37.5", "memo", "order " + run, "Grid1_Data", line.ToString()));
+        }
+
+        // Posts the page back through one of its own buttons (not the toolbar).
+        EipFreePortalTests.Reply Press(string path, string html, string button, params string[] fields)
+        {
+            var form = new StringBuilder(button + "=" + button);
+            foreach (Match m in Regex.Matches(html, "<input type=\"hidden\" name=\"(__\\w+)\" id=\"__\\w+\" value=\"([^\"]*)\""))
+                form.Append("&" + m.Groups[1].Value + "=" + HttpUtility.UrlEncode(HttpUtility.HtmlDecode(m.Groups[2].Value)));
+            for (int i = 0; i < fields.Length; i += 2)
+                form.Append("&" + fields[i] + "=" + HttpUtility.UrlEncode(fields[i + 1]));
+            return EipFreePortalTests.Send("POST", path, form.ToString(), cookies, false, "application/x-www-form-urlencoded");
+        }
+
+        // POR0203: the import of a shipment asks for its header to be saved first and for an order;
+        // then it copies the order's lines to the shipment (sp_por0203), which lists them.
+        [Fact]
+        public void ShipmentImportsTheLinesOfAnOrder()
+        {
+            string order = "PR" + run, hid = "PE" + run;
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), SaveOrder(order));
+            string form = "/POR/por0203f.aspx?npg=newload";
+            string html = Get(form);
+            Assert.Equal("請先保存頭檔", Alert(Press(form, html, "import", "compid", "01", "hid", hid, "ordid", order).Body));
+            html = Click(form, html, "Save", "compid", "01", "ddate", "2026/12/11", "hid", hid, "custid", "C001", "ordid", order,
+                "userid", "admin", "codetx", "1", "taxrate", "5", "amt", "0", "memo", "ship " + run, "Grid1_Data", "[]");
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+            Assert.Equal("請選擇訂單單號", Alert(Press(form, html, "import", "compid", "01", "hid", hid, "ordid", "").Body));
+            EipFreePortalTests.Reply r = Press(form, html, "import", "compid", "01", "hid", hid, "ordid", order);
+            Assert.Equal(302, r.Status);
+            Assert.EndsWith("/POR/por0203f.aspx?compid=01&hid=" + hid, r.Location);
+
+            html = Get("/POR/por0203f.aspx?compid=01&hid=" + hid);
+            Assert.Contains("iValue=\"P" + run + "\"", html);
+            Assert.Contains("iValue=\"" + order + "\"", html);
+        }
+
+        // POR0201: an order of the seeded customer is saved with its line under the number posted, is
+        // listed by the grid of its dates and customer, and the same number again is refused.
+        [Fact]
+        public void OrderIsSavedWithItsLineAndItsNumberOnlyOnce()
+        {
+            string hid = "PR" + run;
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), SaveOrder(hid));
+            Assert.NotEqual(EipFreePortalTests.Resource("Save_Success"), SaveOrder(hid));
 
             string html = Get("/PurchaseOrder/por0201f.aspx?compid=01&hid=" + hid);
             Assert.Equal("order " + run, Value(html, "memo"));
