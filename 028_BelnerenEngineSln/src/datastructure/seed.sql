@@ -88,3 +88,5 @@ values ('01', 'C001', 'Belneren Trading', 'admin', 'Wang', '0912345678');
 insert into custaddr (compid, custid, addrid, addr) values ('01', 'C001', '01', 'Taipei');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'por0203', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'por0204', '1', '1', '1', '1', '1', '1', '1', '1', '1');

@@ -196,3 +196,60 @@ create or replace function sp_por0203(p_compid varchar, p_ordid varchar, p_hid v
       join pororderb b on b.compid = h.compid and b.hid = p_ordid
      where h.compid = p_compid and h.hid = p_hid;
 $$ language sql;
+
+-- Returns against a shipment (POR0204): header and lines (gid por0204bg); a line names the
+-- shipment line (exhid, exbodyno), what it shipped (outnum), what earlier returns took back (oqty)
+-- and what this one takes back (qty).
+create table if not exists porexportbkh (
+    compid  varchar(50) not null,
+    hid     varchar(20) not null,
+    ddate   varchar(10),
+    custid  varchar(20),
+    exhid   varchar(20),
+    ordid   varchar(20),
+    userid  varchar(50),
+    codetx  varchar(20),
+    taxrate numeric(10,4) default 0,
+    taxval  numeric(18,4) default 0,
+    amt     numeric(18,4) default 0,
+    credit  numeric(18,4) default 0,
+    scredit numeric(18,4) default 0,
+    closed  varchar(1) default '0',
+    memo    varchar(200),
+    primary key (compid, hid)
+);
+create table if not exists porexportbkb (
+    compid    varchar(50) not null,
+    hid       varchar(20) not null,
+    bodyno    integer not null,
+    exhid     varchar(20),
+    exbodyno  integer,
+    productid varchar(20),
+    spec      varchar(100),
+    codecol   varchar(20),
+    codeuni   varchar(20),
+    stkid     varchar(20),
+    outnum    numeric(18,4) default 0,
+    qty       numeric(18,4) default 0,
+    oqty      numeric(18,4) default 0,
+    uniprice  numeric(18,4) default 0,
+    amt       numeric(18,4) default 0,
+    primary key (compid, hid, bodyno)
+);
+
+-- POR0204 "import": the lines of shipment p_exhid become lines of the saved return p_hid, numbered
+-- after its last line, each taking back what earlier returns of that line left.
+create or replace function sp_por0204(p_compid varchar, p_exhid varchar, p_hid varchar) returns void as $$
+    insert into porexportbkb (compid, hid, bodyno, exhid, exbodyno, productid, spec, codecol, codeuni, stkid,
+                              outnum, oqty, qty, uniprice, amt)
+    select h.compid, h.hid,
+           coalesce((select max(bodyno) from porexportbkb x where x.compid = h.compid and x.hid = h.hid), 0)
+             + row_number() over (order by b.bodyno),
+           b.hid, b.bodyno, b.productid, b.spec, b.codecol, b.codeuni, b.stkid,
+           b.qty, o.qty, b.qty - o.qty, b.uniprice, (b.qty - o.qty) * b.uniprice
+      from porexportbkh h
+      join porexportb b on b.compid = h.compid and b.hid = p_exhid
+      cross join lateral (select coalesce(sum(k.qty), 0) as qty from porexportbkb k
+                           where k.compid = b.compid and k.exhid = b.hid and k.exbodyno = b.bodyno) o
+     where h.compid = p_compid and h.hid = p_hid;
+$$ language sql;
