@@ -108,7 +108,7 @@ namespace PurchaseOrder
                 codeuni_GridViewEdit.FieldID = "codeuni";
                 stkid_GridViewEdit.FieldID = "stkid";
 
-                string SqlstrexpohidF = "select hid,hid||'('||ddate||')' as hname  from porexporth where custid=''";
+                string SqlstrexpohidF = "select hid||'('||ddate||')' as hname,hid  from porexporth where custid=''";
                 exhid.DataBind(SqlstrexpohidF, true, iItemType.iOther, "0");
 
                 BaseDataProvider provider = DbSelector.GetDbClass();
@@ -143,7 +143,7 @@ namespace PurchaseOrder
                     string SqlStrcustF = "select coalesce((select shortname from cust where custid='" + SqlEscape(custid.iValue) + "'),'')";
                     custid.Text = (provider1.ExecuteScalar(SqlStrcustF)).ToString();
 
-                    string SqlStrexpohidF = "select hid,hid||'('||ddate||')' as hname  from porexporth where custid='" + SqlEscape(custid.iValue) + "'";
+                    string SqlStrexpohidF = "select hid||'('||ddate||')' as hname,hid  from porexporth where custid='" + SqlEscape(custid.iValue) + "'";
                     exhid.DataBind(SqlStrexpohidF, true, iItemType.iOther, "0");
 
                     provider1.Disconnect();
@@ -219,7 +219,7 @@ namespace PurchaseOrder
 
         protected void custid_OnSelectedChange(object sender, EventArgs e)
         {
-            string SqlStrexpohid = "select hid,hid||'('||ddate||')' as hname  from porexporth where custid='" + SqlEscape(custid.iValue) + "'";
+            string SqlStrexpohid = "select hid||'('||ddate||')' as hname,hid  from porexporth where custid='" + SqlEscape(custid.iValue) + "'";
             exhid.DataBind(SqlStrexpohid, true, iItemType.iOther, "");
         }
     }

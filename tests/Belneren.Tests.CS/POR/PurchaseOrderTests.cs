@@ -141,6 +141,37 @@ namespace Belneren.Tests.POR
             Assert.Contains("iValue=\"" + order + "\"", html);
         }
 
+        // POR0204: a return imports the lines of a shipment of its customer (sp_por0204), taking back
+        // what was shipped; a second return of the same shipment finds it all taken back already.
+        [Fact]
+        public void ReturnImportsWhatIsLeftOfAShipment()
+        {
+            string order = "PR" + run, ship = "PE" + run;
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), SaveOrder(order));
+            string form = "/POR/por0203f.aspx?npg=newload";
+            string html = Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/11", "hid", ship, "custid", "C001", "ordid", order,
+                "userid", "admin", "codetx", "1", "taxrate", "5", "amt", "0", "memo", "", "Grid1_Data", "[]");
+            Assert.Equal(302, Press(form, html, "import", "compid", "01", "hid", ship, "ordid", order).Status);
+
+            string[] qty = new string[2];
+            for (int i = 0; i < 2; i++)
+            {
+                string hid = "PB" + i + run;
+                form = "/PurchaseOrder/por0204f.aspx?npg=newload";
+                html = Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/12", "hid", hid, "custid", "C001", "amt", "0",
+                    "memo", "", "Grid1_Data", "[]");
+                Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+                if (i == 0) Assert.Equal("請選擇出貨單號", Alert(Press(form, html, "inport", "compid", "01", "hid", hid, "exhid", "").Body));
+                Assert.Equal(302, Press(form, html, "inport", "compid", "01", "hid", hid, "exhid", ship).Status);
+                // the line: … outnum, qty, oqty
+                Match m = Regex.Match(Get("/PurchaseOrder/por0204f.aspx?compid=01&hid=" + hid), "iValue=\"P" + run + "\".*?iValue=\"(PCS)\".*?iValue=\"([\\d.]+)\".*?iValue=\"([\\d.]+)\".*?iValue=\"([\\d.]+)\"", RegexOptions.Singleline);
+                Assert.True(m.Success, hid);
+                Assert.Equal("3.0000", m.Groups[2].Value);
+                qty[i] = m.Groups[3].Value + "/" + m.Groups[4].Value;
+            }
+            Assert.Equal(new[] { "3.0000/0.0000", "0.0000/3.0000" }, qty);
+        }
+
         // POR0201: an order of the seeded customer is saved with its line under the number posted, is
         // listed by the grid of its dates and customer, and the same number again is refused.
         [Fact]
