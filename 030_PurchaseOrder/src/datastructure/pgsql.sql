@@ -22,7 +22,8 @@ create table if not exists custaddr (
     primary key (compid, custid, addrid)
 );
 
--- Products (POR0101): codequo is the quotation kind (apcodeb 'quo').
+-- Products (POR0101, 031 SYJ0102): codequo is the quotation kind (apcodeb 'quo'); band, the public
+-- description, the category set and the picture (imgsrc under ../updimg/) are kept by SYJ0102.
 create table if not exists products (
     compid      varchar(50) not null,
     productid   varchar(20) not null,
@@ -30,6 +31,10 @@ create table if not exists products (
     spec        varchar(100),
     codequo     varchar(20),
     stprice     numeric(18,4) default 0,
+    band              varchar(100),
+    descriptionpublic varchar(500),
+    catset            varchar(200),
+    imgsrc            varchar(200),
     primary key (compid, productid)
 );
 

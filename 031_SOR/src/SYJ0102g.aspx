@@ -1,0 +1,27 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="SOR.SYJ0102g" %>
+<%@ Register TagPrefix="Belneren" Namespace="Belneren.Web.Business" Assembly="Belneren.Web.Business" %>
+<!DOCTYPE html>
+<html xmlns="http://www.w3.org/1999/xhtml">
+<head runat="server">
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>SYJ0102g</title>
+</head>
+<body>
+    <form id="form1" runat="server">
+    <Belneren:sMasterGridToolBar ID="btn" runat="server" DataSchema="SYJ0102g" OnToolBarClick="btn_ToolBarClick" />
+    <table>
+            <tr><td class="title">productid</td><td><belneren:iTextBox ID="productid" runat="server" /></td></tr>
+            <tr><td class="title">endproductid</td><td><belneren:iTextBox ID="endproductid" runat="server" /></td></tr>
+            <tr><td class="title">productname</td><td><belneren:iTextBox ID="productname" runat="server" /></td></tr>
+    </table>
+    <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
+        <Columns>
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="SYJ0102f.aspx?{0}" DataTextField="productid" HeaderText="productid" />
+            <belneren:iBoundColumn DataTextField="productname" HeaderText="productname" />
+            <belneren:iBoundColumn DataTextField="band" HeaderText="band" />
+            <belneren:iBoundColumn DataTextField="stprice" HeaderText="stprice" />
+        </Columns>
+    </belneren:iDataGrid>
+    </form>
+</body>
+</html>
