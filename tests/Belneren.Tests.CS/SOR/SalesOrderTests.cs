@@ -64,5 +64,28 @@ namespace Belneren.Tests.SOR
             html = Click(grid, Get(grid), "Query", "matid", "", "endmatid", "", "matname", run);
             Assert.Contains("SYJ0205f.aspx?compid=01&amp;matid=" + mat + "\"", html);
         }
+            // SYJ0102: a product saved with a sales material in its bill of materials opens again with the
+        // material's line, and the grid finds it by a part of its name.
+        [Fact]
+        public void ProductIsSavedWithItsBillOfMaterials()
+        {
+            string mat = "A" + run, product = "S" + run;
+            string form = "/SOR/SYJ0205f.aspx?npg=newload";
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(Click(form, Get(form), "Save", "compid", "01", "codebsi", "s",
+                "matid", mat, "matname", "Screw " + run, "codequo", "01", "safeqty", "0", "memo", "", "colGridView_Data", "[]", "specGridView_Data", "[]")));
+            form = "/SOR/SYJ0102f.aspx?npg=newload";
+            string lines = "[{\"RowState\":\"RowState.Add\",\"Values\":{\"compid\":\"01\",\"productid\":\"" + product + "\",\"matid\":\"" + mat + "\",\"qty\":\"4\",\"codeas\":\"01\"}}]";
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(Click(form, Get(form), "Save", "compid", "01", "productid", product,
+                "productname", "Chair " + run, "band", "B", "codequo", "01", "descriptionpublic", "", "catset", "", "imgsrc", "", "asGridView_Data", lines)));
+
+            string html = Get("/SOR/SYJ0102f.aspx?productid=" + product + "&compid=01");
+            Assert.Contains("value=\"Chair " + run + "\"", html);
+            Assert.Contains("iValue=\"" + mat + "\"", html);
+            Assert.Contains("Screw " + run, html);
+
+            string grid = "/SOR/SYJ0102g.aspx";
+            html = Click(grid, Get(grid), "Query", "productid", "", "endproductid", "", "productname", "Chair " + run);
+            Assert.Contains("SYJ0102f.aspx?productid=" + product + "&amp;compid=01\"", html);
+        }
     }
 }
