@@ -92,6 +92,12 @@ create table if not exists pororderh (
     enddate    varchar(10),
     coderem    varchar(20),
     total      numeric(18,4) default 0,
+    -- kept by the 031 version of the shipment (SOR0203), which copies them from the order
+    custname   varchar(100),
+    codeship   varchar(20),
+    shipname   varchar(100),
+    pzname     varchar(100),
+    zipcode    varchar(20),
     primary key (compid, hid)
 );
 create table if not exists pororderb (
@@ -160,6 +166,15 @@ create table if not exists porexporth (
     scredit numeric(18,4) default 0,
     closed  varchar(1) default '0',
     memo    varchar(200),
+    -- the 031 version of the page (SOR0203) shows the order's customer, delivery and contact
+    custname varchar(100),
+    custdisp varchar(120),
+    shipname varchar(120),
+    pzname   varchar(120),
+    contack  varchar(50),
+    cmotel   varchar(50),
+    zipcode  varchar(20),
+    ncredit  numeric(18,4) default 0,
     primary key (compid, hid)
 );
 create table if not exists porexportb (
@@ -184,6 +199,7 @@ create table if not exists porexportb (
     iszg         varchar(1) default '0',
     isjf         varchar(1) default '0',
     memo         varchar(200),
+    ordnum       numeric(18,4) default 0,
     primary key (compid, hid, bodyno)
 );
 

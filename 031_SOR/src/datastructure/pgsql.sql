@@ -47,3 +47,9 @@ create table if not exists syj_products_category (
     productid varchar(20) not null,
     primary key (catid, codesou, productid)
 );
+
+-- Products as the SOR shipment lines (SOR0203) name them.
+create table if not exists syj_products (
+    productid   varchar(20) not null primary key,
+    productname varchar(100)
+);

@@ -1,0 +1,31 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="SOR.SOR0203g" %>
+<%@ Register TagPrefix="Belneren" Namespace="Belneren.Web.Business" Assembly="Belneren.Web.Business" %>
+<!DOCTYPE html>
+<html xmlns="http://www.w3.org/1999/xhtml">
+<head runat="server">
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>SOR0203g</title>
+</head>
+<body>
+    <form id="form1" runat="server">
+    <Belneren:sMasterGridToolBar ID="btn" runat="server" DataSchema="SOR0203g" OnToolBarClick="btn_ToolBarClick" />
+    <oish:iHtmlInputHidden ID="compid" runat="server" />
+    <table>
+            <tr><td class="title">ddate</td><td><belneren:iSelectDate ID="ddate" runat="server" /></td></tr>
+            <tr><td class="title">endddate</td><td><belneren:iSelectDate ID="endddate" runat="server" /></td></tr>
+            <tr><td class="title">custid</td><td><belneren:iDropDownInput ID="custid" runat="server" /></td></tr>
+            <tr><td class="title">userid</td><td><belneren:iDropDownInput ID="userid" runat="server" /></td></tr>
+    </table>
+    <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
+        <Columns>
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="SOR0203f.aspx?{0}" DataTextField="hid" HeaderText="hid" />
+            <belneren:iBoundColumn DataTextField="ddate" HeaderText="ddate" />
+            <belneren:iBoundColumn DataTextField="cust_shortname" HeaderText="cust_shortname" />
+            <belneren:iBoundColumn DataTextField="ordid" HeaderText="ordid" />
+            <belneren:iBoundColumn DataTextField="amt" HeaderText="amt" />
+            <belneren:iBoundColumn DataTextField="memo" HeaderText="memo" />
+        </Columns>
+    </belneren:iDataGrid>
+    </form>
+</body>
+</html>
