@@ -92,3 +92,6 @@ insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, d
 values ('ADMIN', 'por0204', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'SOR0203', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'por0301', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'por0302', '1', '1', '1', '1', '1', '1', '1', '1', '1');
