@@ -36,6 +36,7 @@ namespace PurchaseOrder
             if (!Page.IsPostBack)
             {
                 btn.DataSchema = "por0301";
+                compid.iValue = Business.Compid;
                 AccessRight.SetUserRight(btn);
 
                 iReport1.DataContainer = "InputTable";

@@ -35,6 +35,7 @@ namespace PurchaseOrder
             if (!IsPostBack)
             {
                 btn.DataSchema = "por0302";    
+                compid.iValue = Business.Compid;
 
                 AccessRight.SetUserRight(btn);
 

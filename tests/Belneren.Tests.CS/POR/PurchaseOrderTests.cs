@@ -172,6 +172,29 @@ namespace Belneren.Tests.POR
             Assert.Equal(new[] { "3.0000/0.0000", "0.0000/3.0000" }, qty);
         }
 
+        // POR0301 / POR0302: the order lines and the shipment lines reports list the lines of an order
+        // and of the shipment that imported it, by the order's number; another customer finds nothing.
+        [Fact]
+        public void ReportsListTheLinesOfAnOrderAndItsShipment()
+        {
+            string order = "PR" + run, ship = "PE" + run;
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), SaveOrder(order));
+            string form = "/POR/por0203f.aspx?npg=newload";
+            string html = Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/11", "hid", ship, "custid", "C001", "ordid", order,
+                "userid", "admin", "codetx", "1", "taxrate", "5", "amt", "0", "memo", "", "Grid1_Data", "[]");
+            Assert.Equal(302, Press(form, html, "import", "compid", "01", "hid", ship, "ordid", order).Status);
+
+            foreach (string report in new[] { "/PurchaseOrder/por0301.aspx", "/PurchaseOrder/por0302.aspx" })
+            {
+                html = Click(report, Get(report), "Query", "ddate", "2026/12/01", "endddate", "2026/12/31", "custid", "C001", "endcustid", "C001",
+                    "productid", "", "endproductid", "", "ordid", order, "endordid", order);
+                Assert.Contains(">P" + run + "<", html);
+                Assert.Contains("1 / 1", html);
+                Assert.Equal(EipFreePortalTests.Resource("No_Data_Found"), Alert(Click(report, Get(report), "Query", "ddate", "2026/12/01",
+                    "endddate", "2026/12/31", "custid", "X" + run, "endcustid", "X" + run, "ordid", order, "endordid", order)));
+            }
+        }
+
         // POR0201: an order of the seeded customer is saved with its line under the number posted, is
         // listed by the grid of its dates and customer, and the same number again is refused.
         [Fact]
