@@ -12,7 +12,6 @@ using System.Web.Services;
 
 using Belneren.Web.Business;
 using Belneren.Web.DataAccess;
-using Belneren.Web.CodeProvider;
 
 
 namespace EIS

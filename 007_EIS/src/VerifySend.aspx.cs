@@ -10,7 +10,6 @@ using System.Web.UI.WebControls.WebParts;
 using System.Web.Services;
 using System.Web.Script.Serialization;
 using Belneren.Web.DataAccess;
-using Belneren.Web.Crypto;
 using Belneren.Web.Business;
 using Belneren.Web.Utility;
 using EIS.WcfService;

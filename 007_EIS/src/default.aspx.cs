@@ -15,7 +15,6 @@ using DorviRix;
 using Belneren.Web.Business;
 using System.Net;
 using System.Web.Services;
-using Belneren.Web.UI.WebUserControl;
 
 namespace EIS
 {
@@ -658,7 +657,7 @@ namespace EIS
                 string userid = "";
                 try
                 {
-                    if (LoginUser.LogVerify(Userid, userpwd, LgType, _ConnectString, LicenseKey, _StoreId, ref VerifyCodeId, ref compcode, ref userid, false))
+                    if (LoginUser.LogVerify(ref Userid, userpwd, LgType, _ConnectString, LicenseKey, _StoreId, ref VerifyCodeId, ref compcode, ref userid, false))
                     {
                         HttpContext.Current.Session["verifyuserid"] = Userid;
                         HttpContext.Current.Session["verifystoreid"] = _StoreId;

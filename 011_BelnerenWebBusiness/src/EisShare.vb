@@ -54,6 +54,14 @@ Namespace Global
         End Function
 
         ''' <summary>
+        ''' SQL giving the documents of the logged-in user's company that wait in the approval flow
+        ''' (apapproveh, opened by WorkFlow/CheckHandle.aspx): programid, hid, compid, name, uname.
+        ''' </summary>
+        Public Shared Function HIDSQL() As String
+            Return "select h.prg_name as programid,h.hid,h.compid,h.prg_name as name,coalesce(u.uname,'') as uname from apapproveh h left join apuser u on u.userid=h.adduser where h.compid='" & SqlValue(Business.Compid) & "' order by h.prg_name,h.hid"
+        End Function
+
+        ''' <summary>
         ''' The logged-in user's name, or "" when the user table has none.
         ''' </summary>
         Public Shared Function UserName() As String
