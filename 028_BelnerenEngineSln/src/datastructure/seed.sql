@@ -61,3 +61,7 @@ values ('1', '資產', '0'), ('2', '負債', '1'), ('3', '權益', '1'), ('4', '
 insert into actcoudefh (courseid, name, groupid)
 values ('1101', '現金', '1'), ('1102', '銀行存款', '1'), ('1141', '應收帳款', '1'),
        ('2141', '應付帳款', '2'), ('3101', '股本', '3'), ('4101', '營業收入', '4'), ('5101', '薪資支出', '5');
+
+-- 007 EIS: store 01 is open to the EIS portal (/EIS/default.aspx?StoreID=01): erpadr '1' lists it,
+-- firstlogin '0' (its password was set), isallow '1' with no storesip ranges lets every address in.
+update stores set erpadr = '1', firstlogin = '0', isallow = '1' where storeid = '01';
