@@ -9,8 +9,8 @@
 <body>
     <form id="form1" runat="server">
     <asp:RadioButtonList ID="sendRBL" runat="server">
-        <asp:ListItem Value="0" Selected="True">E-mail</asp:ListItem>
-        <asp:ListItem Value="1">SMS</asp:ListItem>
+        <asp:ListItem Value="mail" Selected="True">E-mail</asp:ListItem>
+        <asp:ListItem Value="sms">SMS</asp:ListItem>
     </asp:RadioButtonList>
     <asp:Button ID="BtnSend" runat="server" Text="OK" OnClick="BtnSend_Click" />
     </form>

@@ -14,7 +14,12 @@
         <table border="0" cellpadding="0" cellspacing="0">
             <tr><td>User</td><td><input id="userid" type="text" autocomplete="username" /></td></tr>
             <tr><td>Password</td><td><input id="userpwd" type="password" autocomplete="current-password" /></td></tr>
-            <tr><td>Language</td><td><belneren:iDropDownList ID="LanguageType" runat="server" DataTextField="lgname" DataValueField="lgtype" /></td></tr>
+            <tr><td>Language</td><td><%-- the languages of xmldata/aplanguageh --%>
+                <belneren:iDropDownList ID="LanguageType" runat="server">
+                    <asp:ListItem Value="zh-tw">繁體中文</asp:ListItem>
+                    <asp:ListItem Value="zh-cn">简体中文</asp:ListItem>
+                    <asp:ListItem Value="en-us">English</asp:ListItem>
+                </belneren:iDropDownList></td></tr>
             <tr><td>Store</td><td><input id="storeid" type="text" value="<%= HttpUtility.HtmlAttributeEncode(_CompanyCode ?? "") %>" /></td></tr>
             <tr><td></td><td><input id="btnlogin" type="button" value="Login" onclick="login();" /></td></tr>
         </table>

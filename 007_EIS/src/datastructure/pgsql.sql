@@ -107,3 +107,12 @@ create table if not exists apapproveh (
 -- GongGao.aspx shows an announcement's title, RiCheng.aspx a calendar entry's memo (005's tables).
 alter table apoasmemo add column if not exists title varchar(200);
 alter table apsalecalendar add column if not exists memo text;
+
+-- The shared free store "jxwfree" (stores row in seed.sql) keeps its own list of the stores that
+-- sign in through the SSO service (default.aspx sends those to the SSO login page). Here its
+-- database is this one with the schema jxwfree first on the search path.
+create schema if not exists jxwfree;
+create table if not exists jxwfree.stores (
+    storeid varchar(50) not null primary key,
+    isallow varchar(1)
+);

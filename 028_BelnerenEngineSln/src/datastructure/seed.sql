@@ -65,3 +65,6 @@ values ('1101', '現金', '1'), ('1102', '銀行存款', '1'), ('1141', '應收�
 -- 007 EIS: store 01 is open to the EIS portal (/EIS/default.aspx?StoreID=01): erpadr '1' lists it,
 -- firstlogin '0' (its password was set), isallow '1' with no storesip ranges lets every address in.
 update stores set erpadr = '1', firstlogin = '0', isallow = '1' where storeid = '01';
+-- The shared free store jxwfree (default.aspx reads its list of SSO stores, schema jxwfree of 007).
+insert into stores (storeid, storename, connectstring, erpadr, firstlogin)
+values ('jxwfree', 'jxwfree', 'Server=127.0.0.1;Port=5432;Database=belneren;User Id=belneren;Password=belneren;Search Path=jxwfree,public', '1', '0');
