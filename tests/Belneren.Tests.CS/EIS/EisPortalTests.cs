@@ -1,0 +1,114 @@
+using System;
+using System.Net;
+using System.Text.RegularExpressions;
+using Xunit;
+using static Belneren.Tests.S1.EipFreePortalTests;
+
+namespace Belneren.Tests.EIS
+{
+    // The store portal /EIS/ (007) on the running site: the login page of store 01 (seed: erpadr '1',
+    // isallow '1', no IP ranges), its page method LoginInSystem, the desktop MainMenu.aspx with its
+    // page methods, the login hand-off LogVerify.aspx and logout.aspx.
+    public class EisPortalTests
+    {
+        static Reply LoginInSystem(string user, string pwd, string store, CookieContainer cookies)
+        {
+            string json = "{\"Userid\":\"" + user + "\",\"userpwd\":\"" + pwd + "\",\"LicenseKey\":\"\",\"LgType\":\"zh-tw\",\"VerifyCode\":\"\",\"_StoreId\":\"" + store + "\"}";
+            return Send("POST", "/EIS/default.aspx/LoginInSystem", json, cookies, false);
+        }
+
+        // Store 01 lets 5 users be online at once (stores.maxonline null): each test logs out again.
+        static void EisLoggedIn(Action<CookieContainer> test)
+        {
+            var cookies = new CookieContainer();
+            Assert.Equal("{\"d\":true}", LoginInSystem("admin", "admin", "01", cookies).Body);
+            try { test(cookies); }
+            finally { Send("GET", "/EIS/logout.aspx", null, cookies, false); }
+        }
+
+        [Fact]
+        public void LoginPageOfAStoreShowsTheLoginForm()
+        {
+            Reply r = Send("GET", "/EIS/default.aspx?StoreID=01", null, new CookieContainer(), false);
+            Assert.Equal(200, r.Status);
+            Assert.Contains("id=\"storeid\" type=\"text\" value=\"01\"", r.Body);
+            Assert.Contains("<option value=\"zh-tw\">", r.Body);
+        }
+
+        [Fact]
+        public void UnknownStoreIsNotFound()
+        {
+            Reply r = Send("GET", "/EIS/default.aspx?StoreID=nosuch" + Guid.NewGuid().ToString("N").Substring(0, 6), null, new CookieContainer(), false);
+            Assert.Equal(200, r.Status);
+            Assert.Contains("店家代碼不存在!", r.Body);
+        }
+
+        [Fact]
+        public void LoginInSystemOpensTheDesktopWithTheUserAndModules()
+        {
+            EisLoggedIn(cookies =>
+            {
+                Reply r = Send("GET", "/EIS/MainMenu.aspx", null, cookies, false);
+                Assert.Equal(200, r.Status);
+                Assert.Contains("id=\"username\">Administrator<", r.Body);
+                Assert.Contains("showOutLookBarAnsyc(this,&#39;ACT&#39;)", r.Body);
+            });
+        }
+
+        [Fact]
+        public void WrongPasswordGivesTheLoginError()
+        {
+            var cookies = new CookieContainer();
+            Reply r = LoginInSystem("admin", "not-the-password", "01", cookies);
+            Assert.Equal(500, r.Status);
+            Assert.Contains("\"Message\":\"" + Resource("Default_LoginError") + "\"", Regex.Unescape(r.Body));
+        }
+
+        [Fact]
+        public void GetMenusListsTheProgramsOfAModule()
+        {
+            EisLoggedIn(cookies =>
+            {
+                Reply r = Send("POST", "/EIS/MainMenu.aspx/getMenus", "{\"pid\":\"ACT\",\"tbName\":\"apmenu\"}", cookies, false);
+                Assert.Equal(200, r.Status);
+                Assert.Contains("loadpg('../common/", Regex.Unescape(r.Body));
+            });
+        }
+
+        [Fact]
+        public void OpenedProgramIsKeptInTheHistory()
+        {
+            string pgid = "t" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            string json = "{\"pghandle\":\"../common/pghandle.aspx\",\"pgid\":\"" + pgid + "\",\"pgname\":\"" + pgid + "\",\"programPath\":\"T>>" + pgid + "\"}";
+            EisLoggedIn(cookies =>
+            {
+                Reply r = Send("POST", "/EIS/MainMenu.aspx/RemeberHistory", json, cookies, false);
+                Assert.Equal(200, r.Status);
+                Assert.Equal("{\"d\":null}", r.Body);
+            });
+        }
+
+        [Fact]
+        public void LogVerifyHandsTheUserOfAnotherSiteToTheDesktop()
+        {
+            var cookies = new CookieContainer();
+            try
+            {
+                Reply r = Send("POST", "/EIS/LogVerify.aspx", "storeid=01&userid=admin&passward=", cookies, false, "application/x-www-form-urlencoded");
+                Assert.Contains("document.location.href='MainOpen.aspx'", r.Body);
+                Assert.Contains("id=\"username\">Administrator<", Send("GET", "/EIS/MainMenu.aspx", null, cookies, false).Body);
+            }
+            finally { Send("GET", "/EIS/logout.aspx", null, cookies, false); }
+        }
+
+        [Fact]
+        public void LogoutEndsTheLogin()
+        {
+            var cookies = new CookieContainer();
+            Assert.Equal("{\"d\":true}", LoginInSystem("admin", "admin", "01", cookies).Body);
+            Reply r = Send("GET", "/EIS/logout.aspx", null, cookies, false);
+            Assert.Contains("top.close();", r.Body);
+            Assert.DoesNotContain("id=\"username\">Administrator<", Send("GET", "/EIS/MainMenu.aspx", null, cookies, false).Body);
+        }
+    }
+}
