@@ -110,5 +110,45 @@ namespace Belneren.Tests.EIS
             Assert.Contains("top.close();", r.Body);
             Assert.DoesNotContain("id=\"username\">Administrator<", Send("GET", "/EIS/MainMenu.aspx", null, cookies, false).Body);
         }
+        static string ViewState(string body)
+        {
+            return Regex.Match(body, "id=\"__VIEWSTATE\" value=\"([^\"]*)\"").Groups[1].Value;
+        }
+
+        static Reply PostForm(string path, string body, string fields, CookieContainer cookies)
+        {
+            return Send("POST", path, "__VIEWSTATE=" + Uri.EscapeDataString(ViewState(body)) + "&" + fields, cookies, false, "application/x-www-form-urlencoded");
+        }
+
+        [Fact]
+        public void DeskSettingCloseFrontMenuIsSaved()
+        {
+            EisLoggedIn(cookies =>
+            {
+                Reply page = Send("GET", "/EIS/EisSetting.aspx", null, cookies, false);
+                bool was = page.Body.Contains("name=\"CloseFrontMenu\" checked=\"checked\"");
+                Reply r = PostForm("/EIS/EisSetting.aspx", page.Body, (was ? "" : "CloseFrontMenu=on&") + "SaveBtn=x", cookies);
+                Assert.Contains(Resource("Save_Success"), r.Body);
+                Assert.Equal(!was, Send("GET", "/EIS/EisSetting.aspx", null, cookies, false).Body.Contains("name=\"CloseFrontMenu\" checked=\"checked\""));
+            });
+        }
+
+        [Fact]
+        public void DesktopRoleIsAddedAndDeleted()
+        {
+            string roleid = "R" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            EisLoggedIn(cookies =>
+            {
+                Reply page = Send("GET", "/EIS/tmpRole.aspx", null, cookies, false);
+                Reply added = PostForm("/EIS/tmpRole.aspx", page.Body, "AddBtn=x", cookies);
+                // the new row is the last one of the grid
+                string row = Regex.Match(added.Body, "name=\"(IDataGrid1\\$ctl\\d+)\\$RoleId\"(?![\\s\\S]*\\$RoleId\")").Groups[1].Value;
+                Reply saved = PostForm("/EIS/tmpRole.aspx", added.Body, Uri.EscapeDataString(row + "$RoleId") + "=" + roleid + "&" + Uri.EscapeDataString(row + "$RoleName") + "=Role&" + Uri.EscapeDataString(row + "$isdis") + "=true&SaveBtn=x", cookies);
+                Assert.Contains(Resource("Save_Success"), saved.Body);
+                Assert.Contains("value=\"" + roleid + "\"", saved.Body);
+                Reply deleted = PostForm("/EIS/tmpRole.aspx", saved.Body, "delRecord=" + roleid + "&DelBtn=x", cookies);
+                Assert.DoesNotContain("value=\"" + roleid + "\"", deleted.Body);
+            });
+        }
     }
 }
