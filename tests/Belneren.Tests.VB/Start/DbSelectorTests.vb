@@ -1,11 +1,12 @@
 Imports Belneren.Web.DataAccess
 Imports Xunit
 
-Namespace DataAccess
+Namespace Start
     Public Class DbSelectorTests
 
         ' With DatabaseType pgsql the provider made without a connect string runs its query on the
-        ' site's PostgreSQL database and returns the rows (the seeded administrator).
+        ' site's PostgreSQL database and returns the rows (the seeded administrator). The test has a
+        ' folder of its own, so it runs in a process where no hosted site has taken the configuration.
         <Fact>
         Public Sub GetDbClassRunsAQueryOnPostgreSQL()
             Assert.Equal(DbSelector.DBType.PgSql, DbSelector.DataBaseType)
