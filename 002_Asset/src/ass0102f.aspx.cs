@@ -157,7 +157,7 @@ namespace Asset
                     dbClass = DbSelector.GetDbClass();
                     // The caption shows the name with its code, e.g. name Box and code 03 give
                     // "Box(03)".
-                    sqlstr = "select othername+'('+code+')' as othername from apcodeb where code ='" + SqlText(codeuni.iValue) + "' and otherid='UNI'";
+                    sqlstr = "select othername||'('||code||')' as othername from apcodeb where code ='" + SqlText(codeuni.iValue) + "' and otherid='UNI'";
                     object apcodeb_code = dbClass.ExecuteScalar(sqlstr);
                     if (!object.Equals(apcodeb_code, null))
                     {
@@ -211,7 +211,7 @@ namespace Asset
                     dbClass = DbSelector.GetDbClass();
                     // Same form as the unit caption: user name followed by the user ID in
                     // brackets.
-                    sqlstr = "select uname+'('+userid+')' as uname from apuser where userid ='" + SqlText(userid.iValue) + "'";
+                    sqlstr = "select uname||'('||userid||')' as uname from apuser where userid ='" + SqlText(userid.iValue) + "'";
                     object apuser_userid = dbClass.ExecuteScalar(sqlstr);
                     if (!object.Equals(apuser_userid, null))
                     {

@@ -110,7 +110,7 @@ namespace Asset
                 sqlpublicid = " where " + sqlarchitecture;
             }
             // hpstr gives each row a fragment such as compid=01&meansid=A001.
-            SqlStr = " select assmeans.*  ,'compid='+assmeans.compid+'&meansid='+assmeans.meansid as hpstr  from assmeans " + sqlpublicid;
+            SqlStr = " select assmeans.*  ,'compid='||assmeans.compid||'&meansid='||assmeans.meansid as hpstr  from assmeans " + sqlpublicid;
         }
 
         private static string SqlQuote(string value)

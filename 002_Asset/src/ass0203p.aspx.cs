@@ -24,7 +24,7 @@ namespace Asset
             if (!this.Page.IsPostBack)
             {
                 btn.DataSchema = "ass0203";
-                YearMonth.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN);
+                YearMonth.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
             }
         }
 
@@ -35,8 +35,8 @@ namespace Asset
                 case iButtonID.Execute:
 
                     string SqlStr = "";
-                    SqlStr = "sp_ass0203 '" + Belneren.Web.Business.Business.Compid +
-                                 "','" + (YearMonth.iValue ?? "").Replace("'", "''") + "'";
+                    SqlStr = "select * from sp_ass0203('" + Belneren.Web.Business.Business.Compid +
+                                 "','" + (YearMonth.iValue ?? "").Replace("'", "''") + "')";
 
                     if(SqlStr!="")
                     {

@@ -61,3 +61,22 @@ values ('1', '資產', '0'), ('2', '負債', '1'), ('3', '權益', '1'), ('4', '
 insert into actcoudefh (courseid, name, groupid)
 values ('1101', '現金', '1'), ('1102', '銀行存款', '1'), ('1141', '應收帳款', '1'),
        ('2141', '應付帳款', '2'), ('3101', '股本', '3'), ('4101', '營業收入', '4'), ('5101', '薪資支出', '5');
+
+-- 002 Asset: the code lists its pages read (UNI units, asv how an asset was acquired, ASW places,
+-- ASC states, ASI improvement kinds, ASR value record kinds, tx tax kinds) and the role's rights
+-- on its programs.
+insert into apcodeb (otherid, code, othername)
+values ('UNI', '01', '台'), ('UNI', '02', '件'),
+       ('asv', '01', '購置'), ('asv', '02', '捐贈'),
+       ('ASW', '01', '總公司'), ('ASW', '02', '倉庫'),
+       ('ASC', '01', '使用中'), ('ASC', '02', '報廢'),
+       ('ASI', '01', '改良'), ('ASI', '02', '維修'),
+       ('ASR', '01', '增資'), ('ASR', '02', '減損'),
+       ('tx', '01', '應稅'), ('tx', '02', '免稅');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'ass0108', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0102', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0104', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0201', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0203', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0204', '1', '1', '1', '1', '1', '1', '1', '1', '1');
