@@ -96,7 +96,7 @@ namespace Asset
 				#region QUERY要撈Master的語法寫在btn_ToolBarClick裏，如果有要load的組件要在這裡寫
 
 				//查詢模式才需要執行的動作
-				if(Request.QueryString["npg"]=="newload")
+				if(Request.QueryString["npg"]!="newload")
 				{
 					btn.QueryAction();
 				}//QueryString["npg"] = "newload"

@@ -84,7 +84,7 @@ namespace Asset
                             //--層級1
 
 
-                            System.Data.IDataReader myidr1 = iDBClass.GetDataReader("select classhid,(select count(*) from assclassm where assclassm.classhid=assclassh.classhid) as [count],classhid+'/'+isnull(classhname,'') as classhname from assclassh where classhid between '" + QueryArr[0] + "' and '" + QueryArr[1] + "' ");
+                            System.Data.IDataReader myidr1 = iDBClass.GetDataReader("select classhid,(select count(*) from assclassm where assclassm.classhid=assclassh.classhid) as \"count\",classhid||'/'||coalesce(classhname,'') as classhname from assclassh where classhid between '" + QueryArr[0] + "' and '" + QueryArr[1] + "' ");
                             while (myidr1.Read())
                             {
                                 TagArray.Add(myidr1["classhid"].ToString() + tagField + myidr1["count"].ToString() + tagField + myidr1["classhname"].ToString() + tagField + "ass0108f.aspx?classhid=" + myidr1["classhid"].ToString());
@@ -95,7 +95,7 @@ namespace Asset
                         {
 
                             //--層級2
-                            System.Data.IDataReader myidr2 = iDBClass.GetDataReader("select classmid,(select count(*) from assclassb where assclassb.classhid=assclassm.classhid and assclassb.classmid=assclassm.classmid) as [count],classmid+'/'+isnull(classmname,'') as classmname from assclassm where classhid='" + path.Replace("'", "''") + "' and classhid between '" + QueryArr[0] + "' and '" + QueryArr[1] + "' ");
+                            System.Data.IDataReader myidr2 = iDBClass.GetDataReader("select classmid,(select count(*) from assclassb where assclassb.classhid=assclassm.classhid and assclassb.classmid=assclassm.classmid) as \"count\",classmid||'/'||coalesce(classmname,'') as classmname from assclassm where classhid='" + path.Replace("'", "''") + "' and classhid between '" + QueryArr[0] + "' and '" + QueryArr[1] + "' ");
                             while (myidr2.Read())
                             {
                                 TagArray.Add(path + tagFun + myidr2["classmid"].ToString() + tagField + myidr2["count"].ToString() + tagField + myidr2["classmname"].ToString() + tagField + "ass0108sf.aspx?classhid=" + path + "&classmid=" + myidr2["classmid"].ToString());
@@ -108,7 +108,7 @@ namespace Asset
                     case 1:
 
                         //--層級3
-                        System.Data.IDataReader myidr3 = iDBClass.GetDataReader("select classbid,classbid+'/'+isnull(classbname,'') as classbname from assclassb where classhid='" + ipathArr[0].Replace("'", "''") + "' and classmid='" + ipathArr[1].Replace("'", "''") + "' and classhid between '" + QueryArr[0] + "' and '" + QueryArr[1] + "' ");
+                        System.Data.IDataReader myidr3 = iDBClass.GetDataReader("select classbid,classbid||'/'||coalesce(classbname,'') as classbname from assclassb where classhid='" + ipathArr[0].Replace("'", "''") + "' and classmid='" + ipathArr[1].Replace("'", "''") + "' and classhid between '" + QueryArr[0] + "' and '" + QueryArr[1] + "' ");
                         while (myidr3.Read())
                         {
                             TagArray.Add(path + tagFun + myidr3["classbid"].ToString() + tagField + "0" + tagField + myidr3["classbname"].ToString() + tagField);

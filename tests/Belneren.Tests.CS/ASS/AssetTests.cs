@@ -77,5 +77,33 @@ namespace Belneren.Tests.ASS
             Assert.Equal("Desk " + run, Value(html, "meansname"));
             Assert.Contains("id=\"codeuni_Text\" value=\"台(01)\"", html);
         }
+            // Lines of an edit grid as its client script leaves them in Grid1_Data (new rows of key, name).
+        static string Lines(string key, string name, params string[] rows)
+        {
+            var s = new StringBuilder("[");
+            for (int i = 0; i < rows.Length; i += 2)
+                s.Append((i > 0 ? "," : "") + "{\"RowState\":\"RowState.Add\",\"Values\":{\"" + key + "\":\"" + rows[i] + "\",\"" + name + "\":\"" + rows[i + 1] + "\"}}");
+            return s.Append("]").ToString();
+        }
+
+        [Fact]
+        public void ClassIsSavedWithItsMiddleClassesAndTheTreeShowsThem()
+        {
+            const string form = "/ASS/ass0108f.aspx?npg=newload";
+            string top = "H" + run;
+            string html = Click(form, Get(form), "Save", "classhid", top, "classhname", "Office " + run,
+                                "Grid1_Data", Lines("classmid", "classmname", "M1", "Chairs", "M2", "Desks"));
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+
+            // the tree page's method: the top class with its 2 middle classes, then the middle classes
+            // linked to their own form
+            string json = "{\"path\":\"~/|" + top + "|" + top + "\"}";
+            string tree = EipFreePortalTests.Send("POST", "/ASS/ass0108gp.aspx/getServerResponse", json, cookies, false).Body;
+            Assert.Contains("^" + top + "{2{" + top + "/Office " + run + "{ass0108f.aspx?classhid=" + top, tree);
+            json = "{\"path\":\"" + top + "||\"}";
+            tree = EipFreePortalTests.Send("POST", "/ASS/ass0108gp.aspx/getServerResponse", json, cookies, false).Body;
+            Assert.Contains("^" + top + "}M2{0{M2/Desks{ass0108sf.aspx?classhid=" + top + "&classmid=M2", tree);
+            Assert.Equal("Office " + run, Value(Get("/ASS/ass0108f.aspx?classhid=" + top), "classhname"));
+        }
     }
 }
