@@ -34,11 +34,11 @@ namespace Asset
 		protected Belneren.Web.UI.HtmlControls.iHtmlInputHidden scredit;
 		protected Belneren.Web.UI.HtmlControls.iHtmlInputHidden ncredit;
 		protected Belneren.Web.UI.WebControls.iSelectDate ddate;
-		protected Belneren.Web.UI.WebControls.iTextBox HidField;
+		protected Belneren.Web.UI.WebControls.iTextBox hid;
 		protected Belneren.Web.UI.WebControls.iDropDownList codeasr;
 		protected Belneren.Web.UI.WebControls.iDropDownInput meansid;
 		protected Belneren.Web.UI.WebControls.iDropDownInput deptid;
-		protected Belneren.Web.UI.WebControls.iTextBoxNumeric AmountField;
+		protected Belneren.Web.UI.WebControls.iTextBoxNumeric amount;
 		protected Belneren.Web.UI.WebControls.iDropDownList codetx;
 		protected Belneren.Web.UI.WebControls.iTextBoxNumeric taxrate;
 		protected Belneren.Web.UI.WebControls.iTextBoxNumeric taxvalue;
@@ -95,12 +95,12 @@ namespace Asset
                 aid.Hid = "AR";
                 aid.Pgid = btn.ProgramID;
                 aid.inDate = ddate.iValue;
-                HidField.iValue = iAutoID.GetAutoID(aid).AutoID;
+                hid.iValue = iAutoID.GetAutoID(aid).AutoID;
 
 
 
                 //2.下拉選單
-                string code = "select othername,code from apcodeb where otherid = 'asr'";
+                string code = "select othername,code from apcodeb where otherid = 'ASR'";
                 codeasr.DataBind(code, false, iItemType.NullItem, "0");
                 meansid.DataSchema = "ass0201f";
                 meansid.FieldID = "meansid";
@@ -123,7 +123,7 @@ namespace Asset
                 scredit.iValue = "0";
 
                 //查詢模式才需要執行的動作
-                if (Request.QueryString["npg"] == "newload")
+                if (Request.QueryString["npg"] != "newload")
                 {
                     //1.貼上帶進來的值
                     btn.QueryAction();
@@ -131,7 +131,7 @@ namespace Asset
                     //2.根據主鍵查詢回所需的值
                     #region 預設顯示名稱 部門
                     BaseDataProvider dc2 = DbSelector.GetDbClass();
-                    string sql2 = "select dept.[name] from dept  where deptid='" + SqlValue(deptid.iValue) + "'";
+                    string sql2 = "select dept.name from dept  where deptid='" + SqlValue(deptid.iValue) + "'";
                     object deptnameobj = dc2.ExecuteScalar(sql2);
                     if (!object.Equals(deptnameobj, null))
                     {
@@ -142,7 +142,7 @@ namespace Asset
 
                     #region 預設顯示名稱 設備編號
                     BaseDataProvider dc3 = DbSelector.GetDbClass();
-                    string sql3 = "select meansname + '(' + isnull(U.othername,'') + ')' as meansname,meansid from assmeans left join apcodeb U on U.code=assmeans.codeasc and U.otherid='ASC' where assmeans.meansid='" + SqlValue(meansid.iValue) + "' and assmeans.compid='" + SqlValue(compid.iValue) + "'";
+                    string sql3 = "select meansname || '(' || coalesce(U.othername,'') || ')' as meansname,meansid from assmeans left join apcodeb U on U.code=assmeans.codeasc and U.otherid='ASC' where assmeans.meansid='" + SqlValue(meansid.iValue) + "' and assmeans.compid='" + SqlValue(compid.iValue) + "'";
                     object meansnameobj = dc3.ExecuteScalar(sql3);
                     if (!object.Equals(meansnameobj, null))
                     {
@@ -180,7 +180,7 @@ namespace Asset
 				aid.Pgid= btn.ProgramID;
 				aid.inDate = ddate.iValue;                
                 
-				HidField.iValue = iAutoID.GetAutoID(aid).AutoID;  
+				hid.iValue = iAutoID.GetAutoID(aid).AutoID;  
                 
                 //*回填取號資料
                 iAutoID.UpddateHid(aid);

@@ -129,7 +129,7 @@ namespace Asset
             SqlStr = " select asstrade.*  "
                 + ",assmeans.meansname as assmeans_meansname"
                 + ",apcodeb.othername as apcodeb_othername"
-                + ",'compid='+asstrade.compid+'&hid='+asstrade.hid as hpstr "
+                + ",'compid='||asstrade.compid||'&hid='||asstrade.hid as hpstr "
                 + " from asstrade "
                 + "left join assmeans on assmeans.meansid = asstrade.meansid "
                 + " left join apcodeb on apcodeb.otherid = 'ASR' and apcodeb.code = asstrade.codeasr "

@@ -105,5 +105,32 @@ namespace Belneren.Tests.ASS
             Assert.Contains("^" + top + "}M2{0{M2/Desks{ass0108sf.aspx?classhid=" + top + "&classmid=M2", tree);
             Assert.Equal("Office " + run, Value(Get("/ASS/ass0108f.aspx?classhid=" + top), "classhname"));
         }
+            // Saves a value record of the asset through ass0201f and returns the number it was saved under.
+        string SaveRecord(string meansid, string amount)
+        {
+            const string form = "/ASS/ass0201f.aspx?npg=newload";
+            string html = Get(form);
+            html = Click(form, html, "Save", "compid", "01", "hid", Value(html, "hid"), "ddate", "2026/02/01", "codeasr", "01",
+                         "meansid", meansid, "deptid", "", "amount", amount, "codetx", "01", "taxrate", "0.05", "taxvalue", "0",
+                         "memo", run, "scredit", "0");
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+            return Value(html, "hid");
+        }
+
+        [Fact]
+        public void ValueRecordsOfAnAssetTakeTheNextNumbersAndAreListed()
+        {
+            string means = "R" + run;
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(SaveAsset(means, "Lathe " + run)));
+            string first = SaveRecord(means, "1000"), second = SaveRecord(means, "250");
+            Assert.StartsWith("AR", first);
+            Assert.NotEqual(first, second);
+
+            const string grid = "/ASS/ass0201g.aspx";
+            string html = Click(grid, Get(grid), "Query", "hid", first, "endhid", second, "ddate", "", "endddate", "", "codeasr", "");
+            Assert.Contains("href=\"ass0201f.aspx?compid=01&amp;hid=" + second + "\"", html);
+            Assert.Contains("Lathe " + run, html);
+            Assert.Equal("250.00", Value(Get("/ASS/ass0201f.aspx?compid=01&hid=" + second), "amount"));
+        }
     }
 }
