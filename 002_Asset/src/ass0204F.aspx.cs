@@ -27,7 +27,7 @@ namespace Asset
 		protected Belneren.Web.UI.WebControls.iPanel Panel1;
 		protected Belneren.Web.UI.HtmlControls.iHtmlInputHidden IHtmlInputHidden1;
 		protected Belneren.Web.UI.WebControls.iSelectDate ddate;
-		protected Belneren.Web.UI.WebControls.iTextBox HidField;
+		protected Belneren.Web.UI.WebControls.iTextBox hid;
 		protected Belneren.Web.UI.WebControls.iDropDownInput empid;
 		protected Belneren.Web.UI.WebControls.iDropDownInput meansid;
 		protected Belneren.Web.UI.WebControls.iDropDownInput odeptid;
@@ -86,7 +86,7 @@ namespace Asset
                 aid.Hid = "AT";
                 aid.Pgid = btn.ProgramID;
                 aid.inDate = ddate.iValue;
-                HidField.iValue = iAutoID.GetAutoID(aid).AutoID;
+                hid.iValue = iAutoID.GetAutoID(aid).AutoID;
 
 
 
@@ -125,7 +125,7 @@ namespace Asset
                 compid.iValue = Belneren.Web.Business.Business.Compid;
 
                 //查詢模式才需要執行的動作
-                if (Request.QueryString["npg"] == "newload")
+                if (Request.QueryString["npg"] != "newload")
                 {
                     //1.貼上帶進來的值
                     btn.QueryAction();
@@ -177,7 +177,7 @@ namespace Asset
 
                     #region 預設顯示名稱 5.ocodeasw
                     BaseDataProvider dc7 = DbSelector.GetDbClass();
-                    string sql7 = "select othername,code from apcodeb where otherid = 'ASW'";
+                    string sql7 = "select othername,code from apcodeb where otherid = 'ASW' and code='" + SqlValue(ocodeasw.iValue) + "'";
                     object ocodeobj = dc7.ExecuteScalar(sql7);
                     if (!object.Equals(ocodeobj, null))
                     {
@@ -188,7 +188,7 @@ namespace Asset
 
                     #region 預設顯示名稱 6.dcodeasw
                     BaseDataProvider dc8 = DbSelector.GetDbClass();
-                    string sql8 = "select othername,code from apcodeb where otherid = 'ASW'";
+                    string sql8 = "select othername,code from apcodeb where otherid = 'ASW' and code='" + SqlValue(dcodeasw.iValue) + "'";
                     object dcodeobj = dc8.ExecuteScalar(sql8);
                     if (!object.Equals(dcodeobj, null))
                     {
@@ -226,7 +226,7 @@ namespace Asset
 				aid.Pgid= btn.ProgramID;
 				aid.inDate = ddate.iValue;                
                 
-				HidField.iValue = iAutoID.GetAutoID(aid).AutoID;  
+				hid.iValue = iAutoID.GetAutoID(aid).AutoID;  
                 
                 //*回填取號資料
                 iAutoID.UpddateHid(aid);

@@ -131,7 +131,7 @@ namespace Asset
             else
                 sql = " where " + where;
 
-            SqlStr = " select assmeanstrn.*  ,assmeans.meansname as assmeans_meansname,apuser.uname as apuser_uname,'compid='+assmeanstrn.compid+'&hid='+assmeanstrn.hid as hpstr  from assmeanstrn left join assmeans on assmeans.meansid=assmeanstrn.meansid left join apuser on apuser.userid=assmeanstrn.empid " + sql;
+            SqlStr = " select assmeanstrn.*  ,assmeans.meansname as assmeans_meansname,apuser.uname as apuser_uname,'compid='||assmeanstrn.compid||'&hid='||assmeanstrn.hid as hpstr  from assmeanstrn left join assmeans on assmeans.meansid=assmeanstrn.meansid left join apuser on apuser.userid=assmeanstrn.empid " + sql;
         }//GetSql
 
 		/// <summary>

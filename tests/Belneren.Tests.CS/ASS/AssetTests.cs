@@ -132,5 +132,29 @@ namespace Belneren.Tests.ASS
             Assert.Contains("Lathe " + run, html);
             Assert.Equal("250.00", Value(Get("/ASS/ass0201f.aspx?compid=01&hid=" + second), "amount"));
         }
+            [Fact]
+        public void HandOverIsSavedListedAndShowsBothPlaces()
+        {
+            string means = "T" + run;
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(SaveAsset(means, "Printer " + run)));
+            const string form = "/ASS/ass0204F.aspx?npg=newload";
+            string html = Get(form);
+            html = Click(form, html, "Save", "compid", "01", "hid", Value(html, "hid"), "ddate", "2026/03/01", "empid", "admin",
+                         "meansid", means, "odeptid", "", "ddeptid", "", "ocodeasw", "01", "dcodeasw", "02", "memo", run);
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+            string hid = Value(html, "hid");
+            Assert.StartsWith("AT", hid);
+
+            const string grid = "/ASS/ass0204G.aspx";
+            html = Click(grid, Get(grid), "Query", "HidFrom", "", "endhid", "", "meansid", means, "endmeansid", means,
+                         "ddate", "", "endddate", "", "empid", "");
+            Assert.Contains("href=\"ass0204F.aspx?compid=01&amp;hid=" + hid + "\"", html);
+            Assert.Contains("Printer " + run, html);
+
+            // each place is shown by its own name
+            html = Get("/ASS/ass0204F.aspx?compid=01&hid=" + hid);
+            Assert.Contains("id=\"ocodeasw_Text\" value=\"總公司\"", html);
+            Assert.Contains("id=\"dcodeasw_Text\" value=\"倉庫\"", html);
+        }
     }
 }

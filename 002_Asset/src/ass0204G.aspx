@@ -1,0 +1,35 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="Asset.MeansTransactionQueryPage" %>
+<%@ Register TagPrefix="Belneren" Namespace="Belneren.Web.Business" Assembly="Belneren.Web.Business" %>
+<!DOCTYPE html>
+<html xmlns="http://www.w3.org/1999/xhtml">
+<head runat="server">
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>ass0204g</title>
+</head>
+<body>
+    <form id="form1" runat="server">
+    <Belneren:sMasterGridToolBar ID="btn" runat="server" OnToolBarClick="btn_ToolBarClick" />
+    <oish:iHtmlInputHidden ID="compid" runat="server" />
+    <table>
+            <tr><td class="title">hid</td><td><belneren:iTextBox ID="HidFrom" runat="server" /></td></tr>
+            <tr><td class="title">endhid</td><td><belneren:iTextBox ID="endhid" runat="server" /></td></tr>
+            <tr><td class="title">meansid</td><td><belneren:iTextBox ID="meansid" runat="server" /></td></tr>
+            <tr><td class="title">endmeansid</td><td><belneren:iTextBox ID="endmeansid" runat="server" /></td></tr>
+            <tr><td class="title">ddate</td><td><belneren:iSelectDate ID="ddate" runat="server" /></td></tr>
+            <tr><td class="title">endddate</td><td><belneren:iSelectDate ID="endddate" runat="server" /></td></tr>
+            <tr><td class="title">empid</td><td><belneren:iDropDownInput ID="empid" runat="server" /></td></tr>
+    </table>
+    <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
+        <Columns>
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ass0204F.aspx?{0}" DataTextField="hid" HeaderText="hid" />
+            <belneren:iBoundColumn DataTextField="ddate" HeaderText="ddate" />
+            <belneren:iBoundColumn DataTextField="meansid" HeaderText="meansid" />
+            <belneren:iBoundColumn DataTextField="assmeans_meansname" HeaderText="assmeans_meansname" />
+            <belneren:iBoundColumn DataTextField="apuser_uname" HeaderText="apuser_uname" />
+            <belneren:iBoundColumn DataTextField="odeptid" HeaderText="odeptid" />
+            <belneren:iBoundColumn DataTextField="ddeptid" HeaderText="ddeptid" />
+        </Columns>
+    </belneren:iDataGrid>
+    </form>
+</body>
+</html>
