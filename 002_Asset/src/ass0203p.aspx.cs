@@ -18,12 +18,12 @@ namespace Asset
     {
         protected void Page_Load(object sender, EventArgs e)
         {
-            AccessRight.SetUserRight(btn);
             Grid1.Attributes["bordercolor"] = "#666666";
 
             if (!this.Page.IsPostBack)
             {
                 btn.DataSchema = "ass0203";
+                AccessRight.SetUserRight(btn);
                 YearMonth.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
             }
         }

@@ -156,5 +156,22 @@ namespace Belneren.Tests.ASS
             Assert.Contains("id=\"ocodeasw_Text\" value=\"總公司\"", html);
             Assert.Contains("id=\"dcodeasw_Text\" value=\"倉庫\"", html);
         }
+            [Fact]
+        public void MonthlyDepreciationSpreadsTheCostOverTheUsefulLife()
+        {
+            string means = "D" + run, idle = "E" + run;
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(SaveAsset(means, "Van " + run,
+                "purchaseamt", "12000", "usefixed", "1", "begdismonth", "2026/01")));
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(SaveAsset(idle, "Idle " + run,
+                "purchaseamt", "500", "usefixed", "0", "begdismonth", "2026/01")));
+
+            // run twice for March: 3 months of 1000 each, the same figures the second time
+            const string batch = "/ASS/ass0203p.aspx";
+            Click(batch, Get(batch), "Execute", "YearMonth", "2026/03");
+            string html = Click(batch, Get(batch), "Execute", "YearMonth", "2026/03");
+            Assert.Matches(">" + means + "</td><td[^>]*>Van " + run + "</td><td[^>]*>2026/01</td><td[^>]*>12000.00</td><td[^>]*>1000.00</td><td[^>]*>3000.00</td><td[^>]*>9000.00</td>", html);
+            Assert.DoesNotContain(idle, html);
+            Assert.Contains("id=\"netvalue\" type=\"hidden\" value=\"9000.00\"", Get("/ASS/ass0102f.aspx?compid=01&meansid=" + means));
+        }
     }
 }
