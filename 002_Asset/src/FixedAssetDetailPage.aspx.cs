@@ -20,7 +20,7 @@ namespace Asset
             if (!this.Page.IsPostBack)
             {
                 this.btn.DataSchema = "ass0104bf";
-                string otherSql = "select othername,code from apcodeb where otherid = 'asi'";
+                string otherSql = "select othername,code from apcodeb where otherid = 'ASI'";
                 this.codeasi.DataBind(otherSql, true, iItemType.ItemType_首项空, "0");
                 this.codeasi.iValue = "01";
 

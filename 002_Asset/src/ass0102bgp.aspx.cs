@@ -30,13 +30,13 @@ namespace Asset
                 {
                     SqlStr = " select assmeansb.*  ,dept.name as  dept_name,apcodeb.othername as  apcodeb_othername,u1.othername as  u1_othername,apuser.uname as  apuser_uname";
 
-                    SqlStr += ",'compid='+assmeansb.compid+'+meansid='+assmeansb.meansid+'+bodyno='+assmeansb.bodyno as hpstr ";
+                    SqlStr += ",'compid='||assmeansb.compid||'&meansid='||assmeansb.meansid||'&bodyno='||assmeansb.bodyno as hpstr ";
 
                     SqlStr += " from assmeansb";
 
                     SqlStr += "  Left Join dept on dept.deptid=assmeansb.deptid  left join apcodeb on apcodeb.otherid = 'ASW' and apcodeb.code = assmeansb.codeasw  Left Join apcodeb  u1 on u1.code=assmeansb.codeasc and u1.otherid = 'ASC'  Left Join apuser on apuser.userid=assmeansb.userid";
 
-                    SqlStr += " where compid='" + (Request.QueryString["compid"] ?? "").Replace("'", "''") + "' and meansid='" + (Request.QueryString["meansid"] ?? "").Replace("'", "''") + "'";
+                    SqlStr += " where assmeansb.compid='" + (Request.QueryString["compid"] ?? "").Replace("'", "''") + "' and assmeansb.meansid='" + (Request.QueryString["meansid"] ?? "").Replace("'", "''") + "'";
 
                     this.ViewState["SqlStr"] = SqlStr;
 

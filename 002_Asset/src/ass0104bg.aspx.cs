@@ -40,7 +40,7 @@ namespace Asset
                     SqlStr = " select assmeansimp.*  ,apcodeb.othername as  apcodeb_othername" ;
                     // bodyno is cast to varchar so that + joins text instead of adding numbers.
                     // Example: compid=01&meansid=A001&bodyno=3.
-                    SqlStr += ",'compid='+assmeansimp.compid+'&meansid='+assmeansimp.meansid+'&bodyno='+ cast(assmeansimp.bodyno as varchar) as hpstr ";
+                    SqlStr += ",'compid='||assmeansimp.compid||'&meansid='||assmeansimp.meansid||'&bodyno='|| cast(assmeansimp.bodyno as varchar) as hpstr ";
                     SqlStr += " from assmeansimp";
                     // The left join keeps improvement rows with no matching ASI code.
                     // apcodeb_othername is then null.

@@ -114,7 +114,7 @@ namespace Asset
                 sqlpublicid = " where " + sqlarchitecture;
             }
             // hpstr holds a query-string fragment per row, e.g. compid=01&meansid=A001.
-            SqlStr = " select assmeans.*  ,'compid='+assmeans.compid+'&meansid='+assmeans.meansid as hpstr  from assmeans " + sqlpublicid;
+            SqlStr = " select assmeans.*  ,'compid='||assmeans.compid||'&meansid='||assmeans.meansid as hpstr  from assmeans " + sqlpublicid;
         }
 
         private static string SqlQuote(string value)

@@ -173,5 +173,27 @@ namespace Belneren.Tests.ASS
             Assert.DoesNotContain(idle, html);
             Assert.Contains("id=\"netvalue\" type=\"hidden\" value=\"9000.00\"", Get("/ASS/ass0102f.aspx?compid=01&meansid=" + means));
         }
+            [Fact]
+        public void ImprovementIsSavedUnderItsAssetAndListed()
+        {
+            string means = "I" + run;
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(SaveAsset(means, "Roof " + run, "purchaseamt", "8000")));
+            string html = Get("/ASS/ass0104fp.aspx?compid=01&meansid=" + means);
+            Assert.Equal("Roof " + run, Value(html, "meansname"));
+            Assert.Matches("<option selected=\"selected\" value=\"01\">台</option>", html);
+
+            string form = "/ASS/FixedAssetDetailPage.aspx?npg=newload&compid=01&meansid=" + means;
+            html = Get(form);
+            Assert.Matches("<option selected=\"selected\" value=\"01\">改良</option>", html);
+            html = Click(form, html, "Save", "compid", "01", "meansid", means, "bodyno", "1", "mntfixhid", "NEW", "codeasi", "01",
+                         "purchasedate", "2026/04/01", "purchaseamt", "600", "usefixed", "2", "useperiod", "0", "overmeasure", "0",
+                         "begdismonth", "2026/04", "enddismonth", "", "perioddis", "0", "cumulatedis", "0", "netvalue", "600", "memo", run);
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+
+            html = Get("/ASS/ass0104bg.aspx?compid=01&meansid=" + means);
+            Assert.Contains("href=\"FixedAssetDetailPage.aspx?compid=01&amp;meansid=" + means + "&amp;bodyno=1\"", html);
+            Assert.Contains("改良", html);
+            Assert.Equal("600.00", Value(Get("/ASS/FixedAssetDetailPage.aspx?compid=01&meansid=" + means + "&bodyno=1"), "purchaseamt"));
+        }
     }
 }
