@@ -39,6 +39,7 @@ namespace Asset
 
 				iReport1.DataContainer = "InputTable";
 				iReport1.QueryCondition = "compid,inclasshid,inclassmid,inclassbid,deptid,codeasc,begmeansid,endmeansid,";
+				compid.iValue = Belneren.Web.Business.Business.Compid;
 
 				// Bind from the top level down. Each lower query reads iValue from the lists
 				// already bound above it.
@@ -50,7 +51,7 @@ namespace Asset
 				inclassbid.DataBind(sql, true, iItemType.i_Both, "0");
 				sql = "select name,deptid from dept";
 				deptid.DataBind(sql, true, iItemType.i_Both, "0");
-				sql = "select othername,code from apcodeb where otherid='asc'";
+				sql = "select othername,code from apcodeb where otherid='ASC'";
 				codeasc.DataBind(sql, true, iItemType.i_Both, "0");
 
 				return;

@@ -46,6 +46,7 @@ namespace Asset
 
 				iReport1.DataContainer = "InputTable";
 				iReport1.QueryCondition = "inclasshid,inclassmid,inclassbid,indeptid,inpurchasedate,endinpurchasedate,compid,";
+				compid.iValue = Belneren.Web.Business.Business.Compid;
 
 				// The order of the binds matters. The middle query reads inclasshid.iValue, and
 				// the lowest reads both upper values, so each list must be bound before the one

@@ -25,6 +25,7 @@ namespace Asset
                 // Comma-separated IDs of the filter controls, trailing comma included; keep this
                 // list in step with the controls when one is renamed.
                 this.iReport1.QueryCondition = "compid,inclasshid,begmeansid,endmeansid,inmeansname,";
+                compid.iValue = Belneren.Web.Business.Business.Compid;
 
                 string otherSql = "select classhname,classhid from assclassh";
 

@@ -42,6 +42,7 @@ namespace Asset
 				// Each name matches a control field declared above, separated by commas with a
 				// trailing comma. Renaming a control means editing this list.
 				iReport1.QueryCondition = "inddate,endinddate,compid,";
+				compid.iValue = Belneren.Web.Business.Business.Compid;
 				return;
 			}
 

@@ -26,6 +26,7 @@ namespace Asset
 
                 iReport1.DataContainer = "InputTable";
                 iReport1.QueryCondition = "compid,inclasshid,inclassmid,inclassbid,indeptid,incodeasc,begmeansid,endmeansid,";
+                compid.iValue = Belneren.Web.Business.Business.Compid;
                 inclasshid.DataSchema = "ass0302";
                 inclasshid.FieldID = "inclasshid";
                 inclasshid.Parameters = "&apfieldtablename=apfieldquery";
@@ -38,7 +39,7 @@ namespace Asset
 
                 string deptid_sql = "select name,deptid from dept";
                 this.indeptid.DataBind(deptid_sql, true, iItemType.selectItem, "0");
-                string incodeasc_sql = "select othername,code from apcodeb where otherid='asc'";
+                string incodeasc_sql = "select othername,code from apcodeb where otherid='ASC'";
                 this.incodeasc.DataBind(incodeasc_sql, true, iItemType.selectItem, "0");
             }
         }

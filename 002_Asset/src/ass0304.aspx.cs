@@ -53,6 +53,7 @@ namespace Asset
                 iReport1.DataContainer = "InputTable";						//设置数据来源表名
                 // Each entry matches the id of a filter control declared on this page.
                 iReport1.QueryCondition = "compid,inclasshid,inclassmid,inclassbid,date,enddate,";
+                compid.iValue = Belneren.Web.Business.Business.Compid;
 
                 string sql = "select classhname,classhid from assclassh";
                 inclasshid.DataBind(sql, true, iItemType.Select, "0");

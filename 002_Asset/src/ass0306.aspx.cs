@@ -41,6 +41,7 @@ using Belneren.Web.UI.WebControls;
 					iReport1.DataContainer = "InputTable"; 
 					// Each entry matches the id of a filter control declared on this page.
 					iReport1.QueryCondition = "compid,inclasshid,inmeansid,endinmeansid,inmeansname,indate,endindate,";
+					compid.iValue = Belneren.Web.Business.Business.Compid;
 
 					string sql = "select classhname,classhid from assclassh";
 					inclasshid.DataBind(sql,true,iItemType.Select,"0");

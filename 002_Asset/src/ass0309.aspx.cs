@@ -55,6 +55,7 @@ using Belneren.Web.UI.WebControls;
 					iReport1.DataContainer = "InputTable"; 
 					// Each entry matches the id of a filter control declared on this page.
 					iReport1.QueryCondition = "compid,classhid,classmid,classbid,deptid,codeasc,meansid,endmeansid,";
+					compid.iValue = Belneren.Web.Business.Business.Compid;
 				
 					string sql ="select classhname,classhid from assclassh";
 					classhid.DataBind(sql,true,iItemType.Select,"0");
@@ -72,7 +73,7 @@ using Belneren.Web.UI.WebControls;
 					string sql4 ="select name,deptid from dept where compid = '" + SqlText(Session["compid"].ToString()) + "'";
 					deptid.DataBind(sql4,true,iItemType.Select,"0");
 
-					string sql5 ="select othername,code from apcodeb where otherid = 'asc'";
+					string sql5 ="select othername,code from apcodeb where otherid = 'ASC'";
 					codeasc.DataBind(sql5,true,iItemType.Select,"0");
 				}
 			}

@@ -34,6 +34,7 @@ namespace Asset
                 // These names match this page's input controls, and the list keeps its trailing
                 // comma. Rename a control and this list must change with it.
                 iReport1.QueryCondition = "compid,ddate,endddate,meansid,endmeansid,";
+                compid.iValue = Belneren.Web.Business.Business.Compid;
             }
         }
 

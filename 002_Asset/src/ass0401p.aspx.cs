@@ -25,6 +25,7 @@ namespace Asset
 
                 iReport1.DataContainer = "InputTable";
                 iReport1.QueryCondition = "inddate,endinddate,compid,";
+                compid.iValue = Belneren.Web.Business.Business.Compid;
             }
         }
 

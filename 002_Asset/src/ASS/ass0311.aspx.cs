@@ -21,6 +21,7 @@ namespace ASS
                 iReport1.DataContainer = "InputTable";
                 // These names match the filter control IDs on this page.
                 iReport1.QueryCondition = "compid,classhid,classmid,classbid,deptid,codeasc,meansid,endmeansid,";
+                compid.iValue = Belneren.Web.Business.Business.Compid;
 
                 string queryString1 = "select classhname,classhid from assclassh";
                 classhid.DataBind(queryString1, true, Belneren.Web.iItemType.ListItem, "0");
@@ -38,7 +39,7 @@ namespace ASS
                 string queryString4 = "select name,deptid from dept where compid = '" + SqlQuote(Session["compid"].ToString()) + "'";
                 deptid.DataBind(queryString4, true, Belneren.Web.iItemType.ListItem, "0");
 
-                string queryString6 = "select othername,code from apcodeb where otherid = 'asc'";
+                string queryString6 = "select othername,code from apcodeb where otherid = 'ASC'";
                 codeasc.DataBind(queryString6, true, Belneren.Web.iItemType.ListItem, "0");
 
             }

@@ -98,10 +98,10 @@ namespace Belneren.Tests.ASS
             // the tree page's method: the top class with its 2 middle classes, then the middle classes
             // linked to their own form
             string json = "{\"path\":\"~/|" + top + "|" + top + "\"}";
-            string tree = EipFreePortalTests.Send("POST", "/ASS/ass0108gp.aspx/getServerResponse", json, cookies, false).Body;
+            string tree = EipFreePortalTests.Send("POST", "/ASS/ass0108g.aspx/getServerResponse", json, cookies, false).Body;
             Assert.Contains("^" + top + "{2{" + top + "/Office " + run + "{ass0108f.aspx?classhid=" + top, tree);
             json = "{\"path\":\"" + top + "||\"}";
-            tree = EipFreePortalTests.Send("POST", "/ASS/ass0108gp.aspx/getServerResponse", json, cookies, false).Body;
+            tree = EipFreePortalTests.Send("POST", "/ASS/ass0108g.aspx/getServerResponse", json, cookies, false).Body;
             Assert.Contains("^" + top + "}M2{0{M2/Desks{ass0108sf.aspx?classhid=" + top + "&classmid=M2", tree);
             Assert.Equal("Office " + run, Value(Get("/ASS/ass0108f.aspx?classhid=" + top), "classhname"));
         }
@@ -137,7 +137,7 @@ namespace Belneren.Tests.ASS
         {
             string means = "T" + run;
             Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(SaveAsset(means, "Printer " + run)));
-            const string form = "/ASS/ass0204F.aspx?npg=newload";
+            const string form = "/ASS/ass0204f.aspx?npg=newload";
             string html = Get(form);
             html = Click(form, html, "Save", "compid", "01", "hid", Value(html, "hid"), "ddate", "2026/03/01", "empid", "admin",
                          "meansid", means, "odeptid", "", "ddeptid", "", "ocodeasw", "01", "dcodeasw", "02", "memo", run);
@@ -145,14 +145,14 @@ namespace Belneren.Tests.ASS
             string hid = Value(html, "hid");
             Assert.StartsWith("AT", hid);
 
-            const string grid = "/ASS/ass0204G.aspx";
+            const string grid = "/ASS/ass0204g.aspx";
             html = Click(grid, Get(grid), "Query", "HidFrom", "", "endhid", "", "meansid", means, "endmeansid", means,
                          "ddate", "", "endddate", "", "empid", "");
-            Assert.Contains("href=\"ass0204F.aspx?compid=01&amp;hid=" + hid + "\"", html);
+            Assert.Contains("href=\"ass0204f.aspx?compid=01&amp;hid=" + hid + "\"", html);
             Assert.Contains("Printer " + run, html);
 
             // each place is shown by its own name
-            html = Get("/ASS/ass0204F.aspx?compid=01&hid=" + hid);
+            html = Get("/ASS/ass0204f.aspx?compid=01&hid=" + hid);
             Assert.Contains("id=\"ocodeasw_Text\" value=\"總公司\"", html);
             Assert.Contains("id=\"dcodeasw_Text\" value=\"倉庫\"", html);
         }
@@ -166,7 +166,7 @@ namespace Belneren.Tests.ASS
                 "purchaseamt", "500", "usefixed", "0", "begdismonth", "2026/01")));
 
             // run twice for March: 3 months of 1000 each, the same figures the second time
-            const string batch = "/ASS/ass0203p.aspx";
+            const string batch = "/ASS/ass0203.aspx";
             Click(batch, Get(batch), "Execute", "YearMonth", "2026/03");
             string html = Click(batch, Get(batch), "Execute", "YearMonth", "2026/03");
             Assert.Matches(">" + means + "</td><td[^>]*>Van " + run + "</td><td[^>]*>2026/01</td><td[^>]*>12000.00</td><td[^>]*>1000.00</td><td[^>]*>3000.00</td><td[^>]*>9000.00</td>", html);
@@ -178,11 +178,11 @@ namespace Belneren.Tests.ASS
         {
             string means = "I" + run;
             Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(SaveAsset(means, "Roof " + run, "purchaseamt", "8000")));
-            string html = Get("/ASS/ass0104fp.aspx?compid=01&meansid=" + means);
+            string html = Get("/ASS/ass0104f.aspx?compid=01&meansid=" + means);
             Assert.Equal("Roof " + run, Value(html, "meansname"));
             Assert.Matches("<option selected=\"selected\" value=\"01\">台</option>", html);
 
-            string form = "/ASS/FixedAssetDetailPage.aspx?npg=newload&compid=01&meansid=" + means;
+            string form = "/ASS/ass0104bf.aspx?npg=newload&compid=01&meansid=" + means;
             html = Get(form);
             Assert.Matches("<option selected=\"selected\" value=\"01\">改良</option>", html);
             html = Click(form, html, "Save", "compid", "01", "meansid", means, "bodyno", "1", "mntfixhid", "NEW", "codeasi", "01",
@@ -191,9 +191,56 @@ namespace Belneren.Tests.ASS
             Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
 
             html = Get("/ASS/ass0104bg.aspx?compid=01&meansid=" + means);
-            Assert.Contains("href=\"FixedAssetDetailPage.aspx?compid=01&amp;meansid=" + means + "&amp;bodyno=1\"", html);
+            Assert.Contains("href=\"ass0104bf.aspx?compid=01&amp;meansid=" + means + "&amp;bodyno=1\"", html);
             Assert.Contains("改良", html);
-            Assert.Equal("600.00", Value(Get("/ASS/FixedAssetDetailPage.aspx?compid=01&meansid=" + means + "&bodyno=1"), "purchaseamt"));
+            Assert.Equal("600.00", Value(Get("/ASS/ass0104bf.aspx?compid=01&meansid=" + means + "&bodyno=1"), "purchaseamt"));
+        }
+            // An asset of 2026/01/15 with a value record and a hand-over of 2026/05/05, saved once for the
+        // report tests: { asset, value record, hand-over }.
+        static readonly Lazy<string[]> Reported = new Lazy<string[]>(() =>
+        {
+            var t = new AssetTests();
+            string means = "Q" + t.run;
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(t.SaveAsset(means, "Scanner " + t.run)));
+            const string record = "/ASS/ass0201f.aspx?npg=newload";
+            string html = t.Get(record);
+            html = t.Click(record, html, "Save", "compid", "01", "hid", Value(html, "hid"), "ddate", "2026/05/05", "codeasr", "01",
+                           "meansid", means, "amount", "70", "taxrate", "0", "taxvalue", "0", "memo", t.run);
+            string hid = Value(html, "hid");
+            const string handover = "/ASS/ass0204f.aspx?npg=newload";
+            html = t.Get(handover);
+            html = t.Click(handover, html, "Save", "compid", "01", "hid", Value(html, "hid"), "ddate", "2026/05/05", "empid", "admin",
+                           "meansid", means, "ocodeasw", "01", "dcodeasw", "02", "memo", t.run);
+            return new[] { means, hid, Value(html, "hid") };
+        });
+
+        // Each report page run with its filters ({0} the asset, {1} its value record, {2} its hand-over)
+        // shows the asset (0), the record (1) or the hand-over (2) in a cell of the report.
+        [Theory]
+        [InlineData("ass0301", 0, "codeasc=01&begmeansid={0}&endmeansid={0}")]
+        [InlineData("ass0302", 0, "incodeasc=01&begmeansid={0}&endmeansid={0}")]
+        [InlineData("ass0303", 0, "inpurchasedate=2026/01/15&endinpurchasedate=2026/01/15")]
+        [InlineData("ass0304", 0, "date=2026/01/15&enddate=2026/01/15")]
+        [InlineData("ass0306", 0, "inmeansid={0}&endinmeansid={0}&inmeansname=Scanner&indate=&endindate=")]
+        [InlineData("ass0307", 0, "begmeansid={0}&endmeansid={0}&inmeansname=Scanner")]
+        [InlineData("ass0308", 2, "hid={2}&endhid={2}&begmeansid=&endmeansid=&ddate=&endddate=")]
+        [InlineData("ass0309", 0, "meansid={0}&endmeansid={0}")]
+        [InlineData("ass0310", 1, "ddate=&endddate=&meansid={0}&endmeansid={0}")]
+        [InlineData("ass0311", 0, "meansid={0}&endmeansid={0}")]
+        [InlineData("ass0401", 1, "inddate=2026/05/05&endinddate=2026/05/05")]
+        [InlineData("ass0403", 2, "inddate=2026/05/05&endinddate=2026/05/05")]
+        public void ReportShowsTheAsset(string report, int shows, string filter)
+        {
+            string[] d = Reported.Value;
+            var fields = new System.Collections.Generic.List<string>();
+            foreach (string pair in string.Format(filter, d).Split('&'))
+            {
+                fields.Add(pair.Split('=')[0]);
+                fields.Add(pair.Split('=')[1]);
+            }
+            string page = "/ASS/" + report + ".aspx";
+            string html = Click(page, Get(page), "Query", fields.ToArray());
+            Assert.Contains("<td>" + d[shows] + "</td>", html);
         }
     }
 }

@@ -1,0 +1,25 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="Asset.MeansRangeReport" %>
+<%@ Register TagPrefix="Belneren" Namespace="Belneren.Web.Business" Assembly="Belneren.Web.Business" %>
+<!DOCTYPE html>
+<html xmlns="http://www.w3.org/1999/xhtml">
+<head runat="server">
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>ass0308</title>
+</head>
+<body>
+    <form id="form1" runat="server">
+    <belneren:iReportToolBar ID="btn" runat="server" OnToolBarClick="btn_ToolBarClick" />
+    <belneren:iPanel ID="InputTable" runat="server">
+        <table>
+            <tr><td class="title">hid</td><td><belneren:iTextBox ID="hid" runat="server" /></td></tr>
+            <tr><td class="title">endhid</td><td><belneren:iTextBox ID="endhid" runat="server" /></td></tr>
+            <tr><td class="title">begmeansid</td><td><belneren:iTextBox ID="begmeansid" runat="server" /></td></tr>
+            <tr><td class="title">endmeansid</td><td><belneren:iTextBox ID="endmeansid" runat="server" /></td></tr>
+            <tr><td class="title">ddate</td><td><belneren:iSelectDate ID="ddate" runat="server" /></td></tr>
+            <tr><td class="title">endddate</td><td><belneren:iSelectDate ID="endddate" runat="server" /></td></tr>
+        </table>
+    </belneren:iPanel>
+    <belneren:iReport ID="iReport1" runat="server" />
+    </form>
+</body>
+</html>
