@@ -58,7 +58,11 @@ namespace Belneren.Tests.ASS
             var fields = new System.Collections.Generic.List<string> {
                 "compid", "01", "meansid", meansid, "meansname", name, "spec", "S", "qty", "1", "purchasedate", "2026/01/15",
                 "codeuni", "01", "codeasv", "01", "deptid", "", "codeasw", "01", "codeasc", "01", "memo", run };
-            fields.AddRange(more);
+            for (int i = 0; i < more.Length; i += 2)
+            {
+                int at = fields.IndexOf(more[i]);
+                if (at >= 0) fields[at + 1] = more[i + 1]; else fields.AddRange(new[] { more[i], more[i + 1] });
+            }
             return Click(form, Get(form), "Save", fields.ToArray());
         }
 
@@ -195,40 +199,43 @@ namespace Belneren.Tests.ASS
             Assert.Contains("改良", html);
             Assert.Equal("600.00", Value(Get("/ASS/ass0104bf.aspx?compid=01&meansid=" + means + "&bodyno=1"), "purchaseamt"));
         }
-            // An asset of 2026/01/15 with a value record and a hand-over of 2026/05/05, saved once for the
-        // report tests: { asset, value record, hand-over }.
+        // An asset bought on a day of its own, with a value record and a hand-over of that day, saved once
+        // for the report tests: { asset, value record, hand-over, day } (the reports by date list 20 rows
+        // a page, so the day is one that earlier runs did not use).
         static readonly Lazy<string[]> Reported = new Lazy<string[]>(() =>
         {
             var t = new AssetTests();
             string means = "Q" + t.run;
-            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(t.SaveAsset(means, "Scanner " + t.run)));
+            var random = new Random(Guid.NewGuid().GetHashCode());
+            string day = new DateTime(2100 + random.Next(800), 1 + random.Next(12), 1 + random.Next(28)).ToString("yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture);
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(t.SaveAsset(means, "Scanner " + t.run, "purchasedate", day)));
             const string record = "/ASS/ass0201f.aspx?npg=newload";
             string html = t.Get(record);
-            html = t.Click(record, html, "Save", "compid", "01", "hid", Value(html, "hid"), "ddate", "2026/05/05", "codeasr", "01",
+            html = t.Click(record, html, "Save", "compid", "01", "hid", Value(html, "hid"), "ddate", day, "codeasr", "01",
                            "meansid", means, "amount", "70", "taxrate", "0", "taxvalue", "0", "memo", t.run);
             string hid = Value(html, "hid");
             const string handover = "/ASS/ass0204f.aspx?npg=newload";
             html = t.Get(handover);
-            html = t.Click(handover, html, "Save", "compid", "01", "hid", Value(html, "hid"), "ddate", "2026/05/05", "empid", "admin",
+            html = t.Click(handover, html, "Save", "compid", "01", "hid", Value(html, "hid"), "ddate", day, "empid", "admin",
                            "meansid", means, "ocodeasw", "01", "dcodeasw", "02", "memo", t.run);
-            return new[] { means, hid, Value(html, "hid") };
+            return new[] { means, hid, Value(html, "hid"), day };
         });
 
-        // Each report page run with its filters ({0} the asset, {1} its value record, {2} its hand-over)
+        // Each report page run with its filters ({0} the asset, {1} its value record, {2} its hand-over, {3} the day)
         // shows the asset (0), the record (1) or the hand-over (2) in a cell of the report.
         [Theory]
         [InlineData("ass0301", 0, "codeasc=01&begmeansid={0}&endmeansid={0}")]
         [InlineData("ass0302", 0, "incodeasc=01&begmeansid={0}&endmeansid={0}")]
-        [InlineData("ass0303", 0, "inpurchasedate=2026/01/15&endinpurchasedate=2026/01/15")]
-        [InlineData("ass0304", 0, "date=2026/01/15&enddate=2026/01/15")]
+        [InlineData("ass0303", 0, "inpurchasedate={3}&endinpurchasedate={3}")]
+        [InlineData("ass0304", 0, "date={3}&enddate={3}")]
         [InlineData("ass0306", 0, "inmeansid={0}&endinmeansid={0}&inmeansname=Scanner&indate=&endindate=")]
         [InlineData("ass0307", 0, "begmeansid={0}&endmeansid={0}&inmeansname=Scanner")]
         [InlineData("ass0308", 2, "hid={2}&endhid={2}&begmeansid=&endmeansid=&ddate=&endddate=")]
         [InlineData("ass0309", 0, "meansid={0}&endmeansid={0}")]
         [InlineData("ass0310", 1, "ddate=&endddate=&meansid={0}&endmeansid={0}")]
         [InlineData("ass0311", 0, "meansid={0}&endmeansid={0}")]
-        [InlineData("ass0401", 1, "inddate=2026/05/05&endinddate=2026/05/05")]
-        [InlineData("ass0403", 2, "inddate=2026/05/05&endinddate=2026/05/05")]
+        [InlineData("ass0401", 1, "inddate={3}&endinddate={3}")]
+        [InlineData("ass0403", 2, "inddate={3}&endinddate={3}")]
         public void ReportShowsTheAsset(string report, int shows, string filter)
         {
             string[] d = Reported.Value;
