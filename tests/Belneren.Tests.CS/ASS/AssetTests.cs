@@ -199,6 +199,7 @@ namespace Belneren.Tests.ASS
             Assert.Contains("改良", html);
             Assert.Equal("600.00", Value(Get("/ASS/ass0104bf.aspx?compid=01&meansid=" + means + "&bodyno=1"), "purchaseamt"));
         }
+
         // An asset bought on a day of its own, with a value record and a hand-over of that day, saved once
         // for the report tests: { asset, value record, hand-over, day } (the reports by date list 20 rows
         // a page, so the day is one that earlier runs did not use).
