@@ -34,6 +34,13 @@ Public Enum PageType
     ReportNormal = 5 '普通报表 
     ReportCR = 15 '水晶报表
     TreeView = 12 '008-设备树形结构
+
+    '021 Hdb所用的名稱(同一個值),依GetPgHandle的容器分組:pghandle9(13,16,18)上表下單、pghandle7(11,12,14,17,20,21)左表右單
+    TSGridSOT = DoubleConvert_C : TSGridMOT = DoubleConvert_D
+    MGridSOT1 = DoubleLeftRight_C : MGridSOT2 = DoubleLeftRight_D
+    MGridSOE1 = SingleLeftRight_B : MGridSOE2 = TreeView
+    TMGridMOT = TabpeFormMul : TMGridSOT = TabpeFormSgl
+    SGridNQ1 = SingleConvert_B : SGridNQ2 = DoubleConvert_B
 End Enum
 
 ''' <summary>
@@ -131,6 +138,15 @@ Public Enum iControlType
     Label = 9 'label
     iSelectDate = 11 '时间范围
     ScriptButton = 12 '脚本输入按钮
+    Hidden = 13 '隐藏控件
+
+    '021 Hdb(编辑表格、批处理表格)所用的名稱(同一個值)
+    Text = TextBox : Memo = TextBox : TextArea = TextBox
+    Numeric = TextBoxNumeric : TextBoxNumered = TextBoxNumeric
+    [Date] = TextBoxDate : Month = TextBoxMonth
+    SelectForm = iSelectForm : SelectDate = iSelectDate
+    BindRecord = DropDownList '绑定记录集
+    none = Label : NoBind = Label '不编辑
 End Enum
 
 ''' <summary>

@@ -147,9 +147,9 @@ Public Class ConSave
             _CondStr = " Where " & Left(_CondStr, Len(_CondStr) - 5)
         End If
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.OraClass
+            Case DbSelector.DBType.Oracle
                 _TableValue = "Select NVL(" & Fid & ",' ') from " & _DataStr & _CondStr
-            Case DbSelector.DBType.SqlClass
+            Case DbSelector.DBType.SQLServer
                 _TableValue = "Select isnull(" & Fid & ",'') from " & _DataStr & _CondStr
             Case Else
                 _TableValue = ""

@@ -101,7 +101,7 @@ Partial Public Class Hdb : Implements IDisposable
         End If
     End Sub
 
-    Private Function GetGridDisabledSQL(ByVal MainTable As String) As String
+    Friend Function GetGridDisabledSQL(ByVal MainTable As String) As String
         Dim varr() As String, v As String, apmodelg As DataRow
         apmodelg = iXmlProvider.SelectSingleRecordRunTime("apmodelg", Pgid, Gid)
         Dim delcon As String = ""

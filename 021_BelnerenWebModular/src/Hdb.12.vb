@@ -309,7 +309,7 @@ Partial Public Class Hdb
                         ' The display type is matched without regard to case.
                         Select Case sDisplayType.ToUpper
                             Case "YN"
-                                cb.ValueType = iCheckBox.iValueType.ynChar
+                                cb.ValueType = iValueType.YN
 
                                 ' Posted checkbox values such as "on" are rewritten into the words
                                 ' of the display type. As a result, the returned collection holds
@@ -321,28 +321,28 @@ Partial Public Class Hdb
                                     RequestValue(sControlID) = "N"
                                 End If
                             Case "YESNO"
-                                cb.ValueType = iCheckBox.iValueType.ynFull
+                                cb.ValueType = iValueType.YesNo
                                 If LCase(RequestValue(sControlID)) = "on" Or LCase(RequestValue(sControlID)) = "true" Or RequestValue(sControlID) = "1" Or LCase(RequestValue(sControlID)) = "yes" Then
                                     RequestValue(sControlID) = "YES"
                                 Else
                                     RequestValue(sControlID) = "NO"
                                 End If
                             Case "TRUEFALSE"
-                                cb.ValueType = iCheckBox.iValueType.True_False
+                                cb.ValueType = iValueType.TrueFalse
                                 If LCase(RequestValue(sControlID)) = "on" Or LCase(RequestValue(sControlID)) = "true" Or RequestValue(sControlID) = "1" Or LCase(RequestValue(sControlID)) = "true" Then
                                     RequestValue(sControlID) = "TRUE"
                                 Else
                                     RequestValue(sControlID) = "FALSE"
                                 End If
                             Case "OPENCLOSE"
-                                cb.ValueType = iCheckBox.iValueType.Open_Close
+                                cb.ValueType = iValueType.OpenClose
                                 If LCase(RequestValue(sControlID)) = "on" Or LCase(RequestValue(sControlID)) = "true" Or RequestValue(sControlID) = "1" Or LCase(RequestValue(sControlID)) = "open" Then
                                     RequestValue(sControlID) = "OPEN"
                                 Else
                                     RequestValue(sControlID) = "CLOSE"
                                 End If
                             Case "ONOFF"
-                                cb.ValueType = iCheckBox.iValueType.On_Off
+                                cb.ValueType = iValueType.OnOff
                                 If LCase(RequestValue(sControlID)) = "on" Or LCase(RequestValue(sControlID)) = "true" Or RequestValue(sControlID) = "1" Or LCase(RequestValue(sControlID)) = "yes" Then
                                     RequestValue(sControlID) = "ON"
                                 Else
@@ -351,7 +351,7 @@ Partial Public Class Hdb
 
                             ' With no known display type, the value becomes "1" or "0".
                             Case Else
-                                cb.ValueType = iCheckBox.iValueType.on_offChar
+                                cb.ValueType = iValueType.OnOff
                                 If LCase(RequestValue(sControlID)) = "on" Or LCase(RequestValue(sControlID)) = "true" Or RequestValue(sControlID) = "1" Then
                                     RequestValue(sControlID) = "1"
                                 Else
@@ -492,7 +492,7 @@ Partial Public Class Hdb
                         End If
                         rbl.Font.Size = FontUnit.Point(10)
                         rbl.ID = sControlID
-                        rbl.RepeatDirection = RepeatDirection.Horizontal
+                        rbl.RepeatDirection = System.Web.UI.WebControls.RepeatDirection.Horizontal
                         rbl.DataTextField = sdatatextd
                         rbl.DataValueField = sdatavalued
                         Dim crealsql4 As String = GetRealSQL(sDDLconditions, NewLoad, FormTable, RequestForm)
@@ -578,11 +578,11 @@ Partial Public Class Hdb
                         ' Any display type other than ONLYVALUE or TEXTANDVALUE shows text only.
                         Select Case sDisplayType.ToUpper
                             Case "ONLYVALUE"
-                                bddl.DisplayType = Belneren.Web.UI.WebControls.iDropDownInput.iDisplayType.ValueOnly
+                                bddl.DisplayType = iDisplayType.OnlyValue
                             Case "TEXTANDVALUE"
-                                bddl.DisplayType = Belneren.Web.UI.WebControls.iDropDownInput.iDisplayType.ValueAndText
+                                bddl.DisplayType = iDisplayType.TextAndValue
                             Case Else
-                                bddl.DisplayType = Belneren.Web.UI.WebControls.iDropDownInput.iDisplayType.TextOnly
+                                bddl.DisplayType = iDisplayType.OnlyText
                         End Select
 
                         bddl.Gid = Gid

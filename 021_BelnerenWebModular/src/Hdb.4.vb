@@ -318,7 +318,7 @@ Partial Public Class Hdb
                             Select Case DbSelector.DataBaseType
                                 Case DbSelector.DBType.Oracle
                                     qujian = qujian & "TO_CHAR(" & tableName & "." & dc.ColumnName & ")='" & Replace(RequestValue(dc.ColumnName), "'", "''") & "' and "
-                                Case DbSelector.DBType.PostgreSql
+                                Case DbSelector.DBType.PgSql
                                     qujian = qujian & "CAST(" & tableName & "." & dc.ColumnName & " as varchar)='" & Replace(RequestValue(dc.ColumnName), "'", "''") & "' and "
                                 Case Else
                                     qujian = qujian & "CAST(" & tableName & "." & dc.ColumnName & " as nvarchar)='" & Replace(RequestValue(dc.ColumnName), "'", "''") & "' and "
@@ -328,7 +328,7 @@ Partial Public Class Hdb
                         Select Case DbSelector.DataBaseType
                             Case DbSelector.DBType.Oracle
                                 qujian = qujian & "TO_CHAR(" & tableName & "." & dc.ColumnName & ")='' and "
-                            Case DbSelector.DBType.PostgreSql
+                            Case DbSelector.DBType.PgSql
                                 qujian = qujian & "cast(" & tableName & "." & dc.ColumnName & " as varchar)='' and "
                             Case Else
                                 qujian = qujian & "cast(" & tableName & "." & dc.ColumnName & " as nvarchar)='' and "

@@ -180,7 +180,7 @@ Partial Public Class Hdb
                         ' "1,234.50" under en-US.
                         Newbf.DataFormatString = "{0:N}"
                     ElseIf tmpfieldtype = "numeric" Then
-                        Newbf.DataFormatString = GetDataGridFormatString(tmpPrecision, tmpSeparator)
+                        Newbf.DataFormatString = iFunctions.GetDataGridFormatString(tmpPrecision, tmpSeparator)
                     ElseIf tmpfieldtype = "date" Then
                         ' In a custom format "/" is the culture's date separator, not always a
                         ' literal slash.

@@ -31,7 +31,7 @@ Partial Public Class Hdb
         ' arowTab("num"). So when isArea is True, TabId must exist in apmodelgtab unless it is
         ' NOFIELDSET or Hidden.
         If arowGid Is Nothing Then Throw New Exception("Unable to find " & Gid & " in apmodelg table")
-        Dim arowTab As DataRow = DataAccess.iXmlProvider.SelectSingleRecordRunTime("apmodelgtab", Pgid, Gid, TabId)
+        Dim arowTab As DataRow = DataAccess.iXmlProvider.SelectSingleRecordRunTime("apmodelgtab", Pgid, New Object() {Gid, TabId})
         Dim drAttr As DataRow()
         Dim numonpage As Integer
         If isArea Then
@@ -558,13 +558,13 @@ Partial Public Class Hdb
                             ' idy is handled as a plain int.
                             Select Case fieldtype
                                 Case "numeric"
-                                    textBox.NumericType = iWebControls.iItemType.numeric
+                                    textBox.NumericType = iItemType.ItemIsNumeric
                                 Case "int", "idy"
-                                    textBox.NumericType = iWebControls.iItemType.int
+                                    textBox.NumericType = iItemType.ItemIsInt
                                 Case "money"
-                                    textBox.NumericType = iWebControls.iItemType.money
+                                    textBox.NumericType = iItemType.ItemIsMoney
                                 Case "intmoney"
-                                    textBox.NumericType = iWebControls.iItemType.IntMoney
+                                    textBox.NumericType = iItemType.ItemIsIntegerMoney
                             End Select
                             textBox.ID = fid
                             textBox.Title = fname
@@ -1153,11 +1153,11 @@ Partial Public Class Hdb
                     SelForm.FieldID = fid
                     SelForm.AutoPostBack = (isautopb = True)
                     If displayType = "textandvalue" Then
-                        SelForm.DisplayType = iWebControls.iDisplayType.valueAndText
+                        SelForm.DisplayType = iDisplayType.TextAndValue
                     ElseIf displayType = "onlyvalue" Then
-                        SelForm.DisplayType = iWebControls.iDisplayType.valueOnly
+                        SelForm.DisplayType = iDisplayType.OnlyValue
                     Else
-                        SelForm.DisplayType = iWebControls.iDisplayType.textOnly
+                        SelForm.DisplayType = iDisplayType.OnlyText
                     End If
                     ' changeby is a comma list of field IDs. Each non-empty one is appended as
                     ' "&id=value" with the value URL-encoded. Example: "deptid,,type" gives
@@ -1253,11 +1253,11 @@ Partial Public Class Hdb
                         SelForm.AutoPostBack = True
                     End If
                     If displayType = "textandvalue" Then
-                        SelForm.DisplayType = iWebControls.iDisplayType.valueAndText
+                        SelForm.DisplayType = iDisplayType.TextAndValue
                     ElseIf displayType = "onlyvalue" Then
-                        SelForm.DisplayType = iWebControls.iDisplayType.valueOnly
+                        SelForm.DisplayType = iDisplayType.OnlyValue
                     Else
-                        SelForm.DisplayType = iWebControls.iDisplayType.textOnly
+                        SelForm.DisplayType = iDisplayType.OnlyText
                     End If
                     SelForm.Gid = Gid
                     SelForm.DataValueField = datavalued

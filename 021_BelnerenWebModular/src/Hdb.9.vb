@@ -135,11 +135,11 @@ Partial Public Class Hdb
                 Case "02"
                     addStr = GetValueFromTable(Split(DefineDF, "#")(0))
                 Case "03"
-                    addStr = iDateFunctions.Today(iDateFunctions.RegionTime.Local)
+                    addStr = iDateFunctions.Today()
                 Case "04"
-                    addStr = iDateFunctions.thisMonth(iDateFunctions.RegionTime.Local)
+                    addStr = iDateFunctions.thisMonth()
                 Case "05"
-                    addStr = iDateFunctions.thisYear(iDateFunctions.RegionTime.Local)
+                    addStr = iDateFunctions.thisYear()
                 Case "dc"
                     addStr = DefineDF
                 Case "ds"

@@ -303,7 +303,7 @@ Partial Public Class Hdb
                             strFieldOrder = strFieldOrder & "," & TbName & "." & fid & " desc "
                         End If
                     End If
-                Case DbSelector.DBType.Postgresql
+                Case DbSelector.DBType.PgSql
 
                     '处理连接表显示
                     If extbname <> "" And IsDisplay = "1" And datatextl <> "" Then

@@ -30,7 +30,7 @@ Public Class bodyform
                 .gid = Request.QueryString("gid")
                 ' "newload" opens a blank entry form in Add mode, prefilled from the query string.
                 If Request.QueryString("npg") = "newload" Then
-                    .PGmode = Belneren.Web.Modular.PageMode.Add
+                    .PGmode = Belneren.Web.PageMode.Add
                     Try
                         With genf
                             .FormTable = FormTable
@@ -39,7 +39,7 @@ Public Class bodyform
                             .GenerateFormTable(Request.QueryString, btnhandle1.PGmode, True, btnhandle1.btnid)
                         End With
                     Catch ex As Exception
-                        btnhandle1.Msgbox(ex.Message, Belneren.Web.Modular.PageMode.NoSet, "")
+                        btnhandle1.Msgbox(ex.Message, Belneren.Web.PageMode.NoSet, "")
                     End Try
                 Else
                     Dim _OriginalData As Collections.Specialized.NameValueCollection
@@ -51,14 +51,14 @@ Public Class bodyform
                             .FormType = "bf"
                             ' No record came back, so an empty form is shown in Add mode instead.
                             If _OriginalData Is Nothing Then
-                                btnhandle1.PGmode = Belneren.Web.Modular.PageMode.Add
+                                btnhandle1.PGmode = Belneren.Web.PageMode.Add
                                 .GenerateFormTable(New Collections.Specialized.NameValueCollection, btnhandle1.PGmode, True, btnhandle1.btnid)
                             Else
                                 .GenerateFormTable(_OriginalData, btnhandle1.PGmode, True, btnhandle1.btnid)
                             End If
                         End With
                     Catch ex As Exception
-                        btnhandle1.Msgbox(ex.Message, Belneren.Web.Modular.PageMode.NoSet, "")
+                        btnhandle1.Msgbox(ex.Message, Belneren.Web.PageMode.NoSet, "")
                     End Try
                 End If
             Else

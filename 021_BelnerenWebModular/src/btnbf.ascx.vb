@@ -86,12 +86,12 @@ Public MustInherit Class btnbf
     ''' NoSet is never stored, so passing it keeps the current mode; before any set, the empty
     ''' ViewState reads as NoSet.
     ''' </summary>
-    Public Property PGmode() As Belneren.Web.Modular.PageMode
+    Public Property PGmode() As Belneren.Web.PageMode
         Get
             Return ViewState("mode")
         End Get
-        Set(ByVal Value As Belneren.Web.Modular.PageMode)
-            If Value <> Belneren.Web.Modular.PageMode.NoSet Then
+        Set(ByVal Value As Belneren.Web.PageMode)
+            If Value <> Belneren.Web.PageMode.NoSet Then
                 ViewState("mode") = Value
             End If
         End Set
@@ -112,7 +112,7 @@ Public MustInherit Class btnbf
         If Not IsPostBack Then
             'Set up Control's value according to query string
             If Request.QueryString("npg") = "newload" Then
-                PGmode = Belneren.Web.Modular.PageMode.Add
+                PGmode = Belneren.Web.PageMode.Add
 
                 Dim fp As System.Web.UI.Control
                 ' Each query-string key is taken as a control ID; keys without a matching control
@@ -170,7 +170,7 @@ Public MustInherit Class btnbf
         End Select
     End Sub
 
-    Public Sub MsgBox(ByVal inmsg As String, ByVal inmode As Belneren.Web.Modular.PageMode, Optional ByVal FieldId As String = "")
+    Public Sub MsgBox(ByVal inmsg As String, ByVal inmode As Belneren.Web.PageMode, Optional ByVal FieldId As String = "")
         '當產生錯誤, 此_Panel 上之Text 所回覆之pgmode 別保留, 只顯示msg
         If Not FieldId = "" Then
         Else
@@ -243,31 +243,31 @@ Public MustInherit Class btnbf
             params = _DBservice.db_Query(_Panel, DataSchema, Request.QueryString)
             ViewState("wherestring") = params(0)("wherestring")
             _OriginalData = params(1)
-            MsgBox(Belneren.Web.Message.iMessage.GetMessage("0021", ""), Belneren.Web.Modular.PageMode.Edit)
+            MsgBox(Belneren.Web.Message.iMessage.GetMessage("0021", ""), Belneren.Web.PageMode.Edit)
         Catch ex As Exception
-            MsgBox(ex.Message, Belneren.Web.Modular.PageMode.NoSet)
+            MsgBox(ex.Message, Belneren.Web.PageMode.NoSet)
         End Try
     End Sub
 
     Protected Sub fupdate()
         Dim _DBservice As ModularDB = ModularService.GetDbService()
-        If PGmode = Belneren.Web.Modular.PageMode.Edit Then
+        If PGmode = Belneren.Web.PageMode.Edit Then
             Try
                 _DBservice.db_Update(_Panel, DataSchema)
-                ShowMessage("0015", Belneren.Web.Modular.PageMode.Edit)
+                ShowMessage("0015", Belneren.Web.PageMode.Edit)
             Catch ex As Exception
-                MsgBox(ex.Message, Belneren.Web.Modular.PageMode.Edit)
+                MsgBox(ex.Message, Belneren.Web.PageMode.Edit)
             End Try
         End If
         ' Checked after the Edit branch: a successful insert switches to Edit, and testing Add
         ' first would then also run the update. In NoSet neither runs.
-        If PGmode = Belneren.Web.Modular.PageMode.Add Then
+        If PGmode = Belneren.Web.PageMode.Add Then
             Try
                 _DBservice.db_Insert(_Panel, DataSchema)
-                ShowMessage("0015", Belneren.Web.Modular.PageMode.Edit)
+                ShowMessage("0015", Belneren.Web.PageMode.Edit)
             Catch ex As Exception
                 ' Stays in Add so the next save retries the insert.
-                MsgBox(ex.Message, Belneren.Web.Modular.PageMode.Add)
+                MsgBox(ex.Message, Belneren.Web.PageMode.Add)
             End Try
         End If
     End Sub
@@ -280,7 +280,7 @@ Public MustInherit Class btnbf
             ' After deleting, a blank entry page for the same schema is opened.
             Server.Transfer(DataSchema + ".aspx?npg=newload")
         Catch ex As Exception
-            MsgBox(ex.Message, Belneren.Web.Modular.PageMode.NoSet)
+            MsgBox(ex.Message, Belneren.Web.PageMode.NoSet)
         End Try
     End Sub
 

@@ -54,14 +54,14 @@ Public MustInherit Class btnhandleh
     '=============================pid
     Public ReadOnly Property pid() As String
         Get
-            If ViewState("pid") = "" Then ViewState("pid") = GetPid(pgid)
+            If ViewState("pid") = "" Then ViewState("pid") = ModularService.GetPid(pgid)
             Return ViewState("pid")
         End Get
     End Property
     '=============================pgid
     Public ReadOnly Property pgid() As String
         Get
-            If ViewState("pgid") = "" Then ViewState("pgid") = GetPgid(gid)
+            If ViewState("pgid") = "" Then ViewState("pgid") = ModularService.GetPgid(gid)
             Return ViewState("pgid")
         End Get
     End Property
@@ -112,7 +112,7 @@ Public MustInherit Class btnhandleh
     End Property
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim PageType As String = GetPageType(pgid)
+        Dim PageType As String = ModularService.GetPageType(pgid)
         If Request.QueryString("npg") = "newload" And IsPostBack = False Then
             head2body = ""
             npg = "npg=newload&"
@@ -141,16 +141,16 @@ Public MustInherit Class btnhandleh
     End Sub
 
     Private Sub LoadBody()
-        Dim PageType As String = GetPageType(pgid)
+        Dim PageType As String = ModularService.GetPageType(pgid)
         If PageType = "02" Or PageType = "07" Then
             Dim StartScript As String
             StartScript = "<script languge='javascript'>" & vbCrLf
             StartScript += "  parent.document.all.bodyform.src  = ""bodyform.aspx?npg=newload&gid=" & _
-                GetGid(pgid, "bf") & "&" & Replace(head2body, " and ", "&") & """" & ";" & vbCrLf
+                ModularService.GetGid(pgid, "bf") & "&" & Replace(head2body, " and ", "&") & """" & ";" & vbCrLf
             StartScript += "  parent.document.all.bodygrid.src  = ""bodygrid.aspx?" & npg & "gid=" & _
-                GetGid(pgid, "bg") & "&" & Replace(head2body, " and ", "&") & """" & ";" & vbCrLf
+                ModularService.GetGid(pgid, "bg") & "&" & Replace(head2body, " and ", "&") & """" & ";" & vbCrLf
             StartScript += "  parent.head2body  = ""bodyform.aspx?npg=newload&gid=" & _
-                GetGid(pgid, "bf") & "&" & Replace(head2body, " and ", "&") & """" & ";" & vbCrLf
+                ModularService.GetGid(pgid, "bf") & "&" & Replace(head2body, " and ", "&") & """" & ";" & vbCrLf
             StartScript += "  parent.bodyformDiv.style.display='none';" & vbCrLf
             StartScript += "  parent.bodygridDiv.style.display='block';" & vbCrLf
             StartScript += "</script>" & vbCrLf
@@ -240,7 +240,7 @@ Public MustInherit Class btnhandleh
         sqlwhere = Left(sqlwhere, Len(sqlwhere) - 5)
         head2body = sqlwhere
         Dim tablename As String
-        tablename = GetTableName(gid)
+        tablename = ModularService.GetTableName(gid)
 
         Dim sqlstr As String = "select * from " & tablename & " Where " & sqlwhere
         Dim mdb As Belneren.Web.Data.iMdb
@@ -290,25 +290,25 @@ Public MustInherit Class btnhandleh
     End Function
 
     Protected Sub fupdate()
-        Dim dbservice As ModularDB = GetDbService()
+        Dim dbservice As ModularDB = ModularService.GetDbService()
         If PGmode = PageMode.Edit Then
             Try
                 dbservice.db_Update(FormTable, gid)
-                Msgbox(GetMessage("0002", ""), PageMode.Edit)
+                Msgbox(iMessage.GetMessage("0002", ""), PageMode.Edit)
             Catch exp As Exception
-                Msgbox(GetMessage("0032", ""), PageMode.Edit)
+                Msgbox(iMessage.GetMessage("0032", ""), PageMode.Edit)
             End Try
         End If
         If PGmode = PageMode.Add Then
             head2body = dbservice.db_Insert(FormTable, gid)
-            Msgbox(GetMessage("0001", ""), PageMode.Edit)
+            Msgbox(iMessage.GetMessage("0001", ""), PageMode.Edit)
             LoadBody()
         End If
     End Sub
     Protected Sub fdeleteall()
-        Dim dbservice As ModularDB = GetDbService()
+        Dim dbservice As ModularDB = ModularService.GetDbService()
         Dim strsql As String
-        strsql = "delete from " & GetTableName(gid) & " where " & head2body
+        strsql = "delete from " & ModularService.GetTableName(gid) & " where " & head2body
         Try
             dbservice.db_Delete(Request.Form, gid)
             Msgbox("0003", PageMode.NoSet)
@@ -324,7 +324,7 @@ Public MustInherit Class btnhandleh
             ctl = FormTable.FindControl(item)
             CallByName(ctl, "ivalue", CallType.Set, _ValueChanged.Item(item))
             ctl.ForeColor = Color.FromName("Firebrick")
-            ctl.ToolTip = GetMessage("0035", "")
+            ctl.ToolTip = iMessage.GetMessage("0035", "")
         Next
         fupdate()
         buttonclick.Text = ""
