@@ -50,7 +50,7 @@ Partial Public Class Hdb
         End Try
         Return IIf(IsDBNull(RVal) Or RVal Is Nothing, "", RVal)
     End Function
-    Private Function getControlText(ByVal DDLConditions As String, ByVal ExTableName As String, ByVal DataValueD As String, ByVal DataTextD As String, ByVal DefaultValue As String, ByVal FieldsValue As NameValueCollection, Optional ByVal NewLoad2 As Boolean = True) As String
+    Friend Function getControlText(ByVal DDLConditions As String, ByVal ExTableName As String, ByVal DataValueD As String, ByVal DataTextD As String, ByVal DefaultValue As String, ByVal FieldsValue As NameValueCollection, Optional ByVal NewLoad2 As Boolean = True) As String
         If DDLConditions = "" Then Throw New Exception("DataSource of sql is empty!")
         Dim Rtn As String = ""
         DDLConditions = Replace(DDLConditions, vbCrLf, " ")
@@ -85,7 +85,7 @@ Partial Public Class Hdb
 
 #Region "HandlePostBack"
 
-    Private Sub HandlePostBack(ByVal sender As Object, ByVal e As EventArgs)
+    Friend Sub HandlePostBack(ByVal sender As Object, ByVal e As EventArgs)
 
         Dim SqlStr As String
         Dim one As Control = sender

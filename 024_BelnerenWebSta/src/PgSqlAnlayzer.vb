@@ -59,7 +59,7 @@ Public Class PgSqlAnlayzer
         Action = "coalesce"
         mainField = "||"
         Gid = Pgid
-        tableName = ModularService.GetTableName(Gid)
+        tableName = DataAccess.ModularService.GetTableName(Gid)
         _rows = iXmlProvider.SelectRecordsRunTime("apfield", Pgid, "gid='" & Gid & "'", "porder asc")
         For Each _row In _rows
             Dim fid As String

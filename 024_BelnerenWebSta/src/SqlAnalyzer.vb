@@ -71,7 +71,7 @@ Public Class SqlAnalyzer
 
         '得到主表表名
         Gid = Pgid
-        Dim MainTable As String = ModularService.GetTableName(Gid)
+        Dim MainTable As String = DataAccess.ModularService.GetTableName(Gid)
         Dim dr As DataRow()
         Dim drow As DataRow
 
