@@ -19,9 +19,14 @@ Public Class pghandle
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim pgid As String = Request.QueryString("pgid")
         Dim apmodel As DataRow = Nothing
-        If pgid <> "" Then apmodel = ModularService.GetApModel(pgid)
+        Dim notfound As String = iMessage.GetTitle("pghandle_NoProgram", "程式不存在") & ": " & pgid
+        Try
+            If pgid <> "" Then apmodel = ModularService.GetApModel(pgid)
+        Catch ex As Exception
+            notfound = ex.Message
+        End Try
         If apmodel Is Nothing Then
-            Frames.Text = "<div class=""msg"">" & HttpUtility.HtmlEncode(iMessage.GetTitle("pghandle_NoProgram", "程式不存在") & ": " & pgid) & "</div>"
+            Frames.Text = "<div class=""msg"">" & HttpUtility.HtmlEncode(notfound) & "</div>"
             Return
         End If
         Dim pid As String = apmodel("pid")
