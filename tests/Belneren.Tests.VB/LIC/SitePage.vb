@@ -16,6 +16,13 @@ Namespace LIC
             Html = Send(Nothing)
         End Sub
 
+        ' The same, with the cookies of a browser that has logged in (R1.ProgramContainerTests.LoggedIn).
+        Friend Sub New(ByVal path As String, ByVal cookies As CookieContainer)
+            _url = Site & path
+            _cookies = cookies
+            Html = Send(Nothing)
+        End Sub
+
         ' Posts the page back with the given fields (control name, value) added to its hidden fields.
         Friend Function PostBack(ByVal ParamArray fields() As String) As String
             Dim form As New StringBuilder

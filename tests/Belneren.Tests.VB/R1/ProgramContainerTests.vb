@@ -1,0 +1,82 @@
+Imports System.Net
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports Xunit
+Imports Belneren.Tests.LIC
+
+Namespace R1
+    ' The program containers (/common/pghandle*.aspx?pgid=) and the generic runtime pages of 021 on the
+    ' running site, behind the login (LoginInSystem, as the login page's script calls it). R1DEMO is a
+    ' program defined only in the metadata (xmldata apmodel/apmodelg/apfield, table r1demo), page type 01.
+    Public Class ProgramContainerTests
+
+        Private Shared Function LoggedIn() As CookieContainer
+            Dim cookies As New CookieContainer
+            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Login.aspx/LoginInSystem"), HttpWebRequest)
+            request.CookieContainer = cookies
+            request.Method = "POST"
+            request.ContentType = "application/json; charset=utf-8"
+            Dim body() As Byte = Encoding.UTF8.GetBytes("{""Userid"":""admin"",""userpwd"":""admin"",""LicenseKey"":"""",""LgType"":""zh-tw"",""VerifyCode"":"""",""_StoreId"":""""}")
+            Using s As IO.Stream = request.GetRequestStream()
+                s.Write(body, 0, body.Length)
+            End Using
+            Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
+                Assert.Equal("{""d"":true}", reader.ReadToEnd())
+            End Using
+            Return cookies
+        End Function
+
+        Private Shared Function Message(ByVal html As String) As String
+            Return WebUtility.HtmlDecode(Regex.Match(html, "id=""msg""[^>]*>([^<]*)<").Groups(1).Value)
+        End Function
+
+        Private Shared Function Codes(ByVal html As String) As String
+            Dim s As String = ""
+            For Each m As Match In Regex.Matches(html, "<a[^>]*href=""headform\.aspx\?gid=R1DEMOf&amp;code=[^""]*""[^>]*>([^<]*)</a>")
+                s &= m.Groups(1).Value & ";"
+            Next
+            Return s
+        End Function
+
+        <Fact>
+        Public Sub MetadataOnlyProgramOpensInPghandle1WithTheCommonPages()
+            Dim page As New SitePage("/common/pghandle1.aspx?pgid=R1DEMO", LoggedIn())
+            Assert.Contains("<iframe name=""headgrid"" id=""headgrid"" src=""headgrid.aspx?gid=R1DEMOg""", page.Html)
+            Assert.Contains("<iframe name=""headform"" id=""headform"" src=""headform.aspx?gid=R1DEMOf""", page.Html)
+        End Sub
+
+        <Fact>
+        Public Sub UnknownPgidSaysSo()
+            Dim page As New SitePage("/common/pghandle1.aspx?pgid=NOSUCHPG", LoggedIn())
+            Assert.DoesNotContain("<iframe", page.Html)
+            Assert.Matches("class=""msg"">[^<]*NOSUCHPG", page.Html)
+        End Sub
+
+        <Fact>
+        Public Sub MetadataOnlyProgramAddsListsQueriesSavesAndDeletesARow()
+            Dim cookies As CookieContainer = LoggedIn()
+            Dim form As New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies)
+            form.PostBack("code", "T1", "name", "r1 test row", "qty", "2", "btnupdate", "save")
+            Assert.Equal("存檔完成", Message(form.Html))
+
+            Dim grid As New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
+            Assert.Contains("T1;", Codes(grid.Html))
+            grid.PostBack("code", "", "name", "test r", "btnquery", "query")
+            Assert.Equal("T1;", Codes(grid.Html))
+            grid.PostBack("code", "", "name", "no such name", "btnquery", "query")
+            Assert.Equal("", Codes(grid.Html))
+
+            Dim edit As New SitePage("/common/headform.aspx?gid=R1DEMOf&code='T1'", cookies)
+            Assert.Matches("value=""r1 test row""[^>]*name=""name""|name=""name""[^>]*value=""r1 test row""", edit.Html)
+            edit.PostBack("code", "T1", "name", "r1 changed", "qty", "3", "btnupdate", "save")
+            Assert.Equal("存檔完成", Message(edit.Html))
+            edit = New SitePage("/common/headform.aspx?gid=R1DEMOf&code='T1'", cookies)
+            Assert.Matches("value=""r1 changed""[^>]*name=""name""|name=""name""[^>]*value=""r1 changed""", edit.Html)
+
+            edit.PostBack("code", "T1", "name", "r1 changed", "qty", "3", "btndelete", "delete")
+            grid = New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
+            Assert.DoesNotContain("T1;", Codes(grid.Html))
+        End Sub
+
+    End Class
+End Namespace
