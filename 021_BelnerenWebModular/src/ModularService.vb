@@ -24,6 +24,8 @@ Public Class ModularService
             _DB = New SqlDB
         ElseIf _DBType = "oracle" Then
             _DB = New OracleDB
+        ElseIf _DBType = "pgsql" Then
+            _DB = New PgSqlDB
         Else
             Throw New Exception("The " & ConfigurationSettings.AppSettings("DatabaseType") & " database is not supported by this version!")
         End If

@@ -105,7 +105,7 @@ Public MustInherit Class btnbatch
         Dim iuf As New iUserRightFunctions
         Dim _arg As String
         '取得使用者設定的btndis 值
-        _arg = iuf.SetUserRight("btnbatch", Session("userid"), ProgID, _btndis, ProgID)
+        _arg = iuf.SetUserRight("btnbatch", Belneren.Web.Business.Business.Userid, ProgID, _btndis, ProgID)
 
         '將設定的btndis值存在ViewState 中, 以便_Postback 時, 再 do_btndis(_arg) 一次
         ViewState("_arg") = _arg

@@ -1,5 +1,5 @@
 Imports System.Web.UI.WebControls
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 
 Public MustInherit Class btnbg
     Inherits System.Web.UI.UserControl
@@ -128,7 +128,7 @@ Public MustInherit Class btnbg
             strret = "0000"
         Else
             Dim iUserRight As New iUserRightfunctions()
-            strret = iUserRight.SetUserRight("btnbg", Session("userid"), ProgId, _btndis, DataSchema)
+            strret = iUserRight.SetUserRight("btnbg", Belneren.Web.Business.Business.Userid, ProgId, _btndis, DataSchema)
         End If
         ViewState("_arg") = strret
         do_btndis(strret)
@@ -193,7 +193,7 @@ Public MustInherit Class btnbg
     Public Sub fdelete(ByVal Grid As DataGrid, Optional ByVal _GridSql As String = "")
         If _GridSql = "" Then _GridSql = GridSql
         Dim oSqlString, strrec As String
-        Dim odb As iMdb = DBSelector.GetDbClass()
+        Dim odb As BaseDataProvider = DBSelector.GetDbClass()
 
         If IsPostBack And Request("delrecord") <> "" And btnid = ButtionId.ConfirmDel Then
             Dim strarray() As String = Split(Request("delRecord"), ",")
@@ -226,7 +226,7 @@ Public MustInherit Class btnbg
         If _GridSql = "" Then _GridSql = GridSql
         Grid.CurrentPageIndex = 0
 
-        Dim odb As iMdb = DBSelector.GetDbClass()
+        Dim odb As BaseDataProvider = DBSelector.GetDbClass()
         Grid.DataSource = odb.GetDataView(_GridSql) '入参为实际的SQL语句
         Grid.DataBind()
         odb.DisConnect()

@@ -1,6 +1,6 @@
 Imports System.Globalization
 Imports System.Web.UI.WebControls
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 
 Public MustInherit Class btnhandleb
     Inherits System.Web.UI.UserControl
@@ -227,7 +227,7 @@ Public MustInherit Class btnhandleb
 
         Dim iUserRight As New iUserRightFunctions()
         Dim strret As String
-        strret = iUserRight.SetUserRight("btnhandleb", Session("userid"), pgid, _btndis, gid)
+        strret = iUserRight.SetUserRight("btnhandleb", Belneren.Web.Business.Business.Userid, pgid, _btndis, gid)
         ViewState("_arg") = strret
         do_btndis(strret)
 
@@ -339,7 +339,7 @@ Public MustInherit Class btnhandleb
 
         WhereString = WhereString
         tbname = ModularService.GetTableName(gid)
-        Dim odb As iMdb = DBSelector.GetDbClass()
+        Dim odb As BaseDataProvider = DBSelector.GetDbClass()
         fquery = New Specialized.NameValueCollection
         Dim strrec As String = "select * from " & tbname & " Where " & WhereString
         drw = odb.GetDataReader(strrec)
@@ -408,7 +408,7 @@ Public MustInherit Class btnhandleb
 
     End Sub
     Protected Sub fdeleteall()
-        Dim odb As iMdb = DBSelector.GetDbClass()
+        Dim odb As BaseDataProvider = DBSelector.GetDbClass()
         Dim delstring As String
         delstring = "delete from " & ModularService.GETTablename(gid) & " where " & WhereString
 

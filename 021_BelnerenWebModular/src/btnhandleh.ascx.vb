@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports System.Drawing
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Message
 Public MustInherit Class btnhandleh
     Inherits System.Web.UI.UserControl
@@ -161,7 +161,7 @@ Public MustInherit Class btnhandleh
     Private Sub SetUserRight()
         Dim _arg As String
         Dim szUserRightFunc As New iUserRightFunctions
-        _arg = szUserRightFunc.SetUserRight("btnhandleh", Session("userid"), pgid, _btndis, gid)
+        _arg = szUserRightFunc.SetUserRight("btnhandleh", Belneren.Web.Business.Business.Userid, pgid, _btndis, gid)
         ViewState("_arg") = _arg
         do_btndis(_arg)
     End Sub
@@ -243,7 +243,7 @@ Public MustInherit Class btnhandleh
         tablename = ModularService.GetTableName(gid)
 
         Dim sqlstr As String = "select * from " & tablename & " Where " & sqlwhere
-        Dim mdb As Belneren.Web.Data.iMdb
+        Dim mdb As BaseDataProvider
         Dim dr As IDataReader
         mdb = DbSelector.GetDbClass
         dr = mdb.GetDataReader(sqlstr)

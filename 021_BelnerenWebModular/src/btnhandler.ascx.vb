@@ -192,7 +192,7 @@ Public MustInherit Class btnhandler
         Dim ls_arg As String
 
         ' Saved so that postbacks reuse it without asking for the rights again.
-        ls_arg = objmodular.SetUserRight("btnhandler", Session("userid"), ProgID, _btndis, ProgID)
+        ls_arg = objmodular.SetUserRight("btnhandler", Belneren.Web.Business.Business.Userid, ProgID, _btndis, ProgID)
         ViewState("_arg") = ls_arg
         do_btndis(ls_arg)
 

@@ -3,7 +3,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Drawing
 Imports System.Data.OracleClient
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 
 
 Public Class favmenu
@@ -30,7 +30,7 @@ Public Class favmenu
     ''' that request.
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim db As iMdb
+        Dim db As BaseDataProvider
         Dim dt As DataTable
         Dim j As Integer
         'Put user code to initialize the page here
@@ -39,13 +39,15 @@ Public Class favmenu
         If Not IsPostBack Then
             j = 0
             db = DbSelector.GetDbClass
-            If DbSelector.DataBaseType = DbSelector.DBType.DB2 Then
+            If DbSelector.DataBaseType = DbSelector.DBType.SQLServer Then
                 ' Quotes in the session user id are doubled so the value stays inside the SQL
                 ' string literal. Both database branches send the same query.
-                dt = db.GetDataTable("select pgid from favorates where userid='" & Replace(CStr(Session("userid")), "'", "''") & "' and isshortcut='1'", "")
+                dt = db.GetDataTable("select pgid from apfavorates where userid='" & Replace(Belneren.Web.Business.Business.Userid, "'", "''") & "' and isshortcut='1'")
 
             ElseIf DbSelector.DataBaseType = DbSelector.DBType.Oracle Then
-                dt = db.GetDataTable("select pgid from favorates where userid='" & Replace(CStr(Session("userid")), "'", "''") & "' and isshortcut='1'", "")
+                dt = db.GetDataTable("select pgid from apfavorates where userid='" & Replace(Belneren.Web.Business.Business.Userid, "'", "''") & "' and isshortcut='1'")
+            ElseIf DbSelector.DataBaseType = DbSelector.DBType.PgSql Then
+                dt = db.GetDataTable("select pgid from apfavorates where userid='" & Replace(Belneren.Web.Business.Business.Userid, "'", "''") & "' and isshortcut='1'")
             End If
             db.Dispose()
 
@@ -53,7 +55,7 @@ Public Class favmenu
                 Dim pname As String
                 Dim pg As String
                 ' The display name comes from a separate apmodel lookup, one per shortcut.
-                pname = iXdb.SelectSingleRecord("apmodel", row("pgid"))("name")
+                pname = iXmlProvider.SelectSingleRecord("apmodel", row("pgid"))("name")
                 Dim mr As New TableRow '在爷爷级的TableRow里边添加gramdpa
                 Dim mc As New TableCell '爷爷td
 

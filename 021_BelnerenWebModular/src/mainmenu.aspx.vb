@@ -1,6 +1,6 @@
 Imports System.Configuration
 Imports System.Web.UI
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 
 Public Class mainmenu
     Inherits System.Web.UI.Page
@@ -21,15 +21,17 @@ Public Class mainmenu
 #End Region
 
     Protected Sub page_Load(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim iDb As iMdb = DbSelector.GetDbClass
+        Dim iDb As BaseDataProvider = DbSelector.GetDbClass
         'get top 5 favariates
         Dim dtfav As DataTable
         ' The two databases need different row limits: TOP 5 on SQL Server, rownum<6 on Oracle.
         ' Any other type leaves dtfav Nothing, and Columns.Add below then fails.
         If DbSelector.DataBaseType = DbSelector.DBType.SQLSERVER Then
-            dtfav = iDb.GetDataTable("select top 5 pgid from favorates where userid='" & Replace(CStr(Session("userid")), "'", "''") & "' and isshortcut='1'", "")
+            dtfav = iDb.GetDataTable("select top 5 pgid from apfavorates where userid='" & Replace(Belneren.Web.Business.Business.Userid, "'", "''") & "' and isshortcut='1'")
         ElseIf DbSelector.DataBaseType = DbSelector.DBType.ORACLE Then
-            dtfav = iDb.GetDataTable("select pgid from favorates where userid='" & Replace(CStr(Session("userid")), "'", "''") & "' and isshortcut='1' and rownum<6 ", "")
+            dtfav = iDb.GetDataTable("select pgid from apfavorates where userid='" & Replace(Belneren.Web.Business.Business.Userid, "'", "''") & "' and isshortcut='1' and rownum<6 ")
+        ElseIf DbSelector.DataBaseType = DbSelector.DBType.PgSql Then
+            dtfav = iDb.GetDataTable("select pgid from apfavorates where userid='" & Replace(Belneren.Web.Business.Business.Userid, "'", "''") & "' and isshortcut='1' limit 5")
         End If
 
         ' pgname is added as the second column, so below dr(0) is the page ID and dr(1) is the
@@ -38,7 +40,7 @@ Public Class mainmenu
         dcol.DefaultValue = ""
         dtfav.Columns.Add(dcol)
         For Each dr As DataRow In dtfav.Rows
-            dr("pgname") = iXdb.SelectSingleRecord("apmodel", dr("pgid"))("name")
+            dr("pgname") = iXmlProvider.SelectSingleRecord("apmodel", dr("pgid"))("name")
         Next
         ' n assigns rows to fav1 through fav5 in query order. At most five rows arrive, and Case 5
         ' is the last slot.

@@ -3,7 +3,7 @@ Imports System.Web.UI
 Imports Belneren.Web
 Imports System.Web
 Imports System.Data
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 Public Class a
     Inherits System.Web.UI.Page
 
@@ -36,16 +36,16 @@ Public Class a
             Dim SubmenuPid As DataRow()
 
             ' The superuser sees every process in porder order, without any rights lookup.
-            If Session("userid") = "superuser" Then
-                mainPids = iXdb.SelectRecords("approcess", "", "porder asc")
+            If Belneren.Web.Business.Business.Userid = "superuser" Then
+                mainPids = iXmlProvider.SelectRecords("approcess", "", "porder asc")
             Else
-                Dim mydb As iMdb = DbSelector.GetDbClass()
+                Dim mydb As BaseDataProvider = DbSelector.GetDbClass()
                 Dim mydatareader As IDataReader
                 Try
                     Dim sqlstring As String = "Select distinct apuserright.pgid  from apuserright "
                     ' Selects the page ids the user holds with checking='1'. Single quotes in the
                     ' user id are doubled so it stays inside the quoted literal.
-                    sqlstring = sqlstring + " where checking='1' and  userid='" & Replace(CStr(Session("userid")), "'", "''") & "'"
+                    sqlstring = sqlstring + " where checking='1' and  userid='" & Replace(Belneren.Web.Business.Business.Userid, "'", "''") & "'"
                     mydatareader = mydb.GetDataReader(sqlstring)
                     Dim str_pgids As String
                     ' Joins the ids into an OR filter, e.g. " pgid='A' OR pgid='B' ".
@@ -57,7 +57,7 @@ Public Class a
                         End If
                     End While
                     If str_pgids <> "" Then
-                        SubmenuPid = iXdb.SelectRecords("apmodel", str_pgids)
+                        SubmenuPid = iXmlProvider.SelectRecords("apmodel", str_pgids)
                         Pids = ""
                         Dim SubModel As DataRow
                         ' Builds the same style of OR filter over the owning process ids. A pid
@@ -80,7 +80,7 @@ Public Class a
                 ' With no granted pages, Pids stays empty and mainPids stays Nothing, so only the
                 ' top and bottom frame rows are rendered.
                 If Pids <> "" Then
-                    mainPids = iXdb.SelectRecords("approcess", Pids, "porder asc")
+                    mainPids = iXmlProvider.SelectRecords("approcess", Pids, "porder asc")
                 End If
             End If
             Dim PidRow As DataRow

@@ -3,7 +3,7 @@ Imports System.Web.UI
 Imports Belneren.Web
 Imports System.Web
 Imports System.Data
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 Public Class submenu
     Inherits System.Web.UI.Page
 
@@ -34,13 +34,13 @@ Public Class submenu
             Dim strpgids As String
             Dim sqlstring As String
             ' The superuser gets every page under the pid, unfiltered.
-            If Session("userid") = "superuser" Then
-                Pids = iXdb.SelectRecords("apmodel", "pid='" & Cpid & "'", "porder ASC")
+            If Belneren.Web.Business.Business.Userid = "superuser" Then
+                Pids = iXmlProvider.SelectRecords("apmodel", "pid='" & Cpid & "'", "porder ASC")
             Else
 
                 Dim str_pids As String = Nothing
                 Try
-                    Pids = iXdb.SelectRecords("apmodel", "pid='" & Cpid & "'", "porder ASC")
+                    Pids = iXmlProvider.SelectRecords("apmodel", "pid='" & Cpid & "'", "porder ASC")
                     Dim SubmenuPid As DataRow
                     For Each SubmenuPid In Pids
 
@@ -51,12 +51,12 @@ Public Class submenu
                             strpgids += ",'" + SubmenuPid("pgid") + "'"
                         End If
                     Next
-                    Dim mydb1 As iMdb = DbSelector.GetDbClass()
+                    Dim mydb1 As BaseDataProvider = DbSelector.GetDbClass()
                     Dim mydatareader1 As IDataReader
                     sqlstring = "Select distinct apuserright.pgid  from apuserright "
                     ' Keeps only the pages under this pid that the user holds with checking='1'.
                     ' The user id's quotes are doubled as in the menu page.
-                    sqlstring = sqlstring + "  where pgid in (" & strpgids & ") and checking='1' and  userid='" & Replace(CStr(Session("userid")), "'", "''") & "'"
+                    sqlstring = sqlstring + "  where pgid in (" & strpgids & ") and checking='1' and  userid='" & Replace(Belneren.Web.Business.Business.Userid, "'", "''") & "'"
                     mydatareader1 = mydb1.GetDataReader(sqlstring)
                     While mydatareader1.Read
                         If str_pids = "" Then
@@ -76,7 +76,7 @@ Public Class submenu
                     Pids = Nothing
                 Else
                     ' The second select returns only the granted pages, again in porder order.
-                    Pids = iXdb.SelectRecords("apmodel", str_pids, "porder ASC")
+                    Pids = iXmlProvider.SelectRecords("apmodel", str_pids, "porder ASC")
                 End If
 
             End If
