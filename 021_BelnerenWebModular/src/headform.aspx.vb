@@ -2,7 +2,7 @@ Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Utility
 
 ''' <summary>
-''' 通用表頭單筆頁 headform.aspx?gid=(formtype f):npg=newload為新增,&lt;key&gt;='&lt;v&gt;'為讀出該筆修改;
+''' 通用單筆頁 headform.aspx?gid=(formtype f;Nheadform、NEditform、NTabPageFormMul、NTabPageFormSgl、bodyform3、Nbodyform3同此頁,頁籤由apmodelgtab):npg=newload為新增,&lt;key&gt;='&lt;v&gt;'為讀出該筆修改;
 ''' 表單由Hdb.GenerateFormTable產生,存檔與刪除經DbSelector.GetDbProcess(db_Insert/db_Update/db_Delete)。
 ''' </summary>
 Public Class headform
@@ -33,7 +33,7 @@ Public Class headform
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim values As NameValueCollection = Nothing
         Dim btnid As ButtionID = ButtionID.None
-        addnew.NavigateUrl = "headform.aspx?gid=" & HttpUtility.UrlEncode(Gid) & "&npg=newload"
+        addnew.NavigateUrl = IO.Path.GetFileName(Request.Path) & "?gid=" & HttpUtility.UrlEncode(Gid) & "&npg=newload"
         Try
             If IsPostBack Then
                 values = Request.Form
@@ -48,7 +48,7 @@ Public Class headform
             End If
             Dim gen As New Hdb
             gen.Gid = Gid
-            gen.FormType = "f"
+            gen.FormType = ModularService.GetFormType(Gid)
             gen.Page = Me
             gen.FormTable = FormTable
             gen.GenerateFormTable(values, PGmode, Not IsPostBack, btnid)
@@ -105,7 +105,7 @@ Public Class headform
     Protected Sub btndelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btndelete.Click
         Try
             DbSelector.GetDbProcess().db_Delete(Request.Form, Gid)
-            Response.Redirect("headform.aspx?gid=" & HttpUtility.UrlEncode(Gid) & "&npg=newload&deleted=1")
+            Response.Redirect(IO.Path.GetFileName(Request.Path) & "?gid=" & HttpUtility.UrlEncode(Gid) & "&npg=newload&deleted=1")
         Catch ex As Threading.ThreadAbortException
         Catch ex As Exception
             msg.Text = HttpUtility.HtmlEncode(ex.Message)

@@ -6,6 +6,7 @@
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
     <title>headgrid</title>
     <link href="styles.css" rel="stylesheet" type="text/css" />
+    <script type="text/javascript" src="common.js"></script>
 </head>
 <body>
     <form id="form1" runat="server">

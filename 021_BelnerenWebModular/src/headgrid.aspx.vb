@@ -1,7 +1,7 @@
 Imports Belneren.Web.UI.WebControls
 
 ''' <summary>
-''' 通用表頭列表頁 headgrid.aspx?gid=(formtype g):apfield的查詢欄位(Hdb.GenerateInputTable)與資料列表(Hdb.GenerateGrid),
+''' 通用列表頁 headgrid.aspx?gid=(formtype g)、bodygrid.aspx?gid=(formtype bg,網址帶表頭主鍵):apfield的查詢欄位(Hdb.GenerateInputTable)與資料列表(Hdb.GenerateGrid),
 ''' 列的超連結開表單頁;新增開空白表單(npg=newload)。
 ''' </summary>
 Public Class headgrid
@@ -17,7 +17,7 @@ Public Class headgrid
         Dim gen As New Hdb
         Try
             gen.Gid = Request.QueryString("gid")
-            gen.FormType = "g"
+            gen.FormType = ModularService.GetFormType(gen.Gid)
             gen.Page = Me
             gen.FormTable = InputTable
             gen.Grid = Grid1
@@ -25,7 +25,13 @@ Public Class headgrid
             If IsPostBack Then values.Add(Request.Form)
             gen.RequestValue = values
             gen.GenerateInputTable()
-            addnew.NavigateUrl = "headform.aspx?gid=" & HttpUtility.UrlEncode(ModularService.GetGid(gen.Pgid, "f")) & "&npg=newload"
+            '表身列表(bg)的新增開表身單筆(bf),帶上網址的表頭主鍵
+            If gen.FormType = "bg" Then
+                addnew.NavigateUrl = "bodyform.aspx?gid=" & HttpUtility.UrlEncode(ModularService.GetGid(gen.Pgid, "bf")) & "&npg=newload" & ParentKeys()
+                addnew.Target = "bodyform"
+            Else
+                addnew.NavigateUrl = "headform.aspx?gid=" & HttpUtility.UrlEncode(ModularService.GetGid(gen.Pgid, "f")) & "&npg=newload"
+            End If
             msg.Text = gen.GenerateGrid()
         Catch ex As Exception
             msg.Text = HttpUtility.HtmlEncode(ex.Message)
@@ -33,6 +39,17 @@ Public Class headgrid
             gen.Dispose()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' 網址上gid以外的表頭主鍵(&amp;key='v')
+    ''' </summary>
+    Private Function ParentKeys() As String
+        Dim s As String = ""
+        For Each k As String In Request.QueryString.AllKeys
+            If k IsNot Nothing AndAlso LCase(k) <> "gid" Then s &= "&" & k & "=" & HttpUtility.UrlEncode(Request.QueryString(k))
+        Next
+        Return s
+    End Function
 
     Protected Sub Grid1_PageIndexChanged(ByVal source As Object, ByVal e As DataGridPageChangedEventArgs) Handles Grid1.PageIndexChanged
         Grid1.CurrentPageIndex = e.NewPageIndex

@@ -7,7 +7,7 @@ Imports System.Web.UI
 Imports System.Web.UI.Page
 Imports System.Web.UI.WebControls
 Imports System.Data.SqlClient
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Functions
 
 Public Class iUserRightFunctions
@@ -26,10 +26,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "00"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select isnull(updcheck,'0'),isnull(qrycheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -55,7 +55,7 @@ Public Class iUserRightFunctions
                     ''模組中改單頭是否可修改
                     Dim _dr1 As DataRow
                     Dim _isupd As String
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", ProgID)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", ProgID)
                     If Not _dr1 Is Nothing Then
                         _isupd = _dr1.Item("isupd") + _dr1.Item("isquery")
                     Else
@@ -74,10 +74,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "00100"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select isnull(inscheck,'0'),isnull(updcheck,'0'),isnull(delcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -102,7 +102,7 @@ Public Class iUserRightFunctions
                     ''模組中改單頭是否可修改
                     Dim _dr1 As DataRow
                     Dim _isupd As String
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _isupd = _dr1.Item("isadd") + _dr1.Item("isupd") + "1" + _dr1.Item("isdel") + _dr1.Item("isswitch")
 
@@ -122,10 +122,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "00100"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select isnull(inscheck,'0'),isnull(updcheck,'0'),isnull(delcheck,'0'),isnull(rptcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -151,7 +151,7 @@ Public Class iUserRightFunctions
                     ''模組中改單頭是否可修改
                     Dim _dr1 As DataRow
                     Dim _isupd As String
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _isupd = _dr1.Item("isadd") + _dr1.Item("isedit") + "1" + _dr1.Item("isdel") + _dr1.Item("isrpt")
                     Else
@@ -166,11 +166,11 @@ Public Class iUserRightFunctions
                         _rightstr = "111111"
                     Else
                         Try
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             _rightstr = "000011"
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select isnull(inscheck,'0'),isnull(updcheck,'0'),isnull(delcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -195,7 +195,7 @@ Public Class iUserRightFunctions
                     ''模組中改單頭是否可修改
                     Dim _dr1 As DataRow
                     Dim _isupd As String
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _isupd = _dr1.Item("isadd") + _dr1.Item("isupd") + _dr1.Item("isdel") + _dr1.Item("isswitch") + "1" + "1"
                     Else
@@ -214,10 +214,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "0000101"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select isnull(qrycheck,'0'),isnull(inscheck,'0'),isnull(delcheck,'0'),isnull(updcheck,'0'),isnull(rptcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -242,7 +242,7 @@ Public Class iUserRightFunctions
                     ''模組中改單頭是否可修改
                     Dim _dr1 As DataRow
                     Dim _isupd As String
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _isupd = _dr1.Item("isquery") + _dr1.Item("isadd") + _dr1.Item("isdel") + _dr1.Item("isedit") + "1" + _dr1.Item("isrpt") + "1"
                     Else
@@ -262,10 +262,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "00001"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select isnull(inscheck,'0'),isnull(updcheck,'0'),isnull(delcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -285,7 +285,7 @@ Public Class iUserRightFunctions
 
                     ''模組中改單頭是否可修改,後段add,upd,del
                     Dim _dr1 As DataRow
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _btndis = _dr1.Item("isadd") + _dr1.Item("isupd") + _dr1.Item("isdel") + _dr1.Item("isswitch") + "1"
                     Else
@@ -307,10 +307,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "000011"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select isnull(inscheck,'0'),isnull(updcheck,'0'),isnull(delcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -330,7 +330,7 @@ Public Class iUserRightFunctions
 
                     ''模組中改單頭是否可修改,後段add,upd,del
                     Dim _dr1 As DataRow
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _btndis = _dr1.Item("isadd") + _dr1.Item("isupd") + _dr1.Item("isdel") + _dr1.Item("isswitch") + "1" + "1"
                     Else
@@ -351,10 +351,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "0001"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select isnull(qrycheck,'0'),isnull(rptcheck,'0'),isnull(updcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -371,7 +371,7 @@ Public Class iUserRightFunctions
                         End Try
                     End If
 
-                    Dim _dr1 As DataRow = iXdb.SelectSingleRecord("apmodelg", ProgID)
+                    Dim _dr1 As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", ProgID)
                     If Not _dr1 Is Nothing Then
                         _btndis = _dr1.Item("isquery") + _dr1.Item("isrpt") + _dr1.Item("isexcel") + "1"
                     Else
@@ -387,10 +387,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "0000"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select isnull(inscheck,'0'),isnull(delcheck,'0'),isnull(updcheck,'0'),isnull(rptcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -410,7 +410,7 @@ Public Class iUserRightFunctions
                         End Try
                     End If
 
-                    Dim _dr1 As DataRow = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    Dim _dr1 As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _btndis = _dr1.Item("isadd") + _dr1.Item("isdel") + _dr1.Item("isedit") + _dr1.Item("isrpt")
                     Else
@@ -426,10 +426,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "00000"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select isnull(inscheck,'0'),isnull(delcheck,'0'),isnull(updcheck,'0'),isnull(qrycheck,'0'),isnull(rptcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -448,7 +448,7 @@ Public Class iUserRightFunctions
                         End Try
                     End If
 
-                    Dim _dr1 As DataRow = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    Dim _dr1 As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _btndis = _dr1.Item("isadd") + _dr1.Item("isdel") + _dr1.Item("isedit") + _dr1.Item("isquery") + _dr1.Item("isrpt")
                     Else
@@ -470,10 +470,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "00"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select NVL(updcheck,'0'),NVL(qrycheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -499,7 +499,7 @@ Public Class iUserRightFunctions
                     ''模組中改單頭是否可修改
                     Dim _dr1 As DataRow
                     Dim _isupd As String
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", ProgID)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", ProgID)
                     If Not _dr1 Is Nothing Then
                         _isupd = _dr1.Item("isupd") + _dr1.Item("isquery")
                     Else
@@ -518,10 +518,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "00100"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select NVL(inscheck,'0'),NVL(updcheck,'0'),NVL(delcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -546,7 +546,7 @@ Public Class iUserRightFunctions
                     ''模組中改單頭是否可修改
                     Dim _dr1 As DataRow
                     Dim _isupd As String
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _isupd = _dr1.Item("isadd") + _dr1.Item("isupd") + "1" + _dr1.Item("isdel") + _dr1.Item("isswitch")
 
@@ -566,10 +566,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "00100"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select NVL(inscheck,'0'),NVL(updcheck,'0'),NVL(delcheck,'0'),NVL(rptcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -595,7 +595,7 @@ Public Class iUserRightFunctions
                     ''模組中改單頭是否可修改
                     Dim _dr1 As DataRow
                     Dim _isupd As String
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _isupd = _dr1.Item("isadd") + _dr1.Item("isedit") + "1" + _dr1.Item("isdel") + _dr1.Item("isrpt")
                     Else
@@ -610,11 +610,11 @@ Public Class iUserRightFunctions
                         _rightstr = "111111"
                     Else
                         Try
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             _rightstr = "000011"
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select NVL(inscheck,'0'),NVL(updcheck,'0'),NVL(delcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -639,7 +639,7 @@ Public Class iUserRightFunctions
                     ''模組中改單頭是否可修改
                     Dim _dr1 As DataRow
                     Dim _isupd As String
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _isupd = _dr1.Item("isadd") + _dr1.Item("isupd") + _dr1.Item("isdel") + _dr1.Item("isswitch") + "1" + "1"
                     Else
@@ -658,10 +658,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "0000101"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select NVL(qrycheck,'0'),NVL(inscheck,'0'),NVL(delcheck,'0'),NVL(updcheck,'0'),NVL(rptcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -686,7 +686,7 @@ Public Class iUserRightFunctions
                     ''模組中改單頭是否可修改
                     Dim _dr1 As DataRow
                     Dim _isupd As String
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _isupd = _dr1.Item("isquery") + _dr1.Item("isadd") + _dr1.Item("isdel") + _dr1.Item("isedit") + "1" + _dr1.Item("isrpt") + "1"
                     Else
@@ -706,10 +706,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "00001"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select NVL(inscheck,'0'),NVL(updcheck,'0'),NVL(delcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -727,7 +727,7 @@ Public Class iUserRightFunctions
                         End Try
                     End If
 
-                    Dim _dr1 As DataRow = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    Dim _dr1 As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     ''模組中改單頭是否可修改,後段add,upd,del
                     If Not _dr1 Is Nothing Then
                         _btndis = _dr1.Item("isadd") + _dr1.Item("isupd") + _dr1.Item("isdel") + _dr1.Item("isswitch") + "1"
@@ -750,10 +750,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "000011"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select NVL(inscheck,'0'),NVL(updcheck,'0'),NVL(delcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -773,7 +773,7 @@ Public Class iUserRightFunctions
 
                     ''模組中改單頭是否可修改,後段add,upd,del
                     Dim _dr1 As DataRow
-                    _dr1 = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    _dr1 = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _btndis = _dr1.Item("isadd") + _dr1.Item("isupd") + _dr1.Item("isdel") + _dr1.Item("isswitch") + "1" + "1"
                     Else
@@ -794,10 +794,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "0001"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select NVL(qrycheck,'0'),NVL(rptcheck,'0'),NVL(updcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -814,7 +814,7 @@ Public Class iUserRightFunctions
                         End Try
                     End If
 
-                    Dim _dr1 As DataRow = iXdb.SelectSingleRecord("apmodelg", ProgID)
+                    Dim _dr1 As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", ProgID)
                     If Not _dr1 Is Nothing Then
                         _btndis = _dr1.Item("isquery") + _dr1.Item("isrpt") + _dr1.Item("isexcel") + "1"
                     Else
@@ -830,10 +830,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "0000"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select NVL(inscheck,'0'),NVL(delcheck,'0'),NVL(updcheck,'0'),NVL(rptcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -852,7 +852,7 @@ Public Class iUserRightFunctions
                         End Try
                     End If
 
-                    Dim _dr1 As DataRow = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    Dim _dr1 As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _btndis = _dr1.Item("isadd") + _dr1.Item("isdel") + _dr1.Item("isedit") + _dr1.Item("isrpt")
                     Else
@@ -868,10 +868,10 @@ Public Class iUserRightFunctions
                     Else
                         Try
                             _rightstr = "00000"
-                            Dim _MdbClass As Belneren.Web.Data.iMdb = Belneren.Web.Data.DbSelector.GetDbClass
+                            Dim _MdbClass As BaseDataProvider = DbSelector.GetDbClass
                             Dim _tmpstr As String = ""
                             Dim sqlstr As String
-                            Dim dr As SqlClient.SqlDataReader
+                            Dim dr As IDataReader
                             sqlstr = "select NVL(inscheck,'0'),NVL(delcheck,'0'),NVL(updcheck,'0'),NVL(qrycheck,'0'),NVL(rptcheck,'0')"
                             sqlstr &= " from apuserright where userid = '" & Replace(Userid, "'", "''") & "' and pgid = '" & Replace(ProgID, "'", "''") & "'"
                             dr = _MdbClass.GetDataReader(sqlstr)
@@ -890,7 +890,7 @@ Public Class iUserRightFunctions
                         End Try
                     End If
 
-                    Dim _dr1 As DataRow = iXdb.SelectSingleRecord("apmodelg", DataSchema)
+                    Dim _dr1 As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", DataSchema)
                     If Not _dr1 Is Nothing Then
                         _btndis = _dr1.Item("isadd") + _dr1.Item("isdel") + _dr1.Item("isedit") + _dr1.Item("isquery") + _dr1.Item("isrpt")
                     Else

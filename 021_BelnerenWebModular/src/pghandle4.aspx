@@ -5,6 +5,7 @@
     <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
     <title>pghandle4</title>
     <link href="styles.css" rel="stylesheet" type="text/css" />
+    <script type="text/javascript" src="common.js"></script>
 </head>
 <body class="pghandle">
     <asp:Literal ID="Frames" runat="server" />

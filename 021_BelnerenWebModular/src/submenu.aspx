@@ -1,0 +1,16 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Belneren.Web.Modular.submenu" %>
+<!DOCTYPE html>
+<html>
+<head runat="server">
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>submenu</title>
+    <link href="styles.css" rel="stylesheet" type="text/css" />
+    <script type="text/javascript" src="common.js"></script>
+</head>
+<body>
+    <form id="form1" runat="server">
+        <%-- 分類下的程式(apmodel);點選以loadpg開程式容器 --%>
+        <asp:Table ID="MenuGrid" runat="server" CellPadding="0" CellSpacing="0" />
+    </form>
+</body>
+</html>
