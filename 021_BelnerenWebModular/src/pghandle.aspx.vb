@@ -12,9 +12,9 @@ Public Class pghandle
     Protected WithEvents Frames As System.Web.UI.WebControls.Literal
 
     '通用頁面與其框架名稱(Hdb.4的超連結以框架名稱為target)
-    Private Shared ReadOnly FormTypes() As String = {"g", "f", "bg", "bf", "QU"}
-    Private Shared ReadOnly CommonPages() As String = {"headgrid", "headform", "bodygrid", "bodyform", "QueryHandle"}
-    Private Shared ReadOnly FrameNames() As String = {"headgrid", "headform", "bodygrid", "bodyform", "query"}
+    Private Shared ReadOnly FormTypes() As String = {"g", "f", "bg", "bf"}
+    Private Shared ReadOnly CommonPages() As String = {"headgrid", "headform", "bodygrid", "bodyform"}
+    Private Shared ReadOnly FrameNames() As String = {"headgrid", "headform", "bodygrid", "bodyform"}
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim pgid As String = Request.QueryString("pgid")
