@@ -263,7 +263,7 @@ Public Class iAs400Hdb
             End If
         Next
         If KeyFieldList = "" Then
-            Throw New Exception(tablename & getResource.getValue("dictionary.nosetid"))
+            Throw New Exception(tablename & Belneren.Web.Utility.iMessage.GetString("dictionary.nosetid"))
         End If
         tempTable.Dispose()
         dbtemp.Dispose()

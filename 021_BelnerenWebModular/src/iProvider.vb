@@ -87,6 +87,8 @@ Public Class iSelector
                 Return New iOracleHdb
             Case DbSelector.DBType.MySql
                 Return New iMySqlHdb
+            Case DbSelector.DBType.AS400
+                Return New iAs400Hdb
             Case DbSelector.DBType.PgSql
                 Return New iPgSqlHdb
             Case Else
