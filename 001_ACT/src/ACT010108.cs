@@ -7,6 +7,7 @@ using System.Web.UI.WebControls;
 using System.Xml.XPath;
 using System.Xml.Xsl;
 
+using Belneren.Web;
 using Belneren.Web.Business;
 using Belneren.Web.DataAccess;
 using Belneren.Web.Utility;
@@ -55,7 +56,7 @@ namespace ACT
             {
                 case iButtonID.Process:
                     string ActionSQL;
-                    ActionSQL = "exec sp_ACT010108 '" + SqlText(compid.iValue) + "','" + SqlText(tocompid.iValue) + "';";
+                    ActionSQL = "select sp_act010108('" + SqlText(compid.iValue) + "','" + SqlText(tocompid.iValue) + "');";
 
                     if (ActionSQL != "")
                     {

@@ -9,6 +9,7 @@ using System.Web.UI.WebControls;
 using System.Xml.XPath;
 using System.Xml.Xsl;
 
+using Belneren.Web;
 using Belneren.Web.Business;
 using Belneren.Web.DataAccess;
 using Belneren.Web.Utility;
@@ -83,7 +84,7 @@ namespace ACT
                 WhereStr = " where " + ComStr;
             }
                 
-            SqlStr= " select actcourseh.*  ,'courseid='+actcourseh.courseid+'&compid='+actcourseh.compid as hpstr  "+
+            SqlStr= " select actcourseh.*  ,'courseid='||actcourseh.courseid||'&compid='||actcourseh.compid as hpstr  "+
                     " from actcourseh " + WhereStr ;
 
         }
