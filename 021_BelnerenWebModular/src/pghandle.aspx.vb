@@ -12,9 +12,10 @@ Public Class pghandle
     Protected WithEvents Frames As System.Web.UI.WebControls.Literal
 
     '通用頁面與其框架名稱(Hdb.4的超連結以框架名稱為target)
-    Private Shared ReadOnly FormTypes() As String = {"g", "f", "bg", "bf"}
-    Private Shared ReadOnly CommonPages() As String = {"headgrid", "headform", "bodygrid", "bodyform"}
-    Private Shared ReadOnly FrameNames() As String = {"headgrid", "headform", "bodygrid", "bodyform"}
+    '批次(b)與報表(r)只有程式自己的頁面
+    Private Shared ReadOnly FormTypes() As String = {"g", "f", "bg", "bf", "b", "r"}
+    Private Shared ReadOnly CommonPages() As String = {"headgrid", "headform", "bodygrid", "bodyform", "", ""}
+    Private Shared ReadOnly FrameNames() As String = {"headgrid", "headform", "bodygrid", "bodyform", "batch", "report"}
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim pgid As String = Request.QueryString("pgid")
@@ -39,7 +40,9 @@ Public Class pghandle
                 frameName = FrameNames(i)
                 '左右排列(pghandle7)的單頁框架為formframe
                 If FormTypes(i) = "f" And IsLeftRight(pageType) Then frameName = "formframe"
-                html.Append("<iframe name=""" & frameName & """ id=""" & frameName & """ src=""" & PageUrl(pid, gid, CommonPages(i)) & """ frameborder=""0"" class=""" & IIf(IsLeftRight(pageType), "frameside", "framerow") & """></iframe>")
+                Dim url As String = PageUrl(pid, gid, CommonPages(i))
+                If url = "" Then Continue For
+                html.Append("<iframe name=""" & frameName & """ id=""" & frameName & """ src=""" & url & """ frameborder=""0"" class=""" & IIf(IsLeftRight(pageType), "frameside", "framerow") & """></iframe>")
             Next
         Next
         If html.Length = 0 Then html.Append("<div class=""msg"">" & HttpUtility.HtmlEncode(iMessage.GetTitle("pghandle_NoPage", "程式沒有頁面") & ": " & pgid) & "</div>")
@@ -47,12 +50,13 @@ Public Class pghandle
     End Sub
 
     ''' <summary>
-    ''' 程式自己的頁面(/PID/gid.aspx),沒有時為/common/的通用頁面
+    ''' 程式自己的頁面(/PID/gid.aspx),沒有時為/common/的通用頁面(b、r沒有通用頁面,為"")
     ''' </summary>
     Private Function PageUrl(ByVal pid As String, ByVal gid As String, ByVal commonPage As String) As String
         If File.Exists(Server.MapPath("~/" & pid & "/" & gid & ".aspx")) Then
             Return "../" & pid & "/" & gid & ".aspx?gid=" & HttpUtility.UrlEncode(gid)
         End If
+        If commonPage = "" Then Return ""
         Return commonPage & ".aspx?gid=" & HttpUtility.UrlEncode(gid)
     End Function
 

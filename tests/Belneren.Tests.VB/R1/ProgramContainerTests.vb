@@ -45,6 +45,26 @@ Namespace R1
             Assert.Contains("<iframe name=""headform"" id=""headform"" src=""headform.aspx?gid=R1DEMOf""", page.Html)
         End Sub
 
+        ' The programs of the repo that ship their own pages (/ACT/<gid>.aspx), one per container kind their
+        ' page type (apmodel.codept) gives: 01 pghandle1, 02 pghandle2 (head and body), 03 pghandleb (batch),
+        ' 05 pghandler (report).
+        <Theory>
+        <InlineData("pghandle1", "ACT010101", "headgrid=../ACT/ACT010101g.aspx?gid=ACT010101g;headform=../ACT/ACT010101f.aspx?gid=ACT010101f;")>
+        <InlineData("pghandle2", "act010220", "headgrid=../ACT/act010220g.aspx?gid=act010220g;headform=../ACT/act010220f.aspx?gid=act010220f;bodygrid=../ACT/act010220bg.aspx?gid=act010220bg;bodyform=../ACT/act010220bf.aspx?gid=act010220bf;")>
+        <InlineData("pghandleb", "ACT010105", "batch=../ACT/ACT010105.aspx?gid=ACT010105;")>
+        <InlineData("pghandler", "ACT010301", "report=../ACT/ACT010301.aspx?gid=ACT010301;")>
+        Public Sub ProgramWithItsOwnPagesOpensThemInItsContainer(ByVal container As String, ByVal pgid As String, ByVal frames As String)
+            Dim cookies As CookieContainer = LoggedIn()
+            Dim page As New SitePage("/common/" & container & ".aspx?pgid=" & pgid, cookies)
+            Dim found As String = ""
+            For Each m As Match In Regex.Matches(page.Html, "<iframe name=""([^""]*)"" id=""[^""]*"" src=""([^""]*)""")
+                found &= m.Groups(1).Value & "=" & WebUtility.HtmlDecode(m.Groups(2).Value) & ";"
+            Next
+            Assert.Equal(frames, found)
+            Dim first As New SitePage("/common/" & Regex.Match(frames, "=([^;]*);").Groups(1).Value, cookies)
+            Assert.DoesNotContain("exceptionMessage", first.Html)
+        End Sub
+
         <Fact>
         Public Sub UnknownPgidSaysSo()
             Dim page As New SitePage("/common/pghandle1.aspx?pgid=NOSUCHPG", LoggedIn())
