@@ -59,3 +59,23 @@ var BelnerenScript_PageJason = {
         Item: function (id) { return this.items[id]; }
     }
 };
+
+// 事件掛載(Hdb登記的啟動指令碼)
+var jsbase = {
+    addEvent: function (el, name, fn) {
+        if (!el) return;
+        name = name.replace(/^on/, '');
+        if (el.addEventListener) el.addEventListener(name, fn, false); else el.attachEvent('on' + name, fn);
+    }
+};
+
+// 查詢區間(日期/月份):起值改了而迄值空白時,迄值帶入起值
+function iDateBehavior(titleId, startId, endId) {
+    return {
+        initial: function () {
+            var s = document.getElementById(startId), e = document.getElementById(endId);
+            jsbase.addEvent(s, 'onchange', function () { if (e && e.value === '') e.value = s.value; });
+        }
+    };
+}
+var iMonthBehavior = iDateBehavior;
