@@ -17,7 +17,7 @@
         </div>
         <asp:Table ID="InputTable" runat="server" CssClass="form" />
         <asp:Label ID="msg" runat="server" CssClass="msg" />
-        <iw:iDataGrid ID="Grid1" runat="server" CssClass="datagrid" AutoGenerateColumns="false" />
+        <iw:iDataGrid ID="Grid1" runat="server" CssClass="datagrid" AutoGenerateColumns="false" AllowPaging="true" />
     </form>
 </body>
 </html>

@@ -13,8 +13,10 @@ Public Class headgrid
     Protected WithEvents msg As System.Web.UI.WebControls.Label
     Protected WithEvents addnew As System.Web.UI.WebControls.HyperLink
 
+    Private gen As Hdb
+
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim gen As New Hdb
+        gen = New Hdb
         Try
             gen.Gid = Request.QueryString("gid")
             gen.FormType = ModularService.GetFormType(gen.Gid)
@@ -35,9 +37,11 @@ Public Class headgrid
             msg.Text = gen.GenerateGrid()
         Catch ex As Exception
             msg.Text = HttpUtility.HtmlEncode(ex.Message)
-        Finally
-            gen.Dispose()
         End Try
+    End Sub
+
+    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        If gen IsNot Nothing Then gen.Dispose()
     End Sub
 
     ''' <summary>
@@ -52,7 +56,14 @@ Public Class headgrid
     End Function
 
     Protected Sub Grid1_PageIndexChanged(ByVal source As Object, ByVal e As DataGridPageChangedEventArgs) Handles Grid1.PageIndexChanged
+        '換頁後以同樣的查詢條件重新產生列表
         Grid1.CurrentPageIndex = e.NewPageIndex
+        Grid1.Columns.Clear()
+        Try
+            msg.Text = gen.GenerateGrid()
+        Catch ex As Exception
+            msg.Text = HttpUtility.HtmlEncode(ex.Message)
+        End Try
     End Sub
 
 End Class
