@@ -80,7 +80,8 @@ Namespace R1
             Assert.Equal("存檔完成", Message(form.Html))
 
             Dim grid As New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
-            Assert.Contains("T1;", Codes(grid.Html))
+            grid.PostBack("code", "T1", "name", "", "btnquery", "query")
+            Assert.Equal("T1;", Codes(grid.Html))
             grid.PostBack("code", "", "name", "test r", "btnquery", "query")
             Assert.Equal("T1;", Codes(grid.Html))
             grid.PostBack("code", "", "name", "no such name", "btnquery", "query")
@@ -95,7 +96,23 @@ Namespace R1
 
             edit.PostBack("code", "T1", "name", "r1 changed", "qty", "3", "btndelete", "delete")
             grid = New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
-            Assert.DoesNotContain("T1;", Codes(grid.Html))
+            grid.PostBack("code", "T1", "name", "", "btnquery", "query")
+            Assert.Equal("", Codes(grid.Html))
+        End Sub
+
+        ' The older detail form (bodyform.aspx with the btnhandleb toolbar) saves through ModularService.GetDbService,
+        ' which gives PgSqlDB for DatabaseType=pgsql.
+        <Fact>
+        Public Sub OldBodyFormSavesARowOnPostgreSql()
+            Dim cookies As CookieContainer = LoggedIn()
+            Dim form As New SitePage("/common/bodyform.aspx?gid=R1DEMOf&npg=newload", cookies)
+            form.PostBack("code", "T2", "name", "r1 body form", "qty", "1", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
+            Assert.DoesNotContain("exceptionMessage", form.Html)
+            Dim grid As New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
+            grid.PostBack("code", "T2", "name", "", "btnquery", "query")
+            Assert.Equal("T2;", Codes(grid.Html))
+            Dim edit As New SitePage("/common/headform.aspx?gid=R1DEMOf&code='T2'", cookies)
+            edit.PostBack("code", "T2", "name", "r1 body form", "qty", "1", "btndelete", "delete")
         End Sub
 
     End Class
