@@ -7,8 +7,8 @@ using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 
+using Belneren.Web;
 using Belneren.Web.UI;
-using Belneren.Web.Common;
 using Belneren.Web.Business;
 using Belneren.Web.DataAccess;
 

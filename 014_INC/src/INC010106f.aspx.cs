@@ -1,4 +1,5 @@
 using System;
+using Belneren.Web;
 using Belneren.Web.UI.WebControls;
 using Belneren.Web.DataAccess;
 using Belneren.Web.Business;

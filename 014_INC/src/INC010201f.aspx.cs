@@ -67,14 +67,14 @@ namespace INC
         protected void Page_Load(object sender, System.EventArgs e)
         {
             iAutoID aids = new iAutoID();
-            compid.Text = UserProfile.Items["compid"].ToString();
+            compid.Text = UserProfile.get_Items("compid").ToString();
             if (!Page.IsPostBack)
             {
                 btn.DataContainer = Panel1;
                 btn.DataSchema = "inc010201f";
                 AccessRight.SetUserRight(btn);
                 apinit();
-                this.allsethid.iValue = this.incdb.GetAllsethid(UserProfile.Items["compid"].ToString(), "re");
+                this.allsethid.iValue = this.incdb.GetAllsethid(UserProfile.get_Items("compid").ToString(), "re");
                 this.Grid1.Enabled = false;
                 // When npg=newload the page opens as a blank new receipt. Any other value reloads
                 // the current record read-only.
@@ -145,7 +145,7 @@ namespace INC
         {
             ddate.iValue = iDateFunctions.Today();
             iAutoID aids = new iAutoID();
-            aids.CompID = UserProfile.Items["compid"].ToString();
+            aids.CompID = UserProfile.get_Items("compid").ToString();
             aids.inDate = ddate.iValue.Replace("/", "");
             aids.Hid = "OC";
             this.hid.Text = iAutoID.GetAutoID(aids).AutoID;
@@ -167,14 +167,14 @@ namespace INC
             if (dr.Read())
             {
                 this.nextcheck.iValue = Convert.ToString(dr.GetValue(0));
-                this.precheck.iValue = UserProfile.Items["userid"].ToString();
+                this.precheck.iValue = UserProfile.get_Items("userid").ToString();
                 this.checkcode.iValue = "0";
             }
             else
             {
                 this.checkcode.iValue = "1";
                 this.nextcheck.iValue = "none";
-                this.precheck.iValue = UserProfile.Items["userid"].ToString();
+                this.precheck.iValue = UserProfile.get_Items("userid").ToString();
             }
         }
 
@@ -331,7 +331,7 @@ namespace INC
 
                  // The remaining value of a cheque is chkval minus scredit, with nulls counted as
                  // 0. A row with no cheque id matches nothing and is not checked.
-                 sSQL = @"Select recchkid,coalesce(chkval,0) - coalesce(scredit,0) from astrecchk where compid = '" + UserProfile.Items["compid"].ToString() +
+                 sSQL = @"Select recchkid,coalesce(chkval,0) - coalesce(scredit,0) from astrecchk where compid = '" + UserProfile.get_Items("compid").ToString() +
                      "' and recchkid='" + sqlQuote(recchkid.iValue) + "'";
                  NpgsqlDataReader dr = (NpgsqlDataReader)baseDataProvider.GetDataReader(sSQL);
                  while (dr.Read())
@@ -353,7 +353,7 @@ namespace INC
                 // shorter date throws and ends in the catch below.
                 yymm.iValue = ddate.iValue.Substring(0, 7);
                 iAutoID aIDs = new iAutoID();
-                aIDs.CompID = UserProfile.Items["compid"].ToString();
+                aIDs.CompID = UserProfile.get_Items("compid").ToString();
                 aIDs.inDate = ddate.iValue.Replace("/", "");
                 aIDs.Hid = "OC";
                 // hid is set before the header insert because that insert takes its values from
@@ -645,7 +645,7 @@ namespace INC
 
             BaseDataProvider baseDataProvider = DbSelector.GetDbClass();
             sSQL = "Select recchkid,coalesce(chkval,0) - coalesce(scredit,0) from astrecchk " +
-                "where compid = '" + UserProfile.Items["compid"].ToString() + "' and custid='" + sqlQuote(custid.iValue) + "' and coalesce(chkval,0)" +
+                "where compid = '" + UserProfile.get_Items("compid").ToString() + "' and custid='" + sqlQuote(custid.iValue) + "' and coalesce(chkval,0)" +
                 " - coalesce(scredit,0) > 0";
             NpgsqlDataReader dr = (NpgsqlDataReader)baseDataProvider.GetDataReader(sSQL);
             while (dr.Read())
@@ -751,7 +751,7 @@ rr.Close();
             // Passes the customer to the order lookup through its FieldID so the order list can
             // use it.
             ordid.FieldID = "ordid&custid=" + custid.iValue;
-            empid.iValue = incdb.getempid(UserProfile.Items["compid"].ToString(), custid.iValue);
+            empid.iValue = incdb.getempid(UserProfile.get_Items("compid").ToString(), custid.iValue);
             getgrid2();
 
         }

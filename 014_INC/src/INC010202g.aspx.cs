@@ -1,4 +1,5 @@
 using System;
+using Belneren.Web;
 using Belneren.Web.Business;
 using Belneren.Web.DataAccess;
 using Belneren.Web.UI.WebControls;
@@ -49,7 +50,7 @@ namespace INC
 
 		private void btnquery()
 		{
-			Grid1.DataSource=incdb.GetincpayhDataView(UserProfile.Items["compid"].ToString(),begddate.iValue,endddate.iValue,begvendid.Text,endvendid.Text);
+			Grid1.DataSource=incdb.GetincpayhDataView(UserProfile.get_Items("compid").ToString(),begddate.iValue,endddate.iValue,begvendid.Text,endvendid.Text);
 			Grid1.DataBind();
 		}
 
@@ -70,7 +71,7 @@ namespace INC
 				{
 					// Builds one batch from the checked rows, taking hid from cell 6 and doubling
 					// quotes. Each delete is limited to the user's compid.
-					sSql=sSql+"delete from incpayh where hid='"+myItem.Cells[6].Text.Replace("'", "''")+"' and compid='"+UserProfile.Items["compid"].ToString().Replace("'", "''")+"';";
+					sSql=sSql+"delete from incpayh where hid='"+myItem.Cells[6].Text.Replace("'", "''")+"' and compid='"+UserProfile.get_Items("compid").ToString().Replace("'", "''")+"';";
 				}               
 			}
 			

@@ -1,4 +1,5 @@
 using System;
+using Belneren.Web;
 using Belneren.Web.Business;
 using Belneren.Web.DataAccess;
 using Belneren.Web.UI.WebControls;
