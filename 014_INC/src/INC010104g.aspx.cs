@@ -74,7 +74,7 @@ namespace INC
 				Qryd=" where "+ QStr1;
 			}
 			//生成查询语句
-			SqlStr=" select incset.*  ,apsetidh.name as hname,'hid='+incset.hid+'&compid='+incset.compid as hpstr  from incset left join apsetidh on apsetidh.hid = incset.hid " + Qryd;
+			SqlStr=" select incset.*  ,apsetidh.name as hname,'hid=' || incset.hid || '&compid=' || incset.compid as hpstr  from incset left join apsetidh on apsetidh.hid = incset.hid " + Qryd;
 
 		}
 

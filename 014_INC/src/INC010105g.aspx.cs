@@ -81,7 +81,7 @@ namespace INC
             }
          
             SqlStr =
-              " select incoreset.*  ,'compid='+incoreset.compid+'&type='+incoreset.type+'&hid='+incoreset.hid as hpstr  from incoreset " +
+              " select incoreset.*  ,'compid=' || incoreset.compid || '&type=' || incoreset.type || '&hid=' || incoreset.hid as hpstr  from incoreset " +
                QryStr;
         }//撈主檔資料 串SQL語法
 

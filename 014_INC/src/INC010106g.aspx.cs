@@ -86,7 +86,7 @@ namespace INC
             }
          
             SqlStr =
-              " select incrpth.*  ,'compid='+incrpth.compid+'&hid='+incrpth.hid as hpstr  from incrpth " +
+              " select incrpth.*  ,'compid=' || incrpth.compid || '&hid=' || incrpth.hid as hpstr  from incrpth " +
                QryStr;
         }//撈主檔資料 串SQL語法
 

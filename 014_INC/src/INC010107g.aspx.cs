@@ -81,7 +81,7 @@ namespace INC
 				Qryd=" where "+ QStr1;
 			}
 			//生成查询语句
-			SqlStr=" select incoreset.*  ,'compid='+incoreset.compid+'&hid='+incoreset.hid+'&type='+incoreset.type as hpstr  from incoreset " + Qryd;
+			SqlStr=" select incoreset.*  ,'compid=' || incoreset.compid || '&hid=' || incoreset.hid || '&type=' || incoreset.type as hpstr  from incoreset " + Qryd;
 
 		}
 

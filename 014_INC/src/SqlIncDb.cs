@@ -194,13 +194,13 @@ namespace INC
 			iPgSqlProvider mydb = new iPgSqlProvider();
 			string sqlStr;
 			
-			sqlStr = "delete incorecb where hid = '"+Quote(HID)+"' and incorecb.compid = '"+Quote(compid)+"'";
+			sqlStr = "delete from incorecb where hid = '"+Quote(HID)+"' and incorecb.compid = '"+Quote(compid)+"'";
 			mydb.ExecuteSQL(sqlStr);
 
-			sqlStr = "delete incorecc where hid = '"+Quote(HID)+"' and incorecc.compid = '"+Quote(compid)+"'";
+			sqlStr = "delete from incorecc where hid = '"+Quote(HID)+"' and incorecc.compid = '"+Quote(compid)+"'";
 			mydb.ExecuteSQL(sqlStr);
 			
-			sqlStr = "delete incorech where hid = '"+Quote(HID)+"' and incorech.compid = '"+Quote(compid)+"'";
+			sqlStr = "delete from incorech where hid = '"+Quote(HID)+"' and incorech.compid = '"+Quote(compid)+"'";
 			mydb.ExecuteSQL(sqlStr);
 			
 			mydb.Dispose();
@@ -214,13 +214,13 @@ namespace INC
 			iPgSqlProvider mydb = new iPgSqlProvider();
 			string sqlStr;
 			
-			sqlStr = "delete incpayb where hid = '"+Quote(HID)+"' and compid = '"+Quote(compid)+"'";
+			sqlStr = "delete from incpayb where hid = '"+Quote(HID)+"' and compid = '"+Quote(compid)+"'";
 			mydb.ExecuteSQL(sqlStr);
 
-			sqlStr = "delete incorecc where hid = '"+Quote(HID)+"' and incorecc.compid = '"+Quote(compid)+"'";
+			sqlStr = "delete from incorecc where hid = '"+Quote(HID)+"' and incorecc.compid = '"+Quote(compid)+"'";
 			mydb.ExecuteSQL(sqlStr);
 			
-			sqlStr = "delete incpayh where hid = '"+Quote(HID)+"' and compid = '"+Quote(compid)+"'";
+			sqlStr = "delete from incpayh where hid = '"+Quote(HID)+"' and compid = '"+Quote(compid)+"'";
 			mydb.ExecuteSQL(sqlStr);
 
 			mydb.Dispose();
@@ -254,7 +254,7 @@ namespace INC
 			sqlStr += " from incorecc left join incoreset on incoreset.compid = incorecc.compid and incoreset.hid = incorecc.sethid and incoreset.type = '"+Quote(type)+"'";
 			// apcodeb is joined twice: otherid 'ias' names the set's codeias, and alias u1 with
 			// 'acf' names the line's codeacf.
-			sqlStr += " left join apcodeb on incoreset.codeias = apcodeb.code and apcodeb.otherid = 'ias' ";
+			sqlStr += " left join apcodeb on incoreset.codeias = apcodeb.code and apcodeb.otherid = 'IAS' ";
 			sqlStr += " left join apcodeb u1 on incorecc.codeacf = u1.code and u1.otherid = 'acf' ";
 			sqlStr += " left join bank on incorecc.compid = bank.compid and incorecc.bankid = bank.bankid ";
 			sqlStr += " left join dept on incorecc.compid = dept.compid and incorecc.deptid = dept.deptid ";
@@ -461,7 +461,7 @@ namespace INC
 			str="";
 			// Left join, so a set without an 'ias' code still appears, with an empty code name.
 			sqlStr="Select coalesce(incoreset.hid,'') as sethid,coalesce(incoreset.name,'') as setname,coalesce(incoreset.codeias,'') as codeias,apcodeb.othername as codeiasname ";
-			sqlStr += " from incoreset left join apcodeb on incoreset.codeias = apcodeb.code and apcodeb.otherid = 'ias' ";
+			sqlStr += " from incoreset left join apcodeb on incoreset.codeias = apcodeb.code and apcodeb.otherid = 'IAS' ";
 			sqlStr += "where incoreset.compid='"+Quote(compid)+"' and type = '"+Quote(type)+"'";
 			
 			Npgsql.NpgsqlDataReader dr=(Npgsql.NpgsqlDataReader)dataProvider.GetDataReader(sqlStr);

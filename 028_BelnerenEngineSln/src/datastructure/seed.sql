@@ -61,3 +61,21 @@ values ('1', '資產', '0'), ('2', '負債', '1'), ('3', '權益', '1'), ('4', '
 insert into actcoudefh (courseid, name, groupid)
 values ('1101', '現金', '1'), ('1102', '銀行存款', '1'), ('1141', '應收帳款', '1'),
        ('2141', '應付帳款', '2'), ('3101', '股本', '3'), ('4101', '營業收入', '4'), ('5101', '薪資支出', '5');
+
+-- 014 INC: the code lists its pages read (nt document kinds of the offset sources, IAS item sides,
+-- ity / pty sources of receipt / payment items, acd whether listed in the audit overview), the
+-- approval rows of the offsetting numbers (OC receipts, OP payments; a form may delete only with
+-- them) and the role's rights on its programs.
+insert into apcodeb (otherid, code, othername)
+values ('nt', '01', '銷貨單'), ('nt', '02', '進貨單'),
+       ('IAS', '01', '加項'), ('IAS', '02', '減項'),
+       ('ity', '0', '手動輸入'), ('ity', '1', '支票'),
+       ('pty', '0', '手動輸入'), ('pty', '1', '支票'),
+       ('acd', '0', '否'), ('acd', '1', '是');
+insert into setidb (compid, hid, empid2) values ('01', 'OC', 'admin'), ('01', 'OP', 'admin');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010104', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010105', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010106', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010107', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010201', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010202', '1', '1', '1', '1', '1', '1', '1', '1', '1');

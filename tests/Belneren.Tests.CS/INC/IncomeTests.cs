@@ -1,0 +1,100 @@
+using System;
+using System.Net;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Web;
+using Belneren.Tests.S1;
+using Xunit;
+
+namespace Belneren.Tests.INC
+{
+    // The receipt/payment offsetting pages of /INC/ (014) on the running site, opened by their own URL
+    // behind the login as the seeded admin (company 01, role ADMIN with the rights of the INC programs).
+    // Each test posts back through the page's toolbar as its buttons do (__doPostBack('btn', tag)).
+    public class IncomeTests
+    {
+        readonly CookieContainer cookies = EipFreePortalTests.LoggedIn();
+        // Keys of this run, so that the rows of earlier runs do not meet them.
+        readonly string run = Guid.NewGuid().ToString("N").Substring(0, 6).ToUpperInvariant();
+
+        string Get(string path)
+        {
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("GET", path, null, cookies, false);
+            Assert.Equal(200, r.Status);
+            return r.Body;
+        }
+
+        // Posts the page back with its view state and the given fields; target/argument = the control
+        // and its tag (the toolbar: "btn" and the button's tag).
+        string Post(string path, string html, string target, string argument, params string[] fields)
+        {
+            var form = new StringBuilder("__EVENTTARGET=" + target + "&__EVENTARGUMENT=" + argument);
+            foreach (Match m in Regex.Matches(html, "<input type=\"hidden\" name=\"(__\\w+)\" id=\"__\\w+\" value=\"([^\"]*)\""))
+                if (!m.Groups[1].Value.StartsWith("__EVENT"))
+                    form.Append("&" + m.Groups[1].Value + "=" + HttpUtility.UrlEncode(HttpUtility.HtmlDecode(m.Groups[2].Value)));
+            for (int i = 0; i < fields.Length; i += 2)
+                form.Append("&" + fields[i] + "=" + HttpUtility.UrlEncode(fields[i + 1]));
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", path, form.ToString(), cookies, false, "application/x-www-form-urlencoded");
+            Assert.Equal(200, r.Status);
+            return r.Body;
+        }
+
+        string Click(string path, string html, string button, params string[] fields)
+        {
+            return Post(path, html, "btn", button, fields);
+        }
+
+        static string Alert(string html)
+        {
+            Match m = Regex.Match(html, "alert\\('((?:[^'\\\\]|\\\\.)*)'\\)");
+            return m.Success ? m.Groups[1].Value : "";
+        }
+
+        static string Value(string html, string id)
+        {
+            Match m = Regex.Match(html, "<input [^>]*value=\"([^\"]*)\"[^>]*id=\"" + id + "\"");
+            Assert.True(m.Success, id);
+            return m.Groups[1].Value;
+        }
+
+        [Theory]
+        [InlineData("INC010105", "re")]
+        [InlineData("INC010107", "pa")]
+        public void ItemTypeIsSavedListedAndADuplicateIsRefused(string program, string type)
+        {
+            string form = "/INC/" + program + "f.aspx?npg=newload";
+            string hid = "T" + run;
+            string html = Click(form, Get(form), "Save", "compid", "01", "type", type, "hid", hid, "name", "Cheque " + run,
+                                "codeias", "01", "codeity", "1", "cdit", "0");
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+
+            html = Click(form, Get(form), "Save", "compid", "01", "type", type, "hid", hid, "name", "Again", "codeias", "02",
+                         "codeity", "0", "cdit", "1");
+            Assert.Equal("紀錄已經存在", Alert(html));
+
+            // the list of the company's items of this type links the item to its form
+            string grid = "/INC/" + program + "g.aspx";
+            html = Click(grid, Get(grid), "Query", "hid", hid, "endhid", hid);
+            Assert.Contains("href=\"" + program + "f.aspx?compid=01&amp;", html);
+            Assert.Contains("Cheque " + run, html);
+            Assert.Equal("Cheque " + run, Value(Get("/INC/" + program + "f.aspx?compid=01&type=" + type + "&hid=" + hid), "name"));
+        }
+
+        [Fact]
+        public void PrintLayoutIsSavedListedAndADuplicateIsRefused()
+        {
+            const string form = "/INC/INC010106f.aspx?npg=newload";
+            string hid = "L" + run;
+            string html = Click(form, Get(form), "Save", "compid", "01", "hid", hid, "pagesize", "A4", "rownum", "20", "prfont", "Serif " + run);
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+
+            html = Click(form, Get(form), "Save", "compid", "01", "hid", hid, "pagesize", "A5", "rownum", "10");
+            Assert.Equal("紀錄已經存在", Alert(html));
+
+            const string grid = "/INC/INC010106g.aspx";
+            html = Click(grid, Get(grid), "Query", "compid", "01", "endcompid", "01", "hid", hid, "endhid", hid);
+            Assert.Contains("Serif " + run, html);
+            Assert.Equal("A4", Value(Get("/INC/INC010106f.aspx?compid=01&hid=" + hid), "pagesize"));
+        }
+    }
+}
