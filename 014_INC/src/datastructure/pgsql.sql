@@ -58,11 +58,32 @@ create table if not exists astpaychk (
     scredit  numeric(18,2) default 0,
     primary key (compid, paychkid)
 );
--- Export orders (their numbers are left out of a customer's open orders).
+-- Export orders (031 SOR0203 writes them): their numbers are left out of a customer's open orders,
+-- and credit / scredit / ncredit are what the customer owes on them, has paid and still owes.
 create table if not exists porexporth (
-    compid varchar(50) not null,
-    hid    varchar(20) not null,
-    ordid  varchar(20),
+    compid   varchar(50) not null,
+    hid      varchar(20) not null,
+    ddate    varchar(10),
+    ordid    varchar(20),
+    custid   varchar(20),
+    custname varchar(100),
+    custdisp varchar(100),
+    addrid   varchar(200),
+    shipname varchar(100),
+    pzname   varchar(100),
+    contack  varchar(50),
+    cmotel   varchar(50),
+    zipcode  varchar(20),
+    codetx   varchar(20),
+    taxrate  numeric(10,4) default 0,
+    amt      numeric(18,2) default 0,
+    taxval   numeric(18,2) default 0,
+    credit   numeric(18,2) default 0,
+    scredit  numeric(18,2) default 0,
+    ncredit  numeric(18,2) default 0,
+    closed   varchar(1),
+    userid   varchar(50),
+    memo     varchar(200),
     primary key (compid, hid)
 );
 

@@ -79,3 +79,12 @@ insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, d
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010107', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010201', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010202', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- Customers of company 01 for the offsetting (C01 with an open cheque), and a bank.
+insert into cust (compid, custid, shortname, empid) values ('01', 'C01', '客戶一', 'admin'), ('01', 'C02', '客戶二', 'admin');
+insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'CHK001', 'C01', 1000, 0);
+insert into bank (compid, bankid, name) values ('01', 'B01', '銀行一');
+-- The offset source of company 01 (INC010104): customers' export orders, and one of C01 still owed.
+insert into incset (compid, hid, name, codent, tablename, hidname, bodynoname, custidname, ddatename, creditname, screditname, ncreditname, ordidname)
+values ('01', 'EX', '外銷單', '01', 'porexporth', 'hid', '', 'custid', 'ddate', 'credit', 'scredit', 'ncredit', 'ordid');
+insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed)
+values ('01', 'EX0001', '2026/11/05', 'C01', 1500, 1500, 0, 1500, '0');

@@ -96,5 +96,66 @@ namespace Belneren.Tests.INC
             Assert.Contains("Serif " + run, html);
             Assert.Equal("A4", Value(Get("/INC/INC010106f.aspx?compid=01&hid=" + hid), "pagesize"));
         }
+
+        // Every input of the page as the browser posts it (text and hidden boxes, ticked check boxes),
+        // then the given fields over them.
+        string[] Inputs(string html, params string[] fields)
+        {
+            var values = new System.Collections.Generic.List<string>();
+            foreach (Match m in Regex.Matches(html, "<input [^>]*>"))
+            {
+                string tag = m.Value;
+                Match name = Regex.Match(tag, "name=\"([^\"]*)\"");
+                if (!name.Success || name.Groups[1].Value.StartsWith("__")) continue;
+                bool box = Regex.IsMatch(tag, "type=\"(checkbox|radio)\"");
+                if (box && !tag.Contains("checked")) continue;
+                if (Regex.IsMatch(tag, "type=\"(submit|button|image)\"")) continue;
+                Match value = Regex.Match(tag, "value=\"([^\"]*)\"");
+                values.Add(name.Groups[1].Value);
+                values.Add(box ? (value.Success ? HttpUtility.HtmlDecode(value.Groups[1].Value) : "on") : HttpUtility.HtmlDecode(value.Success ? value.Groups[1].Value : ""));
+            }
+            for (int i = 0; i < fields.Length; i += 2)
+            {
+                int at = values.IndexOf(fields[i]);
+                if (at >= 0 && at % 2 == 0) values[at + 1] = fields[i + 1]; else { values.Add(fields[i]); values.Add(fields[i + 1]); }
+            }
+            return values.ToArray();
+        }
+
+        // Customer C01 has an open cheque of 1000 (the total to offset) and an export order of 1500 still
+        // owed (the source set for company 01): the lines of the closing dates take the 1000, a save whose
+        // offset amount does not match the total is refused, and the receipt is saved under a new OC
+        // number, listed, opened read-only and deleted.
+        [Fact]
+        public void ReceiptOffsetIsSavedListedAndDeletedAndAMismatchIsRefused()
+        {
+            const string form = "/INC/INC010201f.aspx?npg=newload";
+            string html = Get(form);
+            Assert.StartsWith("OC", Value(html, "hid"));
+            html = Post(form, html, "custid", "", Inputs(html, "custid", "C01", "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
+            Assert.Equal("CHK001", Value(html, "grid2_ctl02_recchkid"));
+            Assert.Equal(1000m, decimal.Parse(Value(html, "total").Replace(",", "")));
+            html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
+            Assert.Equal("EX0001", Value(html, "Grid1_ctl01_ordid1"));
+            Assert.Equal(1000m, decimal.Parse(Value(html, "seltotal").Replace(",", "")));
+
+            Assert.Equal("沖帳金額不符合!", Alert(Click(form, html, "Save", Inputs(html, "seltotal", "400"))));
+
+            html = Click(form, html, "Save", Inputs(html));
+            Assert.Equal("沖帳完成!", Alert(html));
+            string hid = Value(html, "hid");
+
+            const string grid = "/INC/INC010201g.aspx";
+            html = Click(grid, Get(grid), "Query", "begddate", "", "endddate", "", "begcustid", "C01", "endcustid", "C01", "empid", "");
+            Assert.Contains("INC010201f.aspx?hid=" + hid + "&amp;compid=01", html);
+
+            string saved = "/INC/INC010201f.aspx?hid=" + hid + "&compid=01";
+            html = Get(saved);
+            Assert.Equal("EX0001", Value(html, "Grid1_ctl01_ordid1"));
+            Assert.Equal("CHK001", Value(html, "grid2_ctl02_recchkid"));
+            html = Click(saved, html, "Delete", Inputs(html));
+            html = Click(grid, Get(grid), "Query", "begddate", "", "endddate", "", "begcustid", "C01", "endcustid", "C01", "empid", "");
+            Assert.DoesNotContain("hid=" + hid + "&amp;", html);
+        }
     }
 }
