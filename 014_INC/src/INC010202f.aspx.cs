@@ -245,7 +245,7 @@ namespace INC
 			iAutoID AutoID_update = new iAutoID();
 			AutoID_update.CompID=Belneren.Web.Business.UserProfile.get_Items("compid").ToString();
 			AutoID_update.inDate=(ddate.iValue).Replace("/",""); //把日期的"/"去除
-			AutoID_update.Hid="OC";
+			AutoID_update.Hid="OP";
 			hid.Text=Belneren.Web.Business.iAutoID.GetAutoID(AutoID_update).AutoID;
 			Belneren.Web.Business.iAutoID.UpddateHid(AutoID_update);
 			

@@ -88,3 +88,6 @@ insert into incset (compid, hid, name, codent, tablename, hidname, bodynoname, c
 values ('01', 'EX', '外銷單', '01', 'porexporth', 'hid', '', 'custid', 'ddate', 'credit', 'scredit', 'ncredit', 'ordid');
 insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed)
 values ('01', 'EX0001', '2026/11/05', 'C01', 1500, 1500, 0, 1500, '0');
+-- A vendor of company 01 with an open cheque paid to it (INC010202).
+insert into vend (compid, vendid, shortname) values ('01', 'V01', '廠商一');
+insert into astpaychk (compid, paychkid, vendid, chkval, scredit) values ('01', 'PCHK001', 'V01', 800, 0);
