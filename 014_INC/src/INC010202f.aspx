@@ -41,8 +41,8 @@
         <asp:Button ID="Addbtn" runat="server" OnClick="Addbtn_Click" />
         <asp:Button ID="delBtn" runat="server" OnClick="delBtn_Click" />
         <table>
-            <tr><td class="title"><asp:Label ID="FD1_inc010202f_periodtot" runat="server" /></td><td><belneren:iTextBoxNumeric ID="periodtot" runat="server" /></td>
-                <td class="title"><asp:Label ID="FD1_inc010202f_seltotal" runat="server" /></td><td><belneren:iTextBoxNumeric ID="seltotal" runat="server" /></td></tr>
+            <tr><td class="title"><asp:Label ID="FD1_inc010202f_periodtot" runat="server" /></td><td><belneren:iTextBoxNumeric ID="periodtot" runat="server" Text="0" /></td>
+                <td class="title"><asp:Label ID="FD1_inc010202f_seltotal" runat="server" /></td><td><belneren:iTextBoxNumeric ID="seltotal" runat="server" Text="0" /></td></tr>
             <tr><td class="title"><asp:Label ID="FD1_inc010202f_total" runat="server" /></td><td><belneren:iTextBoxNumeric ID="total" runat="server" /></td>
                 <td class="title"><asp:Label ID="FD1_inc010202f_subtotal" runat="server" /></td><td><belneren:iTextBoxNumeric ID="subtotal" runat="server" /></td></tr>
         </table>

@@ -35,7 +35,7 @@ namespace Belneren.Tests.INC
             for (int i = 0; i < fields.Length; i += 2)
                 form.Append("&" + fields[i] + "=" + HttpUtility.UrlEncode(fields[i + 1]));
             EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", path, form.ToString(), cookies, false, "application/x-www-form-urlencoded");
-            Assert.Equal(200, r.Status);
+            Assert.True(r.Status == 200, r.Body);
             return r.Body;
         }
 
@@ -156,6 +156,21 @@ namespace Belneren.Tests.INC
             html = Click(saved, html, "Delete", Inputs(html));
             html = Click(grid, Get(grid), "Query", "begddate", "", "endddate", "", "begcustid", "C01", "endcustid", "C01", "empid", "");
             Assert.DoesNotContain("hid=" + hid + "&amp;", html);
+        }
+
+        // Vendor V01 has an open cheque of 800 paid to it (the total to offset); with no payable line to
+        // take it, a save is refused, and the new form numbers in its own OP series.
+        [Fact]
+        public void PaymentOffsetTakesTheVendorsChequeAndAMismatchIsRefused()
+        {
+            const string form = "/INC/INC010202f.aspx?npg=newload";
+            string html = Get(form);
+            Assert.StartsWith("OP", Value(html, "hid"));
+            html = Post(form, html, "vendid", "", Inputs(html, "vendid", "V01", "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
+            Assert.Equal("PCHK001", Value(html, "grid2_ctl02_recchkid"));
+            Assert.Equal(800m, decimal.Parse(Value(html, "total").Replace(",", "")));
+            html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
+            Assert.Equal("沖帳金額不符合!", Alert(Click(form, html, "Save", Inputs(html))));
         }
     }
 }
