@@ -91,3 +91,13 @@ values ('01', 'EX0001', '2026/11/05', 'C01', 1500, 1500, 0, 1500, '0');
 -- A vendor of company 01 with an open cheque paid to it (INC010202).
 insert into vend (compid, vendid, shortname) values ('01', 'V01', '廠商一');
 insert into astpaychk (compid, paychkid, vendid, chkval, scredit) values ('01', 'PCHK001', 'V01', 800, 0);
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010301A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010302A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010303A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010304', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010305A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010306', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010310', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010311', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010312', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010313', '1', '1', '1', '1', '1', '1', '1', '1', '1');

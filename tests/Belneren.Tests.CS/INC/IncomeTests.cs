@@ -122,12 +122,9 @@ namespace Belneren.Tests.INC
             return values.ToArray();
         }
 
-        // Customer C01 has an open cheque of 1000 (the total to offset) and an export order of 1500 still
-        // owed (the source set for company 01): the lines of the closing dates take the 1000, a save whose
-        // offset amount does not match the total is refused, and the receipt is saved under a new OC
-        // number, listed, opened read-only and deleted.
-        [Fact]
-        public void ReceiptOffsetIsSavedListedAndDeletedAndAMismatchIsRefused()
+        // Offsets customer C01's cheque of 1000 against its export order EX0001 (of 1500, still owed) and
+        // returns the receipt's number; a save whose offset amount does not match the total is refused.
+        string SaveReceipt()
         {
             const string form = "/INC/INC010201f.aspx?npg=newload";
             string html = Get(form);
@@ -143,10 +140,18 @@ namespace Belneren.Tests.INC
 
             html = Click(form, html, "Save", Inputs(html));
             Assert.Equal("沖帳完成!", Alert(html));
-            string hid = Value(html, "hid");
+            return Value(html, "hid");
+        }
+
+        // A receipt offset is saved under a new OC number, listed, opened read-only with its lines and
+        // items, and deleted with them.
+        [Fact]
+        public void ReceiptOffsetIsSavedListedAndDeletedAndAMismatchIsRefused()
+        {
+            string hid = SaveReceipt();
 
             const string grid = "/INC/INC010201g.aspx";
-            html = Click(grid, Get(grid), "Query", "begddate", "", "endddate", "", "begcustid", "C01", "endcustid", "C01", "empid", "");
+            string html = Click(grid, Get(grid), "Query", "begddate", "", "endddate", "", "begcustid", "C01", "endcustid", "C01", "empid", "");
             Assert.Contains("INC010201f.aspx?hid=" + hid + "&amp;compid=01", html);
 
             string saved = "/INC/INC010201f.aspx?hid=" + hid + "&compid=01";
@@ -171,6 +176,21 @@ namespace Belneren.Tests.INC
             Assert.Equal(800m, decimal.Parse(Value(html, "total").Replace(",", "")));
             html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
             Assert.Equal("沖帳金額不符合!", Alert(Click(form, html, "Save", Inputs(html))));
+        }
+
+        // The reports of the receipts list a saved offset of customer C01 (criteria left empty are open).
+        [Theory]
+        [InlineData("inc010301a", "custid", "endcustid")]
+        [InlineData("INC010303a", "begcustid", "endcustid")]
+        [InlineData("INC010306", "begcustid", "endcustid")]
+        [InlineData("INC010310", "inbegcustid", "inendcustid")]
+        [InlineData("INC010311", "begcustid", "endcustid")]
+        public void ReceiptReportListsASavedOffset(string report, string from, string to)
+        {
+            string hid = SaveReceipt();
+            string page = "/INC/" + report + ".aspx";
+            string html = Click(page, Get(page), "Query", from, "C01", to, "C01");
+            Assert.Contains(">" + hid + "<", html);
         }
     }
 }
