@@ -101,3 +101,5 @@ insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, d
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010311', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010312', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010313', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- The number kind of the export orders (SOR0203, prefix EX), listed by INC010104 as a source.
+insert into apsetidh (prg_name, hid, name, codent, compid) values ('SOR0203', 'EX', '外銷單', '01', '01');

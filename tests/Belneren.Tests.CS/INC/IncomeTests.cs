@@ -80,6 +80,24 @@ namespace Belneren.Tests.INC
             Assert.Equal("Cheque " + run, Value(Get("/INC/" + program + "f.aspx?compid=01&type=" + type + "&hid=" + hid), "name"));
         }
 
+        // Company 01's source of receivables (kind EX, the export orders) is listed with its number kind's
+        // name and opened in its form; a second source of the same kind is refused.
+        [Fact]
+        public void OffsetSourceIsListedOpenedAndADuplicateIsRefused()
+        {
+            const string grid = "/INC/INC010104g.aspx";
+            string html = Click(grid, Get(grid), "Query", "hid", "EX", "endhid", "EX", "hname", "");
+            Assert.Contains("href=\"INC010104f.aspx?hid=EX&amp;compid=01\"", html);
+            Assert.Contains("外銷單", html);
+            Assert.Equal("porexporth", Value(Get("/INC/INC010104f.aspx?hid=EX&compid=01"), "tablename"));
+
+            const string form = "/INC/INC010104f.aspx?npg=newload";
+            html = Get(form);
+            html = Post(form, html, "codent", "", Inputs(html, "codent", "01"));
+            html = Click(form, html, "Save", Inputs(html, "hid", "EX", "tablename", "porexporth " + run));
+            Assert.Equal("紀錄已經存在", Alert(html));
+        }
+
         [Fact]
         public void PrintLayoutIsSavedListedAndADuplicateIsRefused()
         {
