@@ -6,19 +6,13 @@ alter table apsetidh add column if not exists name varchar(100);
 alter table apsetidh add column if not exists codent varchar(20);
 alter table apsetidh add column if not exists compid varchar(50);
 
--- Customers, vendors and banks of a company (read by the offsetting forms and their lists).
+-- Customers and banks of a company (read by the offsetting forms and their lists; vend is 002's).
 create table if not exists cust (
     compid    varchar(50) not null,
     custid    varchar(20) not null,
     shortname varchar(100),
     empid     varchar(50),
     primary key (compid, custid)
-);
-create table if not exists vend (
-    compid    varchar(50) not null,
-    vendid    varchar(20) not null,
-    shortname varchar(100),
-    primary key (compid, vendid)
 );
 create table if not exists bank (
     compid varchar(50) not null,
