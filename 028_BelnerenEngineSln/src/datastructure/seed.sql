@@ -99,6 +99,48 @@ values ('ADMIN', 'ass0108', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'ass0401', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'ass0403', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 
+-- 014 INC: the code lists its pages read (nt document kinds of the offset sources, IAS item sides,
+-- ity / pty sources of receipt / payment items, acd whether listed in the audit overview), the
+-- approval rows of the offsetting numbers (OC receipts, OP payments; a form may delete only with
+-- them) and the role's rights on its programs.
+insert into apcodeb (otherid, code, othername)
+values ('nt', '01', '銷貨單'), ('nt', '02', '進貨單'),
+       ('IAS', '01', '加項'), ('IAS', '02', '減項'),
+       ('ity', '0', '手動輸入'), ('ity', '1', '支票'),
+       ('pty', '0', '手動輸入'), ('pty', '1', '支票'),
+       ('acd', '0', '否'), ('acd', '1', '是');
+insert into setidb (compid, hid, empid2) values ('01', 'OC', 'admin'), ('01', 'OP', 'admin');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010104', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010105', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010106', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010107', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010201', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010202', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- Customers of company 01 for the offsetting (C01 with an open cheque), and a bank.
+insert into cust (compid, custid, shortname, empid) values ('01', 'C01', '客戶一', 'admin'), ('01', 'C02', '客戶二', 'admin');
+insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'CHK001', 'C01', 1000, 0);
+insert into bank (compid, bankid, name) values ('01', 'B01', '銀行一');
+-- The offset source of company 01 (INC010104): customers' export orders, and one of C01 still owed.
+insert into incset (compid, hid, name, codent, tablename, hidname, bodynoname, custidname, ddatename, creditname, screditname, ncreditname, ordidname)
+values ('01', 'EX', '外銷單', '01', 'porexporth', 'hid', '', 'custid', 'ddate', 'credit', 'scredit', 'ncredit', 'ordid');
+insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed)
+values ('01', 'EX0001', '2026/11/05', 'C01', 1500, 1500, 0, 1500, '0');
+-- A vendor of company 01 with an open cheque paid to it (INC010202).
+insert into vend (compid, vendid, shortname) values ('01', 'V01', '廠商一');
+insert into astpaychk (compid, paychkid, vendid, chkval, scredit) values ('01', 'PCHK001', 'V01', 800, 0);
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010301A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010302A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010303A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010304', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010305A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010306', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010310', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010311', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010312', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010313', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- The number kind of the export orders (SOR0203, prefix EX), listed by INC010104 as a source.
+insert into apsetidh (prg_name, hid, name, codent, compid) values ('SOR0203', 'EX', '外銷單', '01', '01');
+
 -- 030 PurchaseOrder / 031 SOR: the code lists their pages read (quo quotation kind, UNI / COL units
 -- and colours of a line, tx tax kind, pz / tpa payment, rem remark of a line; col / spec / as / bsi
 -- the SOR versions) and the role's rights on their programs.
