@@ -141,14 +141,12 @@ insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, d
 -- The number kind of the export orders (SOR0203, prefix EX), listed by INC010104 as a source.
 insert into apsetidh (prg_name, hid, name, codent, compid) values ('SOR0203', 'EX', '外銷單', '01', '01');
 
--- 030 PurchaseOrder / 031 SOR: the code lists their pages read (quo quotation kind, UNI / COL units
--- and colours of a line, tx tax kind, pz / tpa payment, rem remark of a line; col / spec / as / bsi
--- the SOR versions) and the role's rights on their programs.
+-- 030 PurchaseOrder / 031 SOR: the code lists their pages read (quo quotation kind, COL colours of a
+-- line, pz / tpa payment, rem remark of a line; col / spec / as the SOR versions; UNI and tx are
+-- 002's) and the role's rights on their programs.
 insert into apcodeb (otherid, code, othername)
 values ('quo', '01', '一般報價'), ('quo', '02', '專案報價'),
-       ('UNI', 'PCS', '個'), ('UNI', 'SET', '組'),
        ('COL', 'BK', '黑'), ('COL', 'WH', '白'),
-       ('tx', '1', '應稅外加'), ('tx', '2', '應稅內含'), ('tx', '3', '免稅'),
        ('pz', '01', '現金'), ('pz', '02', '月結'),
        ('tpa', '01', '貨到付款'), ('tpa', '02', '預付'),
        ('rem', '01', '急件'), ('rem', '02', '一般'),

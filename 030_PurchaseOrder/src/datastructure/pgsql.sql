@@ -2,16 +2,9 @@
 -- 'yyyy/MM/dd', as the pages compare them as strings. Keys are the keys the pages' links carry
 -- (compid + hid, compid + productid); lines are keyed by their header and bodyno.
 
--- Customers of a company (salesman empid, contact and phone fill an order's header).
-create table if not exists cust (
-    compid    varchar(50) not null,
-    custid    varchar(20) not null,
-    shortname varchar(100),
-    empid     varchar(50),
-    contack   varchar(50),
-    cmotel    varchar(50),
-    primary key (compid, custid)
-);
+-- Customers (cust, of 014): the contact and phone that fill an order's header.
+alter table cust add column if not exists contack varchar(50);
+alter table cust add column if not exists cmotel  varchar(50);
 
 -- Delivery addresses of a customer.
 create table if not exists custaddr (
@@ -148,35 +141,8 @@ create table if not exists minstock (
     stkname varchar(100)
 );
 
--- Shipments (POR0203): header and lines (gid por0203bg); a line may come from an order line
--- (ordid, ordbodyno, ordproductid).
-create table if not exists porexporth (
-    compid  varchar(50) not null,
-    hid     varchar(20) not null,
-    ddate   varchar(10),
-    custid  varchar(20),
-    ordid   varchar(20),
-    addrid  varchar(20),
-    userid  varchar(50),
-    codetx  varchar(20),
-    taxrate numeric(10,4) default 0,
-    taxval  numeric(18,4) default 0,
-    amt     numeric(18,4) default 0,
-    credit  numeric(18,4) default 0,
-    scredit numeric(18,4) default 0,
-    closed  varchar(1) default '0',
-    memo    varchar(200),
-    -- the 031 version of the page (SOR0203) shows the order's customer, delivery and contact
-    custname varchar(100),
-    custdisp varchar(120),
-    shipname varchar(120),
-    pzname   varchar(120),
-    contack  varchar(50),
-    cmotel   varchar(50),
-    zipcode  varchar(20),
-    ncredit  numeric(18,4) default 0,
-    primary key (compid, hid)
-);
+-- Shipments (POR0203): the header is 014's porexporth; the lines (gid por0203bg) may come from an
+-- order line (ordid, ordbodyno, ordproductid).
 create table if not exists porexportb (
     compid       varchar(50) not null,
     hid          varchar(20) not null,
