@@ -8,7 +8,6 @@ using System.Web.UI.WebControls.WebParts;
 using System.Data.SqlClient;
 using Belneren.Web.Utility;
 using Belneren.Web.Business;
-using Belneren.Web.UI.Cruds;
 
 
 namespace CRM

@@ -12,7 +12,6 @@ using Belneren.Web.Business;
 using Belneren.Web.UI.WebControls;
 using Belneren.Web.Utility;
 using Belneren.Web.DataAccess;
-using Belneren.Web.UI.Cruds;
 using Npgsql;
 
 
@@ -110,7 +109,7 @@ namespace CRM
                     string fileLis = "";
                     string strsql2 = "select filename,bodyno from crmmailsfile where sessionid=@sessionid";
                     NpgsqlCommand cmd2 = (NpgsqlCommand)UrlDB.GetCommand(strsql2);
-                    cmd2.Parameters.Add("@sessionid", sessionId);
+                    cmd2.Parameters.AddWithValue("@sessionid", sessionId);
                     if (cmd2.Connection.State == ConnectionState.Closed)
                     {
                         cmd2.Connection.Open();

@@ -13,7 +13,6 @@ using Belneren.Web.Business;
 using Belneren.Web.UI.WebControls;
 using Belneren.Web.Utility;
 using Belneren.Web.DataAccess;
-using Belneren.Web.UI.Cruds;
 
 namespace CRM
 {

@@ -13,7 +13,6 @@ using Belneren.Web.Business;
 using Belneren.Web.UI.WebControls;
 using Belneren.Web.Utility;
 using Belneren.Web.DataAccess;
-using Belneren.Web.UI.Cruds;
 using System.Text.RegularExpressions;
 using System.Web.Services;
 using System.Data.Common;
@@ -97,7 +96,7 @@ namespace CRM
 
                 string sql1 = "select * from crmdmsfile where sessionid=@sessionid";
                 NpgsqlCommand cmd1 = (NpgsqlCommand)UrlDB.GetCommand(sql1);
-                cmd1.Parameters.Add("@sessionid", GUIDTxt.iValue ?? "");
+                cmd1.Parameters.AddWithValue("@sessionid", GUIDTxt.iValue ?? "");
                 DataTable dt2 = new DataTable();
                 new NpgsqlDataAdapter(cmd1).Fill(dt2);
                 DataView dr2 = dt2.DefaultView;
@@ -138,24 +137,24 @@ namespace CRM
                 if (crlevel.iValue != "")
                 {
                     sql = sql + " and codec=@codec";
-                    qcmd.Parameters.Add("@codec", crlevel.iValue ?? "");
+                    qcmd.Parameters.AddWithValue("@codec", crlevel.iValue ?? "");
                 }
                 if (codesx.iValue != "")
                 {
                     sql = sql + " and codesx=@codesx";
-                    qcmd.Parameters.Add("@codesx", codesx.iValue ?? "");
+                    qcmd.Parameters.AddWithValue("@codesx", codesx.iValue ?? "");
                 }
                 if (codeAR.iValue != "")
                 {
                     sql = sql + " and codear = any(@codear)";
-                    qcmd.Parameters.Add("@codear", codeAR.iValue.Split(',').Select(c => c.Trim().Trim('\'')).ToArray());
+                    qcmd.Parameters.AddWithValue("@codear", codeAR.iValue.Split(',').Select(c => c.Trim().Trim('\'')).ToArray());
                 }
                 sql = sql + " and shortname like '%'||@shortname||'%'";
-                qcmd.Parameters.Add("@shortname", shortname.iValue ?? "");
+                qcmd.Parameters.AddWithValue("@shortname", shortname.iValue ?? "");
                 sql = sql + " and email like '%'||@email||'%'";
-                qcmd.Parameters.Add("@email", email.iValue ?? "");
+                qcmd.Parameters.AddWithValue("@email", email.iValue ?? "");
                 sql = sql + " and postid like '%'||@postid||'%'";
-                qcmd.Parameters.Add("@postid", begpostid.iValue ?? "");
+                qcmd.Parameters.AddWithValue("@postid", begpostid.iValue ?? "");
                 qcmd.CommandText = sql;
                 
                 DataView dr;
@@ -211,20 +210,20 @@ namespace CRM
                 sql = "insert into crmdms(hid,ddate,storeid,mail,mailtitle,mailto,mailuname,addid,addname,adddate,addtime,status,mailmemo,sessionid)";
                 sql +="values(@hid,@ddate,@storeid,@mail,@mailtitle,@mailto,@mailuname,@addid,@addname,@adddate,@addtime,@status,@mailmemo,@sessionid)";
                 NpgsqlCommand cmd = (NpgsqlCommand)UrlDB.GetCommand(sql);
-                cmd.Parameters.Add("@hid", hid);          
-                cmd.Parameters.Add("@ddate", DateTime.Now.ToString("yyyy-MM-dd").Replace("-", "/"));
-                cmd.Parameters.Add("@storeid", LoginUser.ApplicationId);           
-                cmd.Parameters.Add("@mail", mail.iValue);           
-                cmd.Parameters.Add("@mailtitle", mailtitle.iValue);           
-                cmd.Parameters.Add("@mailto", mailto.iValue);
-                cmd.Parameters.Add("@mailuname", mailuname.iValue);           
-                cmd.Parameters.Add("@addid", Business.Userid);           
-                cmd.Parameters.Add("@adddate", DateTime.Now.ToString("yyyy-MM-dd").Replace("-", "/"));           
-                cmd.Parameters.Add("@addtime", DateTime.Now.ToString("HH:mm:ss"));
-                cmd.Parameters.Add("@addname",ViewState["uname"].ToString());
-                cmd.Parameters.Add("@status", status);
-                cmd.Parameters.Add("@mailmemo", mailmemo.iValue);
-                cmd.Parameters.Add("@sessionid", GUIDTxt.iValue);
+                cmd.Parameters.AddWithValue("@hid", hid);          
+                cmd.Parameters.AddWithValue("@ddate", DateTime.Now.ToString("yyyy-MM-dd").Replace("-", "/"));
+                cmd.Parameters.AddWithValue("@storeid", LoginUser.ApplicationId);           
+                cmd.Parameters.AddWithValue("@mail", mail.iValue);           
+                cmd.Parameters.AddWithValue("@mailtitle", mailtitle.iValue);           
+                cmd.Parameters.AddWithValue("@mailto", mailto.iValue);
+                cmd.Parameters.AddWithValue("@mailuname", mailuname.iValue);           
+                cmd.Parameters.AddWithValue("@addid", Business.Userid);           
+                cmd.Parameters.AddWithValue("@adddate", DateTime.Now.ToString("yyyy-MM-dd").Replace("-", "/"));           
+                cmd.Parameters.AddWithValue("@addtime", DateTime.Now.ToString("HH:mm:ss"));
+                cmd.Parameters.AddWithValue("@addname",ViewState["uname"].ToString());
+                cmd.Parameters.AddWithValue("@status", status);
+                cmd.Parameters.AddWithValue("@mailmemo", mailmemo.iValue);
+                cmd.Parameters.AddWithValue("@sessionid", GUIDTxt.iValue);
                 
                 if (cmd.Connection.State == ConnectionState.Closed)
                 {
@@ -258,7 +257,7 @@ namespace CRM
             string strsql = "delete from crmdmsfile where sessionid=@sessionid and bodyno="+bodyNo;
             BaseDataProvider UrlDB = DbSelector.GetDbClass();
             NpgsqlCommand cmd = (NpgsqlCommand)UrlDB.GetCommand(strsql);
-            cmd.Parameters.Add("@sessionid", SessionID ?? "");
+            cmd.Parameters.AddWithValue("@sessionid", SessionID ?? "");
             if (cmd.Connection.State == ConnectionState.Closed)
             {
                 cmd.Connection.Open();

@@ -4,7 +4,7 @@ Namespace Utility
     Public Enum RegionTime
         CN_Region  '中國大陸區
         TW_Region '台灣區
-        Beijing = CN_Region : DDate = CN_Region '呼叫端所用的別名(同一個值)
+        Beijing = CN_Region : DDate = CN_Region : Client = CN_Region '呼叫端所用的別名(同一個值)
     End Enum
     Public Shared Function Today(Optional ByVal datetype As RegionTime = RegionTime.CN_Region) As String
         Dim rts As String
