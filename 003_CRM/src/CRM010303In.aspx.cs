@@ -28,7 +28,7 @@ namespace CRM
 
         protected void DelBtn_Click(object sender, EventArgs e)
         {
-            if (Request["delRecord"] != "")
+            if (!string.IsNullOrEmpty(Request["delRecord"]))
             {
                 ArrayList sql=new ArrayList();
                 foreach (string quansz in Request["delRecord"].Split(','))

@@ -54,6 +54,18 @@ Namespace Global
         End Function
 
         ''' <summary>
+        ''' SQL giving the documents waiting for the logged-in user's approval (026 WorkFlow): one row
+        ''' per document with a step of this user not decided yet (apappnext.codek '0' or empty), with
+        ''' programid, hid, compid, the document's name and the name of the user who sent it.
+        ''' </summary>
+        Public Shared Function HIDSQL() As String
+            Return "select distinct h.prg_name as programid,h.hid,h.compid,h.name,u." & SystemSettings.UserNameField & " as uname from apapproveh h" & _
+                " inner join apappnext n on n.prg_name=h.prg_name and n.hid=h.hid and n.compid=h.compid" & _
+                " left join " & SystemSettings.UserTableName & " u on u." & SystemSettings.UserIDField & "=h.userid" & _
+                " where n.userid='" & SqlValue(Business.Userid) & "' and coalesce(n.codek,'0') in ('0','')"
+        End Function
+
+        ''' <summary>
         ''' The logged-in user's name, or "" when the user table has none.
         ''' </summary>
         Public Shared Function UserName() As String

@@ -36,28 +36,33 @@ namespace Belneren.Web.WorkFlow
                 codekc.DataBind(sql, false);
 
                 DataAccess.BaseDataProvider objBDP = DataAccess.DbSelector.GetDbClass();
+                string bodynoKey = Request.QueryString["bodyno"];
+                if (bodynoKey == null)//待审清单只带programid,hid,compid: 取该单据还没审核的第一步
+                {
+                    bodynoKey = System.Convert.ToString(objBDP.ExecuteScalar("select min(bodyno) from apappnext where prg_name='" + SqlText(Request.QueryString["programid"]) + "' and hid='" + SqlText(Request.QueryString["hid"]) + "' and compid='" + SqlText(Request.QueryString["compid"]) + "' and coalesce(codek,'0')='0'"));
+                }
 
                 switch (Belneren.Web.DataAccess.DbSelector.DataBaseType)
                 {
                     case DataAccess.DbSelector.DBType.SQLServer:
                         sql = @"select isnull(codek,''),isnull(codekc,''),isnull(memo,''),isnull(userid,''),bodyno from apappnext
-                                    where bodyno=" + SqlNumber(Request.QueryString["bodyno"]);
+                                    where bodyno=" + SqlNumber(bodynoKey);
                         break;
                     case DataAccess.DbSelector.DBType.PgSql:
                         sql = @"select coalesce(codek,''),coalesce(codekc,''),coalesce(memo,''),coalesce(userid,''),bodyno from apappnext
-                               where bodyno=" + SqlNumber(Request.QueryString["bodyno"]);
+                               where bodyno=" + SqlNumber(bodynoKey);
                         break;
                     case DataAccess.DbSelector.DBType.MySql:
                         sql = @"select ifnull(codek,''),ifnull(codekc,''),ifnull(memo,''),ifnull(userid,''),bodyno from apappnext
-                                where bodyno=" + SqlNumber(Request.QueryString["bodyno"]);
+                                where bodyno=" + SqlNumber(bodynoKey);
                         break;
                     case DataAccess.DbSelector.DBType.Oracle:
                         sql = @"select NVL(codek,''),NVL(codekc,''),NVL(memo,''),NVL(userid,''),bodyno from apappnext
-                                where bodyno=" + SqlNumber(Request.QueryString["bodyno"]);
+                                where bodyno=" + SqlNumber(bodynoKey);
                         break;
                     default:
                         sql = @"select top 1 isnull(codek,''),isnull(codekc,''),isnull(memo,''),isnull(userid,''),bodyno from apappnext
-                                where bodyno=" + SqlNumber(Request.QueryString["bodyno"]);
+                                where bodyno=" + SqlNumber(bodynoKey);
                         break;
                 }
             

@@ -61,3 +61,12 @@ values ('1', '資產', '0'), ('2', '負債', '1'), ('3', '權益', '1'), ('4', '
 insert into actcoudefh (courseid, name, groupid)
 values ('1101', '現金', '1'), ('1102', '銀行存款', '1'), ('1141', '應收帳款', '1'),
        ('2141', '應付帳款', '2'), ('3101', '股本', '3'), ('4101', '營業收入', '4'), ('5101', '薪資支出', '5');
+
+-- 003 CRM: the role's right on the mail box (CRM010303).
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'CRM010303', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+
+-- 026 WorkFlow: the decisions of an approval step (k; '0' is kept for a step not decided yet) and
+-- their reasons (kc), offered by CheckForm.
+insert into apcodeb (otherid, code, othername)
+values ('k', '1', '同意'), ('k', '2', '不同意'), ('k', '3', '退回'),
+       ('kc', '01', '資料正確'), ('kc', '02', '資料不全'), ('kc', '03', '其他');
