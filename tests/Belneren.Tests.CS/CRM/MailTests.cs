@@ -1,0 +1,95 @@
+using System;
+using System.Net;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Web;
+using Belneren.Tests.S1;
+using Xunit;
+
+namespace Belneren.Tests.CRM
+{
+    // The internal mail of /CRM/ (003, CRM010303) on the running site, behind the login as the seeded
+    // admin: a mail written on CRM010303New reaches the inbox, opens on the reader and is kept in the
+    // sent box.
+    public class MailTests
+    {
+        readonly CookieContainer cookies = EipFreePortalTests.LoggedIn();
+        readonly string run = Guid.NewGuid().ToString("N").Substring(0, 8);
+
+        string Get(string path)
+        {
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("GET", path, null, cookies, false);
+            Assert.Equal(200, r.Status);
+            return r.Body;
+        }
+
+        // Posts the page back with its view state and the given fields (a button's name and text press it).
+        string Post(string path, string html, params string[] fields)
+        {
+            var form = new StringBuilder("__EVENTTARGET=&__EVENTARGUMENT=");
+            foreach (Match m in Regex.Matches(html, "<input type=\"hidden\" name=\"(__\\w+)\" id=\"__\\w+\" value=\"([^\"]*)\""))
+                if (!m.Groups[1].Value.StartsWith("__EVENT"))
+                    form.Append("&" + m.Groups[1].Value + "=" + HttpUtility.UrlEncode(HttpUtility.HtmlDecode(m.Groups[2].Value)));
+            for (int i = 0; i < fields.Length; i += 2)
+                form.Append("&" + HttpUtility.UrlEncode(fields[i]) + "=" + HttpUtility.UrlEncode(fields[i + 1]));
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", path, form.ToString(), cookies, false, "application/x-www-form-urlencoded");
+            Assert.Equal(200, r.Status);
+            return r.Body;
+        }
+
+        // The text of the last iMessage.MsgBox of the page.
+        static string Message(string html)
+        {
+            MatchCollection m = Regex.Matches(html, "errmsg\\d+=\"((?:[^\"\\\\]|\\\\.)*)\"");
+            return m.Count == 0 ? "" : m[m.Count - 1].Groups[1].Value;
+        }
+
+        // Sends an internal mail to admin with a copy in the sent box; returns the page's answer.
+        string Send(string title)
+        {
+            const string page = "/CRM/CRM010303New.aspx";
+            string html = Get(page);
+            Match admin = Regex.Match(html, "iValue=\"admin\"[^>]* name=\"(rcuserid\\$\\d+)\"");
+            Assert.True(admin.Success, "admin is offered as a receiver");
+            string guid = Regex.Match(html, "value=\"([^\"]*)\" name=\"GUIDTxt\"").Groups[1].Value;
+            return Message(Post(page, html, "MailType", "01", "isSave", "on", admin.Groups[1].Value, "on",
+                                "title", title, "memo", "body " + run, "GUIDTxt", guid, "SendBtn", "send"));
+        }
+
+        [Fact]
+        public void AnInternalMailReachesTheInboxOpensAndIsKeptInTheSentBox()
+        {
+            string title = "mail " + run;
+            Assert.Equal("發送完成！", Send(title));
+
+            Match link = Regex.Match(Get("/CRM/CRM010303In.aspx"), "javascript:readerMail\\((\\d+)\\)\">" + title + "<");
+            Assert.True(link.Success, "the mail is in the inbox");
+            string reader = Get("/CRM/CRM010303Reader.aspx?SentOrIN=IN&MailId=" + link.Groups[1].Value);
+            Assert.Contains("value=\"" + title + "\"", reader);
+            Assert.Contains("body " + run, reader);
+            Assert.Contains("value=\"Administrator\"", reader);
+
+            Assert.Matches("readerMail\\(\\d+\\)\">" + title + "<", Get("/CRM/CRM010303Sent.aspx"));
+        }
+
+        [Fact]
+        public void AMailWithoutTitleIsRefused()
+        {
+            Assert.Equal("郵件[主旨]必須要有内容！", Send(" "));
+        }
+
+        [Fact]
+        public void TickedMailsAreDeletedFromTheInbox()
+        {
+            string title = "gone " + run;
+            Send(title);
+            const string page = "/CRM/CRM010303In.aspx";
+            string html = Get(page);
+            string id = Regex.Match(html, "javascript:readerMail\\((\\d+)\\)\">" + title + "<").Groups[1].Value;
+            html = Post(page, html, "delRecord", id, "DelBtn", "x");
+            Assert.DoesNotContain(">" + title + "<", html);
+            // nothing ticked: the box stays as it is
+            Assert.Contains("CRM010303In", Post(page, Get(page), "DelBtn", "x"));
+        }
+    }
+}

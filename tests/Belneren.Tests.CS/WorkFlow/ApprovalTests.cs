@@ -1,0 +1,79 @@
+using System;
+using System.Configuration;
+using System.Net;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Web;
+using Belneren.Tests.S1;
+using Belneren.Web.DataAccess;
+using Xunit;
+
+namespace Belneren.Tests.WorkFlow
+{
+    // The approval of a document (/WorkFlow/, 026) on the running site, behind the login as the seeded
+    // admin. Each test sends its own document (ACT0202 voucher, a number of this run) with two steps
+    // for admin, as the EIS list of documents to approve (EisShare.HIDSQL) then shows it.
+    public class ApprovalTests
+    {
+        readonly CookieContainer cookies = EipFreePortalTests.LoggedIn();
+        readonly string hid = "WF" + Guid.NewGuid().ToString("N").Substring(0, 10);
+
+        string Query { get { return "programid=ACT0202&hid=" + hid + "&compid=01"; } }
+
+        void SendForApproval()
+        {
+            BaseDataProvider db = DbSelector.GetDbClass(ConfigurationManager.AppSettings["ConnectString"]);
+            db.ExecuteSQL("insert into apapproveh(prg_name,hid,compid,key1,key2,name,userid) values('ACT0202','" + hid + "','01','compid=01','hid=" + hid + "','voucher " + hid + "','admin')");
+            db.ExecuteSQL("insert into apappnext(prg_name,hid,compid,stepno,userid,codek) values('ACT0202','" + hid + "','01',1,'admin','0'),('ACT0202','" + hid + "','01',2,'admin','0')");
+            db.Disconnect();
+            db.Dispose();
+        }
+
+        string Get(string path)
+        {
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("GET", path, null, cookies, false);
+            Assert.Equal(200, r.Status);
+            return r.Body;
+        }
+
+        // Presses Save on CheckForm with the decision and comment.
+        string Approve(string html, string codek, string memo)
+        {
+            var form = new StringBuilder("__EVENTTARGET=&__EVENTARGUMENT=");
+            foreach (Match m in Regex.Matches(html, "<input type=\"hidden\" name=\"(__\\w+)\" id=\"__\\w+\" value=\"([^\"]*)\""))
+                if (!m.Groups[1].Value.StartsWith("__EVENT"))
+                    form.Append("&" + m.Groups[1].Value + "=" + HttpUtility.UrlEncode(HttpUtility.HtmlDecode(m.Groups[2].Value)));
+            string bodyno = Regex.Match(html, "value=\"(\\d+)\" name=\"bodyno\"").Groups[1].Value;
+            form.Append("&codek=" + codek + "&codekc=01&memo=" + HttpUtility.UrlEncode(memo) + "&bodyno=" + bodyno + "&SaveBtn=x");
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", "/WorkFlow/CheckForm.aspx?" + Query, form.ToString(), cookies, false, "application/x-www-form-urlencoded");
+            Assert.Equal(200, r.Status);
+            return r.Body;
+        }
+
+        static string Message(string html)
+        {
+            MatchCollection m = Regex.Matches(html, "errmsg\\d+=\"((?:[^\"\\\\]|\\\\.)*)\"");
+            return m.Count == 0 ? "" : m[m.Count - 1].Groups[1].Value;
+        }
+
+        [Fact]
+        public void EachStepIsApprovedInTurnAndThenSaveIsClosed()
+        {
+            SendForApproval();
+            string handle = Get("/WorkFlow/CheckHandle.aspx?" + Query);
+            Assert.Contains("src=\"checkhandle1.aspx?" + Query + "\"", handle);
+            Assert.Contains("src=\"CheckForm.aspx?" + Query + "\"", handle);
+            Assert.Contains("src=\"../ACT/ACT0202f.aspx?compid=01&hid=" + hid + "\"", Get("/WorkFlow/checkhandle1.aspx?" + Query));
+
+            string html = Approve(Get("/WorkFlow/CheckForm.aspx?" + Query), "1", "first " + hid);
+            Assert.Equal(EipFreePortalTests.Resource("WKF_OK"), Message(html));
+            Assert.Matches("<td>1</td><td>Administrator</td><td>[0-9/]{10}</td><td>同意</td><td>first " + hid + "</td>", html);
+
+            html = Approve(Get("/WorkFlow/CheckForm.aspx?" + Query), "2", "second " + hid);
+            Assert.Matches("<td>2</td><td>Administrator</td><td>[0-9/]{10}</td><td>不同意</td><td>second " + hid + "</td>", html);
+
+            // every step decided: nothing left to save
+            Assert.Matches("<input type=\"submit\" name=\"SaveBtn\" value=\"[^\"]*\" disabled=\"disabled\"", Get("/WorkFlow/CheckForm.aspx?" + Query));
+        }
+    }
+}
