@@ -72,8 +72,8 @@ namespace CRM
                     //把舊的附件拷貝過來
                     if (oldSessionID != "")
                     {
-                        snl = "insert into crmmailsfile(sessionid,filename,filecontent)";
-                        snl += "select '" + SqlText.Quote(GUIDTxt.iValue) + "',filename,filecontent from crmmailsfile where sessionid='" + SqlText.Quote(oldSessionID) + "';";
+                        snl = "insert into crmmailsfile(sessionid,filename,filecontent,filepath)";
+                        snl += "select '" + SqlText.Quote(GUIDTxt.iValue) + "',filename,filecontent,filepath from crmmailsfile where sessionid='" + SqlText.Quote(oldSessionID) + "';";
                         db.ExecuteSQL(snl);
                         snl = "select filename,bodyno from crmmailsfile where sessionid='" + SqlText.Quote(GUIDTxt.iValue) + "'";
                         dr = db.GetDataReader(snl);

@@ -91,5 +91,30 @@ namespace Belneren.Tests.CRM
             // nothing ticked: the box stays as it is
             Assert.Contains("CRM010303In", Post(page, Get(page), "DelBtn", "x"));
         }
+
+        [Fact]
+        public void AnUploadedAttachmentGoesWithTheMailAndDownloads()
+        {
+            const string page = "/CRM/CRM010303New.aspx";
+            string html = Get(page);
+            string guid = Regex.Match(html, "value=\"([^\"]*)\" name=\"GUIDTxt\"").Groups[1].Value;
+            string upload = "/CRM/UploadFile.aspx?tablename=crmmailsfile&sessionid=" + guid;
+            string form = Get(upload);
+
+            // the upload form as the browser posts it (UploadHttpModule takes the file)
+            string boundary = "----" + run;
+            var body = new StringBuilder();
+            foreach (Match m in Regex.Matches(form, "<input type=\"hidden\" name=\"(\\w+)\" id=\"\\w+\" value=\"([^\"]*)\""))
+                body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"" + m.Groups[1].Value + "\"\r\n\r\n" + HttpUtility.HtmlDecode(m.Groups[2].Value) + "\r\n");
+            body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"UpBtn\"\r\n\r\nx\r\n");
+            body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"m_file\"; filename=\"a.txt\"\r\nContent-Type: text/plain\r\n\r\nfile " + run + "\r\n--" + boundary + "--\r\n");
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", upload, body.ToString(), cookies, false, "multipart/form-data; boundary=" + boundary);
+            Match back = Regex.Match(r.Body, "\"returnValue\",\"([^\"]+)__@@__(\\d+)\"");
+            Assert.True(back.Success, r.Body);
+
+            // the page lists it on its next postback, and it downloads as it was sent
+            Assert.Contains(">" + back.Groups[1].Value + "<", Post(page, html, "GUIDTxt", guid, "MailType", "01"));
+            Assert.Equal("file " + run, Get("/CRM/DownFile.aspx?sessionid=" + guid + "&bodyno=" + back.Groups[2].Value));
+        }
     }
 }
