@@ -79,3 +79,59 @@ create table if not exists doc_track (
     dtime  varchar(8),
     compid varchar(50)
 );
+
+-- Customers of a company. 003 is the lowest part that reads them: CRM010501 picks the e-mails of a
+-- mailing by level (codec), kind (codesx), area (codear), name, e-mail and post code; the other columns
+-- are the ones 014 INC and 030 PurchaseOrder read.
+create table if not exists cust (
+    compid    varchar(50) not null default '',
+    custid    varchar(20) not null,
+    shortname varchar(100),
+    empid     varchar(50),
+    contack   varchar(50),
+    cmotel    varchar(50),
+    email     varchar(100),
+    codec     varchar(20),
+    codesx    varchar(20),
+    codear    varchar(20),
+    postid    varchar(20),
+    primary key (compid, custid)
+);
+
+-- Approval set for a program (CRM010501: a mailing request of a program with rows here waits for
+-- approval, status '1').
+create table if not exists apsetidb (
+    prg_name varchar(50) not null,
+    stepno   integer not null default 1,
+    userid   varchar(50),
+    primary key (prg_name, stepno)
+);
+
+-- The next document number of a program on a date, taken at once (CRM010501 for CRM010503), in the
+-- form of 011 iAutoID: apsetidh gives the date part (codegd '2' none, '3' yy, '4' yyMM, '5' yyMMdd;
+-- no row: '4') and the serial's length (hidsno; no row: 4); apseries keeps the last serial.
+create or replace function gf_autohid_gid(p_compid varchar, p_prg_name varchar, p_ddate varchar)
+returns varchar language plpgsql as $$
+declare
+    v_codegd varchar := '4';
+    v_hidsno integer := 4;
+    v_date   varchar := replace(coalesce(p_ddate, ''), '/', '');
+    v_prefix varchar := '';
+    v_sno    integer;
+begin
+    select codegd, hidsno into v_codegd, v_hidsno from apsetidh where prg_name = p_prg_name;
+    if not found then v_codegd := '4'; v_hidsno := 4; end if;
+    if v_date = '' then v_date := to_char(now(), 'YYYYMMDD'); end if;
+    if v_codegd = '3' then v_prefix := substr(v_date, 3, 2);
+    elsif v_codegd = '4' then v_prefix := substr(v_date, 3, 4);
+    elsif v_codegd = '5' then v_prefix := substr(v_date, 3, 6);
+    end if;
+    update apseries set sno = sno + 1
+     where compid = coalesce(p_compid, '') and billid = '' and prefix = v_prefix and prg_name = p_prg_name
+    returning sno into v_sno;
+    if v_sno is null then
+        insert into apseries (compid, billid, prefix, sno, prg_name) values (coalesce(p_compid, ''), '', v_prefix, 1, p_prg_name);
+        v_sno := 1;
+    end if;
+    return v_prefix || right(repeat('0', v_hidsno) || v_sno::text, v_hidsno);
+end $$;

@@ -62,8 +62,14 @@ insert into actcoudefh (courseid, name, groupid)
 values ('1101', '現金', '1'), ('1102', '銀行存款', '1'), ('1141', '應收帳款', '1'),
        ('2141', '應付帳款', '2'), ('3101', '股本', '3'), ('4101', '營業收入', '4'), ('5101', '薪資支出', '5');
 
--- 003 CRM: the role's right on the mail box (CRM010303).
+-- 003 CRM: the role's rights on the mail box (CRM010303) and the customer mailing (CRM010501).
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'CRM010303', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'CRM010501', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- CRM010501 picks customers by area (ar), kind (sx) and level (c).
+insert into apcodeb (otherid, code, othername)
+values ('ar', '01', '北區'), ('ar', '02', '中區'), ('ar', '03', '南區'),
+       ('sx', '01', '一般客戶'), ('sx', '02', '經銷商'),
+       ('c', 'A', 'A級'), ('c', 'B', 'B級'), ('c', 'C', 'C級');
 
 -- 026 WorkFlow: the decisions of an approval step (k; '0' is kept for a step not decided yet) and
 -- their reasons (kc), offered by CheckForm.

@@ -1,11 +1,9 @@
 using System;
-using System.Configuration;
 using System.Net;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Web;
 using Belneren.Tests.S1;
-using Belneren.Web.DataAccess;
 using Xunit;
 
 namespace Belneren.Tests.WorkFlow
@@ -20,13 +18,24 @@ namespace Belneren.Tests.WorkFlow
 
         string Query { get { return "programid=ACT0202&hid=" + hid + "&compid=01"; } }
 
+        // Runs SQL on the site's database as the test's App.config names it, and gives the first value.
+        // Read from the file and run through Npgsql: once System.Web has run in this process
+        // (HttpUtility), ConfigurationManager.AppSettings reads empty and DbSelector can't start.
+        internal static object Sql(string sql)
+        {
+            var config = new System.Xml.XmlDocument();
+            config.Load(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile);
+            using (var connection = new Npgsql.NpgsqlConnection(config.SelectSingleNode("/configuration/appSettings/add[@key='ConnectString']/@value").Value))
+            {
+                connection.Open();
+                return new Npgsql.NpgsqlCommand(sql, connection).ExecuteScalar();
+            }
+        }
+
         void SendForApproval()
         {
-            BaseDataProvider db = DbSelector.GetDbClass(ConfigurationManager.AppSettings["ConnectString"]);
-            db.ExecuteSQL("insert into apapproveh(prg_name,hid,compid,key1,key2,name,userid) values('ACT0202','" + hid + "','01','compid=01','hid=" + hid + "','voucher " + hid + "','admin')");
-            db.ExecuteSQL("insert into apappnext(prg_name,hid,compid,stepno,userid,codek) values('ACT0202','" + hid + "','01',1,'admin','0'),('ACT0202','" + hid + "','01',2,'admin','0')");
-            db.Disconnect();
-            db.Dispose();
+            Sql("insert into apapproveh(prg_name,hid,compid,key1,key2,name,userid) values('ACT0202','" + hid + "','01','compid=01','hid=" + hid + "','voucher " + hid + "','admin')");
+            Sql("insert into apappnext(prg_name,hid,compid,stepno,userid,codek) values('ACT0202','" + hid + "','01',1,'admin','0'),('ACT0202','" + hid + "','01',2,'admin','0')");
         }
 
         string Get(string path)
