@@ -18,13 +18,13 @@ namespace Asset
     {
         protected void Page_Load(object sender, EventArgs e)
         {
-            AccessRight.SetUserRight(btn);
             Grid1.Attributes["bordercolor"] = "#666666";
 
             if (!this.Page.IsPostBack)
             {
                 btn.DataSchema = "ass0203";
-                YearMonth.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN);
+                AccessRight.SetUserRight(btn);
+                YearMonth.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
             }
         }
 
@@ -35,8 +35,8 @@ namespace Asset
                 case iButtonID.Execute:
 
                     string SqlStr = "";
-                    SqlStr = "sp_ass0203 '" + Belneren.Web.Business.Business.Compid +
-                                 "','" + (YearMonth.iValue ?? "").Replace("'", "''") + "'";
+                    SqlStr = "select * from sp_ass0203('" + Belneren.Web.Business.Business.Compid +
+                                 "','" + (YearMonth.iValue ?? "").Replace("'", "''") + "')";
 
                     if(SqlStr!="")
                     {

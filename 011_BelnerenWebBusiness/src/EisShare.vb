@@ -54,15 +54,11 @@ Namespace Global
         End Function
 
         ''' <summary>
-        ''' SQL giving the documents waiting for the logged-in user's approval (026 WorkFlow): one row
-        ''' per document with a step of this user not decided yet (apappnext.codek '0' or empty), with
-        ''' programid, hid, compid, the document's name and the name of the user who sent it.
+        ''' SQL giving the documents of the logged-in user's company that wait in the approval flow
+        ''' (apapproveh, opened by WorkFlow/CheckHandle.aspx): programid, hid, compid, name, uname.
         ''' </summary>
         Public Shared Function HIDSQL() As String
-            Return "select distinct h.prg_name as programid,h.hid,h.compid,h.name,u." & SystemSettings.UserNameField & " as uname from apapproveh h" & _
-                " inner join apappnext n on n.prg_name=h.prg_name and n.hid=h.hid and n.compid=h.compid" & _
-                " left join " & SystemSettings.UserTableName & " u on u." & SystemSettings.UserIDField & "=h.userid" & _
-                " where n.userid='" & SqlValue(Business.Userid) & "' and coalesce(n.codek,'0') in ('0','')"
+            Return "select h.prg_name as programid,h.hid,h.compid,h.prg_name as name,coalesce(u.uname,'') as uname from apapproveh h left join apuser u on u.userid=h.adduser where h.compid='" & SqlValue(Business.Compid) & "' order by h.prg_name,h.hid"
         End Function
 
         ''' <summary>

@@ -22,14 +22,14 @@ Public Class iXdb
         _DataTableMap.Columns.Add("FilePath", System.Type.GetType("System.String"))
         ' The schema must be read first, because the string overload of AddDataTable throws unless
         ' the table already exists in the DataSet.
-        ReadXmlSchema(SavePath & "xmldata\oismodular.xsd")
+        ReadXmlSchema(SavePath & "xmldata/oismodular.xsd")
         _ModularDataSet.EnforceConstraints = True
 
-        AddDataTable("approcess", SavePath & "xmldata\approcess.xml")
-        AddDataTable("apmodel", SavePath & "xmldata\apmodel.xml")
-        AddDataTable("apmodelg", SavePath & "xmldata\apmodelg.xml")
-        AddDataTable("apfield", SavePath & "xmldata\apfield.xml")
-        AddDataTable("approduct", SavePath & "xmldata\approduct.xml")
+        AddDataTable("approcess", SavePath & "xmldata/approcess.xml")
+        AddDataTable("apmodel", SavePath & "xmldata/apmodel.xml")
+        AddDataTable("apmodelg", SavePath & "xmldata/apmodelg.xml")
+        AddDataTable("apfield", SavePath & "xmldata/apfield.xml")
+        AddDataTable("approduct", SavePath & "xmldata/approduct.xml")
 
         ' The setting is in minutes, so "5" gives 60000 * 5 = 300000 ms. A non-numeric value makes
         ' the conversion throw inside the shared constructor.

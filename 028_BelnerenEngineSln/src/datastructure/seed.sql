@@ -62,6 +62,43 @@ insert into actcoudefh (courseid, name, groupid)
 values ('1101', '現金', '1'), ('1102', '銀行存款', '1'), ('1141', '應收帳款', '1'),
        ('2141', '應付帳款', '2'), ('3101', '股本', '3'), ('4101', '營業收入', '4'), ('5101', '薪資支出', '5');
 
+-- 007 EIS: store 01 is open to the EIS portal (/EIS/default.aspx?StoreID=01): erpadr '1' lists it,
+-- firstlogin '0' (its password was set), isallow '1' with no storesip ranges lets every address in.
+update stores set erpadr = '1', firstlogin = '0', isallow = '1' where storeid = '01';
+-- The shared free store jxwfree (default.aspx reads its list of SSO stores, schema jxwfree of 007).
+insert into stores (storeid, storename, connectstring, erpadr, firstlogin)
+values ('jxwfree', 'jxwfree', 'Server=127.0.0.1;Port=5432;Database=belneren;User Id=belneren;Password=belneren;Search Path=jxwfree,public', '1', '0');
+-- 002 Asset: the code lists its pages read (UNI units, asv how an asset was acquired, ASW places,
+-- ASC states, ASI improvement kinds, ASR value record kinds, tx tax kinds) and the role's rights
+-- on its programs.
+insert into apcodeb (otherid, code, othername)
+values ('UNI', '01', '台'), ('UNI', '02', '件'),
+       ('asv', '01', '購置'), ('asv', '02', '捐贈'),
+       ('ASW', '01', '總公司'), ('ASW', '02', '倉庫'),
+       ('ASC', '01', '使用中'), ('ASC', '02', '報廢'),
+       ('ASI', '01', '改良'), ('ASI', '02', '維修'),
+       ('ASR', '01', '增資'), ('ASR', '02', '減損'),
+       ('tx', '01', '應稅'), ('tx', '02', '免稅');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'ass0108', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0102', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0104', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0201', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0203', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0204', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0301', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0302', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0303', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0304', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0306', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0307', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0308', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0309', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0310', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0311', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0401', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0403', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+
 -- 003 CRM: the role's rights on the mail box (CRM010303) and the customer mailing (CRM010501).
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'CRM010303', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'CRM010501', '1', '1', '1', '1', '1', '1', '1', '1', '1');

@@ -10,7 +10,7 @@ namespace Belneren.Tests.WorkFlow
 {
     // The approval of a document (/WorkFlow/, 026) on the running site, behind the login as the seeded
     // admin. Each test sends its own document (ACT0202 voucher, a number of this run) with two steps
-    // for admin, as the EIS list of documents to approve (EisShare.HIDSQL) then shows it.
+    // for admin, as the EIS list of documents to approve (EisShare.HIDSQL) links it.
     public class ApprovalTests
     {
         readonly CookieContainer cookies = EipFreePortalTests.LoggedIn();
@@ -34,7 +34,7 @@ namespace Belneren.Tests.WorkFlow
 
         void SendForApproval()
         {
-            Sql("insert into apapproveh(prg_name,hid,compid,key1,key2,name,userid) values('ACT0202','" + hid + "','01','compid=01','hid=" + hid + "','voucher " + hid + "','admin')");
+            Sql("insert into apapproveh(prg_name,hid,compid,key1,key2,adduser) values('ACT0202','" + hid + "','01','compid=01','hid=" + hid + "','admin')");
             Sql("insert into apappnext(prg_name,hid,compid,stepno,userid,codek) values('ACT0202','" + hid + "','01',1,'admin','0'),('ACT0202','" + hid + "','01',2,'admin','0')");
         }
 
