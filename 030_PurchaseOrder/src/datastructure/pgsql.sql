@@ -2,10 +2,6 @@
 -- 'yyyy/MM/dd', as the pages compare them as strings. Keys are the keys the pages' links carry
 -- (compid + hid, compid + productid); lines are keyed by their header and bodyno.
 
--- Customers (cust, of 014): the contact and phone that fill an order's header.
-alter table cust add column if not exists contack varchar(50);
-alter table cust add column if not exists cmotel  varchar(50);
-
 -- Delivery addresses of a customer.
 create table if not exists custaddr (
     compid varchar(50) not null default '',
@@ -141,7 +137,7 @@ create table if not exists minstock (
     stkname varchar(100)
 );
 
--- Shipments (POR0203): the header is 014's porexporth; the lines (gid por0203bg) may come from an
+-- Shipments (POR0203): the header is 014's porexporth (cust is 003's); the lines (gid por0203bg) may come from an
 -- order line (ordid, ordbodyno, ordproductid).
 create table if not exists porexportb (
     compid       varchar(50) not null,
