@@ -9,7 +9,7 @@
 <body>
     <form id="Form1" runat="server">
     <asp:ScriptManager ID="ScriptManager1" runat="server" />
-    <Belneren:sMasterFormToolBar ID="btn" runat="server" DataSchema="SOR0203f" />
+    <Belneren:sMasterFormToolBar ID="btn" runat="server" DataSchema="SOR0203f" OnToolBarClick="btn_ToolBarClick" />
     <belneren:iPanel ID="Panel1" runat="server">
         <oish:iHtmlInputHidden ID="compid" runat="server" />
         <oish:iHtmlInputHidden ID="custid" runat="server" />

@@ -230,6 +230,21 @@ namespace SOR
             dv.Dispose();
         }
 
+        protected void btn_ToolBarClick(object sender, EventArgs e)
+        {
+            // 新增存檔時取號並回填(同 por0205f), 下一張單據才拿到下一個號碼
+            if (btn.PgMode == Belneren.Web.PageMode.Add && btn.ButtonID == Belneren.Web.iButtonID.Save)
+            {
+                Belneren.Web.Business.iAutoID kid = new Belneren.Web.Business.iAutoID();
+                kid.Hid = "PE";
+                kid.Pgid = btn.ProgramID;
+                kid.inDate = ddate.iValue;
+                hid.iValue = Belneren.Web.Business.iAutoID.GetAutoID(kid).AutoID;
+                Belneren.Web.Business.iAutoID.UpddateHid(kid);
+            }
+            btn.BtnClick();
+        }
+
         protected void QueryBtn_Click(object sender, EventArgs e)
         {
             BindGrid();

@@ -282,6 +282,21 @@ namespace PurchaseOrder
 
         }
 
+        protected void btn_ToolBarClick(object sender, EventArgs e)
+        {
+            // 新增存檔時取號並回填(同 por0205f), 下一張單據才拿到下一個號碼
+            if (btn.PgMode == PageMode.Add && btn.ButtonID == iButtonID.Save)
+            {
+                iAutoID AutoID = new iAutoID();
+                AutoID.Hid = "PE";
+                AutoID.Pgid = btn.ProgramID;
+                AutoID.inDate = ddate.iValue;
+                hid.iValue = iAutoID.GetAutoID(AutoID).AutoID;
+                iAutoID.UpddateHid(AutoID);
+            }
+            btn.BtnClick();
+        }
+
         protected void QueryBtn_Click(object sender, EventArgs e)
         {
             BindGrid();

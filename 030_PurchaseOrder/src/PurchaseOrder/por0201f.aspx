@@ -9,7 +9,7 @@
 <body>
     <form id="form1" runat="server">
     <asp:ScriptManager ID="ScriptManager1" runat="server" />
-    <Belneren:sMasterFormToolBar ID="btn" runat="server" />
+    <Belneren:sMasterFormToolBar ID="btn" runat="server" OnToolBarClick="btn_ToolBarClick" />
     <belneren:iPanel ID="Panel1" runat="server">
         <oish:iHtmlInputHidden ID="compid" runat="server" />
         <oish:iHtmlInputHidden ID="orderman" runat="server" />

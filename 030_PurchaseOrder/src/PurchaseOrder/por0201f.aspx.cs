@@ -247,6 +247,21 @@ namespace PurchaseOrder
             provider.Dispose();
             dv.Dispose();
         }
+        protected void btn_ToolBarClick(object sender, EventArgs e)
+        {
+            // 新增存檔時取號並回填(同 por0205f), 下一張單據才拿到下一個號碼
+            if (btn.PgMode == PageMode.Add && btn.ButtonID == iButtonID.Save)
+            {
+                iAutoID autohid = new iAutoID();
+                autohid.Hid = "PR";
+                autohid.Pgid = btn.ProgramID;
+                autohid.inDate = ddate.iValue;
+                hid.iValue = iAutoID.GetAutoID(autohid).AutoID;
+                iAutoID.UpddateHid(autohid);
+            }
+            btn.BtnClick();
+        }
+
         protected void QueryBtn_Click(object sender, EventArgs e)
         {
             BindGrid();

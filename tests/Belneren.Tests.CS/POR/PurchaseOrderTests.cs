@@ -95,16 +95,35 @@ namespace Belneren.Tests.POR
             html = Click(grid, Get(grid), "Query", "productid", product, "endproductid", product, "codequo", "");
             Assert.Contains("por0101f.aspx?productid=" + product + "&amp;compid=01", html);
         }
-            // Saves order hid of the seeded customer C001 with one line of product "P" + run; the page's message.
-        string SaveOrder(string hid)
+            // Saves an order of the seeded customer C001 with one line of product "P" + run and returns the
+        // number it was saved under (taken from the PR series when it is saved).
+        string SaveOrder()
         {
             string form = "/PurchaseOrder/por0201f.aspx?npg=newload";
             var line = new StringBuilder("[{\"RowState\":\"RowState.Add\",\"Values\":{");
             foreach (string c in "compid ddate hid spec machid codecol bkqty pdate coderem shid sbodyno".Split(' '))
                 line.Append("\"" + c + "\":\"\",");
             line.Append("\"bodyno\":\"1\",\"productid\":\"P" + run + "\",\"codeuni\":\"PCS\",\"num\":\"3\",\"uniprice\":\"12.5\",\"amt\":\"37.5\",\"flag\":\"0\",\"iszg\":\"0\",\"isjf\":\"1\"}}]");
-            return Alert(Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/10", "hid", hid, "custid", "C001", "caseno", "K" + run,
-                "userid", "admin", "ispreorder", "0", "codetx", "1", "amt", "37.5", "memo", "order " + run, "Grid1_Data", line.ToString()));
+            string html = Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/10", "hid", "", "custid", "C001", "caseno", "K" + run,
+                "userid", "admin", "ispreorder", "0", "codetx", "01", "amt", "37.5", "memo", "order " + run, "Grid1_Data", line.ToString());
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+            return Value(html, "hid");
+        }
+
+        // Saves a shipment of the seeded customer for order, imports the order's lines into it and
+        // returns its number.
+        string ShipOrder(string order)
+        {
+            string form = "/POR/por0203f.aspx?npg=newload";
+            string html = Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/11", "hid", "", "custid", "C001", "ordid", order,
+                "userid", "admin", "codetx", "01", "taxrate", "5", "amt", "0", "memo", "ship " + run, "Grid1_Data", "[]");
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+            string ship = Value(html, "hid");
+            Assert.Equal("請選擇訂單單號", Alert(Press(form, html, "import", "compid", "01", "hid", ship, "ordid", "").Body));
+            EipFreePortalTests.Reply r = Press(form, html, "import", "compid", "01", "hid", ship, "ordid", order);
+            Assert.Equal(302, r.Status);
+            Assert.EndsWith("/POR/por0203f.aspx?compid=01&hid=" + ship, r.Location);
+            return ship;
         }
 
         // Posts the page back through one of its own buttons (not the toolbar).
@@ -123,20 +142,12 @@ namespace Belneren.Tests.POR
         [Fact]
         public void ShipmentImportsTheLinesOfAnOrder()
         {
-            string order = "PR" + run, hid = "PE" + run;
-            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), SaveOrder(order));
+            string order = SaveOrder();
             string form = "/POR/por0203f.aspx?npg=newload";
-            string html = Get(form);
-            Assert.Equal("請先保存頭檔", Alert(Press(form, html, "import", "compid", "01", "hid", hid, "ordid", order).Body));
-            html = Click(form, html, "Save", "compid", "01", "ddate", "2026/12/11", "hid", hid, "custid", "C001", "ordid", order,
-                "userid", "admin", "codetx", "1", "taxrate", "5", "amt", "0", "memo", "ship " + run, "Grid1_Data", "[]");
-            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
-            Assert.Equal("請選擇訂單單號", Alert(Press(form, html, "import", "compid", "01", "hid", hid, "ordid", "").Body));
-            EipFreePortalTests.Reply r = Press(form, html, "import", "compid", "01", "hid", hid, "ordid", order);
-            Assert.Equal(302, r.Status);
-            Assert.EndsWith("/POR/por0203f.aspx?compid=01&hid=" + hid, r.Location);
+            Assert.Equal("請先保存頭檔", Alert(Press(form, Get(form), "import", "compid", "01", "hid", "PE" + run, "ordid", order).Body));
+            string ship = ShipOrder(order);
 
-            html = Get("/POR/por0203f.aspx?compid=01&hid=" + hid);
+            string html = Get("/POR/por0203f.aspx?compid=01&hid=" + ship);
             Assert.Contains("iValue=\"P" + run + "\"", html);
             Assert.Contains("iValue=\"" + order + "\"", html);
         }
@@ -146,21 +157,15 @@ namespace Belneren.Tests.POR
         [Fact]
         public void ReturnImportsWhatIsLeftOfAShipment()
         {
-            string order = "PR" + run, ship = "PE" + run;
-            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), SaveOrder(order));
-            string form = "/POR/por0203f.aspx?npg=newload";
-            string html = Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/11", "hid", ship, "custid", "C001", "ordid", order,
-                "userid", "admin", "codetx", "1", "taxrate", "5", "amt", "0", "memo", "", "Grid1_Data", "[]");
-            Assert.Equal(302, Press(form, html, "import", "compid", "01", "hid", ship, "ordid", order).Status);
-
+            string ship = ShipOrder(SaveOrder());
             string[] qty = new string[2];
             for (int i = 0; i < 2; i++)
             {
-                string hid = "PB" + i + run;
-                form = "/PurchaseOrder/por0204f.aspx?npg=newload";
-                html = Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/12", "hid", hid, "custid", "C001", "amt", "0",
+                string form = "/PurchaseOrder/por0204f.aspx?npg=newload";
+                string html = Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/12", "hid", "", "custid", "C001", "amt", "0",
                     "memo", "", "Grid1_Data", "[]");
                 Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+                string hid = Value(html, "hid");
                 if (i == 0) Assert.Equal("請選擇出貨單號", Alert(Press(form, html, "inport", "compid", "01", "hid", hid, "exhid", "").Body));
                 Assert.Equal(302, Press(form, html, "inport", "compid", "01", "hid", hid, "exhid", ship).Status);
                 // the line: … outnum, qty, oqty
@@ -177,16 +182,11 @@ namespace Belneren.Tests.POR
         [Fact]
         public void ReportsListTheLinesOfAnOrderAndItsShipment()
         {
-            string order = "PR" + run, ship = "PE" + run;
-            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), SaveOrder(order));
-            string form = "/POR/por0203f.aspx?npg=newload";
-            string html = Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/11", "hid", ship, "custid", "C001", "ordid", order,
-                "userid", "admin", "codetx", "1", "taxrate", "5", "amt", "0", "memo", "", "Grid1_Data", "[]");
-            Assert.Equal(302, Press(form, html, "import", "compid", "01", "hid", ship, "ordid", order).Status);
-
+            string order = SaveOrder();
+            ShipOrder(order);
             foreach (string report in new[] { "/PurchaseOrder/por0301.aspx", "/PurchaseOrder/por0302.aspx" })
             {
-                html = Click(report, Get(report), "Query", "ddate", "2026/12/01", "endddate", "2026/12/31", "custid", "C001", "endcustid", "C001",
+                string html = Click(report, Get(report), "Query", "ddate", "2026/12/01", "endddate", "2026/12/31", "custid", "C001", "endcustid", "C001",
                     "productid", "", "endproductid", "", "ordid", order, "endordid", order);
                 Assert.Contains(">P" + run + "<", html);
                 Assert.Contains("1 / 1", html);
@@ -195,22 +195,23 @@ namespace Belneren.Tests.POR
             }
         }
 
-        // POR0201: an order of the seeded customer is saved with its line under the number posted, is
-        // listed by the grid of its dates and customer, and the same number again is refused.
+        // POR0201: orders saved one after the other take the next numbers of the PR series of their
+        // date, keep their line, and are listed by the grid of their date and customer.
         [Fact]
-        public void OrderIsSavedWithItsLineAndItsNumberOnlyOnce()
+        public void OrdersAreNumberedSavedWithTheirLineAndListed()
         {
-            string hid = "PR" + run;
-            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), SaveOrder(hid));
-            Assert.NotEqual(EipFreePortalTests.Resource("Save_Success"), SaveOrder(hid));
+            string first = SaveOrder(), second = SaveOrder();
+            Assert.Matches("^PR2612\\d{4}$", first);
+            Assert.Equal(int.Parse(first.Substring(6)) + 1, int.Parse(second.Substring(6)));
 
-            string html = Get("/PurchaseOrder/por0201f.aspx?compid=01&hid=" + hid);
+            string html = Get("/PurchaseOrder/por0201f.aspx?compid=01&hid=" + second);
             Assert.Equal("order " + run, Value(html, "memo"));
             Assert.Contains("iValue=\"P" + run + "\"", html);
 
             string grid = "/PurchaseOrder/por0201g.aspx";
             html = Click(grid, Get(grid), "Query", "ddate", "2026/12/10", "endddate", "2026/12/10", "custid", "C001", "userid", "");
-            Assert.Contains("por0201f.aspx?compid=01&amp;hid=" + hid + "\"", html);
+            Assert.Contains("por0201f.aspx?compid=01&amp;hid=" + first + "\"", html);
+            Assert.Contains("por0201f.aspx?compid=01&amp;hid=" + second + "\"", html);
         }
     }
 }
