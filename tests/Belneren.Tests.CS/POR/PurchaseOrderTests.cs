@@ -97,14 +97,14 @@ namespace Belneren.Tests.POR
         }
             // Saves an order of the seeded customer C001 with one line of product "P" + run and returns the
         // number it was saved under (taken from the PR series when it is saved).
-        string SaveOrder()
+        string SaveOrder(string ddate = "2026/12/10")
         {
             string form = "/PurchaseOrder/por0201f.aspx?npg=newload";
             var line = new StringBuilder("[{\"RowState\":\"RowState.Add\",\"Values\":{");
             foreach (string c in "compid ddate hid spec machid codecol bkqty pdate coderem shid sbodyno".Split(' '))
                 line.Append("\"" + c + "\":\"\",");
             line.Append("\"bodyno\":\"1\",\"productid\":\"P" + run + "\",\"codeuni\":\"PCS\",\"num\":\"3\",\"uniprice\":\"12.5\",\"amt\":\"37.5\",\"flag\":\"0\",\"iszg\":\"0\",\"isjf\":\"1\"}}]");
-            string html = Click(form, Get(form), "Save", "compid", "01", "ddate", "2026/12/10", "hid", "", "custid", "C001", "caseno", "K" + run,
+            string html = Click(form, Get(form), "Save", "compid", "01", "ddate", ddate, "hid", "", "custid", "C001", "caseno", "K" + run,
                 "userid", "admin", "ispreorder", "0", "codetx", "01", "amt", "37.5", "memo", "order " + run, "Grid1_Data", line.ToString());
             Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
             return Value(html, "hid");
@@ -196,12 +196,14 @@ namespace Belneren.Tests.POR
         }
 
         // POR0201: orders saved one after the other take the next numbers of the PR series of their
-        // date, keep their line, and are listed by the grid of their date and customer.
+        // date, keep their line, and are listed by the grid of their date and customer. (A date of this
+        // run's own, so that the grid's first page holds this run's orders.)
         [Fact]
         public void OrdersAreNumberedSavedWithTheirLineAndListed()
         {
-            string first = SaveOrder(), second = SaveOrder();
-            Assert.Matches("^PR2612\\d{4}$", first);
+            string ddate = (2100 + Convert.ToInt32(run, 16) % 800) + "/12/10";
+            string first = SaveOrder(ddate), second = SaveOrder(ddate);
+            Assert.Matches("^PR" + ddate.Substring(2, 2) + "12\\d{4}$", first);
             Assert.Equal(int.Parse(first.Substring(6)) + 1, int.Parse(second.Substring(6)));
 
             string html = Get("/PurchaseOrder/por0201f.aspx?compid=01&hid=" + second);
@@ -209,7 +211,7 @@ namespace Belneren.Tests.POR
             Assert.Contains("iValue=\"P" + run + "\"", html);
 
             string grid = "/PurchaseOrder/por0201g.aspx";
-            html = Click(grid, Get(grid), "Query", "ddate", "2026/12/10", "endddate", "2026/12/10", "custid", "C001", "userid", "");
+            html = Click(grid, Get(grid), "Query", "ddate", ddate, "endddate", ddate, "custid", "C001", "userid", "");
             Assert.Contains("por0201f.aspx?compid=01&amp;hid=" + first + "\"", html);
             Assert.Contains("por0201f.aspx?compid=01&amp;hid=" + second + "\"", html);
         }

@@ -87,21 +87,23 @@ namespace Belneren.Tests.SOR
             html = Click(grid, Get(grid), "Query", "productid", "", "endproductid", "", "productname", "Chair " + run);
             Assert.Contains("SYJ0102f.aspx?productid=" + product + "&amp;compid=01\"", html);
         }
-            // SOR0203: a shipment saved with a line takes a number of the PE series of its date, opens again
-        // with its line and is listed by the grid of its date and customer. (A month of its own: the POR
-        // version of the page numbers the same table from its own PE series.)
+        // SOR0203: a shipment saved with a line takes a number of the PE series of its date, opens again
+        // with its line and is listed by the grid of its date and customer. (A date of this run's own, in a
+        // month the POR version of the page, which numbers the same table from its own PE series, does
+        // not use here.)
         [Fact]
         public void ShipmentIsSavedWithItsLines()
         {
+            string ddate = (2100 + Convert.ToInt32(run, 16) % 800) + "/11/13";
             string form = "/SOR/SOR0203f.aspx?npg=newload";
             var line = new StringBuilder("[{\"RowState\":\"RowState.Add\",\"Values\":{");
             foreach (string c in "compid custid ddate hid ordid ordbodyno ordproductid spec codecol memo".Split(' '))
                 line.Append("\"" + c + "\":\"\",");
             line.Append("\"bodyno\":\"1\",\"productid\":\"P" + run + "\",\"ordnum\":\"0\",\"qty\":\"2\",\"uniprice\":\"10\",\"amt\":\"20\"}}]");
-            string html = Click(form, Get(form), "Save", "compid", "01", "custid", "C001", "ddate", "2026/11/13", "hid", "", "ordid", "",
+            string html = Click(form, Get(form), "Save", "compid", "01", "custid", "C001", "ddate", ddate, "hid", "", "ordid", "",
                 "contack", "Lee", "codetx", "1", "taxrate", "5", "amt", "20", "memo", "sor " + run, "Grid1_Data", line.ToString());
             Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
-            string hid = Regex.Match(html, "<input [^>]*value=\"(PE2611\\d{4})\"[^>]*id=\"hid\"").Groups[1].Value;
+            string hid = Regex.Match(html, "<input [^>]*value=\"(PE" + ddate.Substring(2, 2) + "11\\d{4})\"[^>]*id=\"hid\"").Groups[1].Value;
             Assert.NotEqual("", hid);
 
             html = Get("/SOR/SOR0203f.aspx?compid=01&hid=" + hid);
@@ -109,7 +111,7 @@ namespace Belneren.Tests.SOR
             Assert.Contains("iValue=\"P" + run + "\"", html);
 
             string grid = "/SOR/SOR0203g.aspx";
-            html = Click(grid, Get(grid), "Query", "ddate", "2026/11/13", "endddate", "2026/11/13", "custid", "C001", "userid", "");
+            html = Click(grid, Get(grid), "Query", "ddate", ddate, "endddate", ddate, "custid", "C001", "userid", "");
             Assert.Contains("SOR0203f.aspx?compid=01&amp;hid=" + hid + "\"", html);
         }
     }
