@@ -262,7 +262,7 @@ namespace Belneren.Web.ExReport
 
                 foreach (DataRowView onePageDvRow in onePageDv)
                 {
-                    HSSFSheet sheet = workBook.GetSheetAt(pageIndex);
+                    HSSFSheet sheet = (HSSFSheet)workBook.GetSheetAt(pageIndex);
                     foreach (DataRowView dvRow in dv)
                     {
                         string excelcolx = dvRow["excelcolx"].ToString();
@@ -386,7 +386,7 @@ namespace Belneren.Web.ExReport
             {
                 foreach (DataRow dr in dt.Rows)
                 {
-                    HSSFSheet sheet = workBook.GetSheetAt(pageIndex);
+                    HSSFSheet sheet = (HSSFSheet)workBook.GetSheetAt(pageIndex);
                     workBook.SetSheetName(pageIndex, "第" + (pageIndex + 1).ToString() + "页");
                     foreach (DataRow matchdr in matchds.Tables[dsIndex].Rows)
                     {
@@ -531,12 +531,12 @@ namespace Belneren.Web.ExReport
         {
             try
             {
-                HSSFRow row = sheet.GetRow(rowindex);
-                HSSFCell cell = row.GetCell(colindex);
+                HSSFRow row = (HSSFRow)sheet.GetRow(rowindex);
+                HSSFCell cell = (HSSFCell)row.GetCell(colindex);
 
                 if (cell == null)
                 {
-                    cell = row.CreateCell(colindex);
+                    cell = (HSSFCell)row.CreateCell(colindex);
                 }
                 
                 cell.SetCellValue(value);
@@ -596,7 +596,7 @@ namespace Belneren.Web.ExReport
 
         private void ReleaseObj(object obj)
         {
-            if (obj != null)
+            if (obj != null && System.Runtime.InteropServices.Marshal.IsComObject(obj))
             {
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(obj);
             }
