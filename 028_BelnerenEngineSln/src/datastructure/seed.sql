@@ -61,3 +61,12 @@ values ('1', '資產', '0'), ('2', '負債', '1'), ('3', '權益', '1'), ('4', '
 insert into actcoudefh (courseid, name, groupid)
 values ('1101', '現金', '1'), ('1102', '銀行存款', '1'), ('1141', '應收帳款', '1'),
        ('2141', '應付帳款', '2'), ('3101', '股本', '3'), ('4101', '營業收入', '4'), ('5101', '薪資支出', '5');
+
+-- MREP: report viewers (008 Crystal Reports users report pop0301, 018 Excel user form pop0302)
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'pop0301', '1', '1', '0', '0', '0', '1', '0', '0', '0');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'pop0302', '1', '1', '0', '0', '0', '1', '0', '0', '0');
+insert into apexcelseth (pgid, name, excelsrc, pid) values ('pop0302', 'User form (Excel)', 'pop0302.xls', 'POP');
+insert into apexcelsetb (pgid, fid, fname, excelcolx, excelcoly, ftype, presion, separator, nulvalue)
+values ('pop0302', 'userid', 'userid', 'B', '2', 'string', '', '', ''),
+       ('pop0302', 'uname', 'uname', 'B', '3', 'string', '', '', ''),
+       ('pop0302', 'compid', 'compid', 'B', '4', 'string', '', '', '-');

@@ -1,0 +1,18 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="Belneren.Web.CrReport.CrReportViewerWithCretiria" %>
+<%@ Register TagPrefix="cr" Namespace="Belneren.Web.CrReport" Assembly="Belneren.Web.CrReport" %>
+<%@ Register TagPrefix="CR" Namespace="CrystalDecisions.Web" Assembly="CrystalDecisions.Web" %>
+<!DOCTYPE html>
+<html xmlns="http://www.w3.org/1999/xhtml">
+<head runat="server">
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>CrReportViewerWithCretiria</title>
+</head>
+<body>
+    <form id="Form1" runat="server">
+    <asp:ScriptManager ID="ScriptManager1" runat="server" />
+    <cr:ToolBarCR ID="btn" runat="server" />
+    <belneren:iTable ID="InputTable" runat="server" />
+    <CR:CrystalReportViewer ID="CRV" runat="server" Visible="false" />
+    </form>
+</body>
+</html>
