@@ -163,7 +163,13 @@ Public Class ToolBarCR
             Return ViewState("RequestValue")
         End Get
         Set(ByVal Value As NameValueCollection)
-            ViewState("RequestValue") = Value
+            '複本存入 ViewState (Mono 的 QueryString 不能序列化)
+            Dim l_value As NameValueCollection = Nothing
+            If Value IsNot Nothing Then
+                l_value = New NameValueCollection
+                l_value.Add(Value)
+            End If
+            ViewState("RequestValue") = l_value
         End Set
     End Property
     Public Property RenderMode() As iRenderMode

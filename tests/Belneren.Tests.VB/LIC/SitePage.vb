@@ -6,12 +6,22 @@ Namespace LIC
     ' A page of the running site (scripts/start.sh) as a browser sees it: a first GET, then postbacks
     ' that carry the hidden fields (__VIEWSTATE, __EVENTVALIDATION, ...) of the last answer.
     Friend Class SitePage
-        Friend Const Site As String = "http://127.0.0.1:8080"
+        ' BELNEREN_SITE points the tests at another copy of the site (a helper's own ports).
+        Friend Shared ReadOnly Site As String = If(Environment.GetEnvironmentVariable("BELNEREN_SITE"), "http://127.0.0.1:8080")
         Private ReadOnly _url As String
         Private ReadOnly _cookies As New CookieContainer
         Friend Html As String
 
         Friend Sub New(ByVal path As String)
+            _url = Site & path
+            Html = Send(Nothing)
+        End Sub
+
+        ' The page behind the login: logs in first through the login page's method LoginInSystem.
+        Friend Sub New(ByVal path As String, ByVal user As String, ByVal password As String)
+            _url = Site & "/EIPFREE/Login.aspx/LoginInSystem"
+            Dim answer As String = Send("{""Userid"":""" & user & """,""userpwd"":""" & password & """,""LicenseKey"":"""",""LgType"":""zh-tw"",""VerifyCode"":"""",""_StoreId"":""""}", "application/json; charset=utf-8")
+            If answer <> "{""d"":true}" Then Throw New InvalidOperationException("login: " & answer)
             _url = Site & path
             Html = Send(Nothing)
         End Sub
@@ -36,12 +46,12 @@ Namespace LIC
             form.Append(Uri.EscapeDataString(name)).Append("=").Append(Uri.EscapeDataString(value))
         End Sub
 
-        Private Function Send(ByVal form As String) As String
+        Private Function Send(ByVal form As String, Optional ByVal contentType As String = "application/x-www-form-urlencoded") As String
             Dim request As HttpWebRequest = CType(WebRequest.Create(_url), HttpWebRequest)
             request.CookieContainer = _cookies
             If form IsNot Nothing Then
                 request.Method = "POST"
-                request.ContentType = "application/x-www-form-urlencoded"
+                request.ContentType = contentType
                 Dim body() As Byte = Encoding.UTF8.GetBytes(form)
                 Using s As IO.Stream = request.GetRequestStream()
                     s.Write(body, 0, body.Length)

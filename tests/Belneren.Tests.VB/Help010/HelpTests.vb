@@ -1,0 +1,27 @@
+Imports System.Net
+Imports Belneren.Tests.LIC
+Imports Xunit
+
+Namespace Help010
+    ' The online help /help/ (010) on the running site: the topic tree of the processes and programs
+    ' (xmldata approcess/apmodel) and the page of a program, or the system overview.
+    Public Class HelpTests
+        <Fact>
+        Public Sub TopicListsEachProcessWithItsPrograms()
+            Dim page As New SitePage("/help/topic.aspx")
+            Assert.Contains("OpenMainChild('pop','pop0301')", page.Html)
+            Assert.Contains("id=""TB_pop""", page.Html)
+        End Sub
+
+        <Theory>
+        <InlineData("?pid=pop&pgid=pop0301", "/help/pop/pop0301.htm")>
+        <InlineData("?pid=pop", "/help/main/system.htm")>
+        Public Sub ContenOpensTheProgramsPageOrTheOverview(ByVal query As String, ByVal target As String)
+            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/help/Conten.aspx" & query), HttpWebRequest)
+            request.AllowAutoRedirect = False
+            Using response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
+                Assert.Equal(target, New Uri(New Uri(SitePage.Site & "/help/"), response.Headers("Location")).AbsolutePath)
+            End Using
+        End Sub
+    End Class
+End Namespace
