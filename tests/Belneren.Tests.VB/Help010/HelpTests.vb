@@ -9,8 +9,9 @@ Namespace Help010
         <Fact>
         Public Sub TopicListsEachProcessWithItsPrograms()
             Dim page As New SitePage("/help/topic.aspx")
-            Assert.Contains("OpenMainChild('pop','pop0301')", page.Html)
-            Assert.Contains("id=""TB_pop""", page.Html)
+            Dim html As String = WebUtility.HtmlDecode(page.Html)
+            Assert.Contains("OpenMainChild('pop','pop0301')", html)
+            Assert.Contains("id=""TB_pop""", html)
         End Sub
 
         <Theory>

@@ -32,7 +32,8 @@ Namespace LIC
             For Each m As Match In Regex.Matches(Html, "<input[^>]*type=""hidden""[^>]*>", RegexOptions.IgnoreCase)
                 Dim name As Match = Regex.Match(m.Value, "name=""([^""]*)""")
                 Dim value As Match = Regex.Match(m.Value, "value=""([^""]*)""")
-                If name.Success Then Add(form, name.Groups(1).Value, If(value.Success, WebUtility.HtmlDecode(value.Groups(1).Value), ""))
+                ' a field given below (__EVENTTARGET …) replaces the hidden one
+                If name.Success AndAlso Array.IndexOf(fields, name.Groups(1).Value) Mod 2 <> 0 Then Add(form, name.Groups(1).Value, If(value.Success, WebUtility.HtmlDecode(value.Groups(1).Value), ""))
             Next
             For i As Integer = 0 To fields.Length - 1 Step 2
                 Add(form, fields(i), fields(i + 1))
