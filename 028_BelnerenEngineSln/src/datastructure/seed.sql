@@ -62,6 +62,85 @@ insert into actcoudefh (courseid, name, groupid)
 values ('1101', '現金', '1'), ('1102', '銀行存款', '1'), ('1141', '應收帳款', '1'),
        ('2141', '應付帳款', '2'), ('3101', '股本', '3'), ('4101', '營業收入', '4'), ('5101', '薪資支出', '5');
 
+-- 007 EIS: store 01 is open to the EIS portal (/EIS/default.aspx?StoreID=01): erpadr '1' lists it,
+-- firstlogin '0' (its password was set), isallow '1' with no storesip ranges lets every address in.
+update stores set erpadr = '1', firstlogin = '0', isallow = '1' where storeid = '01';
+-- The shared free store jxwfree (default.aspx reads its list of SSO stores, schema jxwfree of 007).
+insert into stores (storeid, storename, connectstring, erpadr, firstlogin)
+values ('jxwfree', 'jxwfree', 'Server=127.0.0.1;Port=5432;Database=belneren;User Id=belneren;Password=belneren;Search Path=jxwfree,public', '1', '0');
+-- 002 Asset: the code lists its pages read (UNI units, asv how an asset was acquired, ASW places,
+-- ASC states, ASI improvement kinds, ASR value record kinds, tx tax kinds) and the role's rights
+-- on its programs.
+insert into apcodeb (otherid, code, othername)
+values ('UNI', '01', '台'), ('UNI', '02', '件'),
+       ('asv', '01', '購置'), ('asv', '02', '捐贈'),
+       ('ASW', '01', '總公司'), ('ASW', '02', '倉庫'),
+       ('ASC', '01', '使用中'), ('ASC', '02', '報廢'),
+       ('ASI', '01', '改良'), ('ASI', '02', '維修'),
+       ('ASR', '01', '增資'), ('ASR', '02', '減損'),
+       ('tx', '01', '應稅'), ('tx', '02', '免稅');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'ass0108', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0102', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0104', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0201', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0203', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0204', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0301', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0302', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0303', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0304', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0306', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0307', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0308', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0309', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0310', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0311', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0401', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ass0403', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+
+-- 014 INC: the code lists its pages read (nt document kinds of the offset sources, IAS item sides,
+-- ity / pty sources of receipt / payment items, acd whether listed in the audit overview), the
+-- approval rows of the offsetting numbers (OC receipts, OP payments; a form may delete only with
+-- them) and the role's rights on its programs.
+insert into apcodeb (otherid, code, othername)
+values ('nt', '01', '銷貨單'), ('nt', '02', '進貨單'),
+       ('IAS', '01', '加項'), ('IAS', '02', '減項'),
+       ('ity', '0', '手動輸入'), ('ity', '1', '支票'),
+       ('pty', '0', '手動輸入'), ('pty', '1', '支票'),
+       ('acd', '0', '否'), ('acd', '1', '是');
+insert into setidb (compid, hid, empid2) values ('01', 'OC', 'admin'), ('01', 'OP', 'admin');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010104', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010105', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010106', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010107', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010201', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010202', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- Customers of company 01 for the offsetting (C01 with an open cheque), and a bank.
+insert into cust (compid, custid, shortname, empid) values ('01', 'C01', '客戶一', 'admin'), ('01', 'C02', '客戶二', 'admin');
+insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'CHK001', 'C01', 1000, 0);
+insert into bank (compid, bankid, name) values ('01', 'B01', '銀行一');
+-- The offset source of company 01 (INC010104): customers' export orders, and one of C01 still owed.
+insert into incset (compid, hid, name, codent, tablename, hidname, bodynoname, custidname, ddatename, creditname, screditname, ncreditname, ordidname)
+values ('01', 'EX', '外銷單', '01', 'porexporth', 'hid', '', 'custid', 'ddate', 'credit', 'scredit', 'ncredit', 'ordid');
+insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed)
+values ('01', 'EX0001', '2026/11/05', 'C01', 1500, 1500, 0, 1500, '0');
+-- A vendor of company 01 with an open cheque paid to it (INC010202).
+insert into vend (compid, vendid, shortname) values ('01', 'V01', '廠商一');
+insert into astpaychk (compid, paychkid, vendid, chkval, scredit) values ('01', 'PCHK001', 'V01', 800, 0);
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010301A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010302A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010303A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010304', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010305A', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010306', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010310', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010311', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010312', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010313', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- The number kind of the export orders (SOR0203, prefix EX), listed by INC010104 as a source.
+insert into apsetidh (prg_name, hid, name, codent, compid) values ('SOR0203', 'EX', '外銷單', '01', '01');
+
 -- MREP: report viewers (008 Crystal Reports users report pop0301, 018 Excel user form pop0302)
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'pop0301', '1', '1', '0', '0', '0', '1', '0', '0', '0');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'pop0302', '1', '1', '0', '0', '0', '1', '0', '0', '0');

@@ -1,6 +1,7 @@
 Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Belneren.Tests.LIC
+Imports Belneren.Tests.R1
 Imports Xunit
 
 Namespace CrReport008
@@ -12,7 +13,7 @@ Namespace CrReport008
 
         <Fact>
         Public Sub ViewerShowsTheRowsOfTheReportSqlWithItsQueryValues()
-            Dim page As New SitePage(Report & "&userid=admin&enduserid=admin", "admin", "admin")
+            Dim page As New SitePage(Report & "&userid=admin&enduserid=admin", ProgramContainerTests.LoggedIn())
             Assert.Contains("<h3>Users report</h3>", page.Html)
             Assert.Contains("<td>admin</td>", page.Html)
             Assert.Contains("userid: admin", page.Html)
@@ -21,15 +22,15 @@ Namespace CrReport008
         <Fact>
         Public Sub EmptyEndValueMeansNoUpperBound()
             ' @enduserid#e@ of an empty value is "zzzz…": every user from "a" on
-            Dim page As New SitePage(Report & "&userid=a&enduserid=", "admin", "admin")
+            Dim page As New SitePage(Report & "&userid=a&enduserid=", ProgramContainerTests.LoggedIn())
             Assert.Contains("<td>admin</td>", page.Html)
-            page = New SitePage(Report & "&userid=b&enduserid=", "admin", "admin")
+            page = New SitePage(Report & "&userid=b&enduserid=", ProgramContainerTests.LoggedIn())
             Assert.DoesNotContain("<td>admin</td>", page.Html)
         End Sub
 
         <Fact>
         Public Sub ExportToExcelWritesTheReportFileThatTheExportWindowOffers()
-            Dim page As New SitePage(Report & "&userid=admin&enduserid=admin", "admin", "admin")
+            Dim page As New SitePage(Report & "&userid=admin&enduserid=admin", ProgramContainerTests.LoggedIn())
             Dim html As String = page.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Excel")
             Dim m As Match = Regex.Match(html, "exportwindow\.aspx\?name=(pop0301_\d{14}\.xls)")
             Assert.True(m.Success, html)

@@ -17,12 +17,10 @@ Namespace LIC
             Html = Send(Nothing)
         End Sub
 
-        ' The page behind the login: logs in first through the login page's method LoginInSystem.
-        Friend Sub New(ByVal path As String, ByVal user As String, ByVal password As String)
-            _url = Site & "/EIPFREE/Login.aspx/LoginInSystem"
-            Dim answer As String = Send("{""Userid"":""" & user & """,""userpwd"":""" & password & """,""LicenseKey"":"""",""LgType"":""zh-tw"",""VerifyCode"":"""",""_StoreId"":""""}", "application/json; charset=utf-8")
-            If answer <> "{""d"":true}" Then Throw New InvalidOperationException("login: " & answer)
+        ' The same, with the cookies of a browser that has logged in (R1.ProgramContainerTests.LoggedIn).
+        Friend Sub New(ByVal path As String, ByVal cookies As CookieContainer)
             _url = Site & path
+            _cookies = cookies
             Html = Send(Nothing)
         End Sub
 
@@ -47,12 +45,12 @@ Namespace LIC
             form.Append(Uri.EscapeDataString(name)).Append("=").Append(Uri.EscapeDataString(value))
         End Sub
 
-        Private Function Send(ByVal form As String, Optional ByVal contentType As String = "application/x-www-form-urlencoded") As String
+        Private Function Send(ByVal form As String) As String
             Dim request As HttpWebRequest = CType(WebRequest.Create(_url), HttpWebRequest)
             request.CookieContainer = _cookies
             If form IsNot Nothing Then
                 request.Method = "POST"
-                request.ContentType = contentType
+                request.ContentType = "application/x-www-form-urlencoded"
                 Dim body() As Byte = Encoding.UTF8.GetBytes(form)
                 Using s As IO.Stream = request.GetRequestStream()
                     s.Write(body, 0, body.Length)

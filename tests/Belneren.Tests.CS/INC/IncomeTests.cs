@@ -1,0 +1,214 @@
+using System;
+using System.Net;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Web;
+using Belneren.Tests.S1;
+using Xunit;
+
+namespace Belneren.Tests.INC
+{
+    // The receipt/payment offsetting pages of /INC/ (014) on the running site, opened by their own URL
+    // behind the login as the seeded admin (company 01, role ADMIN with the rights of the INC programs).
+    // Each test posts back through the page's toolbar as its buttons do (__doPostBack('btn', tag)).
+    public class IncomeTests
+    {
+        readonly CookieContainer cookies = EipFreePortalTests.LoggedIn();
+        // Keys of this run, so that the rows of earlier runs do not meet them.
+        readonly string run = Guid.NewGuid().ToString("N").Substring(0, 6).ToUpperInvariant();
+
+        string Get(string path)
+        {
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("GET", path, null, cookies, false);
+            Assert.Equal(200, r.Status);
+            return r.Body;
+        }
+
+        // Posts the page back with its view state and the given fields; target/argument = the control
+        // and its tag (the toolbar: "btn" and the button's tag).
+        string Post(string path, string html, string target, string argument, params string[] fields)
+        {
+            var form = new StringBuilder("__EVENTTARGET=" + target + "&__EVENTARGUMENT=" + argument);
+            foreach (Match m in Regex.Matches(html, "<input type=\"hidden\" name=\"(__\\w+)\" id=\"__\\w+\" value=\"([^\"]*)\""))
+                if (!m.Groups[1].Value.StartsWith("__EVENT"))
+                    form.Append("&" + m.Groups[1].Value + "=" + HttpUtility.UrlEncode(HttpUtility.HtmlDecode(m.Groups[2].Value)));
+            for (int i = 0; i < fields.Length; i += 2)
+                form.Append("&" + fields[i] + "=" + HttpUtility.UrlEncode(fields[i + 1]));
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", path, form.ToString(), cookies, false, "application/x-www-form-urlencoded");
+            Assert.True(r.Status == 200, r.Body);
+            return r.Body;
+        }
+
+        string Click(string path, string html, string button, params string[] fields)
+        {
+            return Post(path, html, "btn", button, fields);
+        }
+
+        static string Alert(string html)
+        {
+            Match m = Regex.Match(html, "alert\\('((?:[^'\\\\]|\\\\.)*)'\\)");
+            return m.Success ? m.Groups[1].Value : "";
+        }
+
+        static string Value(string html, string id)
+        {
+            Match m = Regex.Match(html, "<input [^>]*value=\"([^\"]*)\"[^>]*id=\"" + id + "\"");
+            Assert.True(m.Success, id);
+            return m.Groups[1].Value;
+        }
+
+        [Theory]
+        [InlineData("INC010105", "re")]
+        [InlineData("INC010107", "pa")]
+        public void ItemTypeIsSavedListedAndADuplicateIsRefused(string program, string type)
+        {
+            string form = "/INC/" + program + "f.aspx?npg=newload";
+            string hid = "T" + run;
+            string html = Click(form, Get(form), "Save", "compid", "01", "type", type, "hid", hid, "name", "Cheque " + run,
+                                "codeias", "01", "codeity", "1", "cdit", "0");
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+
+            html = Click(form, Get(form), "Save", "compid", "01", "type", type, "hid", hid, "name", "Again", "codeias", "02",
+                         "codeity", "0", "cdit", "1");
+            Assert.Equal("紀錄已經存在", Alert(html));
+
+            // the list of the company's items of this type links the item to its form
+            string grid = "/INC/" + program + "g.aspx";
+            html = Click(grid, Get(grid), "Query", "hid", hid, "endhid", hid);
+            Assert.Contains("href=\"" + program + "f.aspx?compid=01&amp;", html);
+            Assert.Contains("Cheque " + run, html);
+            Assert.Equal("Cheque " + run, Value(Get("/INC/" + program + "f.aspx?compid=01&type=" + type + "&hid=" + hid), "name"));
+        }
+
+        // Company 01's source of receivables (kind EX, the export orders) is listed with its number kind's
+        // name and opened in its form; a second source of the same kind is refused.
+        [Fact]
+        public void OffsetSourceIsListedOpenedAndADuplicateIsRefused()
+        {
+            const string grid = "/INC/INC010104g.aspx";
+            string html = Click(grid, Get(grid), "Query", "hid", "EX", "endhid", "EX", "hname", "");
+            Assert.Contains("href=\"INC010104f.aspx?hid=EX&amp;compid=01\"", html);
+            Assert.Contains("外銷單", html);
+            Assert.Equal("porexporth", Value(Get("/INC/INC010104f.aspx?hid=EX&compid=01"), "tablename"));
+
+            const string form = "/INC/INC010104f.aspx?npg=newload";
+            html = Get(form);
+            html = Post(form, html, "codent", "", Inputs(html, "codent", "01"));
+            html = Click(form, html, "Save", Inputs(html, "hid", "EX", "tablename", "porexporth " + run));
+            Assert.Equal("紀錄已經存在", Alert(html));
+        }
+
+        [Fact]
+        public void PrintLayoutIsSavedListedAndADuplicateIsRefused()
+        {
+            const string form = "/INC/INC010106f.aspx?npg=newload";
+            string hid = "L" + run;
+            string html = Click(form, Get(form), "Save", "compid", "01", "hid", hid, "pagesize", "A4", "rownum", "20", "prfont", "Serif " + run);
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+
+            html = Click(form, Get(form), "Save", "compid", "01", "hid", hid, "pagesize", "A5", "rownum", "10");
+            Assert.Equal("紀錄已經存在", Alert(html));
+
+            const string grid = "/INC/INC010106g.aspx";
+            html = Click(grid, Get(grid), "Query", "compid", "01", "endcompid", "01", "hid", hid, "endhid", hid);
+            Assert.Contains("Serif " + run, html);
+            Assert.Equal("A4", Value(Get("/INC/INC010106f.aspx?compid=01&hid=" + hid), "pagesize"));
+        }
+
+        // Every input of the page as the browser posts it (text and hidden boxes, ticked check boxes),
+        // then the given fields over them.
+        string[] Inputs(string html, params string[] fields)
+        {
+            var values = new System.Collections.Generic.List<string>();
+            foreach (Match m in Regex.Matches(html, "<input [^>]*>"))
+            {
+                string tag = m.Value;
+                Match name = Regex.Match(tag, "name=\"([^\"]*)\"");
+                if (!name.Success || name.Groups[1].Value.StartsWith("__")) continue;
+                bool box = Regex.IsMatch(tag, "type=\"(checkbox|radio)\"");
+                if (box && !tag.Contains("checked")) continue;
+                if (Regex.IsMatch(tag, "type=\"(submit|button|image)\"")) continue;
+                Match value = Regex.Match(tag, "value=\"([^\"]*)\"");
+                values.Add(name.Groups[1].Value);
+                values.Add(box ? (value.Success ? HttpUtility.HtmlDecode(value.Groups[1].Value) : "on") : HttpUtility.HtmlDecode(value.Success ? value.Groups[1].Value : ""));
+            }
+            for (int i = 0; i < fields.Length; i += 2)
+            {
+                int at = values.IndexOf(fields[i]);
+                if (at >= 0 && at % 2 == 0) values[at + 1] = fields[i + 1]; else { values.Add(fields[i]); values.Add(fields[i + 1]); }
+            }
+            return values.ToArray();
+        }
+
+        // Offsets customer C01's cheque of 1000 against its export order EX0001 (of 1500, still owed) and
+        // returns the receipt's number; a save whose offset amount does not match the total is refused.
+        string SaveReceipt()
+        {
+            const string form = "/INC/INC010201f.aspx?npg=newload";
+            string html = Get(form);
+            Assert.StartsWith("OC", Value(html, "hid"));
+            html = Post(form, html, "custid", "", Inputs(html, "custid", "C01", "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
+            Assert.Equal("CHK001", Value(html, "grid2_ctl02_recchkid"));
+            Assert.Equal(1000m, decimal.Parse(Value(html, "total").Replace(",", "")));
+            html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
+            Assert.Equal("EX0001", Value(html, "Grid1_ctl01_ordid1"));
+            Assert.Equal(1000m, decimal.Parse(Value(html, "seltotal").Replace(",", "")));
+
+            Assert.Equal("沖帳金額不符合!", Alert(Click(form, html, "Save", Inputs(html, "seltotal", "400"))));
+
+            html = Click(form, html, "Save", Inputs(html));
+            Assert.Equal("沖帳完成!", Alert(html));
+            return Value(html, "hid");
+        }
+
+        // A receipt offset is saved under a new OC number, listed, opened read-only with its lines and
+        // items, and deleted with them.
+        [Fact]
+        public void ReceiptOffsetIsSavedListedAndDeletedAndAMismatchIsRefused()
+        {
+            string hid = SaveReceipt();
+
+            const string grid = "/INC/INC010201g.aspx";
+            string html = Click(grid, Get(grid), "Query", "begddate", "", "endddate", "", "begcustid", "C01", "endcustid", "C01", "empid", "");
+            Assert.Contains("INC010201f.aspx?hid=" + hid + "&amp;compid=01", html);
+
+            string saved = "/INC/INC010201f.aspx?hid=" + hid + "&compid=01";
+            html = Get(saved);
+            Assert.Equal("EX0001", Value(html, "Grid1_ctl01_ordid1"));
+            Assert.Equal("CHK001", Value(html, "grid2_ctl02_recchkid"));
+            html = Click(saved, html, "Delete", Inputs(html));
+            html = Click(grid, Get(grid), "Query", "begddate", "", "endddate", "", "begcustid", "C01", "endcustid", "C01", "empid", "");
+            Assert.DoesNotContain("hid=" + hid + "&amp;", html);
+        }
+
+        // Vendor V01 has an open cheque of 800 paid to it (the total to offset); with no payable line to
+        // take it, a save is refused, and the new form numbers in its own OP series.
+        [Fact]
+        public void PaymentOffsetTakesTheVendorsChequeAndAMismatchIsRefused()
+        {
+            const string form = "/INC/INC010202f.aspx?npg=newload";
+            string html = Get(form);
+            Assert.StartsWith("OP", Value(html, "hid"));
+            html = Post(form, html, "vendid", "", Inputs(html, "vendid", "V01", "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
+            Assert.Equal("PCHK001", Value(html, "grid2_ctl02_recchkid"));
+            Assert.Equal(800m, decimal.Parse(Value(html, "total").Replace(",", "")));
+            html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
+            Assert.Equal("沖帳金額不符合!", Alert(Click(form, html, "Save", Inputs(html))));
+        }
+
+        // The reports of the receipts list a saved offset of customer C01 (criteria left empty are open).
+        [Theory]
+        [InlineData("inc010301a", "custid", "endcustid")]
+        [InlineData("INC010303a", "begcustid", "endcustid")]
+        [InlineData("INC010306", "begcustid", "endcustid")]
+        [InlineData("INC010310", "inbegcustid", "inendcustid")]
+        [InlineData("INC010311", "begcustid", "endcustid")]
+        public void ReceiptReportListsASavedOffset(string report, string from, string to)
+        {
+            string hid = SaveReceipt();
+            string page = "/INC/" + report + ".aspx";
+            string html = Click(page, Get(page), "Query", from, "C01", to, "C01");
+            Assert.Contains(">" + hid + "<", html);
+        }
+    }
+}
