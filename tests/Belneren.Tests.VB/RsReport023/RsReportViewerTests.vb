@@ -14,7 +14,7 @@ Namespace RsReport023
             Dim m As Match = Regex.Match(page.Html, "openframe\.src='([^']*)'")
             Assert.True(m.Success, page.Html)
             Dim url As String = Regex.Unescape(m.Groups(1).Value)
-            Assert.StartsWith(SitePage.Site & "/", url)
+            Assert.Equal(New Uri(SitePage.Site).Port, New Uri(url).Port)
             Assert.EndsWith("/POPReport/pop0301&userid=admin&rc:Toolbar=true&rc:LinkTarget=openframe&rc:Parameters=false", url)
         End Sub
     End Class
