@@ -374,11 +374,11 @@ Public Class ToolBarCR
         Dim l_export As iToolBarItem
         l_export = ButtonClass.GetImageButton(Me, "Export", Utility.iMessage.GetString("btn_Export"), IsExport, False, True)
         l_export.ItemType = ToolBarItemType.DropDownButton
-        Dim item As New iToolBarDropDownItem("False", True)
+        Dim item As New iToolBarDropDownItem("PDF", True)
         l_export.DropDownItems.Add(item)
-        item = New iToolBarDropDownItem("False", True)
+        item = New iToolBarDropDownItem("Excel", True)
         l_export.DropDownItems.Add(item)
-        item = New iToolBarDropDownItem("False", True)
+        item = New iToolBarDropDownItem("Word", True)
         l_export.DropDownItems.Add(item)
         mItems.Add(l_export)
         mItems.Add(ButtonClass.GetImageButton(Me, "First", Utility.iMessage.GetString("btn_First"), IsQuery, False, True))
