@@ -9,7 +9,8 @@ namespace Belneren.Tests.ExReport018
     // The Excel form export /ExReport/ExportForm.aspx (018) on the running site, behind the login: the user
     // form pop0302 fills its template (apexcelseth, imagePreview/APEXCELSET/pop0302.xls) with one sheet per
     // row of apmodelg.qryfilter, each field in the cell that apexcelsetb gives it (userid B2, uname B3,
-    // compid B4, "-" when null), and sends the workbook.
+    // compid B4, "-" when null), and sends the workbook. Several forms (type=multi, gids=g1@g2, keyvals of each)
+    // go into one workbook, the template sheets put together one per row (Excel automation, here its stand-in).
     public class ExportFormTests
     {
         static HSSFWorkbook Export(string query)
@@ -35,6 +36,16 @@ namespace Belneren.Tests.ExReport018
             var sheet = book.GetSheetAt(0);
             Assert.Equal("admin", sheet.GetRow(1).GetCell(1).StringCellValue);
             Assert.Equal("User", sheet.GetRow(1).GetCell(0).StringCellValue);
+        }
+
+        [Fact]
+        public void MultiFormsGiveOneSheetPerRowOfEachForm()
+        {
+            HSSFWorkbook book = Export("type=multi&gids=pop0302@pop0302&keyvals=userid,admin@userid,adm");
+            Assert.Equal(2, book.NumberOfSheets);
+            Assert.Equal("第2页", book.GetSheetName(1));
+            Assert.Equal("admin", book.GetSheetAt(1).GetRow(1).GetCell(1).StringCellValue);
+            Assert.Equal("User form", book.GetSheetAt(1).GetRow(0).GetCell(0).StringCellValue);
         }
     }
 }
