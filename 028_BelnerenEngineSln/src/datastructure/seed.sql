@@ -140,6 +140,20 @@ insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, d
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'INC010313', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 -- The number kind of the export orders (SOR0203, prefix EX), listed by INC010104 as a source.
 insert into apsetidh (prg_name, hid, name, codent, compid) values ('SOR0203', 'EX', '外銷單', '01', '01');
+-- 003 CRM: the role's rights on the mail box (CRM010303) and the customer mailing (CRM010501).
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'CRM010303', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'CRM010501', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- CRM010501 picks customers by area (ar), kind (sx) and level (c).
+insert into apcodeb (otherid, code, othername)
+values ('ar', '01', '北區'), ('ar', '02', '中區'), ('ar', '03', '南區'),
+       ('sx', '01', '一般客戶'), ('sx', '02', '經銷商'),
+       ('c', 'A', 'A級'), ('c', 'B', 'B級'), ('c', 'C', 'C級');
+
+-- 026 WorkFlow: the decisions of an approval step (k; '0' is kept for a step not decided yet) and
+-- their reasons (kc), offered by CheckForm.
+insert into apcodeb (otherid, code, othername)
+values ('k', '1', '同意'), ('k', '2', '不同意'), ('k', '3', '退回'),
+       ('kc', '01', '資料正確'), ('kc', '02', '資料不全'), ('kc', '03', '其他');
 
 -- MREP: report viewers (008 Crystal Reports users report pop0301, 018 Excel user form pop0302)
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'pop0301', '1', '1', '0', '0', '0', '1', '0', '0', '0');
