@@ -163,7 +163,13 @@ Public Class ToolBarCR
             Return ViewState("RequestValue")
         End Get
         Set(ByVal Value As NameValueCollection)
-            ViewState("RequestValue") = Value
+            '複本存入 ViewState (Mono 的 QueryString 不能序列化)
+            Dim l_value As NameValueCollection = Nothing
+            If Value IsNot Nothing Then
+                l_value = New NameValueCollection
+                l_value.Add(Value)
+            End If
+            ViewState("RequestValue") = l_value
         End Set
     End Property
     Public Property RenderMode() As iRenderMode
@@ -368,11 +374,11 @@ Public Class ToolBarCR
         Dim l_export As iToolBarItem
         l_export = ButtonClass.GetImageButton(Me, "Export", Utility.iMessage.GetString("btn_Export"), IsExport, False, True)
         l_export.ItemType = ToolBarItemType.DropDownButton
-        Dim item As New iToolBarDropDownItem("False", True)
+        Dim item As New iToolBarDropDownItem("PDF", True)
         l_export.DropDownItems.Add(item)
-        item = New iToolBarDropDownItem("False", True)
+        item = New iToolBarDropDownItem("Excel", True)
         l_export.DropDownItems.Add(item)
-        item = New iToolBarDropDownItem("False", True)
+        item = New iToolBarDropDownItem("Word", True)
         l_export.DropDownItems.Add(item)
         mItems.Add(l_export)
         mItems.Add(ButtonClass.GetImageButton(Me, "First", Utility.iMessage.GetString("btn_First"), IsQuery, False, True))
