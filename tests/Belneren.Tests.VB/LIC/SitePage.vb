@@ -6,7 +6,8 @@ Namespace LIC
     ' A page of the running site (scripts/start.sh) as a browser sees it: a first GET, then postbacks
     ' that carry the hidden fields (__VIEWSTATE, __EVENTVALIDATION, ...) of the last answer.
     Friend Class SitePage
-        Friend Const Site As String = "http://127.0.0.1:8080"
+        ' BELNEREN_SITE points the tests at another copy of the site (a helper's own ports).
+        Friend Shared ReadOnly Site As String = If(Environment.GetEnvironmentVariable("BELNEREN_SITE"), "http://127.0.0.1:8080")
         Private ReadOnly _url As String
         Private ReadOnly _cookies As New CookieContainer
         Friend Html As String
@@ -29,7 +30,8 @@ Namespace LIC
             For Each m As Match In Regex.Matches(Html, "<input[^>]*type=""hidden""[^>]*>", RegexOptions.IgnoreCase)
                 Dim name As Match = Regex.Match(m.Value, "name=""([^""]*)""")
                 Dim value As Match = Regex.Match(m.Value, "value=""([^""]*)""")
-                If name.Success Then Add(form, name.Groups(1).Value, If(value.Success, WebUtility.HtmlDecode(value.Groups(1).Value), ""))
+                ' a field given below (__EVENTTARGET …) replaces the hidden one
+                If name.Success AndAlso Array.IndexOf(fields, name.Groups(1).Value) Mod 2 <> 0 Then Add(form, name.Groups(1).Value, If(value.Success, WebUtility.HtmlDecode(value.Groups(1).Value), ""))
             Next
             For i As Integer = 0 To fields.Length - 1 Step 2
                 Add(form, fields(i), fields(i + 1))

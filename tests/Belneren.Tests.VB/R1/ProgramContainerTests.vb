@@ -10,7 +10,7 @@ Namespace R1
     ' program defined only in the metadata (xmldata apmodel/apmodelg/apfield, table r1demo), page type 01.
     Public Class ProgramContainerTests
 
-        Private Shared Function LoggedIn() As CookieContainer
+        Friend Shared Function LoggedIn() As CookieContainer
             Dim cookies As New CookieContainer
             Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Login.aspx/LoginInSystem"), HttpWebRequest)
             request.CookieContainer = cookies
