@@ -353,6 +353,8 @@ Namespace BelnerenLicense
         Runtime = 1 '完整Runtime环境，不可修改
         OpenRuntime = 2 '精简的Runtime环境(如：不提供系统的右键菜单)
         RuntimeAndModify = 3 '不提供渲染为界面
+        DEMO = 4 '019 GenSource 所比對的示範版(授權不會給出此值)
+        VERSION_NO = 5 '019 gen01Grid 所比對的版本(授權不會給出此值)
     End Enum
 
 End Namespace

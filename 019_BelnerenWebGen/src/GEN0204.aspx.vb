@@ -48,9 +48,9 @@ Partial Class GEN0204
         ' Oracle and DB2 concatenate with ||, the others with +; for tbid T01, hpstr becomes
         ' tbid=T01.
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.ORACLE, DbSelector.DBType.DB2
+            Case DbSelector.DBType.ORACLE, DbSelector.DBType.AS400
                 sqlstr = "select tbid,'tbid='||tbid AS hpstr,tbname,pkey,pid from aptbl"
-            Case DbSelector.DBType.MSSQL, DbSelector.DBType.Sybase
+            Case DbSelector.DBType.SQLServer, DbSelector.DBType.Sybase
                 sqlstr = "select tbid,'tbid='+tbid AS hpstr,tbname,pkey,pid from aptbl"
             Case Else
                 sqlstr = "select tbid,'tbid='+tbid AS hpstr,tbname,pkey,pid from aptbl"
@@ -69,9 +69,9 @@ Partial Class GEN0204
         Grid1.CurrentPageIndex = e.NewPageIndex
         Dim sqlstr As String
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.ORACLE, DbSelector.DBType.DB2
+            Case DbSelector.DBType.ORACLE, DbSelector.DBType.AS400
                 sqlstr = "select tbid,'tbid='||tbid AS hpstr,tbname,pkey,pid from aptbl"
-            Case DbSelector.DBType.MSSQL, DbSelector.DBType.Sybase
+            Case DbSelector.DBType.SQLServer, DbSelector.DBType.Sybase
                 sqlstr = "select tbid,'tbid='+tbid AS hpstr,tbname,pkey,pid from aptbl"
             Case Else
                 sqlstr = "select tbid,'tbid='+tbid AS hpstr,tbname,pkey,pid from aptbl"
@@ -82,12 +82,12 @@ Partial Class GEN0204
         BindGrid(sqlstr)
     End Sub
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
-        If btn.ButtonID = iToolBar.iButtonID.Query Then
+        If btn.ButtonID = iButtonID.Query Then
             Dim sqlstr As String
             Select Case DbSelector.DataBaseType
-                Case DbSelector.DBType.ORACLE, DbSelector.DBType.DB2
+                Case DbSelector.DBType.ORACLE, DbSelector.DBType.AS400
                     sqlstr = "select tbid,'tbid='||tbid AS hpstr,tbname,pkey,pid from aptbl"
-                Case DbSelector.DBType.MSSQL, DbSelector.DBType.Sybase
+                Case DbSelector.DBType.SQLServer, DbSelector.DBType.Sybase
                     sqlstr = "select tbid,'tbid='+tbid AS hpstr,tbname,pkey,pid from aptbl"
                 Case Else
                     sqlstr = "select tbid,'tbid='+tbid AS hpstr,tbname,pkey,pid from aptbl"

@@ -229,7 +229,7 @@ Public Class gen010104
                             End If
 
                             dr = Nothing
-                        Catch ex2 As Data.ConstraintException
+                        Catch ex2 As System.Data.ConstraintException
                         End Try
 
                         dr = iXmlProvider.SelectSingleRecord("apmodel", str)
@@ -403,7 +403,7 @@ Public Class gen010104
                         pid = DataAccess.ModularService.GetPid(str)
                         Try
                             ProcessTable.ImportRow(iXmlProvider.SelectSingleRecord("approcess", pid))
-                        Catch ex2 As Data.ConstraintException
+                        Catch ex2 As System.Data.ConstraintException
                         End Try
                         ApmodelTable.ImportRow(iXmlProvider.SelectSingleRecord("apmodel", str))
 

@@ -101,9 +101,9 @@ Partial Public Class GenerateCodeCSharp
 
                 Dim joinstr1 = "+"
                 Select Case DbSelector.DataBaseType
-                    Case DbSelector.DBType.OraclePrivider, DbSelector.DBType.DB2Provider
+                    Case DbSelector.DBType.Oracle, DbSelector.DBType.AS400
                         joinstr1 = "||"
-                    Case DbSelector.DBType.SqlPrivider
+                    Case DbSelector.DBType.SQLServer
                         joinstr1 = "+"
                 End Select
 

@@ -59,7 +59,7 @@ Partial Public Class GenerateCodeCSharp
             If InStr(tmpstr, "{Condition Table Row}") <> 0 Then
                 ' Apostrophes in _gid are doubled so the value stays inside the quoted filter
                 ' literal. The porder ordering sets the row order of the search inputs.
-                Dim dr As Data.DataRow() = ix.SelectRecords("apfield", "gid='" + Replace(_gid, "'", "''") + "' and isquery='1'", "porder asc")
+                Dim dr As System.Data.DataRow() = ix.SelectRecords("apfield", "gid='" + Replace(_gid, "'", "''") + "' and isquery='1'", "porder asc")
                 If dr.Length = 0 Then
                     ' Returning here abandons the whole template, so the caller gets the
                     ' marker string and no markup.

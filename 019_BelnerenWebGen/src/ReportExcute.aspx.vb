@@ -14,7 +14,7 @@ Imports System.Web.UI.HtmlControls
 
 Partial Class ReportExcute
     Inherits System.Web.UI.Page
-    Dim dt As Data.DataTable
+    Dim dt As System.Data.DataTable
     Dim ErrFields As String = String.Empty
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Not IsPostBack Then
@@ -44,9 +44,9 @@ Partial Class ReportExcute
             Me.ViewState("SQLstr") = sqlstr
             IGridView1.Columns(0).HeaderText = iMessage.GetString("ReportHead_parameter")
             IGridView1.Columns(1).HeaderText = iMessage.GetString("ReportHead_parametervalue")
-            dt = New Data.DataTable("RE")
-            dt.Columns.Add(New Data.DataColumn("fid", GetType(System.String)))
-            dt.Columns.Add(New Data.DataColumn("fvalue", GetType(System.String)))
+            dt = New System.Data.DataTable("RE")
+            dt.Columns.Add(New System.Data.DataColumn("fid", GetType(System.String)))
+            dt.Columns.Add(New System.Data.DataColumn("fvalue", GetType(System.String)))
             Dim dr As DataRow
             Dim eles(), ele, fname As String
             eles = Split(sqlstr, "@@")

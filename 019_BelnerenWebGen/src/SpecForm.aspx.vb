@@ -382,7 +382,7 @@ Partial Public Class SpecForm
 
         Dim strJavaScript As String = ""
         Select Case btn.ButtonID
-            Case iToolBar.iButtonID.iSave
+            Case iButtonID.iSave
                 '/* 工具列按下存檔按鈕，大多數時候一般畫面只需要將程式呼叫以下函式即可 */
                 '控制必輸項目
                 '主檔名稱
@@ -399,23 +399,23 @@ Partial Public Class SpecForm
 
                 ' On success the toolbar moves to edit mode, and on failure it stays in add mode.
                 ' The session values and client flag below are set either way.
-                If btn.PgMode = iToolBar.PageMode.iAdd Then
+                If btn.PgMode = PageMode.iAdd Then
 
                     Try
                         db_Insert(panel1, btn.DataSchema)
                         '更新 protal_tbapmodeg
                         AddPgid()
                         QueryAction()
-                        btn.MsgBox(GetString("Save_Success"), iToolBar.PageMode.iEdit)
+                        btn.MsgBox(GetString("Save_Success"), PageMode.iEdit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, iToolBar.PageMode.iAdd)
+                        btn.MsgBox(ex.Message, PageMode.iAdd)
                     End Try
 
                     Session("gen01_pid") = pid.iValue
                     Session("gen01_pgid") = pgid.iValue
                     Page.ClientScript.RegisterStartupScript(Me.GetType(), "seteb", "ParentPage_NPG='';", True)
 
-                ElseIf btn.PgMode = iToolBar.PageMode.iEdit Then
+                ElseIf btn.PgMode = PageMode.iEdit Then
                     Dim row_temp As DataRow
                     Dim updatehr As DataRow
                     Dim DataRowitem As DataRow
@@ -428,9 +428,9 @@ Partial Public Class SpecForm
                         '更新 protal_tbapmodeg
                         EditPgid()
                         QueryAction()
-                        btn.MsgBox(GetString("Save_Success"), iToolBar.PageMode.iEdit)
+                        btn.MsgBox(GetString("Save_Success"), PageMode.iEdit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, Belneren.Web.UI.WebControls.iToolBar.PageMode.iEdit)
+                        btn.MsgBox(ex.Message, PageMode.iEdit)
                     End Try
 
                     '修改pid與codeap
@@ -461,11 +461,11 @@ Partial Public Class SpecForm
                 ' and this one is ignored.
                 Page.ClientScript.RegisterStartupScript(Me.GetType(), "seteb", "ParentPage_NPG='';", True)
 
-            Case iToolBar.iButtonID.iDelete
+            Case iButtonID.iDelete
                 Try
                     db_Delete(panel1, btn.DataSchema)
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, iToolBar.PageMode.iEdit)
+                    btn.MsgBox(ex.Message, PageMode.iEdit)
                 End Try
                 strJavaScript = strJavaScript & "parent.frames.left.document.location.href='SpecGrid.aspx?npg=" & str的 & "';" & vbCrLf
 

@@ -43,7 +43,7 @@ Partial Public Class bas010109f
     '''自动生成的字段。
     '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
     '''</remarks>
-    Protected WithEvents btnhandle1 As Global.Belneren.Web.Modular.btnf
+    Protected WithEvents btnhandle1 As Global.Belneren.Web.Modular.btnbf
 
     '''<summary>
     '''name 控件。

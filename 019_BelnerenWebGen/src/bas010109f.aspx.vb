@@ -12,7 +12,7 @@ Public Class bas010109f
     End Sub
 
     Protected Sub page_Load(ByVal Sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim btn As btnf = btnhandle1
+        Dim btn As btnbf = btnhandle1
         Dim BelnerenXmlDB As New XmlDB
         If Not Page.IsPostBack Then
             btn.DataSchema = "bas010109f"

@@ -9,7 +9,7 @@ Public Class bas010109g
     Inherits System.Web.UI.Page
 
     Protected WithEvents Grid1 As Global.System.Web.UI.WebControls.DataGrid
-    Protected WithEvents btnhandle1 As Global.Belneren.Web.Modular.btng
+    Protected WithEvents btnhandle1 As Global.Belneren.Web.Modular.btnbg
     Protected WithEvents beghid As Global.Belneren.Web.UI.WebControls.iTextBox
     Protected WithEvents endhid As Global.Belneren.Web.UI.WebControls.iTextBox
 
@@ -27,7 +27,7 @@ Public Class bas010109g
 
 #End Region
     Protected Sub Page_Load(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim btn As Belneren.Web.Modular.btng = btnhandle1
+        Dim btn As Belneren.Web.Modular.btnbg = btnhandle1
         Dim sqlstr As String
         If Not IsPostBack Then
             ' The grid stays empty until the first query.

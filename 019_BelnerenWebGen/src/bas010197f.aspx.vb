@@ -50,7 +50,7 @@ Partial Class bas010197f
                 sql += "case when EXTRA='auto_increment' then '1' else '0' end as isidentity,"
                 sql += "'1' as seed,'1' as incremental,'' as checkrule,concat('tbid=',TABLE_NAME,'&','fid=',COLUMN_NAME) as hpstr"
                 sql += " from information_schema.COLUMNS where table_name='" + tbidText + "'"
-            Case DataAccess.DbSelector.DBType.PostgreSql
+            Case DataAccess.DbSelector.DBType.PgSql
                 sql = "select *,'tbid='||tbid||'&'||'fid='||fid as hpstr"
                 sql += " from fn_apcol('" + tbidText + "') "
                 sql += "as (tbid varchar,fid varchar,fname varchar,ftype varchar,flength varchar,"
@@ -100,7 +100,7 @@ Partial Class bas010197f
                     ' MySQL adds no statement, so saving on MySQL changes nothing.
                     Case DataAccess.DbSelector.DBType.MySql
 
-                    Case DataAccess.DbSelector.DBType.PostgreSql
+                    Case DataAccess.DbSelector.DBType.PgSql
                         ' The table name is quoted part by part. The raw tbid is used because
                         ' QuotePgName does its own quoting.
                         strSql += "COMMENT ON COLUMN " + QuotePgName(tbid) + "." + QuotePgIdent(strFieldsID) + " IS '" + strFieldsName.Replace("'", "''") + "';"

@@ -23,11 +23,11 @@ Partial Public Class bas010197g
         ' Set on every request, postbacks included, because every grid query uses it. Each dialect
         ' concatenates differently; a tbid of orders yields the column hpstr = "tbid=orders".
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.SQL
+            Case DbSelector.DBType.SQLServer
                 hpstr = "'tbid='+tbid AS hpstr"
             Case DbSelector.DBType.MySQL
                 hpstr = "concat('tbid=',tbid) as hpstr"
-            Case DbSelector.DBType.Oracle, DbSelector.DBType.PostgreSQL
+            Case DbSelector.DBType.Oracle, DbSelector.DBType.PgSql
                 hpstr = "'tbid='||tbid AS hpstr"
             Case Else
                 hpstr = "'tbid='+tbid AS hpstr"
@@ -163,13 +163,13 @@ Partial Public Class bas010197g
         ' Null names and processes come back as empty strings so the string assignments below do
         ' not meet DBNull.
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.SQL
+            Case DbSelector.DBType.SQLServer
                 str = "Select tbid,isnull(tbname,'') as tbname,isnull(pid,'') as pid from aptbl " & delrecord
             Case DbSelector.DBType.MySQL
                 str = "Select tbid,ifnull(tbname,'') as tbname,ifnull(pid,'') as pid from aptbl " & delrecord
             Case DbSelector.DBType.Oracle
                 str = "Select tbid,NVL(tbname,'') as tbname,NVL(pid,'') as pid from aptbl " & delrecord
-            Case DbSelector.DBType.PostgreSQL
+            Case DbSelector.DBType.PgSql
                 str = "Select tbid,coalesce(tbname,'') as tbname,coalesce(pid,'') as pid from aptbl " & delrecord
             Case Else
                 str = "Select tbid,isnull(tbname,'') as tbname,isnull(pid,'') as pid from aptbl " & delrecord
@@ -241,7 +241,7 @@ Partial Public Class bas010197g
         Dim dv As DataView
         Dim strHTML As String
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.SQL
+            Case DbSelector.DBType.SQLServer
                 sql = "Select * from dbo.fn_apcol('" & e.Item.DataItem("tbid") & "')"
             Case DbSelector.DBType.MySQL
                 strHTML = "select TABLE_NAME as tbid,COLUMN_NAME as fid,"
@@ -254,7 +254,7 @@ Partial Public Class bas010197g
                 strHTML += "case when EXTRA='auto_increment' then '1' else '0' end as isidentity,"
                 strHTML += "'1' as seed,'1' as incremental,'' as checkrule"
                 sql = strHTML & " from information_schema.COLUMNS where table_name='" & e.Item.DataItem("tbid") & "'"
-            Case DbSelector.DBType.PostgreSQL
+            Case DbSelector.DBType.PgSql
                 sql = "select * from fn_apcol('" & e.Item.DataItem("tbid") & "') "
                 sql += "as (tbid varchar,fid varchar,fname varchar,ftype varchar,flength varchar,"
                 sql += "fnull varchar,fkeys varchar,fudtype varchar,iscompute varchar,defaultval varchar,"
@@ -280,7 +280,7 @@ Partial Public Class bas010197g
         Dim dbname As String = db.GetConnection().Database
         Dim sql As String
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.SQL
+            Case DbSelector.DBType.SQLServer
                 sql = "Insert into aptbl(pid,tbid,tbname) select '',name,name from sysobjects where xtype='U' and name<>'dtproperties' and name not in(select tbid from aptbl);"
                 sql = sql & "delete from aptbl where tbid not in(select name from sysobjects)"
             Case DbSelector.DBType.MySQL
@@ -290,7 +290,7 @@ Partial Public Class bas010197g
                 sql = sql & "delete from aptbl where tbid not in(select TABLE_NAME from information_schema.tables where TABLE_SCHEMA='" & dbname & "')"
             Case DbSelector.DBType.Oracle
 
-            Case DbSelector.DBType.PostgreSQL
+            Case DbSelector.DBType.PgSql
                 ' PostgreSQL is limited to the public schema.
                 sql = "Insert into aptbl(pid,tbid,tbname) select '',tablename,tablename from pg_tables where schemaname='public' and tablename not in(select tbid from aptbl);"
                 sql = sql & "delete from aptbl where tbid not in(select tablename from pg_tables where schemaname='public')"
@@ -320,14 +320,14 @@ Partial Public Class bas010197g
         Else
             sql = "select tbid," & hpstr & ",tbname,pkey,pid from aptbl where pid='" & SqlText(pid.SelectedItem.Value) & "' and tbid like '%" & SqlText(Tbid.iValue) & "%'"
         End If
-        If btn.ButtonID = iToolBar.iButtonID.SearchButton Then
+        If btn.ButtonID = iButtonID.SearchButton Then
             Grid1.CurrentPageIndex = 0
             BindGrid(sql)
         End If
-        If btn.ButtonID = iToolBar.iButtonID.DelButton Then
+        If btn.ButtonID = iButtonID.DelButton Then
             btn.DeleteAction(Grid1, sql)
         End If
-        If btn.ButtonID = iToolBar.iButtonID.ExportButton Then
+        If btn.ButtonID = iButtonID.ExportButton Then
             ExportAction()
         End If
     End Sub

@@ -192,7 +192,7 @@ Public Class gen01m
                     filterUsed += " and apmenucode<>'" + FilterText(r("code")) + "'"
                 Next
                 drs = Nothing
-                Dim dv As Data.DataView = iXmlProvider.GetDataViewProgramm(filterUsed, "porder asc")
+                Dim dv As System.Data.DataView = iXmlProvider.GetDataViewProgramm(filterUsed, "porder asc")
                 If dv.Count > 0 Then
                     Dim rNew As DataRow = dt.NewRow
                     rNew("pid") = Pid

@@ -36,7 +36,7 @@ Partial Class gen01SelectFields
             Case DbSelector.DBType.MySQL
                 sqlText = "select column_name as fid,concat(case when column_comment='' then column_name else column_comment end,'(',column_name,')') as fname "
                 sqlText = sqlText & " from information_schema.COLUMNS where table_name='" & Replace(tbname.iValue, "'", "''") & "'"
-            Case DbSelector.DBType.PostgreSql
+            Case DbSelector.DBType.PgSql
                 sqlText = "select fid,coalesce(fname,fid) || '(' || fid || ')' as fname"
                 sqlText = sqlText & " from fn_apcol('" & Replace(tbname.iValue, "'", "''") & "') "
                 sqlText &= "as (tbid varchar,fid varchar,fname varchar,ftype varchar,flength varchar,"

@@ -61,13 +61,13 @@ Partial Public Class GEN02
         script = vbCrLf
         Select Case btn.ButtonID
             Case iButtonID.Save
-                If btn.PgMode = iToolBar.PageMode.Insert Then
+                If btn.PgMode = PageMode.Insert Then
                     'Input 
                     Try
                         iXmlProcess.db_Insert(panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), iToolBar.PageMode.Edit)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, iToolBar.PageMode.Insert)
+                        btn.MsgBox(ex.Message, PageMode.Insert)
                         ' Leaving early on failure skips the list refresh and keeps pgmode
                         ' unchanged.
                         Exit Sub
@@ -76,13 +76,13 @@ Partial Public Class GEN02
                     ' record appears.
                     script += "parent.frames['left'].document.location.href='gen01Grid.aspx?npg=" + ngp + "';" + vbCrLf
                     Page.ClientScript.RegisterStartupScript(Me.GetType, "closed", script, True)
-                ElseIf btn.PgMode = iToolBar.PageMode.Edit Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     '修改
                     Try
                         iXmlProcess.db_Update(panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), iToolBar.PageMode.Edit)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, iToolBar.PageMode.Edit)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                         Exit Sub
                     End Try
                 End If
@@ -92,7 +92,7 @@ Partial Public Class GEN02
                 Try
                     iXmlProcess.db_Delete(panel1, btn.DataSchema)
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, iToolBar.PageMode.Edit)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                     Exit Sub
                 End Try
 

@@ -40,7 +40,7 @@ Public Class gen02model
 
     Protected Sub page_Load(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' This conversion fails if the user control on the page is not a btnf.
-        Dim btn As btnf = btnhandle1
+        Dim btn As btnbf = btnhandle1
         Dim controller As New Belneren.Web.Modular.XmlDB
 
         If Not IsPostBack Then

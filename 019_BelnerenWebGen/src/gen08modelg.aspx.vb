@@ -165,7 +165,7 @@ Partial Public Class gen08modelg
     End Sub
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
         Select Case btn.ButtonID
-            Case Belneren.Web.Modular.iButtonID.iSave
+            Case iButtonID.iSave
                 If btn.PgMode = PageMode.Create Then
                     Try
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
@@ -186,7 +186,7 @@ Partial Public Class gen08modelg
                 End If
                 apfieldSave()
                 BindDropDownField()
-            Case Belneren.Web.Modular.iButtonID.iDelete
+            Case iButtonID.iDelete
                 Try
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     Server.Transfer("gen08modelg.aspx?npg=newload")

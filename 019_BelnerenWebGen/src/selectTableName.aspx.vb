@@ -14,7 +14,7 @@ Public Class selectTableName
 
             Dim sql As String
             Select Case DbSelector.DataBaseType
-                Case DbSelector.DBType.mssql
+                Case DbSelector.DBType.SQLServer
                     sql = "select name as tname,name as tid from SysObjects where xtype='u' and name like '%" & qname & "%' order by name"
                 Case DbSelector.DBType.mysql
                     sql = "select '',TABLE_NAME as tname,TABLE_NAME  as tid from information_schema.tables where TABLE_SCHEMA='" & dbstr & "'"
@@ -36,7 +36,7 @@ Public Class selectTableName
 
         Dim sql As String
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.mssql
+            Case DbSelector.DBType.SQLServer
                 sql = "select name as tname,name as tid from SysObjects where xtype='u' and name like '%" & qname & "%' order by name"
             Case DbSelector.DBType.mysql
                 sql = "select '',TABLE_NAME as tname,TABLE_NAME  as tid from information_schema.tables where TABLE_SCHEMA='" & dbstr & "'"

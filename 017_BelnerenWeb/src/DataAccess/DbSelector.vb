@@ -28,6 +28,7 @@ Namespace DataAccess
             Access = 7
             Hive = 8
             MongoDB = 9
+            Sybase = 10 ' 019 GEN0204: same SQL syntax as SQL Server
         End Enum
 
         ''' <summary>

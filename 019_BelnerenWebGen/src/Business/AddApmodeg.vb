@@ -1277,7 +1277,7 @@ Public Class AddApmodeg
                     ' MySQL result is the column name.
                     strsql = "Select column_name as fid,concat(case when column_comment='' then column_name else column_comment end,'(',column_name,')') as fname "
                     strsql = strsql & " from information_schema.COLUMNS where table_name='" & safeTable & "' and column_name='" & safeField & "'"
-                Case DbSelector.DBType.Netezza
+                Case DbSelector.DBType.PgSql
                     ' The column list after fn_apcol names and types its result columns. The
                     ' display name falls back to fid when fname is null.
                     strsql = "Select coalesce(fname,fid)  from fn_apcol('" & safeTable & "')"
