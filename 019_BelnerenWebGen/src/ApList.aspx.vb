@@ -14,7 +14,7 @@ Public Class GEN010201
         btn.DataSchema = "GEN010201"
         btn.IsQuery = True
         btn.IsExecute = False
-        btn.UserID = Business.Business.Userid
+        btn.UserID = Belneren.Web.Business.Business.Userid
         Grid1.Columns(0).HeaderText = iMessage.GetString("gen010104_pgid")              '作業代碼
         Grid1.Columns(1).HeaderText = iMessage.GetString("gen01fieldg_pgname")          '作業名稱
         Grid1.Columns(2).HeaderText = iMessage.GetString("GEN01Model_ddate")           '建檔日期

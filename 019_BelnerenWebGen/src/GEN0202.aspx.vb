@@ -13,7 +13,7 @@ Public Class GEN0202
         apmodelGrid.Attributes("bordercolor") = "#666666"
         If Not Page.IsPostBack Then
             btn.DataSchema = "GEN0202"
-            btn.UserID = Business.Business.Userid
+            btn.UserID = Belneren.Web.Business.Business.Userid
 
             btn.IsQuery = False
             btn.IsExecute = False

@@ -25,7 +25,7 @@ Partial Class GEN0203
 
         If Not IsPostBack Then
             btn.DataSchema = "GEN0203"
-            btn.UserID = Business.Business.Userid
+            btn.UserID = Belneren.Web.Business.Business.Userid
             btn.IsQuery = False
             btn.IsExecute = False
             ' The process list leaves out DEMO, pop and gen and is ordered by porder.

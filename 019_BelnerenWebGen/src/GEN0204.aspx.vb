@@ -17,7 +17,7 @@ Partial Class GEN0204
         Grid1.Attributes("bordercolor") = "#666666"
         If Not IsPostBack Then
             btn.DataSchema = "GEN0204"
-            btn.UserID = Business.Business.Userid
+            btn.UserID = Belneren.Web.Business.Business.Userid
             btn.IsQuery = True
             btn.IsExecute = False
             pid.DataBind(iXmlProvider.GetDataView("approcess", "pid<>'DEMO' and pid<>'pop' and pid<>'gen'", "porder "), True, iItemType.None)

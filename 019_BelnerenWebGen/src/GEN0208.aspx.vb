@@ -59,7 +59,7 @@ Partial Public Class GEN0208
             Pid1.DataBind(iXmlProvider.GetDataView("approcess", "", "porder "), True, iItemType.RowControl)
             btn.IsQuery = True
             btn.IsExecute = True
-            btn.UserID = Business.Business.Userid
+            btn.UserID = Belneren.Web.Business.Business.Userid
 
             Dim j As Integer = 1
             ' Columns are added only on the first load. The lgvalue number j must stay in step

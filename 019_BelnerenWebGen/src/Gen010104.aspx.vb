@@ -53,7 +53,7 @@ Public Class gen010104
 
         If (Not IsPostBack) Then
             btn.DataSchema = "gen010104"
-            btn.UserID = Business.Business.Userid
+            btn.UserID = Belneren.Web.Business.Business.Userid
             btn.IsQuery = False
             btn.IsExecute = False
             Dim tmpDV As DataView

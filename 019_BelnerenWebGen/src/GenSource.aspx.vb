@@ -15,7 +15,7 @@ Public Class GenSource
         If Not IsPostBack Then
             '=============權限控制=======================
             Me.btn.DataSchema = "GenSource"
-            Me.btn.UserID = Business.Business.Userid
+            Me.btn.UserID = Belneren.Web.Business.Business.Userid
             Me.btn.IsQuery = True
             Me.btn.IsExecute = True
             'grid欄位title顯示
@@ -85,7 +85,7 @@ Public Class GenSource
                         pgroupid = CStr(dr("gid"))
                     Next
                     GenerateCode.ServerMapPath = Server.MapPath("..\")
-                    msg = GenerateCode.GeneratePage(pid.iValue, section, ModularService.GetPageType(section), Business.Business.Userid)
+                    msg = GenerateCode.GeneratePage(pid.iValue, section, ModularService.GetPageType(section), Belneren.Web.Business.Business.Userid)
                 End If
             Next
             btn.MsgBox(msg)
@@ -102,7 +102,7 @@ Public Class GenSource
                         pgroupid = CStr(dr("gid"))
                     Next
                     GenerateCodeCSharp.ServerMapPath = Server.MapPath("..\")
-                    msg = GenerateCodeCSharp.GeneratePage(pid.iValue, section, ModularService.GetPageType(section), Business.Business.Userid)
+                    msg = GenerateCodeCSharp.GeneratePage(pid.iValue, section, ModularService.GetPageType(section), Belneren.Web.Business.Business.Userid)
                 End If
             Next
             btn.MsgBox(msg)

@@ -79,7 +79,7 @@ Partial Public Class GenerateCode
     Private Function ShowCtrlBody(ByVal dr As DataRow) As String
 
         Dim sb As String = ""
-        If (_codept = "19" Or (_codept = "17" And ModularService.GetFormType(dr("gid")) = "bg")) Then
+        If (_codept = "19" Or (_codept = "17" And DataAccess.ModularService.GetFormType(dr("gid")) = "bg")) Then
             sb = sb & " runat='server' id=""" + dr("fid") + "_GridViewEdit" + """"
         Else
             sb = sb & " runat='server' id=""" & dr("fid") & """"
@@ -144,8 +144,8 @@ Partial Public Class GenerateCode
             If InStr(line, "{GridSql}") <> 0 Then
                 Dim SelectSql As String
                 Dim SqlStr As String
-                Dim bdgid As String = ModularService.GetGid(_pgid, "bg")
-                Dim tbname As String = ModularService.GetTableName(bdgid)
+                Dim bdgid As String = DataAccess.ModularService.GetGid(_pgid, "bg")
+                Dim tbname As String = DataAccess.ModularService.GetTableName(bdgid)
                 SelectSql = " select " & tbname & ".*  "
                 Dim WhereSql As String
 
@@ -169,7 +169,7 @@ Partial Public Class GenerateCode
                     Next
                 Next
                 Dim dso As BaseDataProvider = DbSelector.GetDbClass
-                Dim dttable As DataTable = dso.GetDataTableSchemaOnly(ModularService.GetTableName(_gid))
+                Dim dttable As DataTable = dso.GetDataTableSchemaOnly(DataAccess.ModularService.GetTableName(_gid))
                 Dim sqlsear As String = ""
                 Dim dc As DataColumn
                 For Each dc In dttable.PrimaryKey

@@ -318,16 +318,16 @@ Partial Public Class GenerateCode
                 rows = Nothing
 
                 ' A "17" form page also declares editors for the fields of its detail grid page.
-                ' That page is found through ModularService.GetGid(_pgid, "bg").
+                ' That page is found through DataAccess.ModularService.GetGid(_pgid, "bg").
                 If _codept = "17" And _formtype = "f" Then
 
-                    rows = iXmlProvider.SelectRecords("apfield", "gid='" & ModularService.GetGid(_pgid, "bg") & "'", "porder asc")
+                    rows = iXmlProvider.SelectRecords("apfield", "gid='" & DataAccess.ModularService.GetGid(_pgid, "bg") & "'", "porder asc")
 
                     Dim dbHelper As BaseDataProvider = DbSelector.GetDbClass()
                     ' This loads only the detail table's schema, to read its PrimaryKey columns.
                     ' It is a database call, so a missing table or connection fails the whole
                     ' generation.
-                    Dim dt As DataTable = dbHelper.GetDataTableSchemaOnly(ModularService.GetTableName(ModularService.GetGid(_pgid, "bg")))
+                    Dim dt As DataTable = dbHelper.GetDataTableSchemaOnly(DataAccess.ModularService.GetTableName(DataAccess.ModularService.GetGid(_pgid, "bg")))
 
                     For Each row In rows
 

@@ -26,8 +26,8 @@ Partial Public Class SetNextLevelLink
             ' pgid and pid are looked up from it before the lists are bound.
             If Request.QueryString("gid") Is Nothing = False Then
                 Try
-                    pgidValue = ModularService.GetPgid(Request.QueryString("gid"))
-                    pid.iValue = ModularService.GetPid(pgidValue)
+                    pgidValue = DataAccess.ModularService.GetPgid(Request.QueryString("gid"))
+                    pid.iValue = DataAccess.ModularService.GetPid(pgidValue)
                     SQLstr = "pid='" & Replace(pid.iValue, "'", "''") & "' and (codept='15' or codept='08' or codept='05')"
                     pgid.DataBind(iXmlProvider.GetDataView("apmodel", SQLstr, "porder asc"), True, iItemType.Blank, pgidValue)
                     ' This reads pgid.iValue, so it must come after pgid is bound with pgidValue
@@ -51,7 +51,7 @@ Partial Public Class SetNextLevelLink
             ' sourcedataschema is the gid of the source page. Its query inputs are the fields
             ' flagged isquery='1'.
             strsql = "gid='" & Replace(Request.QueryString("sourcedataschema"), "'", "''") & "' and isquery='1'"
-            Dim pagetype As String = ModularService.GetPageType(Request.QueryString("sourcedataschema"))
+            Dim pagetype As String = DataAccess.ModularService.GetPageType(Request.QueryString("sourcedataschema"))
             Dim dt() As DataRow
             ' Page types 03, 05, 08 and 15 keep their query fields in apfieldquery, ordered by
             ' porderg rather than porder.
@@ -108,7 +108,7 @@ Partial Public Class SetNextLevelLink
     ''' </summary>
     Private Sub BindGrid(Optional ByVal IsEdit As Boolean = False)
         If pgid.iValue <> "" Then
-            Dim pagetype As String = ModularService.GetPageType(pgid.iValue)
+            Dim pagetype As String = DataAccess.ModularService.GetPageType(pgid.iValue)
             Dim data As DataView
             If pagetype = "03" Or pagetype = "05" Or pagetype = "08" Or pagetype = "15" Then
                 data = iXmlProvider.GetDataView("apfieldquery", "gid='" & Replace(gid.iValue, "'", "''") & "'", "porderg asc")
@@ -245,7 +245,7 @@ Partial Public Class SetNextLevelLink
                         Else
                             strsql = "gid='" & Replace(Request.QueryString("sourcedataschema"), "'", "''") & "'"
                         End If
-                        Dim pagetype As String = ModularService.GetPageType(pgid.iValue)
+                        Dim pagetype As String = DataAccess.ModularService.GetPageType(pgid.iValue)
                         Dim data As DataView
                         ' apfieldquery is used only for query inputs on page types 03, 05, 08 and
                         ' 15. Table values always come from apfield.

@@ -15,7 +15,7 @@ Partial Class SysError
         If Not IsPostBack Then
             Me.IDataGrid1.Attributes("bordercolor") = "#666666"
             Me.btn.DataSchema = "SysError"
-            Me.btn.UserID = Business.Business.Userid
+            Me.btn.UserID = Belneren.Web.Business.Business.Userid
 
             Me.btn.IsQuery = True
             Me.btn.IsExecute = False

@@ -11,8 +11,8 @@ Partial Class bas010197f
         Me.Grid1.Attributes("bordercolor") = "#666666"
         If Not Me.IsPostBack Then
             btn.DataSchema = "bas010197f"
-            btn.UserID = Business.Business.Userid
-            Business.AccessRight.SetUserRight(btn)
+            btn.UserID = Belneren.Web.Business.Business.Userid
+            Belneren.Web.Business.AccessRight.SetUserRight(btn)
             ' True adds an empty first option, so no process is preselected.
             pid.DataBind(Belneren.Web.DataAccess.iXmlProvider.GetDataView("approcess", "", "porder asc"), True)          'True表示第一项为空选项
             ' With npg=newload the first load shows an empty grid and skips both queries.

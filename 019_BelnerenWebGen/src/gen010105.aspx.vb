@@ -32,7 +32,7 @@ Public Class gen010105
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not IsPostBack Then
             btn.DataSchema = "gen010105"
-            btn.UserID = Business.Business.Userid
+            btn.UserID = Belneren.Web.Business.Business.Userid
             btn.IsDisplay = False
             btn.IsQuery = False
             btn.IsExecute = False

@@ -90,7 +90,7 @@ Partial Public Class gen01fieldg
 
             End If
 
-            Dim pagetype As String = ModularService.GetPageType(pgid.iValue)
+            Dim pagetype As String = DataAccess.ModularService.GetPageType(pgid.iValue)
             ' Page type "12" relabels IsPrint as the tree view option; pgid_SelectedIndexChanged
             ' repeats this rule and both must stay in step.
             If pagetype = "12" Then
@@ -110,7 +110,7 @@ Partial Public Class gen01fieldg
 
     Private Sub pgid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pgid.SelectedIndexChanged
 
-        Dim pagetype As String = ModularService.GetPageType(pgid.iValue)
+        Dim pagetype As String = DataAccess.ModularService.GetPageType(pgid.iValue)
         If pagetype = "12" Then
             IsPrint.Text = iMessage.GetString("gen01fieldg_isdisplaytreeview")
         Else

@@ -8,7 +8,7 @@ Public Class gen01process
         If Not Page.IsPostBack Then
             btn.DataSchema = "gen01process"
             btn.mItems("Save").AutoPostBack = False
-            Business.AccessRight.SetUserRight(btn)
+            Belneren.Web.Business.AccessRight.SetUserRight(btn)
             ' Header indexes 1 to 3 assume the column order defined in the markup.
             DataGrid1.Columns(1).HeaderText = Utility.iMessage.GetString("GEN01Model_SUBMENUCode")
             DataGrid1.Columns(2).HeaderText = Utility.iMessage.GetString("GEN01Model_SUBMENUName")

@@ -30,7 +30,7 @@ Public Class gen05modelg
             ' This is set first because the rights call and every db call below take the schema
             ' from the toolbar.
             btn.DataSchema = "gen01modelg"
-            Business.AccessRight.SetUserRight(btn)
+            Belneren.Web.Business.AccessRight.SetUserRight(btn)
             Dim sFilter As String = ""
             ' The process list is bound before the record query, so the group filter below uses
             ' the process shown after the record loads.

@@ -56,7 +56,7 @@ Partial Public Class gen08modelg
                 End Try
             End If
         End If
-        CurPgid = ModularService.GetApModel(pgid.iValue)("codept")
+        CurPgid = DataAccess.ModularService.GetApModel(pgid.iValue)("codept")
     End Sub
     Private Sub reloadg()
         Dim script As String
