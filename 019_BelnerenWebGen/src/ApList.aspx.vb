@@ -24,7 +24,7 @@ Public Class GEN010201
         If Not IsPostBack Then
             ' Bound only on first load, since rebinding on postback would reset the chosen
             ' workflow.
-            pid.DataBind(iXmlProvider.GetDataView("approcess", , "porder asc"), True)
+            pid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True)
         End If
     End Sub
     ''' <summary>

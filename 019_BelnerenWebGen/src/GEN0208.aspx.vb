@@ -68,7 +68,7 @@ Partial Public Class GEN0208
 
 
                 Dim ctrl As New iBoundField
-                ctrl.ControlType = iControlType.iTextBox
+                ctrl.ControlType = iControlType.TextBox
                 ctrl.ControlID = "lgvalue" + j.ToString
                 Try
                     ctrl.DataValueField = CStr(dr("lgtype"))

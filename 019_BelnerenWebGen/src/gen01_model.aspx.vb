@@ -89,11 +89,11 @@ Partial Public Class gen01model
     End Sub
 
     Private Sub AddPgid()
-        AddApmodeg.AddPgid(pid.iValue, pgid.iValue, tbnamem.iValue, tbnames.iValue, codeap.iValue, codept.iValue, 0)
+        Business.AddApmodeg.AddPgid(pid.iValue, pgid.iValue, tbnamem.iValue, tbnames.iValue, codeap.iValue, codept.iValue, 0)
     End Sub
 
     Private Sub EditPgid()
-        AddApmodeg.EditPgid(pid.iValue, pgid.iValue, tbnamem.iValue, tbnames.iValue, codeap.iValue, codept.iValue)
+        Business.AddApmodeg.EditPgid(pid.iValue, pgid.iValue, tbnamem.iValue, tbnames.iValue, codeap.iValue, codept.iValue)
     End Sub
 
     Private Sub pid_SelectedIndexChanged(sender As Object, e As EventArgs) Handles pid.SelectedIndexChanged

@@ -129,7 +129,7 @@ Partial Public Class gen02modelg
                         Case "System.String", "System.Boolean", "System.Char"
                             dr = dtSum.NewRow
                             dr(0) = dc.ColumnName
-                            dr(1) = AddApmodeg.GetFieldName(dc.ColumnName, tbname.iValue)
+                            dr(1) = Business.AddApmodeg.GetFieldName(dc.ColumnName, tbname.iValue)
                             dtSum.Rows.Add(dr)
                     End Select
                 End If
@@ -141,7 +141,7 @@ Partial Public Class gen02modelg
                     Case "System.String", "System.Boolean", "System.Char"
                         dr = dtSum.NewRow
                         dr(0) = dc.ColumnName
-                        dr(1) = AddApmodeg.GetFieldName(dc.ColumnName, tbname.iValue) & "(" & dc.ColumnName & ")"
+                        dr(1) = Business.AddApmodeg.GetFieldName(dc.ColumnName, tbname.iValue) & "(" & dc.ColumnName & ")"
                         dtSum.Rows.Add(dr)
                 End Select
             Next
@@ -194,7 +194,7 @@ Partial Public Class gen02modelg
                         Case "System.Decimal", "System.Double", "System.Single", "System.Byte", "System.Int16", "System.Int32", "System.Int64"
                             dr = dtSum.NewRow
                             dr(0) = dc.ColumnName
-                            dr(1) = AddApmodeg.GetFieldName(dc.ColumnName, tbname.iValue) & "(" & dc.ColumnName & ")"
+                            dr(1) = Business.AddApmodeg.GetFieldName(dc.ColumnName, tbname.iValue) & "(" & dc.ColumnName & ")"
                             dtSum.Rows.Add(dr)
                     End Select
                 End If
@@ -205,7 +205,7 @@ Partial Public Class gen02modelg
                     Case "System.Decimal", "System.Double", "System.Single", "System.Byte", "System.Int16", "System.Int32", "System.Int64"
                         dr = dtSum.NewRow
                         dr(0) = dc.ColumnName
-                        dr(1) = AddApmodeg.GetFieldName(dc.ColumnName, tbname.iValue)
+                        dr(1) = Business.AddApmodeg.GetFieldName(dc.ColumnName, tbname.iValue)
                         dtSum.Rows.Add(dr)
                 End Select
             Next
@@ -256,7 +256,7 @@ Partial Public Class gen02modelg
             Dim mszID5 As String = tbname.iValue
 
             ' The last argument is "1" for the fid1 selection and "2" for the fid3 selection.
-            mszMsg = AddApmodeg.apfieldSaveSel(mszNoms, mszOwner, mszID3, mszID5, selectedValue1.Value.Split(","c), "1")
+            mszMsg = Business.AddApmodeg.apfieldSaveSel(mszNoms, mszOwner, mszID3, mszID5, selectedValue1.Value.Split(","c), "1")
             If mszMsg <> "" Then
                 scriptStr &= "<script language=javascript>alert('" & System.Web.HttpUtility.JavaScriptStringEncode(mszMsg) & "')" & "</script>"
             Else
@@ -274,7 +274,7 @@ Partial Public Class gen02modelg
             Dim mszID3 As String = gid.iValue
             Dim mszID5 As String = tbname.iValue
 
-            mszMsg = AddApmodeg.apfieldSaveSel(mszNoms, mszOwner, mszID3, mszID5, selectedValue2.Value.Split(","c), "2")
+            mszMsg = Business.AddApmodeg.apfieldSaveSel(mszNoms, mszOwner, mszID3, mszID5, selectedValue2.Value.Split(","c), "2")
             If mszMsg <> "" Then
                 scriptStr &= "<script language=javascript>alert('" & System.Web.HttpUtility.JavaScriptStringEncode(mszMsg) & "')" & "</script>"
             Else

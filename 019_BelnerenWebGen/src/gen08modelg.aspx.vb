@@ -134,7 +134,7 @@ Partial Public Class gen08modelg
                 dic.Add(s, fieldShowname(i))
                 i = i + 1
             Next
-            msg = AddApmodeg.apfieldBatch(pid.iValue, pgid.iValue, gid.iValue, selectedValue1.Value.Split(","), dic)
+            msg = Business.AddApmodeg.apfieldBatch(pid.iValue, pgid.iValue, gid.iValue, selectedValue1.Value.Split(","), dic)
             If msg <> "" Then Page.ClientScript.RegisterClientScriptBlock(Me.GetType, "errscript", "alert(""" & msg & """)", True)
         End If
     End Sub

@@ -157,7 +157,7 @@ Partial Public Class genReportHead
             Next
 
             QueryFields.iValue = ""
-            errmsg = AddApmodeg.apfieldSaveReport(pid.iValue, pgid.iValue, gid.iValue, tbname.iValue, selectedValue1.Value.Split(","), QueryFields.iValue.Split(","), nvc)
+            errmsg = Business.AddApmodeg.apfieldSaveReport(pid.iValue, pgid.iValue, gid.iValue, tbname.iValue, selectedValue1.Value.Split(","), QueryFields.iValue.Split(","), nvc)
             nvc = Nothing
             If errmsg <> "" Then
                 Page.ClientScript.RegisterClientScriptBlock(Me.GetType(), "errscript", "<script>alert('" & errmsg & "')</script>")
