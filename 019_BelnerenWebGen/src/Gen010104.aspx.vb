@@ -53,7 +53,7 @@ Public Class gen010104
 
         If (Not IsPostBack) Then
             btn.DataSchema = "gen010104"
-            btn.UserID = Business.Business.Userid
+            btn.UserID = Belneren.Web.Business.Business.Userid
             btn.IsQuery = False
             btn.IsExecute = False
             Dim tmpDV As DataView
@@ -229,7 +229,7 @@ Public Class gen010104
                             End If
 
                             dr = Nothing
-                        Catch ex2 As Data.ConstraintException
+                        Catch ex2 As System.Data.ConstraintException
                         End Try
 
                         dr = iXmlProvider.SelectSingleRecord("apmodel", str)
@@ -403,7 +403,7 @@ Public Class gen010104
                         pid = DataAccess.ModularService.GetPid(str)
                         Try
                             ProcessTable.ImportRow(iXmlProvider.SelectSingleRecord("approcess", pid))
-                        Catch ex2 As Data.ConstraintException
+                        Catch ex2 As System.Data.ConstraintException
                         End Try
                         ApmodelTable.ImportRow(iXmlProvider.SelectSingleRecord("apmodel", str))
 

@@ -15,7 +15,7 @@ Partial Class SysError
         If Not IsPostBack Then
             Me.IDataGrid1.Attributes("bordercolor") = "#666666"
             Me.btn.DataSchema = "SysError"
-            Me.btn.UserID = Business.Business.Userid
+            Me.btn.UserID = Belneren.Web.Business.Business.Userid
 
             Me.btn.IsQuery = True
             Me.btn.IsExecute = False
@@ -85,7 +85,7 @@ Partial Class SysError
     End Function
 
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
-        If Me.btn.ButtonID = UI.WebControls.iButtonID.bQuery Then
+        If Me.btn.ButtonID = iButtonID.bQuery Then
             QueryAction()
         End If
     End Sub

@@ -56,7 +56,7 @@ Partial Public Class gen08modelg
                 End Try
             End If
         End If
-        CurPgid = ModularService.GetApModel(pgid.iValue)("codept")
+        CurPgid = DataAccess.ModularService.GetApModel(pgid.iValue)("codept")
     End Sub
     Private Sub reloadg()
         Dim script As String
@@ -134,7 +134,7 @@ Partial Public Class gen08modelg
                 dic.Add(s, fieldShowname(i))
                 i = i + 1
             Next
-            msg = AddApmodeg.apfieldBatch(pid.iValue, pgid.iValue, gid.iValue, selectedValue1.Value.Split(","), dic)
+            msg = Business.AddApmodeg.apfieldBatch(pid.iValue, pgid.iValue, gid.iValue, selectedValue1.Value.Split(","), dic)
             If msg <> "" Then Page.ClientScript.RegisterClientScriptBlock(Me.GetType, "errscript", "alert(""" & msg & """)", True)
         End If
     End Sub
@@ -165,7 +165,7 @@ Partial Public Class gen08modelg
     End Sub
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
         Select Case btn.ButtonID
-            Case Belneren.Web.Modular.iButtonID.iSave
+            Case iButtonID.iSave
                 If btn.PgMode = PageMode.Create Then
                     Try
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
@@ -186,7 +186,7 @@ Partial Public Class gen08modelg
                 End If
                 apfieldSave()
                 BindDropDownField()
-            Case Belneren.Web.Modular.iButtonID.iDelete
+            Case iButtonID.iDelete
                 Try
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     Server.Transfer("gen08modelg.aspx?npg=newload")
