@@ -11,7 +11,7 @@ Public Class POP010101f
     Protected WithEvents roleid As iListBox
     Protected WithEvents empname As iTextBox
     Protected WithEvents empid As iTextBox
-    Protected WithEvents btnhandle1 As btnf
+    Protected WithEvents btnhandle1 As btnbf
     Protected WithEvents userole As iListBox
     Dim popright As BelnerenRight = BelnerenRightDBSeletor.GetRightDB
 #Region " Web Form Designer Generated Code "

@@ -10,7 +10,7 @@ Imports System.Collections.CollectionBase
 Public Class POP010102f
     Inherits System.Web.UI.Page
 
-    Protected WithEvents btnhandle1 As btnf
+    Protected WithEvents btnhandle1 As btnbf
     Protected WithEvents RoleID As iTextBox
     Protected WithEvents RoleName As iTextBox
     Protected WithEvents panel1 As iPanel
