@@ -6,14 +6,7 @@ alter table apsetidh add column if not exists name varchar(100);
 alter table apsetidh add column if not exists codent varchar(20);
 alter table apsetidh add column if not exists compid varchar(50);
 
--- Customers and banks of a company (read by the offsetting forms and their lists; vend is 002's).
-create table if not exists cust (
-    compid    varchar(50) not null,
-    custid    varchar(20) not null,
-    shortname varchar(100),
-    empid     varchar(50),
-    primary key (compid, custid)
-);
+-- Banks of a company (read by the offsetting forms; cust is 003's and vend is 002's).
 create table if not exists bank (
     compid varchar(50) not null,
     bankid varchar(20) not null,

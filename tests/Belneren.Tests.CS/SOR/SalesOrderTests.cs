@@ -10,37 +10,8 @@ namespace Belneren.Tests.SOR
 {
     // The SOR pages of /SOR/ (031) on the running site, behind the login as the seeded admin
     // (company 01); each test posts back through the page's toolbar (__doPostBack('btn', tag)).
-    public class SalesOrderTests
+    public class SalesOrderTests : ModulePageTests
     {
-        readonly CookieContainer cookies = EipFreePortalTests.LoggedIn();
-        readonly string run = Guid.NewGuid().ToString("N").Substring(0, 6).ToUpperInvariant();
-
-        string Get(string path)
-        {
-            EipFreePortalTests.Reply r = EipFreePortalTests.Send("GET", path, null, cookies, false);
-            Assert.Equal(200, r.Status);
-            return r.Body;
-        }
-
-        string Click(string path, string html, string button, params string[] fields)
-        {
-            var form = new StringBuilder("__EVENTTARGET=btn&__EVENTARGUMENT=" + button);
-            foreach (Match m in Regex.Matches(html, "<input type=\"hidden\" name=\"(__\\w+)\" id=\"__\\w+\" value=\"([^\"]*)\""))
-                if (!m.Groups[1].Value.StartsWith("__EVENT"))
-                    form.Append("&" + m.Groups[1].Value + "=" + HttpUtility.UrlEncode(HttpUtility.HtmlDecode(m.Groups[2].Value)));
-            for (int i = 0; i < fields.Length; i += 2)
-                form.Append("&" + fields[i] + "=" + HttpUtility.UrlEncode(fields[i + 1]));
-            EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", path, form.ToString(), cookies, false, "application/x-www-form-urlencoded");
-            Assert.Equal(200, r.Status);
-            return r.Body;
-        }
-
-        static string Alert(string html)
-        {
-            Match m = Regex.Match(html, "alert\\('((?:[^'\\\\]|\\\\.)*)'\\)");
-            return m.Success ? m.Groups[1].Value : "";
-        }
-
         // SYJ0205: a sales material saved with two colours and a specification opens again with them,
         // and the grid lists it by its number and by a part of its name.
         [Fact]
