@@ -38,9 +38,25 @@ Namespace R1
             Return s
         End Function
 
+        ' The POP module's menu (005 getMenus) links R1DEMO to its container, which shows the common pages.
         <Fact>
         Public Sub MetadataOnlyProgramOpensInPghandle1WithTheCommonPages()
-            Dim page As New SitePage("/common/pghandle1.aspx?pgid=R1DEMO", LoggedIn())
+            Dim cookies As CookieContainer = LoggedIn()
+            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Default.aspx/getMenus"), HttpWebRequest)
+            request.CookieContainer = cookies
+            request.Method = "POST"
+            request.ContentType = "application/json; charset=utf-8"
+            Dim body() As Byte = Encoding.UTF8.GetBytes("{""pid"":""POP"",""tbName"":""apmenu"",""apMenuCode"":""""}")
+            Using s As IO.Stream = request.GetRequestStream()
+                s.Write(body, 0, body.Length)
+            End Using
+            Dim menu As String
+            Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
+                menu = Regex.Unescape(reader.ReadToEnd())
+            End Using
+            Dim link As Match = Regex.Match(menu, "loadpg\('\.\./common/([^']*)','R1DEMO'")
+            Assert.True(link.Success, menu)
+            Dim page As New SitePage("/common/" & link.Groups(1).Value & "?pgid=R1DEMO", cookies)
             Assert.Contains("<iframe name=""headgrid"" id=""headgrid"" src=""headgrid.aspx?gid=R1DEMOg""", page.Html)
             Assert.Contains("<iframe name=""headform"" id=""headform"" src=""headform.aspx?gid=R1DEMOf""", page.Html)
         End Sub
