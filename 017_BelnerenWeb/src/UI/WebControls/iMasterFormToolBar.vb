@@ -28,11 +28,6 @@ Namespace UI.WebControls
             End Set
         End Property
 
-        Private Function GetFlag(ByVal key As String) As Boolean
-            If ViewState(key) Is Nothing Then Return True
-            Return ViewState(key)
-        End Function
-
         <Category("AccessRight")> _
         Public Property IsQuery() As Boolean
             Get

@@ -13,11 +13,6 @@ Namespace UI.WebControls
     Public Class iMasterGridToolBar
         Inherits iToolBar
 
-        Private Function GetFlag(ByVal key As String) As Boolean
-            If ViewState(key) Is Nothing Then Return True
-            Return ViewState(key)
-        End Function
-
         <Category("AccessRight")> _
         Public Property IsQuery() As Boolean
             Get

@@ -267,6 +267,14 @@ Namespace UI.WebControls
         End Sub
 
         ''' <summary>
+        ''' 權限旗標存於 ViewState, 未設定時視為有權限
+        ''' </summary>
+        Protected Function GetFlag(ByVal key As String) As Boolean
+            If ViewState(key) Is Nothing Then Return True
+            Return ViewState(key)
+        End Function
+
+        ''' <summary>
         ''' 內建按鈕: AutoPostBack 的影像按鈕
         ''' </summary>
         Protected Function NewItem(ByVal _Item As iToolBarItem) As iToolBarItem
