@@ -77,6 +77,8 @@ for d in "$ROOT"/[0-9][0-9][0-9]_*/src/bin/Debug/net48; do
   [ -d "$d" ] || continue
   cp "$d"/*.dll "$SITE/bin/" 2>/dev/null || true
   cp "$d"/*.pdb "$SITE/bin/" 2>/dev/null || true
+  # the data files a part reads beside its assembly (009: bin/Settings/SystemSettings.xml)
+  if [ -d "$d/Settings" ]; then cp -r "$d/Settings" "$SITE/bin/"; fi
 done
 mkdir -p "$SITE/common/tmp/Log" "$SITE/importxml"
 find "$SITE" -name .gitkeep -delete

@@ -120,7 +120,7 @@ namespace CRM
                 }
 
                 string strPath = Path.Combine(MapPath("."), "UploadedFiles");
-                string FileName = DateTime.Now.ToString("yyyyMMddHHmmss") + "." + uFileInfo.strExtensionName;
+                string FileName = DateTime.Now.ToString("yyyyMMddHHmmss") + "_" + uFileInfo.strFileGuid + "." + uFileInfo.strExtensionName;
 
                 uFileInfo.SaveAs(strPath, FileName);
                 string filePath = Path.Combine(strPath, FileName);

@@ -121,12 +121,11 @@ Public Class iAutoID
             sql = "select sno from apseries where compid = '" & SqlQuote(objAutoID.CompID) & "'"
             sql = sql & " and billid = '" & SqlQuote(objAutoID.Hid) & "'"
             sql = sql & " and prefix = '" & SqlQuote(objAutoID.Prefix) & "'"
-            sql = sql & " and prg_name = '" & SqlQuote(objAutoID.Pgid) & "'"
             dr = DBClass.GetDataReader(sql)
 
             If dr.Read() Then
                 ' This only reads the counter. It is stored by UpddateHid, which must get the same
-                ' CompID, Hid, Prefix and Pgid.
+                ' CompID, Hid and Prefix: one counter a series, whichever program numbers in it.
                 inSno = (CType(dr.GetValue(0), Integer)) + 1
             Else
                 inSno = 1
@@ -154,7 +153,6 @@ Public Class iAutoID
         sql = sql & " where compid = '" & SqlQuote(objAutoID.CompID) & "'"
         sql = sql & " and billid = '" & SqlQuote(objAutoID.Hid) & "'"
         sql = sql & " and prefix = '" & SqlQuote(objAutoID.Prefix) & "'"
-        sql = sql & " and prg_name = '" & SqlQuote(objAutoID.Pgid) & "'"
 
         inRet = DBClass.ExecuteSQL(sql)
 
@@ -177,7 +175,6 @@ Public Class iAutoID
         sql = sql & " where compid = '" & SqlQuote(objAutoID.CompID) & "'"
         sql = sql & " and billid = '" & SqlQuote(objAutoID.Hid) & "'"
         sql = sql & " and prefix = '" & SqlQuote(objAutoID.Prefix) & "'"
-        sql = sql & " and prg_name = '" & SqlQuote(objAutoID.Pgid) & "'"
 
         Try
             SqlCommand.CommandText = sql

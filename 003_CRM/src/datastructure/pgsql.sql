@@ -135,3 +135,32 @@ begin
     end if;
     return v_prefix || right(repeat('0', v_hidsno) || v_sno::text, v_hidsno);
 end $$;
+
+-- Documents made from a received mail by CRM010303Reader (SJ business opportunity, KF service
+-- request, KS complaint): numbered by their kind and the next number of the mail program, they keep
+-- the mail's title, sender, receiver and content.
+create table if not exists crmcase (
+    hid       varchar(30) primary key,
+    kind      varchar(2),
+    mailid    bigint,
+    title     varchar(200),
+    senduser  varchar(50),
+    rcuser    varchar(50),
+    memo      text,
+    ddatetime timestamp default now()
+);
+-- sp_crm010303(kind, mailid): makes the document of that kind from the mail and returns its number;
+-- a mail that does not exist makes none.
+create or replace function sp_crm010303(p_kind varchar, p_mailid bigint) returns varchar
+language plpgsql as $$
+declare
+    v_hid varchar;
+begin
+    if not exists (select 1 from crmmails where mailid = p_mailid) then
+        raise exception '郵件不存在: %', p_mailid;
+    end if;
+    v_hid := p_kind || gf_autohid_gid('', 'CRM010303', '');
+    insert into crmcase (hid, kind, mailid, title, senduser, rcuser, memo)
+    select v_hid, p_kind, mailid, title, senduser, rcuser, memo from crmmails where mailid = p_mailid;
+    return v_hid;
+end $$;

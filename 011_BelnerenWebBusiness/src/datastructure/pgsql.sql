@@ -148,7 +148,8 @@ create table if not exists aploginlog (
 
 -- Document numbering (iAutoID): per program the kind of date part (codegd '1' the hid itself, '2' no
 -- prefix, '3'/'4'/'5' yy/yyMM/yyMMdd), the serial's length and the bill id; and the last serial per
--- company, bill, prefix and program. codegd is read as a string and hidsno as a 32-bit integer.
+-- company, bill and prefix (one counter a series, with the program that opened it). codegd is read
+-- as a string and hidsno as a 32-bit integer.
 create table if not exists apsetidh (
     prg_name varchar(50) not null primary key,
     codegd   varchar(1) not null default '4',

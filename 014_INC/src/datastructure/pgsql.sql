@@ -217,8 +217,9 @@ create table if not exists incorecc (
     codeacf   varchar(20)
 );
 
--- Open lines of a customer ('2') or vendor ('3') to offset, from every source kind set in INC010104
--- for the company: each line's amount (credit), what is already offset (scredit) and what is still
+-- Open lines of a customer ('2') or vendor ('3') to offset, from the source kinds set in INC010104
+-- for the company on that side (document kind nt '01' sales for a customer, '02' purchases for a
+-- vendor, whose party column is the one the source names): each line's amount (credit), what is already offset (scredit) and what is still
 -- open (ncredit) between two dates, oldest first. The total to offset (p_total) is spent on the lines
 -- in that order: o_scredit is the part that falls on the line, o_compute what stays open after it.
 create or replace function sp_inc010201(p_compid varchar, p_party varchar, p_ddate1 varchar, p_ddate2 varchar,
@@ -233,6 +234,7 @@ declare
 begin
     for s in select * from incset where compid = p_compid
                and coalesce(tablename, '') <> '' and coalesce(hidname, '') <> '' and coalesce(custidname, '') <> ''
+               and coalesce(codent, '') = case p_kind when '3' then '02' else '01' end
              order by hid loop
         q := format('select %s::varchar as hid, %s::integer as bodyno, %s::varchar as ddate, coalesce(%s,0)::numeric as credit, '
                     || 'coalesce(%s,0)::numeric as scredit from %I where %I = %L and %I between %L and %L',

@@ -196,3 +196,16 @@ values ('ADMIN', 'por0301', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'por0302', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 -- 021 R1: the metadata-only program R1DEMO sits in the POP menu for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'R1DEMO', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+
+-- M1 014 INC: what a vendor's payables come from (INC010202, sp_inc010201 kind '3'): the purchases of
+-- fixed assets (002 ass0102, number kind AM, document kind nt '02' purchases), the vendor in vendid and
+-- the amount in purchaseamt; one asset bought from V01 and still owed.
+insert into apsetidh (prg_name, hid, name, codent, compid) values ('ass0102', 'AM', '資產購置', '02', '01');
+insert into incset (compid, hid, name, codent, tablename, hidname, bodynoname, custidname, ddatename, creditname, screditname, ncreditname, ordidname)
+values ('01', 'AM', '資產購置', '02', 'assmeans', 'meansid', '', 'vendid', 'purchasedate', 'purchaseamt', '', '', '');
+insert into assmeans (compid, meansid, meansname, qty, purchasedate, vendid, purchaseamt)
+values ('01', 'AM0001', '影印機', 1, '2026/11/10', 'V01', 800);
+-- M1 003 CRM: the contact groups (oap) of the contact picker CRM010303Con, and the administrator in the
+-- first of them.
+insert into apcodeb (otherid, code, othername) values ('oap', '01', '同事'), ('oap', '02', '客戶'), ('oap', '03', '廠商');
+insert into crmcontect (userid, email, codeoap, memo) values ('admin', 'admin@localhost', '01', '');

@@ -92,29 +92,77 @@ namespace Belneren.Tests.CRM
             Assert.Contains("CRM010303In", Post(page, Get(page), "DelBtn", "x"));
         }
 
+        // The upload form of a mail's attachments (UploadHttpModule takes the file).
+        string UploadForm(string guid)
+        {
+            return Get("/CRM/UploadFile.aspx?tablename=crmmailsfile&sessionid=" + guid);
+        }
+
+        // Posts the upload form back with a file of the given text as the browser does; returns the
+        // stored name and number the page hands back.
+        Match Upload(string guid, string form, string text)
+        {
+            string boundary = "----" + run;
+            var body = new StringBuilder();
+            foreach (Match m in Regex.Matches(form, "<input type=\"hidden\" name=\"(\\w+)\" id=\"\\w+\" value=\"([^\"]*)\""))
+                body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"" + m.Groups[1].Value + "\"\r\n\r\n" + HttpUtility.HtmlDecode(m.Groups[2].Value) + "\r\n");
+            body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"UpBtn\"\r\n\r\nx\r\n");
+            body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"m_file\"; filename=\"a.txt\"\r\nContent-Type: text/plain\r\n\r\n" + text + "\r\n--" + boundary + "--\r\n");
+            EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", "/CRM/UploadFile.aspx?tablename=crmmailsfile&sessionid=" + guid, body.ToString(), cookies, false, "multipart/form-data; boundary=" + boundary);
+            Match back = Regex.Match(r.Body, "\"returnValue\",\"([^\"]+)__@@__(\\d+)\"");
+            Assert.True(back.Success, r.Body);
+            return back;
+        }
+
         [Fact]
         public void AnUploadedAttachmentGoesWithTheMailAndDownloads()
         {
             const string page = "/CRM/CRM010303New.aspx";
             string html = Get(page);
             string guid = Regex.Match(html, "value=\"([^\"]*)\" name=\"GUIDTxt\"").Groups[1].Value;
-            string upload = "/CRM/UploadFile.aspx?tablename=crmmailsfile&sessionid=" + guid;
-            string form = Get(upload);
-
-            // the upload form as the browser posts it (UploadHttpModule takes the file)
-            string boundary = "----" + run;
-            var body = new StringBuilder();
-            foreach (Match m in Regex.Matches(form, "<input type=\"hidden\" name=\"(\\w+)\" id=\"\\w+\" value=\"([^\"]*)\""))
-                body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"" + m.Groups[1].Value + "\"\r\n\r\n" + HttpUtility.HtmlDecode(m.Groups[2].Value) + "\r\n");
-            body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"UpBtn\"\r\n\r\nx\r\n");
-            body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"m_file\"; filename=\"a.txt\"\r\nContent-Type: text/plain\r\n\r\nfile " + run + "\r\n--" + boundary + "--\r\n");
-            EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", upload, body.ToString(), cookies, false, "multipart/form-data; boundary=" + boundary);
-            Match back = Regex.Match(r.Body, "\"returnValue\",\"([^\"]+)__@@__(\\d+)\"");
-            Assert.True(back.Success, r.Body);
+            Match back = Upload(guid, UploadForm(guid), "file " + run);
 
             // the page lists it on its next postback, and it downloads as it was sent
             Assert.Contains(">" + back.Groups[1].Value + "<", Post(page, html, "GUIDTxt", guid, "MailType", "01"));
             Assert.Equal("file " + run, Get("/CRM/DownFile.aspx?sessionid=" + guid + "&bodyno=" + back.Groups[2].Value));
+        }
+
+        // Two attachments sent in the same second are kept apart: each downloads as it was sent.
+        [Fact]
+        public void TwoAttachmentsSentInOneSecondBothDownloadAsSent()
+        {
+            string guid = Guid.NewGuid().ToString();
+            string first = UploadForm(guid), second = UploadForm(guid);
+            System.Threading.Thread.Sleep(1000 - DateTime.Now.Millisecond);
+            Match a = Upload(guid, first, "first " + run), b = Upload(guid, second, "second " + run);
+            Assert.Equal("first " + run, Get("/CRM/DownFile.aspx?sessionid=" + guid + "&bodyno=" + a.Groups[2].Value));
+            Assert.Equal("second " + run, Get("/CRM/DownFile.aspx?sessionid=" + guid + "&bodyno=" + b.Groups[2].Value));
+        }
+
+        // A received mail made a business opportunity (商機) on the reader is kept as a document of kind SJ
+        // with the mail's title; a mail that does not exist makes none.
+        [Fact]
+        public void AMailMadeABusinessOpportunityIsKept()
+        {
+            string title = "deal " + run;
+            Send(title);
+            string id = Regex.Match(Get("/CRM/CRM010303In.aspx"), "javascript:readerMail\\((\\d+)\\)\">" + title + "<").Groups[1].Value;
+            string reader = "/CRM/CRM010303Reader.aspx?SentOrIN=IN&MailId=" + id;
+            Assert.Equal("單據已生成!", Message(Post(reader, Get(reader), "SJBtn", "商機")));
+            Assert.Equal("SJ", Belneren.Tests.WorkFlow.ApprovalTests.Sql("select kind from crmcase where mailid = " + id + " and title = '" + title + "'"));
+            reader = "/CRM/CRM010303Reader.aspx?SentOrIN=IN&MailId=0";
+            Assert.Contains("郵件不存在", Message(Post(reader, Get(reader), "SJBtn", "商機")));
+        }
+
+        // The contact picker shows the seeded contact groups with their contacts; the query handler of
+        // the part answers.
+        [Fact]
+        public void ContactTreeShowsItsGroupsAndTheQueryHandlerAnswers()
+        {
+            string html = Get("/CRM/CRM010303Con.aspx");
+            Assert.Contains("同事", html);
+            Assert.Contains(">admin<", html);
+            Get("/CRM/QueryHandle.ashx");
         }
     }
 }

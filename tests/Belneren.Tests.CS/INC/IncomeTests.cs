@@ -137,10 +137,11 @@ namespace Belneren.Tests.INC
             Assert.DoesNotContain("hid=" + hid + "&amp;", html);
         }
 
-        // Vendor V01 has an open cheque of 800 paid to it (the total to offset); with no payable line to
-        // take it, a save is refused, and the new form numbers in its own OP series.
+        // Vendor V01 has an open cheque of 800 paid to it (the total to offset) and owes the asset AM0001
+        // it sold (800, a payable source of kind '02'); a save whose offset amount does not match is
+        // refused, and the offset is saved under its own OP series and shown by the three vendor reports.
         [Fact]
-        public void PaymentOffsetTakesTheVendorsChequeAndAMismatchIsRefused()
+        public void PaymentOffsetIsSavedAndShownByTheVendorReportsAndAMismatchIsRefused()
         {
             const string form = "/INC/INC010202f.aspx?npg=newload";
             string html = Get(form);
@@ -149,7 +150,20 @@ namespace Belneren.Tests.INC
             Assert.Equal("PCHK001", Value(html, "grid2_ctl02_recchkid"));
             Assert.Equal(800m, decimal.Parse(Value(html, "total").Replace(",", "")));
             html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
-            Assert.Equal("沖帳金額不符合!", Alert(Click(form, html, "Save", Inputs(html))));
+            Assert.Equal("AM0001", Value(html, "Grid1_ctl01_ordid1"));
+            Assert.Equal("沖帳金額不符合!", Alert(Click(form, html, "Save", Inputs(html, "seltotal", "300"))));
+
+            html = Click(form, html, "Save", Inputs(html));
+            Assert.Equal("沖帳完成!", Alert(html));
+            string hid = Value(html, "hid");
+            foreach (string[] report in new[] { new[] { "INC010302a", "vendid" }, new[] { "INC010305a", "begvendid" } })
+            {
+                string page = "/INC/" + report[0] + ".aspx";
+                Assert.Contains(">" + hid + "<", Click(page, Get(page), "Query", report[1], "V01", "endvendid", "V01"));
+            }
+            // the vendors' balance sums what the vendor's offsets took
+            const string sums = "/INC/inc010313.aspx";
+            Assert.Matches(">V01<(.|\\n)*>廠商一<", Click(sums, Get(sums), "Query", "vendid", "V01", "endvendid", "V01", "endyymm", "9999/12"));
         }
 
         // The reports of the receipts list a saved offset of customer C01 (criteria left empty are open).

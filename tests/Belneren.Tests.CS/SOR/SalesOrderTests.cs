@@ -58,24 +58,28 @@ namespace Belneren.Tests.SOR
             html = Click(grid, Get(grid), "Query", "productid", "", "endproductid", "", "productname", "Chair " + run);
             Assert.Contains("SYJ0102f.aspx?productid=" + product + "&amp;compid=01\"", html);
         }
-        // SOR0203: a shipment saved with a line takes a number of the PE series of its date, opens again
-        // with its line and is listed by the grid of its date and customer. (A date of this run's own, in a
-        // month the POR version of the page, which numbers the same table from its own PE series, does
-        // not use here.)
+        // SOR0203: a shipment saved with a line takes the number of the PE series of its date that follows
+        // the shipment POR0203 saved in the same month (both number porexporth in one series), opens again
+        // with its line and is listed by the grid of its date and customer. (A month of this run's own.)
         [Fact]
         public void ShipmentIsSavedWithItsLines()
         {
             string ddate = (2100 + Convert.ToInt32(run, 16) % 800) + "/11/13";
+            string por = "/POR/por0203f.aspx?npg=newload";
+            string html = Click(por, Get(por), "Save", "compid", "01", "ddate", ddate, "hid", "", "custid", "C001", "ordid", "",
+                "userid", "admin", "codetx", "01", "taxrate", "5", "amt", "0", "memo", "por " + run, "Grid1_Data", "[]");
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
+            Assert.EndsWith("0001", Value(html, "hid"));
             string form = "/SOR/SOR0203f.aspx?npg=newload";
             var line = new StringBuilder("[{\"RowState\":\"RowState.Add\",\"Values\":{");
             foreach (string c in "compid custid ddate hid ordid ordbodyno ordproductid spec codecol memo".Split(' '))
                 line.Append("\"" + c + "\":\"\",");
             line.Append("\"bodyno\":\"1\",\"productid\":\"P" + run + "\",\"ordnum\":\"0\",\"qty\":\"2\",\"uniprice\":\"10\",\"amt\":\"20\"}}]");
-            string html = Click(form, Get(form), "Save", "compid", "01", "custid", "C001", "ddate", ddate, "hid", "", "ordid", "",
+            html = Click(form, Get(form), "Save", "compid", "01", "custid", "C001", "ddate", ddate, "hid", "", "ordid", "",
                 "contack", "Lee", "codetx", "1", "taxrate", "5", "amt", "20", "memo", "sor " + run, "Grid1_Data", line.ToString());
             Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
             string hid = Regex.Match(html, "<input [^>]*value=\"(PE" + ddate.Substring(2, 2) + "11\\d{4})\"[^>]*id=\"hid\"").Groups[1].Value;
-            Assert.NotEqual("", hid);
+            Assert.Equal("PE" + ddate.Substring(2, 2) + "110002", hid);
 
             html = Get("/SOR/SOR0203f.aspx?compid=01&hid=" + hid);
             Assert.Contains("value=\"sor " + run + "\"", html);

@@ -65,5 +65,15 @@ Namespace ZendaZa009
             Assert.NotNull(xml.SelectSingleRecord("approcess", "ACT"))
         End Sub
 
+        ' 009 reads its settings from Settings/SystemSettings.xml beside its assembly: the site's bin holds
+        ' them (scripts/start.sh deploys them with the part), and GetSetting reads a key of them.
+        <Fact>
+        Public Sub SettingsAreDeployedBesideTheAssemblyAndRead()
+            Dim siteBin As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../site/bin")
+            Assert.True(File.Exists(Path.Combine(siteBin, "ZendaZa.dll")))
+            Assert.True(File.Exists(Path.Combine(siteBin, "Settings/SystemSettings.xml")))
+            Assert.Equal("TW", SystemSettings.GetSetting("LanguageType"))
+        End Sub
+
     End Class
 End Namespace
