@@ -293,7 +293,7 @@ Partial Public Class GenerateCode
 
                         sqlStr = QryDefine & QueryPageInit & hideCondiDef & pageinit_sql2 & joinSql & selectList & vbCrLf
 
-                    Case DBType.Oracle
+                    Case DBType.Oracle, DBType.PgSql '同為 || 連接字串, from 表,外表 where 連接條件
                         Dim fromJoin As String
                         Dim Arraymstr As String()
                         Dim tablelist As String = ""
@@ -341,7 +341,7 @@ Partial Public Class GenerateCode
                             If ParamTable("FieldType") = "string" Or ParamTable("FieldType") = "date" Then
                                 hpstr += "||'&" & ParamTable("Fid") & "='||" & stbName & "." & ParamTable("Fid")
                             Else
-                                hpstr += "||'&" & ParamTable("Fid") & "='|| to_char(" & stbName & "." & ParamTable("Fid") & ")"
+                                hpstr += "||'&" & ParamTable("Fid") & "='|| " & IIf(DbSelector.DataBaseType = DBType.PgSql, "cast(" & stbName & "." & ParamTable("Fid") & " as varchar)", "to_char(" & stbName & "." & ParamTable("Fid") & ")")
                             End If
                         Next
 

@@ -51,7 +51,7 @@ Partial Public Class GenerateCodeCSharp
                         CtrlVBInit += ControlInit(row)
                     End If
                 Next
-                sline = Replace(sline, "'{Control Init}", CtrlVBInit) & vbCrLf
+                sline = Replace(sline, "//{Control Init}", CtrlVBInit) & vbCrLf
             End If
             If InStr(sline, "{GridSql}") <> 0 Then
                 Dim code2 As String = ""
@@ -101,7 +101,7 @@ Partial Public Class GenerateCodeCSharp
 
                 Dim joinstr1 = "+"
                 Select Case DbSelector.DataBaseType
-                    Case DbSelector.DBType.Oracle, DbSelector.DBType.AS400
+                    Case DbSelector.DBType.Oracle, DbSelector.DBType.AS400, DbSelector.DBType.PgSql
                         joinstr1 = "||"
                     Case DbSelector.DBType.SQLServer
                         joinstr1 = "+"

@@ -11,6 +11,148 @@ Partial Public Class GenerateCodeCSharp
     Public _tbname As String
     Public _userid As String
     Public Language As String
+    Public _returnmsg As String = ""   '產生到第幾個
+
+    Public WriteOnly Property ServerMapPath() As String
+        Set(ByVal Value As String)
+            _ServerMapPath = Value
+        End Set
+    End Property
+    ''' <summary>
+    ''' Generates the pages of every group under pgid into &lt;ServerMapPath&gt;&lt;pid&gt;\ as .aspx,
+    ''' .aspx.cs and .aspx.designer.cs, as GenerateCode.GeneratePage does for VB, and returns the
+    ''' accumulated report.
+    ''' </summary>
+    Public Function GeneratePage(ByVal pid As String, ByVal pgid As String, ByVal codept As String, ByVal userid As String) As String
+        _pid = pid
+        _pgid = pgid
+        _userid = userid
+        _codept = codept
+        Dim rows() As DataRow
+        Dim row As DataRow
+        Try
+            If Not System.IO.Directory.Exists(_ServerMapPath & _pid & "\") Then
+                System.IO.Directory.CreateDirectory(_ServerMapPath & _pid & "\")
+            End If
+        Catch e As UnauthorizedAccessException
+            _returnmsg = "ASPNET沒有權限產生" & _ServerMapPath & "資料夾。"
+            Return _returnmsg
+        End Try
+
+        rows = iXmlProvider.SelectRecords("apmodelg", "pgid='" & Replace(pgid, "'", "''") & "'", "gid desc")
+        For Each row In rows
+            _formtype = CStr(row("formtype"))
+            _gid = CStr(row("gid"))
+            _tbname = CStr(row("tbname"))
+            If iXmlProvider.SelectRecords("apfield", "gid='" & Replace(_gid, "'", "''") & "'").Length > 0 _
+            Or _formtype = "b" Or _formtype = "r" Then '空白程式與報表
+                Generatemodelg()
+            Else
+                _returnmsg = _returnmsg & vbCrLf & _gid & "沒有選擇字段！"
+            End If
+            If _formtype = "g" Then
+                _headtbname = _tbname
+            End If
+        Next
+        Return _returnmsg
+    End Function
+
+    ''' <summary>
+    ''' Writes one file of the current group into its pid folder; FileMode.Create overwrites it.
+    ''' </summary>
+    Private Sub WriteFile(ByVal FileName As String, ByVal Text As String, ByVal Encoding As System.Text.Encoding)
+        Dim fs As New FileStream(_ServerMapPath & _pid & "\" & FileName, FileMode.Create, FileAccess.Write, FileShare.Write)
+        Dim sw As New StreamWriter(fs, Encoding)
+        Try
+            sw.Write(Text)
+        Finally
+            sw.Close()
+            fs.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Writes the .aspx, .aspx.cs and .aspx.designer.cs files of the current group by the codept
+    ''' and formtype rules of GenerateCode.Generatemodelg, each through this class's own generator.
+    ''' </summary>
+    Private Sub Generatemodelg()
+        Dim str As String
+        Dim flag As Boolean = False
+        CtrlVBInit = ""
+
+        Try
+            If System.Configuration.ConfigurationManager.AppSettings("UseLanguage").ToLower = "vb" Then
+                Language = "VBM"
+            Else
+                Language = "CSM"
+            End If
+            Select Case _codept
+                Case "01", "02", "06", "07", "09", "10", "11", "12", "13", "14", "16", "17", "18", "19"
+                    If _formtype = "bf" Then
+                        If _codept <> "17" Then
+                            flag = True
+                            WriteFile(_gid & ".aspx", GenerateFormAspx, System.Text.Encoding.UTF8)
+                            WriteFile(_gid & ".aspx.cs", GenerateFormVB("generate_BF_cs.aspx.cs.txt"), System.Text.Encoding.UTF8)
+                            WriteFile(_gid & ".aspx.designer.cs", GenerateDesigner, System.Text.Encoding.UTF8)
+                        End If
+                    ElseIf _formtype = "f" Then
+                        flag = True
+                        ' This class has no form-with-edit-grid generator (GenerateFormAspx17), so a
+                        ' codept 17 form is written like every other form.
+                        WriteFile(_gid & ".aspx", GenerateFormAspx, System.Text.Encoding.UTF8)
+                        WriteFile(_gid & ".aspx.cs", GenerateFormVB("generate_F_cs.aspx.cs.txt"), System.Text.Encoding.UTF8)
+                        WriteFile(_gid & ".aspx.designer.cs", GenerateDesigner, System.Text.Encoding.UTF8)
+                    ElseIf _formtype = "bg" Then
+                        If _codept <> "17" Then
+                            flag = True
+                            WriteFile(_gid & ".aspx", GenerateFormBG("generate_BG.aspx.txt"), System.Text.Encoding.UTF8)
+                            WriteFile(_gid & ".aspx.cs", GenerateFormBG("generate_BG.aspx.cs.txt"), System.Text.Encoding.UTF8)
+                            WriteFile(_gid & ".aspx.designer.cs", GenerateDesigner, System.Text.Encoding.UTF8)
+                        End If
+                    ElseIf _formtype = "g" Then
+                        flag = True
+                        If _codept = "19" Then
+                            WriteFile(_gid & ".aspx", GenerateEditGrid("generate_G_19.aspx.txt"), System.Text.Encoding.UTF8)
+                            WriteFile(_gid & ".aspx.cs", GenerateFormGvb("generate_G_19.aspx.cs.txt"), System.Text.Encoding.UTF8)
+                            WriteFile(_gid & ".aspx.designer.cs", GenerateDesigner, System.Text.Encoding.UTF8)
+                        Else
+                            str = GenerateFormG() '(系統配置)必須寫在大檔頭檔案
+                            ' As in the VB twin, "noquery" leaves an empty .aspx and no code files.
+                            If str = "noquery" Then
+                                WriteFile(_gid & ".aspx", "", System.Text.Encoding.UTF8)
+                            Else
+                                WriteFile(_gid & ".aspx", str, System.Text.Encoding.UTF8)
+                                WriteFile(_gid & ".aspx.cs", GenerateFormGvb("generate_G.aspx.cs.txt"), System.Text.Encoding.Default)
+                                WriteFile(_gid & ".aspx.designer.cs", GenerateDesigner, System.Text.Encoding.Default)
+                            End If
+                        End If
+                    End If
+                Case "05" '正常結案一欄
+                    flag = True
+                    WriteFile(_gid & ".aspx", GenerateFormBatch("generate_R.aspx.txt"), System.Text.Encoding.Default)
+                    WriteFile(_gid & ".aspx.cs", GenerateFormBatch("generate_R.aspx.cs.txt"), System.Text.Encoding.Default)
+                    WriteFile(_gid & ".aspx.designer.cs", GenerateDesigner, System.Text.Encoding.Default)
+                Case "03"
+                    flag = True
+                    WriteFile(_gid & ".aspx", GenerateFormBatch("generate_batch.aspx.txt"), System.Text.Encoding.Default)
+                    WriteFile(_gid & ".aspx.cs", GenerateFormBatch("generate_batch.aspx.cs.txt"), System.Text.Encoding.Default)
+                    WriteFile(_gid & ".aspx.designer.cs", GenerateDesigner, System.Text.Encoding.Default)
+            End Select
+
+            If str = "noquery" Then
+                _returnmsg = _returnmsg & vbCrLf & _gid & "沒有選擇查詢條件字段！"
+                Exit Sub
+            End If
+
+            If flag Then
+                _returnmsg = _returnmsg & vbCrLf & "產生(" & _gid & ".aspx , " & _gid & ".aspx.cs),保存在" & _ServerMapPath & _pid & " 目錄下"
+            End If
+
+        Catch ex As Exception
+            _returnmsg = _returnmsg & vbCrLf & "有錯誤產生！" & ex.Message & vbCrLf
+        End Try
+
+    End Sub
 
 #Region "生成Form aspx文件"
     Private Function GenerateFormAspx() As String

@@ -19,9 +19,12 @@ Public Class SpecProcess
                 Try
                     iXmlProcess.db_Query(panel1, btn.DataSchema, Request.QueryString) ' 数据库取数
                     Session("gen01_pid") = pid.iValue
+                    btn.PgMode = Web.PageMode.Edit
                 Catch ex As Exception
                     btn.MsgBox(ex.Message, Web.PageMode.Browser)
                 End Try
+            Else
+                btn.PgMode = Web.PageMode.NewInsert
             End If
         End If
     End Sub

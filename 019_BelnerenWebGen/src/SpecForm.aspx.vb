@@ -83,6 +83,7 @@ Partial Public Class SpecForm
                 ' form.
                 Page.ClientScript.RegisterStartupScript(Me.GetType(), "seteb", "ParentPage_NPG='';", True)
                 QueryAction()
+                btn.PgMode = PageMode.iEdit
             Else
                 ' A new record is dated today in UI region time.
                 ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.UI)
@@ -91,6 +92,7 @@ Partial Public Class SpecForm
                 pid.iValue = Session("gen01_pid")
                 apmenucode.DataBind(GetDataView("apmenu", "pid='" & FilterValue(pid.iValue) & "'", "porder asc"), True, iItemType.Text_Value)
                 Page.ClientScript.RegisterStartupScript(Me.GetType(), "seteb", "ParentPage_NPG='newload';", True)
+                btn.PgMode = PageMode.iAdd
             End If
         End If
 

@@ -97,6 +97,48 @@ Partial Class SpecTablef
   End Sub
 
   ''' <summary>
+  ''' Saves the virtual table into aptable (Panel1, by the SpecTablef schema) and the grid's
+  ''' changed lines into aptablefields under its tbid: deleted lines by their key, added and edited
+  ''' lines replaced whole. Delete removes the table with its fields.
+  ''' </summary>
+  Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
+    Select Case btn.ButtonID
+      Case iButtonID.Save
+        Try
+          If btn.PgMode = PageMode.AddMode Then
+            iXmlProcess.db_Insert(Panel1, btn.DataSchema)
+          Else
+            iXmlProcess.db_Update(Panel1, btn.DataSchema)
+          End If
+          Dim fields As DataTable = iXmlProvider.GetDataTable("aptablefields")
+          For Each line As DataRow In GridView1.GetDataTable().Rows
+            Dim version As DataRowVersion = IIf(line.RowState = DataRowState.Deleted, DataRowVersion.Original, DataRowVersion.Current)
+            iXmlProvider.DeleteRecord("aptablefields", New Object() {tbid.iValue, line("fid", version)})
+            If line.RowState <> DataRowState.Deleted Then
+              Dim values(fields.Columns.Count - 1) As Object
+              For i As Integer = 0 To fields.Columns.Count - 1
+                If line.Table.Columns.Contains(fields.Columns(i).ColumnName) Then values(i) = line(fields.Columns(i).ColumnName)
+              Next
+              values(fields.Columns("tbid").Ordinal) = tbid.iValue
+              iXmlProvider.AddRecord("aptablefields", values)
+            End If
+          Next
+          btn.MsgBox(Utility.iMessage.GetString("Save_Success"), PageMode.QueryMode)
+        Catch ex As Exception
+          btn.MsgBox(ex.Message)
+        End Try
+        BindGrid()
+      Case iButtonID.Delete
+        iXmlProcess.db_Delete(Panel1, btn.DataSchema)
+        iXmlProvider.DeleteRecords("aptablefields", "tbid='" & Replace(tbid.iValue, "'", "''") & "'")
+        Response.Redirect("SpecTablef.aspx?npg=newload")
+      Case Else
+        btn.BtnClick()
+    End Select
+  End Sub
+
+
+  ''' <summary>
   ''' The grid is rebound from the current tbid text.
   ''' </summary>
   Protected Sub QueryBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles QueryBtn.Click

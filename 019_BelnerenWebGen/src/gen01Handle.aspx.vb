@@ -4,7 +4,7 @@ Partial Public Class gen01Handle
     Public srcf As String = ""
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Request.QueryString("mode") = "table" Then
-            srcf = "TestTablef.aspx" & "?" & "mode=" & Request.QueryString("mode") & "&tbid=" & Uri.EscapeDataString(If(Request.QueryString("tbid"), ""))
+            srcf = "SpecTablef.aspx" & "?" & "mode=" & Request.QueryString("mode") & "&tbid=" & Uri.EscapeDataString(If(Request.QueryString("tbid"), ""))
             Me.Title = "Table"
         ElseIf Request.QueryString("mode") = "gen02detail" Then
             srcf = "gen02detail.aspx?" & Request.QueryString.ToString

@@ -1,6 +1,6 @@
 Imports System.Web.UI.WebControls
 Imports Microsoft.VisualBasic
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Modular
 Imports Belneren.Web.UI.WebControls
 
@@ -24,16 +24,14 @@ Public Class genw01
 
 
     Protected Sub page_Load(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim mydb As New Belneren.Web.Modular.XmlDB
         If Not IsPostBack Then
             Dim wh As String = "pid<>'GEN'"
-            opid.DataBind(iXdb.GetDataView("approcess", wh, "porder asc"), True, iItemType.None, "")
+            opid.DataBind(iXmlProvider.GetDataView("approcess", wh, "porder asc"), True, iItemType.None, "")
         End If
     End Sub
 
 
     Private Sub btnsave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnsave.Click
-        Dim mydb As New Belneren.Web.Modular.XmlDB
         ' A picked system takes priority; the typed code and name are ignored and nothing is
         ' saved.
         If opid.iValue <> "" Then
@@ -43,11 +41,11 @@ Public Class genw01
                 Try
                     ' Any failure of this insert goes to the Catch, which always reports the code
                     ' as already existing.
-                    mydb.db_Insert(panel1, "gen01process")
+                    iXmlProcess.db_Insert(panel1, "gen01process")
                     Label1.Text = "存档成功！"
                     ' Rebinds without the GEN filter, so the new code is an item before it is
                     ' selected below.
-                    opid.DataBind(iXdb.GetDataView("approcess", "", "porder asc"), True, iItemType.None, "")
+                    opid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True, iItemType.None, "")
                     opid.iValue = pid.iValue
                     Response.Redirect("genw_model1.aspx?pid=" + opid.iValue)
                 Catch oEx As Exception

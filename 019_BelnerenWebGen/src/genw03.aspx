@@ -14,7 +14,7 @@
             </tr>
             <tr>
                 <td align="right">选择系统：</td>
-                <td><belneren:iDropDownList ID="opid" runat="server" AutoPostBack="True"></belneren:iDropDownList></td>
+                <td><belneren:iDropDownList ID="opid" runat="server" AutoPostBack="True" DataTextField="name" DataValueField="pid"></belneren:iDropDownList></td>
             </tr>
         </table>
         <belneren:iPanel ID="panel1" runat="server">

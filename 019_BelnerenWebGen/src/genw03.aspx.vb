@@ -1,7 +1,7 @@
 Imports System.Web.UI.WebControls
 Imports Microsoft.VisualBasic
 Imports System.ComponentModel
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Modular
 Imports Belneren.Web.UI.WebControls
 
@@ -33,11 +33,10 @@ Public Class genw03
 
 
     Protected Sub page_Load(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim mydb As New Belneren.Web.Modular.XmlDB
         If Not IsPostBack Then
             ' Leaves the record whose pid is GEN out of the picker.
             Dim wh As String = "pid<>'GEN'"
-            opid.DataBind(iXdb.GetDataView("approcess", wh, "porder asc"), True, iItemType.None, "")
+            opid.DataBind(iXmlProvider.GetDataView("approcess", wh, "porder asc"), True, iItemType.None, "")
 
             ' Checked on first load only; the button's Enabled state is kept in view state across
             ' postbacks.
@@ -50,7 +49,6 @@ Public Class genw03
 
 
     Private Sub btnsave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnsave.Click
-        Dim mydb As New Belneren.Web.Modular.XmlDB
         ' A picked system takes priority; the typed code and name are ignored and nothing is
         ' saved.
         If opid.iValue <> "" Then
@@ -60,11 +58,11 @@ Public Class genw03
                 Try
                     ' Any failure of this insert goes to the Catch, which always reports the code
                     ' as already existing.
-                    mydb.db_Insert(panel1, "gen01process")
+                    iXmlProcess.db_Insert(panel1, "gen01process")
                     Label1.Text = "存档成功！"
                     ' Rebinds without the GEN filter, so the new code is an item before it is
                     ' selected below.
-                    opid.DataBind(iXdb.GetDataView("approcess", "", "porder asc"), True, iItemType.None, "")
+                    opid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True, iItemType.None, "")
                     opid.iValue = pid.iValue
                     Response.Redirect("genw_model3.aspx?pid=" + opid.iValue)
                 Catch oEx As Exception

@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Imports Belneren.Web.Data.iXdb
+Imports Belneren.Web.DataAccess.iXmlProvider
 Imports Belneren.Web.UI.WebControls
 Imports System.Web.UI.WebControls
 Imports system.io

@@ -1,6 +1,6 @@
 Imports System.Web.UI.WebControls
 Imports Belneren.Web.Functions
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Modular
 Imports Belneren.Web.UI.WebControls
 
@@ -28,7 +28,7 @@ Public Class genw_fieldg3
             Call loadgrid()
         End If
         Dim rec As DataRow
-        rec = iXdb.SelectSingleRecord("apmodel", Request("pgid"))
+        rec = iXmlProvider.SelectSingleRecord("apmodel", Request("pgid"))
         _codept = rec("codept")
         returnurl = "genw03.aspx?pid=" & Request("pid")
     End Sub
@@ -47,7 +47,7 @@ Public Class genw_fieldg3
 
         '=============子目录========================
         sql = "pid='" & Replace(Request("pid"), "'", "''") & "' and pgid='" & Replace(Request("pgid"), "'", "''") & "'"
-        orecgs = iXdb.SelectRecords("apmodelg", sql, "gid desc")
+        orecgs = iXmlProvider.SelectRecords("apmodelg", sql, "gid desc")
         For Each recg In orecgs
             '=============type=g or bg==========================================
             trow = New iTableRow
@@ -69,7 +69,7 @@ Public Class genw_fieldg3
             tcell.Text += "<a href='" & tframeTarget & "?pid=" & recg("pid") & "&pgid=" & recg("pgid") & "&gid=" & recg("gid") & "&parentg=genw_fieldg' target=rightw title=" & recg("gid") & ">" & recg("gid") & "</a>"
             '=============field==========================================
             sql = "gid='" & recg("gid") & "'"
-            orecs = iXdb.SelectRecords("apfield", sql, "porder asc")
+            orecs = iXmlProvider.SelectRecords("apfield", sql, "porder asc")
             For Each rec In orecs
                 trow = New iTableRow
                 tcell = New iTableCell
@@ -121,7 +121,7 @@ Public Class genw_fieldg3
         End If
 
         Dim clause As String = "pgid='" & Replace(Request("pgid"), "'", "''") & "'"
-        recs = iXdb.SelectRecords("apmodelg", clause, "gid asc")
+        recs = iXmlProvider.SelectRecords("apmodelg", clause, "gid asc")
         For Each rec In recs
             idgid = rec("gid")
         Next
@@ -136,7 +136,7 @@ Public Class genw_fieldg3
         End If
 
         ioGenerateCode.ServerMapPath = Server.MapPath("..\")
-        mesg = ioGenerateCode.GeneratePage(Request("pid"), Request("pgid"), _codept, Session("userid"))
+        mesg = ioGenerateCode.GeneratePage(Request("pid"), Request("pgid"), _codept, Belneren.Web.Business.Business.Userid)
         GeneratePageLabel.Text = mesg
     End Sub
 
@@ -148,7 +148,7 @@ Public Class genw_fieldg3
         End If
         ioGenerateCode = New GenerateCode
         ioGenerateCode.ServerMapPath = Server.MapPath("..\")
-        mesg = ioGenerateCode.GeneratePage(Request("pid"), Request("pgid"), _codept, Session("userid"))
+        mesg = ioGenerateCode.GeneratePage(Request("pid"), Request("pgid"), _codept, Belneren.Web.Business.Business.Userid)
         GeneratePageLabel.Text = mesg
     End Sub
 

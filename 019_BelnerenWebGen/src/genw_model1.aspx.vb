@@ -1,5 +1,5 @@
 Imports Belneren.Web.Functions
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Modular
 Imports Belneren.Web.UI.WebControls
 
@@ -21,14 +21,14 @@ Public Class genw_model1
 
     Protected Sub page_Load(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Dim ioXmlDB As New XmlDB
-
         If Not IsPostBack Then
             Dim recpc As DataRow
             Dim sqlstr As String
             Dim ioDateFunctions As iDateFunctions
             If DbSelector.DataBaseType = DbSelector.DBType.SqlServer Then
                 sqlstr = "select name from sysobjects where type = 'U'  order by name"
+            ElseIf DbSelector.DataBaseType = DbSelector.DBType.PgSql Then
+                sqlstr = "select tablename as name from pg_tables where schemaname='public' order by tablename"
             Else
                 sqlstr = "select table_name as name from user_tables  order by table_name"
             End If
@@ -36,7 +36,7 @@ Public Class genw_model1
             tbnames.DataBind(sqlstr, True, iItemType.All, "")
 
             pid.iValue = Request("pid")
-            recpc = iXdb.SelectSingleRecord("approcess", Request("pid"))
+            recpc = iXmlProvider.SelectSingleRecord("approcess", Request("pid"))
             processname.Text = recpc("name")
             ioDateFunctions = New iDateFunctions
             'make new record ,default values
@@ -49,17 +49,15 @@ Public Class genw_model1
     ''' 新增程序定义
     ''' </summary>
     Private Sub AddPgid()
-        Dim addg As New addapmodeg
-        addg.AddPgid(pid.iValue, pgid.iValue, tbnamem.iValue, tbnames.iValue, codeap.iValue, codept.iValue)
+        Business.AddApmodeg.AddPgid(pid.iValue, pgid.iValue, tbnamem.iValue, tbnames.iValue, codeap.iValue, codept.iValue)
     End Sub
 
     Private Sub Btn1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn1.Click
 
-        Dim ioXmlDB As New XmlDB
         If pgid.iValue <> "" Then
             If name.iValue <> "" Then
                 Try
-                    ioXmlDB.db_Insert(panel1, "gen01model")
+                    iXmlProcess.db_Insert(panel1, "gen01model")
                     Label1.Text = "存档成功！"
                     Call AddPgid()
                     Session("gen01_pid") = pid.iValue

@@ -4,8 +4,8 @@ Imports System.Web
 Imports Belneren.Web.Localization
 Imports Belneren.Web.UI.WebControls
 Imports Belneren.Web.Modular
-Imports Belneren.Web.Data
-Imports Belneren.Web.Data.DbSelector
+Imports Belneren.Web.DataAccess
+Imports Belneren.Web.DataAccess.DbSelector
 Imports Belneren.Web.Functions
 Imports Belneren.Web.Session
 Imports Belneren.Web.UI
@@ -28,13 +28,14 @@ Public Class genw_model2
 #End Region
 
     Protected Sub page_Load(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim xm As New XmlDB()
         If Not IsPostBack Then
             Dim sSql As String
 
 
             If DataBaseType = DBType.SQLServer Then
                 sSql = "select name from sysobjects where (type = 'U' or type = 'V') order by name"
+            ElseIf DataBaseType = DBType.PgSql Then
+                sSql = "select tablename as name from pg_tables where schemaname='public' union select viewname from pg_views where schemaname='public'"
             Else
                 sSql = "select table_name as name from user_tables union Select view_name from user_views"
             End If
@@ -43,23 +44,21 @@ Public Class genw_model2
 
             pid.iValue = Request("pid")
 
-            Dim approcess As DataRow = iXdb.SelectSingleRecord("approcess", Request("pid"))
+            Dim approcess As DataRow = iXmlProvider.SelectSingleRecord("approcess", Request("pid"))
             processname.Text = approcess("name")
             Dim x As New iDateFunctions
             ddate.iValue = x.Today(iDateFunctions.RegionTime.Local)
         End If
     End Sub
     Private Sub AddPgid()
-        Dim g As New addapmodeg
-        g.AddPgid(pid.iValue, pgid.iValue, tbnamem.iValue, "", codeap.iValue, codept.iValue)
+        Business.AddApmodeg.AddPgid(pid.iValue, pgid.iValue, tbnamem.iValue, "", codeap.iValue, codept.iValue)
     End Sub
 
     Private Sub Btn1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn1.Click
-        Dim xm As New XmlDB()
         If pgid.iValue <> "" Then
             If name.iValue <> "" Then
                 Try
-                    xm.db_Insert(panel1, "gen01model")
+                    iXmlProcess.db_Insert(panel1, "gen01model")
                     label1.Text = "存档成功！"
                     AddPgid()
                     Session("gen01_pid") = pid.iValue

@@ -5,8 +5,8 @@ Imports System.Web
 Imports Belneren.Web.Localization
 Imports Belneren.Web.UI.WebControls
 Imports Belneren.Web.Modular
-Imports Belneren.Web.Data
-Imports Belneren.Web.Data.DbSelector
+Imports Belneren.Web.DataAccess
+Imports Belneren.Web.DataAccess.DbSelector
 Imports Belneren.Web.Functions
 Imports Belneren.Web.Session
 Imports Belneren.Web.UI
@@ -29,13 +29,14 @@ Public Class genw_model3
 #End Region
 
     Protected Sub page_Load(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim xm As New XmlDB()
         If Not IsPostBack Then
             Dim sSql As String
 
 
             If DataBaseType = DBType.SQLServer Then
                 sSql = "select name from sysobjects where type = 'U' order by name"
+            ElseIf DataBaseType = DBType.PgSql Then
+                sSql = "select tablename as name from pg_tables where schemaname='public' order by tablename"
             Else
                 sSql = "select table_name as name from user_tables order by table_name"
             End If
@@ -45,26 +46,23 @@ Public Class genw_model3
 
             pid.iValue = Request("pid")
 
-            Dim approcess As DataRow = iXdb.SelectSingleRecord("approcess", Request("pid"))
+            Dim approcess As DataRow = iXmlProvider.SelectSingleRecord("approcess", Request("pid"))
             processname.Text = approcess("name")
             Dim x As New iDateFunctions
             ddate.iValue = x.Today(iDateFunctions.RegionTime.Local)
         End If
     End Sub
     Private Sub AddPgid()
-        Dim g As New addapmodeg
-        g.AddPgid(pid.iValue, pgid.iValue, tbnamem.iValue, tbnames.iValue, codeap.iValue, codept.iValue)
+        Business.AddApmodeg.AddPgid(pid.iValue, pgid.iValue, tbnamem.iValue, tbnames.iValue, codeap.iValue, codept.iValue)
     End Sub
 
     Private Sub Btn1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn1.Click
-
-        Dim xm As New XmlDB()
 
         If pgid.iValue <> "" Then
 
             If name.iValue <> "" Then
                 Try
-                    xm.db_Insert(panel1, "gen01model")
+                    iXmlProcess.db_Insert(panel1, "gen01model")
                     label1.Text = "存档成功！"
                     AddPgid()
 
@@ -100,7 +98,7 @@ Public Class genw_model3
         Dim r As DataRow
         Dim fs(), gid As String
 
-        For Each r In iXdb.SelectRecords("apmodelg", tbname, "gid asc")
+        For Each r In iXmlProvider.SelectRecords("apmodelg", tbname, "gid asc")
             gid = r("gid")
         Next
 
@@ -112,7 +110,7 @@ Public Class genw_model3
             Page.RegisterStartupScript("Showtable", vcls)
         Else
             gp.ServerMapPath = Server.MapPath("..\")
-            s = gp.GeneratePage(pid.iValue, pgid.iValue, codept.iValue, Session("userid"))
+            s = gp.GeneratePage(pid.iValue, pgid.iValue, codept.iValue, Belneren.Web.Business.Business.Userid)
             GeneratePageLabel.Text = s
         End If
     End Sub
@@ -121,7 +119,7 @@ Public Class genw_model3
     Private Sub btnrun_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnrun.Click
         Dim gp As New GenerateCode
         gp.ServerMapPath = Server.MapPath("..\")
-        Dim s As String = gp.GeneratePage(pid.iValue, pgid.iValue, codeap.iValue, Session("userid"))
+        Dim s As String = gp.GeneratePage(pid.iValue, pgid.iValue, codept.iValue, Belneren.Web.Business.Business.Userid)
         GeneratePageLabel.Text = s
     End Sub
 End Class

@@ -4,8 +4,7 @@ Imports System.Web
 Imports Belneren.Web.Localization
 Imports Belneren.Web.UI.WebControls
 Imports Belneren.Web.Modular
-Imports Belneren.Web.Data
-Imports Belneren.Web.Data.DbSelector
+Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Functions
 Imports Belneren.Web.Session
 
@@ -35,7 +34,7 @@ Public Class genw_modelg1g
 
         Dim haveapsubgrp As DataRow()
         Dim row As DataRow
-        haveapsubgrp = iXdb.SelectRecords("apmodelg", tbname, "gid desc")
+        haveapsubgrp = iXmlProvider.SelectRecords("apmodelg", tbname, "gid desc")
         Dim itc As iTableCell
         Dim itr As iTableRow
 
@@ -65,7 +64,7 @@ Public Class genw_modelg1g
     Private Sub Btn1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn1.Click
 
 
-        Dim dr As DataRow = iXdb.SelectSingleRecord("apmodel", Request("pgid"))
+        Dim dr As DataRow = iXmlProvider.SelectSingleRecord("apmodel", Request("pgid"))
         Dim n As String
         Select Case dr("codeap")
             Case "01"

@@ -1,5 +1,5 @@
 Imports Belneren.Web.Modular
-Imports Belneren.Web.Data
+Imports Belneren.Web.DataAccess
 Imports Belneren.Web.UI.WebControls
 Imports System.Web.UI.WebControls
 
@@ -29,7 +29,7 @@ Public Class genw_modelg2g
         Dim osmr As DataRow()
         ' Single quotes are doubled so each value stays inside its quoted filter literal.
         wh = "pid='" + Replace(Request("pid"), "'", "''") + "' and pgid='" + Replace(Request("pgid"), "'", "''") + "'"
-        osmr = iXdb.SelectRecords("apmodelg", wh, "gid asc")
+        osmr = iXmlProvider.SelectRecords("apmodelg", wh, "gid asc")
         For Each forumsMr As DataRow In osmr
             Dim tr As New iTableRow
             Dim td As New iTableCell

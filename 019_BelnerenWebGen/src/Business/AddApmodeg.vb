@@ -516,7 +516,7 @@ Public Class AddApmodeg
         apfield(12) = "0"
         apfield(13) = ""
         apfield(14) = "0"
-        apfield(15) = Nothing
+        apfield(15) = ""
         apfield(16) = ""
         apfield(17) = "0"
         apfield(18) = ""

@@ -196,3 +196,11 @@ values ('ADMIN', 'por0301', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'por0302', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 -- 021 R1: the metadata-only program R1DEMO sits in the POP menu for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'R1DEMO', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- [G3] 019: the designer's wizard, spec mode, virtual tables and page generator sit in the GEN menu 01 for ADMIN.
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'genw01', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'genw02', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'genw03', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'SpecFrame', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'SpecTable', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GenSource', '1', '1', '1', '1', '1', '1', '1', '1', '1');

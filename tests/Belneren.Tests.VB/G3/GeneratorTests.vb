@@ -1,0 +1,91 @@
+Imports System.IO
+Imports System.Configuration
+Imports System.Reflection
+Imports System.Collections.Specialized
+Imports Belneren.Tests.Grid
+Imports Belneren.Tests.LIC
+Imports Belneren.Tests.R1
+Imports Belneren.Web.DataAccess
+Imports Belneren.Web.Gen
+Imports Xunit
+
+Namespace G3
+    ''' <summary>
+    ''' Runs the page generator in the hosted site as GenSource runs it behind its licence gate:
+    ''' GeneratePage(pid, pgid, the program's codept, user) of GenerateCode (lang=vb) or
+    ''' GenerateCodeCSharp (lang=cs), with ServerMapPath the site's root; the program is first defined
+    ''' as the wizard defines it (an apmodel row and AddApmodeg's groups and key fields).
+    ''' </summary>
+    Public Class GeneratorPage
+        Inherits System.Web.UI.Page
+
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            Dim pgid As String = Request("pgid")
+            If iXmlProvider.SelectSingleRecord("apmodel", pgid) Is Nothing Then
+                iXmlProvider.AddRecord("apmodel", New Object() {pgid, "GT", "generated " & pgid, "", Request("codept"), "01", "", "1", "1"})
+                Business.AddApmodeg.AddPgid("GT", pgid, Request("table"), "", "01", Request("codept"))
+            End If
+            ' UseLanguage is read from the settings for each group, as on the site.
+            Dim settings As NameValueCollection = ConfigurationManager.AppSettings
+            GetType(NameObjectCollectionBase).GetProperty("IsReadOnly", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(settings, False, Nothing)
+            settings("UseLanguage") = Request("lang")
+            If Request("lang") = "vb" Then
+                Dim generator As New GenerateCode
+                generator.ServerMapPath = Server.MapPath("~/")
+                Response.Write(generator.GeneratePage("GT", pgid, ModularService.GetPageType(pgid), Belneren.Web.Business.Business.Userid))
+            Else
+                Dim generator As New GenerateCodeCSharp
+                generator.ServerMapPath = Server.MapPath("~/")
+                Response.Write(generator.GeneratePage("GT", pgid, ModularService.GetPageType(pgid), Belneren.Web.Business.Business.Userid))
+            End If
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The page generator (019 GenerateCode, GenerateCodeCSharp) on a codept 01 program of table
+    ''' apcodeb: the form and grid pages of its groups &lt;pgid&gt;f and &lt;pgid&gt;g, written into
+    ''' the test's own copy of the site (GT/), whose gen/VBM and gen/CSM hold the templates.
+    ''' </summary>
+    Public Class GeneratorTests
+
+        Private Shared Function Generate(ByVal lang As String, ByVal pgid As String, ByVal codept As String, ByVal table As String) As String
+            Return GridSite.Host.Request(GetType(GeneratorPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=" & codept & "&table=" & table, Nothing)
+        End Function
+
+        Private Shared Function Generated(ByVal name As String) As String
+            Return File.ReadAllText(Path.Combine(GridSite.Root, "GT", name))
+        End Function
+
+        <Theory>
+        <InlineData("vb", ".aspx.vb", ".aspx.designer.vb")>
+        <InlineData("cs", ".aspx.cs", ".aspx.designer.cs")>
+        Public Sub GeneratePageWritesTheFormAndGridPagesOfAProgram(ByVal lang As String, ByVal code As String, ByVal designer As String)
+            Dim pgid As String = "GT" & lang
+            Dim message As String = Generate(lang, pgid, "01", "apcodeb")
+            Assert.DoesNotContain("EXCEPTION", message)
+            Assert.DoesNotContain("有錯誤產生", message)
+            For Each gid As String In New String() {pgid & "f", pgid & "g"}
+                Assert.Contains("產生(" & gid & ".aspx", message)
+                Assert.Contains(gid, Generated(gid & ".aspx"))
+                Assert.Matches("id=[""']code[""']", Generated(gid & ".aspx"))
+                Assert.Contains("""" & gid & """", Generated(gid & code))
+                Assert.Matches("\bcode\b", Generated(gid & designer))
+                Assert.Matches("\botherid\b", Generated(gid & designer))
+            Next
+            ' The grid page reads its rows from the program's table, in PostgreSQL's syntax.
+            Assert.Contains("from apcodeb", Generated(pgid & "g" & code))
+            Assert.Contains("'&otherid='||apcodeb.otherid", Generated(pgid & "g" & code))
+        End Sub
+
+        ' GenSource is gated on the site: unlicensed, its query and execute buttons and its process
+        ' list are disabled, so no page can be generated from it.
+        <Fact>
+        Public Sub GenSourceIsLockedOnAnUnlicensedSite()
+            Dim html As String = New SitePage("/gen/GenSource.aspx", ProgramContainerTests.LoggedIn()).Html
+            Assert.Matches("<td disabled=""disabled""[^>]*><img [^>]*id=""btn_Execute""", html)
+            Assert.Matches("<td disabled=""disabled""[^>]*><img [^>]*id=""btn_Query""", html)
+            Assert.Matches("<select name=""pid""[^>]*disabled=""disabled""", html)
+        End Sub
+
+    End Class
+End Namespace
