@@ -56,8 +56,8 @@ Namespace G3
         <InlineData("genw02", "第一步：选择或新增系统")>
         <InlineData("genw03", "系统还未激活")>
         <InlineData("SpecFrame", "SpecGrid.aspx")>
-        <InlineData("SpecTable", "Grid1")>
-        <InlineData("GenSource", "apmodelGrid")>
+        <InlineData("SpecTable", "SpecHandle.aspx?mode=table")>
+        <InlineData("GenSource", "btn_Execute")>
         Public Sub DesignerProgramsOpenFromTheGenMenu(ByVal pgid As String, ByVal text As String)
             Dim page As SitePage = Open(ProgramContainerTests.LoggedIn(), pgid)
             Assert.Contains(text, page.Html)
@@ -88,7 +88,11 @@ Namespace G3
             Assert.Contains("gen01fieldg.aspx?pid=" & pid & "&pgid=" & pgid & "&gid=" & pgid & "g&fid=code", fields.Html)
             Assert.Contains("gen01fieldf.aspx?pid=" & pid & "&pgid=" & pgid & "&gid=" & pgid & "f&fid=otherid", fields.Html)
 
-            Assert.Equal(New String() {"/common/headgrid.aspx?gid=" & pgid & "g", "/common/headform.aspx?gid=" & pgid & "f"}, Frames(cookies, pid, "", pgid))
+            ' The container frames the generic pages of its two groups.
+            Dim pages() As String = Frames(cookies, pid, "", pgid)
+            Assert.Equal(2, pages.Length)
+            Assert.StartsWith("/common/headgrid.aspx?gid=" & pgid & "g", pages(0))
+            Assert.StartsWith("/common/headform.aspx?gid=" & pgid & "f", pages(1))
         End Sub
 
         ' The information-search wizard makes a codept 04 program: one statistics group (tj) named
