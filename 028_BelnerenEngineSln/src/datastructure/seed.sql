@@ -209,3 +209,11 @@ values ('01', 'AM0001', '影印機', 1, '2026/11/10', 'V01', 800);
 -- first of them.
 insert into apcodeb (otherid, code, othername) values ('oap', '01', '同事'), ('oap', '02', '客戶'), ('oap', '03', '廠商');
 insert into crmcontect (userid, email, codeoap, memo) values ('admin', 'admin@localhost', '01', '');
+-- [G3] 019: the designer's wizard, spec mode, virtual tables and page generator sit in the GEN menu 01 for ADMIN.
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'genw01', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'genw02', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'genw03', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'SpecFrame', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'SpecTable', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GenSource', '1', '1', '1', '1', '1', '1', '1', '1', '1');
