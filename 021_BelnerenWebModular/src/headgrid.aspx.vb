@@ -27,14 +27,17 @@ Public Class headgrid
             If IsPostBack Then values.Add(Request.Form)
             gen.RequestValue = values
             gen.GenerateInputTable()
-            '表身列表(bg)的新增開表身單筆(bf),帶上網址的表頭主鍵
-            If gen.FormType = "bg" Then
-                addnew.NavigateUrl = "bodyform.aspx?gid=" & HttpUtility.UrlEncode(ModularService.GetGid(gen.Pgid, "bf")) & "&npg=newload" & ParentKeys()
+            '表身列表(bg)的新增開表身單筆(bf),帶上網址的表頭主鍵;程式沒有單筆頁時沒有新增
+            Dim forms As List(Of String) = ModularService.GetGids(gen.Pgid, IIf(gen.FormType = "bg", "bf", "f"))
+            addnew.Visible = forms.Count > 0
+            If forms.Count > 0 And gen.FormType = "bg" Then
+                addnew.NavigateUrl = "bodyform.aspx?gid=" & HttpUtility.UrlEncode(forms(0)) & "&npg=newload" & ParentKeys()
                 addnew.Target = "bodyform"
-            Else
-                addnew.NavigateUrl = "headform.aspx?gid=" & HttpUtility.UrlEncode(ModularService.GetGid(gen.Pgid, "f")) & "&npg=newload"
+            ElseIf forms.Count > 0 Then
+                addnew.NavigateUrl = "headform.aspx?gid=" & HttpUtility.UrlEncode(forms(0)) & "&npg=newload"
             End If
-            msg.Text = gen.GenerateGrid()
+            '表身列表依網址的表頭主鍵列出,容器剛開啟(還沒有表頭)時不列
+            If gen.FormType <> "bg" Or ParentKeys() <> "" Then msg.Text = gen.GenerateGrid()
         Catch ex As Exception
             msg.Text = HttpUtility.HtmlEncode(ex.Message)
         End Try

@@ -255,7 +255,7 @@ Public Class ModularService
         If dataRow Is Nothing Then
             Throw New Exception("Can't find the ApplicatioType with " & gid & " in apmodelg table")
         Else
-            Return dataRow("formpage")
+            Return Convert.ToString(dataRow("formpage"))
         End If
     End Function
     '获取 ApModel Record by pgid
