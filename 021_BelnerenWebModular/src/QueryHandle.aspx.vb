@@ -11,7 +11,9 @@ Public Class QueryHandle
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim gid As String = Request.QueryString("gid")
         Dim fid As String = Request.QueryString("fid")
-        Dim field As DataRow() = iXmlProvider.SelectRecordsRunTime("apfield", ModularService.GetPgid(gid), "gid='" & Replace(gid, "'", "''") & "' and fid='" & Replace(fid, "'", "''") & "'")
+        '查詢條件的欄位(&apfieldtablename=apfieldquery)在apfieldquery,其餘在apfield
+        Dim table As String = IIf(Request.QueryString("apfieldtablename") = "apfieldquery", "apfieldquery", "apfield")
+        Dim field As DataRow() = iXmlProvider.SelectRecordsRunTime(table, ModularService.GetPgid(gid), "gid='" & Replace(gid, "'", "''") & "' and fid='" & Replace(fid, "'", "''") & "'")
         If field.Length = 0 Then Throw New HttpException(404, gid & "/" & fid)
         Dim valueField As String = field(0)("datavalued")
         Dim textField As String = field(0)("datatextd")
