@@ -166,14 +166,20 @@ create table if not exists apseries (
 );
 
 -- Row filter of a program's grid by group, company and user (Business.getWhereString). The text
--- returned is appended to the grid's where clause and must start with ' and' when not empty;
--- this plain form gives no filter.
+-- returned is appended to the grid's where clause and starts with ' and' when not empty: one
+-- condition <table>.<field> = <value> for each field given that the table has, with a value.
 create or replace function getwherestring(
     p_tablename varchar, p_pgid varchar,
     p_groupfield varchar, p_groupid varchar,
     p_compfield varchar, p_compid varchar,
     p_userfield varchar, p_userid varchar) returns varchar
-language sql stable as $$ select ''::varchar $$;
+language sql stable as $$
+    select coalesce(string_agg(' and ' || p_tablename || '.' || c.column_name || ' = ' || quote_literal(f.v), '' order by f.n), '')::varchar
+    from (values (1, p_groupfield, p_groupid), (2, p_compfield, p_compid), (3, p_userfield, p_userid)) f(n, k, v)
+    join information_schema.columns c on c.table_schema = current_schema()
+        and c.table_name = lower(p_tablename) and c.column_name = lower(f.k)
+    where coalesce(f.v, '') <> ''
+$$;
 
 -- Called before a program opens (EIPFREE/EIPPAD beforepgload): a non-empty text is a message
 -- for the user; this plain form has nothing to say.
