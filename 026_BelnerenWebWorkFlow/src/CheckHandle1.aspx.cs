@@ -160,7 +160,7 @@ namespace Belneren.Web.WorkFlow
                             case "11":
                             case "09":
                                 PK = "gid=" + programid + "f&" + PK;
-                                srcHead = "../common/pghandl71.aspx?" + PK;
+                                srcHead = "../common/NHeadForm.aspx?" + PK;
                                 break;
                             case "17":
                                 //赋值是转跳到checkform,审核时为了显示界面，需要转跳其他界面
