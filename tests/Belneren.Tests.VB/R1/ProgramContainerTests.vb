@@ -58,15 +58,15 @@ Namespace R1
             Assert.True(link.Success, menu)
             Dim page As New SitePage("/common/" & link.Groups(1).Value & "?pgid=R1DEMO", cookies)
             Assert.Contains("<iframe name=""headgrid"" id=""headgrid"" src=""headgrid.aspx?gid=R1DEMOg""", page.Html)
-            Assert.Contains("<iframe name=""headform"" id=""headform"" src=""headform.aspx?gid=R1DEMOf""", page.Html)
+            Assert.Contains("<iframe name=""headform"" id=""headform"" src=""headform.aspx?gid=R1DEMOf&amp;npg=newload""", page.Html)
         End Sub
 
         ' The programs of the repo that ship their own pages (/ACT/<gid>.aspx), one per container kind their
         ' page type (apmodel.codept) gives: 01 pghandle1, 02 pghandle2 (head and body), 03 pghandleb (batch),
         ' 05 pghandler (report).
         <Theory>
-        <InlineData("pghandle1", "ACT010101", "headgrid=../ACT/ACT010101g.aspx?gid=ACT010101g;headform=../ACT/ACT010101f.aspx?gid=ACT010101f;")>
-        <InlineData("pghandle2", "act010220", "headgrid=../ACT/act010220g.aspx?gid=act010220g;headform=../ACT/act010220f.aspx?gid=act010220f;bodygrid=../ACT/act010220bg.aspx?gid=act010220bg;bodyform=../ACT/act010220bf.aspx?gid=act010220bf;")>
+        <InlineData("pghandle1", "ACT010101", "headgrid=../ACT/ACT010101g.aspx?gid=ACT010101g;headform=../ACT/ACT010101f.aspx?gid=ACT010101f&npg=newload;")>
+        <InlineData("pghandle2", "act010220", "headgrid=../ACT/act010220g.aspx?gid=act010220g;headform=../ACT/act010220f.aspx?gid=act010220f&npg=newload;bodygrid=../ACT/act010220bg.aspx?gid=act010220bg;bodyform=../ACT/act010220bf.aspx?gid=act010220bf&npg=newload;")>
         <InlineData("pghandleb", "ACT010105", "batch=../ACT/ACT010105.aspx?gid=ACT010105;")>
         <InlineData("pghandler", "ACT010301", "report=../ACT/ACT010301.aspx?gid=ACT010301;")>
         Public Sub ProgramWithItsOwnPagesOpensThemInItsContainer(ByVal container As String, ByVal pgid As String, ByVal frames As String)

@@ -1,0 +1,34 @@
+Imports System.Net
+Imports System.Text.RegularExpressions
+Imports Xunit
+Imports Belneren.Tests.LIC
+
+Namespace C1
+    ' The detail form bodyform.aspx as a container frames a program's bf group (&npg=newload), with its
+    ' toolbar btnhandleb, on the running site: its messages come from the store's message table
+    ' (xmldata/message.xml, Message.iMessage.GetMessage). R1DEMO's form group is the seeded metadata-only
+    ' program the generic pages run on.
+    Public Class BodyFormTests
+
+        <Fact>
+        Public Sub ToolbarShowsTheStoreMessagesOfAnInsertAndAnUpdate()
+            Dim cookies As CookieContainer = R1.ProgramContainerTests.LoggedIn()
+            Dim code As String = "C" & Guid.NewGuid().ToString("N").Substring(0, 6)
+            Dim form As New SitePage("/common/bodyform.aspx?gid=R1DEMOf&npg=newload", cookies)
+            Try
+                form.PostBack("code", code, "name", "c1 body form", "qty", "1", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
+                Assert.Equal("新增完成", Message(form.Html))
+                form.PostBack("code", code, "name", "c1 changed", "qty", "2", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
+                Assert.Equal("修改完成", Message(form.Html))
+            Finally
+                Dim edit As New SitePage("/common/headform.aspx?gid=R1DEMOf&code='" & code & "'", cookies)
+                edit.PostBack("code", code, "name", "c1 changed", "qty", "2", "btndelete", "delete")
+            End Try
+        End Sub
+
+        Private Shared Function Message(ByVal html As String) As String
+            Return WebUtility.HtmlDecode(Regex.Match(html, "id=""btnhandle1_msg1""[^>]*>([^<]*)<").Groups(1).Value)
+        End Function
+
+    End Class
+End Namespace
