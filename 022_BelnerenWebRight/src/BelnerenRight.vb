@@ -41,12 +41,41 @@ Public MustInherit Class BelnerenRight
         Return db.GetDataView("select roleid,rolename from aprole order by roleid")
     End Function
 
-    Public Overridable Sub InsertUser(ByVal Userid As String, ByVal UserName As String)
-        db.ExecuteSQL("insert into " & UserTable & "(" & UserIDField & "," & UserNameField & ") values('" & Quote(Userid) & "','" & Quote(UserName) & "')")
+    ''' <summary>
+    ''' A new user, who logs in with Password (kept as LoginUser.LogVerify compares it); with no
+    ''' password the user can't log in until one is given.
+    ''' </summary>
+    Public Overridable Sub InsertUser(ByVal Userid As String, ByVal UserName As String, Optional ByVal Password As String = "")
+        ExecuteUserSQL("insert into " & UserTable & "(" & UserIDField & "," & UserNameField & "," & UserPwdField & ") values(@userid,@username,@userpwd)", Userid, UserName, Password)
     End Sub
 
-    Public Overridable Sub UpdateUser(ByVal Userid As String, ByVal UserName As String)
-        db.ExecuteSQL("update " & UserTable & " set " & UserNameField & "='" & Quote(UserName) & "' where " & UserIDField & "='" & Quote(Userid) & "'")
+    ''' <summary>
+    ''' The user's name, and the password when one is given (an empty one keeps the old).
+    ''' </summary>
+    Public Overridable Sub UpdateUser(ByVal Userid As String, ByVal UserName As String, Optional ByVal Password As String = "")
+        ExecuteUserSQL("update " & UserTable & " set " & UserNameField & "=@username," & UserPwdField & "=coalesce(@userpwd," & UserPwdField & ") where " & UserIDField & "=@userid", Userid, UserName, Password)
+    End Sub
+
+    ''' <summary>
+    ''' Runs Sql with the parameters @userid, @username and @userpwd (the code of Password, null
+    ''' when it is empty).
+    ''' </summary>
+    Private Sub ExecuteUserSQL(ByVal Sql As String, ByVal Userid As String, ByVal UserName As String, ByVal Password As String)
+        Dim values() As Object = {Userid, UserName, IIf(Password = "", DBNull.Value, EnOrDecCode.StringEnCode(Password))}
+        Dim cmd As IDbCommand = db.GetCommand()
+        cmd.Parameters.Clear()
+        For i As Integer = 0 To 2
+            Dim p As IDataParameter = db.GetParameter()
+            p.ParameterName = Split("@userid,@username,@userpwd", ",")(i)
+            p.DbType = DbType.String
+            p.Value = values(i)
+            cmd.Parameters.Add(p)
+        Next
+        Try
+            db.ExecuteSQL(Sql)
+        Finally
+            cmd.Parameters.Clear()
+        End Try
     End Sub
 
     ''' <summary>

@@ -11,6 +11,7 @@ Public Class POP010101f
     Protected WithEvents roleid As iListBox
     Protected WithEvents empname As iTextBox
     Protected WithEvents empid As iTextBox
+    Protected WithEvents userpwd As iTextBox
     Protected WithEvents btnhandle1 As btnbf
     Protected WithEvents userole As iListBox
     Dim popright As BelnerenRight = BelnerenRightDBSeletor.GetRightDB
@@ -46,7 +47,7 @@ Public Class POP010101f
                 If Request.QueryString("r") = "1" Then
                     Dim m_Script As String
                     m_Script = "<script language='javascript'>" & vbCrLf
-                    m_Script += "parent.frames.userg.document.location.href='pop010101g.aspx';" & vbCrLf
+                    m_Script += "parent.frames.headgrid.document.location.href='pop010101g.aspx';" & vbCrLf
                     m_Script += "</script>" & vbCrLf
                     Me.Page.RegisterStartupScript("reloadrole", m_Script)
                 End If
@@ -66,14 +67,14 @@ Public Class POP010101f
                     ' mode, failure shows 0032 in new mode.
                     If btnhandle1.PGmode = 1 Then ' New mode
                         Try
-                            popright.InsertUser(Me.empid.iValue, Me.empname.iValue)
+                            popright.InsertUser(Me.empid.iValue, Me.empname.iValue, Me.userpwd.iValue)
                             btnhandle1.MsgBox(iMessage.GetMessage("0002"), PageMode.Edit)
                         Catch ex As Exception
                             btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.newload)
                         End Try
                     ElseIf btnhandle1.PGmode = 2 Then 'Update Mode
                         Try
-                            popright.UpdateUser(Me.empid.iValue, Me.empname.iValue)
+                            popright.UpdateUser(Me.empid.iValue, Me.empname.iValue, Me.userpwd.iValue)
                             btnhandle1.MsgBox(iMessage.GetMessage("0002"), PageMode.Edit)
                         Catch ex As Exception
                             btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.newload)
@@ -83,7 +84,7 @@ Public Class POP010101f
                     ' above, then the lists are rebound and the user list frame is reloaded.
                     fUpdate()
                     BindUsers(True)
-                Case ButtionID.Delete
+                Case ButtionID.ConfirmDel
                     fdel()
             End Select
         End If
@@ -98,12 +99,12 @@ Public Class POP010101f
         userole.DataSource = popright.RolesToUser(empid.iValue)
         userole.DataBind()
         userole.SelectedIndex = -1
-        ' The neighbouring frame must be named userg; the fixed key means the reload script is
+        ' The neighbouring frame must be named headgrid (as pghandle names it); the fixed key means the reload script is
         ' emitted at most once per request.
         If RefreshList Then
             Dim m_Script As String
             m_Script = "<script language='javascript'>" & vbCrLf
-            m_Script += "parent.frames.userg.document.location.href='pop010101g.aspx';" & vbCrLf
+            m_Script += "parent.frames.headgrid.document.location.href='pop010101g.aspx';" & vbCrLf
             m_Script += "</script>" & vbCrLf
             Me.Page.RegisterStartupScript("reloadrole", m_Script)
         End If

@@ -77,9 +77,9 @@ Public Class POP010102f
         If RefreshList Then
             Dim m_Script As String
             m_Script = "<script language='javascript'>" & vbCrLf
-            m_Script += "parent.frames.rolegroup.document.location.href='pop010102g.aspx';" & vbCrLf
+            m_Script += "parent.frames.headgrid.document.location.href='pop010102g.aspx';" & vbCrLf
             m_Script += "</script>" & vbCrLf
-            ' The neighbouring frame must be named rolegroup; the fixed key means the reload
+            ' The neighbouring frame must be named headgrid (as pghandle names it); the fixed key means the reload
             ' script is emitted at most once per request.
             Me.Page.RegisterStartupScript("reloadrole", m_Script)
         End If

@@ -104,9 +104,11 @@ create table if not exists aprole (
     rolename varchar(100)
 );
 
+-- A role's members; deleting a role (022 POP010102f) deletes its members and its rights.
+alter table aproleright add foreign key (roleid) references aprole (roleid) on delete cascade;
 create table if not exists apuserrole (
     userid varchar(50) not null,
-    roleid varchar(50) not null,
+    roleid varchar(50) not null references aprole (roleid) on delete cascade,
     primary key (userid, roleid)
 );
 

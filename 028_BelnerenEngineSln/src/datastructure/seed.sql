@@ -196,3 +196,8 @@ values ('ADMIN', 'por0301', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'por0302', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 -- 021 R1: the metadata-only program R1DEMO sits in the POP menu for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'R1DEMO', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- P1 (#19): the role's rights on the POR report programs por0303a, por0305 and por0306.
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'por0303a', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
+       ('ADMIN', 'por0305', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
+       ('ADMIN', 'por0306', '1', '1', '0', '0', '0', '1', '0', '0', '0');
