@@ -1,4 +1,4 @@
-<%@ Page Language="C#" AutoEventWireup="true" Inherits="Belneren.Web.CrReport.CrReportViewer" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Belneren.Web.CrReport.CrReportViewer" %>
 <%@ Register TagPrefix="cr" Namespace="Belneren.Web.CrReport" Assembly="Belneren.Web.CrReport" %>
 <%@ Register TagPrefix="CR" Namespace="CrystalDecisions.Web" Assembly="CrystalDecisions.Web" %>
 <!DOCTYPE html>

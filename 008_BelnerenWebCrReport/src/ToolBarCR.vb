@@ -402,6 +402,8 @@ Public Class ToolBarCR
 
             ElseIf HttpContext.Current.Request.QueryString("RenderMode").ToLower = "print" Then
                 RenderMode = iRenderMode.PrintPage
+            ElseIf HttpContext.Current.Request.QueryString("RenderMode").ToLower = "easyui" Then
+                RenderMode = iRenderMode.EasyUI
             Else
                 RenderMode = iRenderMode.Default
             End If

@@ -1,1 +1,1 @@
-<%@ Page Language="C#" AutoEventWireup="true" Inherits="Belneren.Web.Help.Conten" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Belneren.Web.Help.Conten" %>

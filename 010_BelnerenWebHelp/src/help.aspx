@@ -1,4 +1,4 @@
-<%@ Page Language="C#" AutoEventWireup="true" Inherits="Belneren.Web.Help.help" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Belneren.Web.Help.help" %>
 <!DOCTYPE html>
 <html xmlns="http://www.w3.org/1999/xhtml">
 <head>

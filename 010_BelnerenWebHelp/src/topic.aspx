@@ -1,4 +1,4 @@
-<%@ Page Language="C#" AutoEventWireup="true" Inherits="Belneren.Web.Help.topic" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Belneren.Web.Help.topic" %>
 <!DOCTYPE html>
 <html xmlns="http://www.w3.org/1999/xhtml">
 <head runat="server">

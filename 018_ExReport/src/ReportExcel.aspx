@@ -15,12 +15,27 @@
                 return u;
             }
         };
+        // 工具列:查詢送回(條件重新填入queryParmeter),匯出以目前的條件開啟ExportForm.aspx(填好的活頁簿)
+        function btn_Click(tag) {
+            if (tag != 'Export') return;
+            for (var i = 0; i < queryParmeter.keys.length; i++) {
+                var f = document.getElementById(queryParmeter.keys[i]);
+                if (f && f.value !== undefined) queryParmeter.values[i] = f.value;
+            }
+            var gid = /[?&]gid=([^&]*)/.exec(window.location.search);
+            window.location.href = queryParmeter.Url(gid ? decodeURIComponent(gid[1]) : '');
+        }
     </script>
 </head>
 <body>
     <form id="form1" runat="server">
     <asp:ScriptManager ID="ScriptManager1" runat="server" />
-    <belneren:iToolBar ID="btn" runat="server" />
+    <belneren:iToolBar ID="btn" runat="server" Click="btn_Click">
+        <Items>
+            <belneren:ItemQuery AutoPostBack="true" />
+            <belneren:ItemExport />
+        </Items>
+    </belneren:iToolBar>
     <belneren:iTable ID="InputTable" runat="server" />
     <asp:TextBox ID="NthPage" runat="server" style="display:none" />
     </form>

@@ -87,7 +87,7 @@ Public Class SetNextLevelLinkSta
                     Case "08"
                         LinkUrl = "../RsReport/rsReportViewer.aspx"
                     Case Else
-                        LinkUrl = "../sta/detailsgrid.aspx"
+                        LinkUrl = "../common/headgrid.aspx"
                 End Select
             Else
                 ' Any other codeap links to a page named after the form in a folder named after

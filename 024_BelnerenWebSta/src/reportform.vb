@@ -27,16 +27,16 @@ Public Class reportform
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim btn As btncuber = btnhandle1
-        Dim dbt As sdb
+        Dim dbt As Belneren.Web.Modular.iAnalyzer
         Dim inputParams As Collections.Specialized.NameValueCollection
         Dim dicparams As Collections.Specialized.NameValueCollection
         Dim x As Integer
         ' The message is cleared on each load so text from an earlier request does not linger.
         btn.msgbox = ""
-        dbt = New sdb
+        If DataAccess.DbSelector.DataBaseType = DataAccess.DbSelector.DBType.PgSql Then dbt = New PgSqlAnlayzer Else dbt = New SqlAnalyzer
         '第一次加载初始化按钮加载
         If Not IsPostBack Then
-            btn.progid = Request.QueryString("pgid")
+            btn.progid = Request.QueryString("gid")
             '读取字段定义，将可查询的字段与不可查询的字段读入不同的ListBox中
             AllQueryField.databind(Belneren.Web.Data.iXdb.GetDataView("apfield", "gid='" & Replace(btn.progid, "'", "''") & "' and isquery='1'and isdisplayqr='1'", "porder asc"), False)
             SumField.databind(Belneren.Web.Data.iXdb.GetDataView("apfield", "gid='" & Replace(btn.progid, "'", "''") & "' and isquery<>'1'", "porder asc"), False)
@@ -47,7 +47,8 @@ Public Class reportform
                 .pgid = btn.ProgID
                 ' This runs on every request, postbacks included, so the input table is rebuilt
                 ' and the posted criteria can be read back from Request.Form.
-                inputParams = .GenerateInputTable(Me.InputTable, Request.Form, IsPostBack)
+                .FormTable = Me.InputTable
+                inputParams = .GenerateInputTable(IsPostBack)
             End With
 
         Catch Err As Exception
@@ -61,8 +62,8 @@ Public Class reportform
 
                 With dbt
                     .pgid = btn.ProgID
-                    .Pid = btn.ProjectId
-                    dicparams = .GenerateReportTable(Me.ReportTable, inputParams, SumField.SelectedText)
+                    .ReportTable = Me.ReportTable
+                    dicparams = .GenerateReportTable(inputParams, SumField.SelectedText)
                 End With
                 ColumnValue = dicparams.Item("col")
                 ColSpan = dicparams.Item("colspan")

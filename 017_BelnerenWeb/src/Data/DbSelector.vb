@@ -21,6 +21,8 @@ Public Class DbSelector
             _DB = New iSqldb()
         ElseIf DBType = "oracle" Then
             _DB = New iOrdb()
+        ElseIf DBType = "pgsql" Then
+            _DB = New iPgdb()
         Else
             Throw New Exception("The " & ConfigurationSettings.AppSettings("DatabaseType") & _
                                 " database is not supported by this version!")
@@ -44,6 +46,8 @@ Public Class DbSelector
             _DB = New iSqldb(ConnectionString)
         ElseIf DBType = "oracle" Then
             _DB = New iOrdb(ConnectionString)
+        ElseIf DBType = "pgsql" Then
+            _DB = New iPgdb(ConnectionString)
         Else
             Throw New Exception("The " & ConfigurationSettings.AppSettings("DatabaseType") & _
                                 " database is not supported by this version!")
@@ -54,6 +58,7 @@ Public Class DbSelector
     Public Enum DBType
         SQLServer = 0
         Oracle = 1
+        PgSql = 5
     End Enum
 
     Public Shared ReadOnly Property DataBaseType() As DBType
@@ -65,6 +70,8 @@ Public Class DbSelector
                 _DataBaseType = DBType.SQLServer
             ElseIf dbTypeName = "oracle" Then
                 _DataBaseType = DBType.Oracle
+            ElseIf dbTypeName = "pgsql" Then
+                _DataBaseType = DBType.PgSql
             Else
                 Throw New Exception("The " & ConfigurationSettings.AppSettings("DatabaseType") & _
                                     " database is not supported by this version!")

@@ -196,3 +196,9 @@ values ('ADMIN', 'por0301', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'por0302', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 -- 021 R1: the metadata-only program R1DEMO sits in the POP menu for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'R1DEMO', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- R2 (#20): the report programs with criteria (R2CR Crystal Reports, R2RS Reporting Services) and the
+-- statistics program R2STA, over the rows of R1DEMO's table r1demo, in the POP menu for ADMIN.
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'R2CR', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
+       ('ADMIN', 'R2RS', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
+       ('ADMIN', 'R2STA', '1', '1', '0', '0', '0', '1', '0', '0', '0');

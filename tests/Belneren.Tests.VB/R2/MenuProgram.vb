@@ -1,0 +1,49 @@
+Imports System.Net
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports Belneren.Tests.LIC
+Imports Xunit
+
+Namespace R2
+    ' A program of the POP menu opened as the portal opens it: the menu link (005 getMenus, loadpg) gives
+    ' the container (/common/pghandle*.aspx?pgid=), whose frame holds the program's page. The programs of
+    ' R2 report on R1DEMO's table r1demo; Rows adds rows of a test's own there (codes of one run).
+    Friend Class MenuProgram
+
+        Friend Shared Function Open(ByVal pgid As String, ByVal cookies As CookieContainer) As SitePage
+            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Default.aspx/getMenus"), HttpWebRequest)
+            request.CookieContainer = cookies
+            request.Method = "POST"
+            request.ContentType = "application/json; charset=utf-8"
+            Dim body() As Byte = Encoding.UTF8.GetBytes("{""pid"":""POP"",""tbName"":""apmenu"",""apMenuCode"":""""}")
+            Using s As IO.Stream = request.GetRequestStream()
+                s.Write(body, 0, body.Length)
+            End Using
+            Dim menu As String
+            Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
+                menu = Regex.Unescape(reader.ReadToEnd())
+            End Using
+            Dim link As Match = Regex.Match(menu, "loadpg\('\.\./common/([^']*)','" & pgid & "'")
+            Assert.True(link.Success, menu)
+            Dim container As New SitePage("/common/" & link.Groups(1).Value & "?pgid=" & pgid, cookies)
+            Dim frame As Match = Regex.Match(container.Html, "<iframe [^>]*src=""([^""]*)""")
+            Assert.True(frame.Success, container.Html)
+            Dim page As New Uri(New Uri(SitePage.Site & "/common/"), WebUtility.HtmlDecode(frame.Groups(1).Value))
+            Return New SitePage(page.PathAndQuery, cookies)
+        End Function
+
+        ' Rows (code, name, qty) in r1demo whose codes start with a key of this run, which is returned.
+        Friend Shared Function Rows(ByVal ParamArray values()() As String) As String
+            Dim run As String = "R2" & Guid.NewGuid().ToString("N").Substring(0, 6).ToUpperInvariant()
+            Dim db As Belneren.Web.DataAccess.BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass()
+            Try
+                For Each r() As String In values
+                    db.ExecuteSQL("insert into r1demo (code, name, qty) values ('" & run & r(0) & "', '" & r(1) & "', " & r(2) & ")")
+                Next
+            Finally
+                db.Dispose()
+            End Try
+            Return run
+        End Function
+    End Class
+End Namespace

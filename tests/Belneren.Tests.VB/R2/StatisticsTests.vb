@@ -1,0 +1,43 @@
+Imports System.Net
+Imports System.Text.RegularExpressions
+Imports Belneren.Tests.LIC
+Imports Belneren.Tests.R1
+Imports Xunit
+
+Namespace R2
+    ' Statistics (024 /sta/ReportForm.aspx): the program R2STA (page type 04, container pghandles) totals
+    ' r1demo's qty in a cross-tab whose rows and columns are two of its query fields, with row, column
+    ' and grand totals (PgSqlAnlayzer on DatabaseType=pgsql).
+    Public Class StatisticsTests
+
+        ' The cells of the report table, a row a line, cells joined by "|".
+        Private Shared Function Cells(ByVal html As String) As String
+            Dim table As String = Regex.Match(html, "<table id=""ReportTable""[\s\S]*?</table>").Value
+            Dim s As String = ""
+            For Each row As Match In Regex.Matches(table, "<tr[^>]*>([\s\S]*?)</tr>")
+                For Each cell As Match In Regex.Matches(row.Groups(1).Value, "<td[^>]*>([^<]*)</td>")
+                    s &= WebUtility.HtmlDecode(cell.Groups(1).Value) & "|"
+                Next
+                s &= vbLf
+            Next
+            Return s
+        End Function
+
+        <Fact>
+        Public Sub StatisticsProgramShowsTheCrossTabOfTheRowsWithTotals()
+            Dim run As String = MenuProgram.Rows({"A", "north", "2"}, {"B", "north", "3"}, {"C", "south", "5"})
+            Dim page As SitePage = MenuProgram.Open("R2STA", ProgramContainerTests.LoggedIn())
+            Assert.Contains("<option value=""name"">Name</option>", page.Html)
+            ' what the page's script posts: the first two query fields picked are the row and the column
+            page.PostBack("code", run, "endcode", run & "Z", "AllQueryField", "code", "AllQueryField", "name", "SumField", "qty",
+                          "fieldV", "name", "fieldH", "code", "SumField_Value", "qty", "titletxtbox", "R2 totals",
+                          "btnhandle1$buttonclick", "qry", "btnhandle1$btnquery.x", "1", "btnhandle1$btnquery.y", "1")
+            Dim report As String = Cells(page.Html)
+            Assert.Contains("Name|" & run & "A|" & run & "B|" & run & "C|合計|" & vbLf, report)
+            Assert.Contains("north|2.00|3.00|0|5.00|" & vbLf, report)
+            Assert.Contains("south|0|0|5.00|5.00|" & vbLf, report)
+            Assert.Contains("小計|2.00|3.00|5.00|10.00|" & vbLf, report)
+        End Sub
+
+    End Class
+End Namespace
