@@ -14,9 +14,9 @@ Public Class pghandle
     Protected WithEvents Frames As System.Web.UI.WebControls.Literal
 
     '通用頁面與其框架名稱(Hdb.4的超連結以框架名稱為target)
-    '批次(b)與報表(r;分析tj、RS報表rs、水晶報表cr)只有程式自己的頁面
+    '批次(b)與報表(r)只有程式自己的頁面;分析tj、RS報表rs、水晶報表cr沒有時用/sta/、/RsReport/、/CrReport/的條件報表頁
     Private Shared ReadOnly FormTypes() As String = {"g", "f", "bg", "bf", "b", "r", "tj", "rs", "cr"}
-    Private Shared ReadOnly CommonPages() As String = {"headgrid", "headform", "bodygrid", "bodyform", "", "", "", "", ""}
+    Private Shared ReadOnly CommonPages() As String = {"headgrid", "headform", "bodygrid", "bodyform", "", "", "../sta/ReportForm", "../RsReport/rsReportViewerWithCretiria", "../CrReport/CrReportViewerWithCretiria"}
     Private Shared ReadOnly FrameNames() As String = {"headgrid", "headform", "bodygrid", "bodyform", "batch", "report", "report", "report", "report"}
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -53,7 +53,7 @@ Public Class pghandle
     End Sub
 
     ''' <summary>
-    ''' 程式自己的頁面(formpage所指的頁面,或/PID/gid.aspx),沒有時為/common/的通用頁面(b、r等沒有通用頁面,為"")
+    ''' 程式自己的頁面(formpage所指的頁面,或/PID/gid.aspx),沒有時為通用頁面(b、r沒有通用頁面,為"")
     ''' </summary>
     Private Function PageUrl(ByVal pid As String, ByVal gid As String, ByVal commonPage As String) As String
         Dim formpage As String = ModularService.GetFormPage(gid)

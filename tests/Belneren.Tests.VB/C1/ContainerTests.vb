@@ -69,10 +69,12 @@ Namespace C1
             Assert.Equal(frames, ContainerFrames(GridSite.Host, codept, groups))
         End Sub
 
-        ' Report types with no generic page open the page their formpage names.
+        ' Report groups open the page their formpage names, else the criteria viewer of their kind.
         <Theory>
         <InlineData("04", "tj", "../RsReport/rsReportViewer.aspx", "report=../RsReport/rsReportViewer.aspx?gid=*tj framerow;")>
         <InlineData("08", "rs", "../RsReport/rsReportViewer.aspx", "report=../RsReport/rsReportViewer.aspx?gid=*rs framerow;")>
+        <InlineData("05", "tj", "", "report=../sta/ReportForm.aspx?gid=*tj framerow;")>
+        <InlineData("15", "cr", "", "report=../CrReport/CrReportViewerWithCretiria.aspx?gid=*cr framerow;")>
         Public Sub ReportPagesOpenThePageTheirFormpageNames(ByVal codept As String, ByVal formtype As String, ByVal formpage As String, ByVal frames As String)
             Assert.Equal(frames, ContainerFrames(GridSite.Host, codept, New String(,) {{formtype, formpage}}))
         End Sub
