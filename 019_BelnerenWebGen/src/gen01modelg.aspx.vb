@@ -58,7 +58,7 @@ Partial Class gen01modelg
                 pgid.ReadOnly = True
                 wherecause = "pgid='" & drowfg("pgid") & "' and (formtype='g' or formtype='bg')"
                 Dim dv As DataView = iXmlProvider.GetDataView("apmodelg", wherecause, "gid asc")
-                parentpage.DataBind(dv, True, iItemType.Bind, CType(drowfg("parentpage"), String))
+                parentpage.DataBind(dv, True, iItemType.Bind, drowfg("parentpage").ToString)
 
                 wherecause = "pgid='" & pgid.iValue & "' and (formtype='f' or formtype='bf')"
                 formpage.DataBind(iXmlProvider.GetDataView("apmodelg", wherecause, "gid asc"), True)
@@ -151,8 +151,17 @@ Partial Class gen01modelg
 
         End Select
         Try
-
-            dt = da.GetDataTable(tbsql)
+            If DbSelector.DataBaseType = DbSelector.DBType.PgSql Then
+                '欄位取自資料表結構,名稱同 AddApmodeg 存入的
+                dt = New DataTable
+                dt.Columns.Add("fid")
+                dt.Columns.Add("fname")
+                For Each dc As DataColumn In da.GetDataTableSchemaOnly(tbname.iValue).Columns
+                    dt.Rows.Add(dc.ColumnName, Business.AddApmodeg.GetFieldName(dc.ColumnName, tbname.iValue) & "(" & dc.ColumnName & ")")
+                Next
+            Else
+                dt = da.GetDataTable(tbsql)
+            End If
         Catch ex As Exception
             Exit Sub
         End Try

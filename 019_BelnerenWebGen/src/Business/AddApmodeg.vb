@@ -468,7 +468,7 @@ Public Class AddApmodeg
                     ' earlier fields.
                     apfield(6) = Right("000" & porder.ToString(), 3)
                     Try
-                        iXmlProvider.AddRecord("apfield", apfield)
+                        iXmlProvider.AddRecord("apfield", FieldValues(apfield))
                     Catch ex As Exception
                         ErrFields = ErrFields & fid & ","
                     End Try
@@ -624,7 +624,7 @@ Public Class AddApmodeg
                     apfield(43) = 5
                 End If
                 Try
-                    iXmlProvider.AddRecord("apfield", apfield)
+                    iXmlProvider.AddRecord("apfield", FieldValues(apfield))
                 Catch ex As ConstraintException
                     strSelAllFields = strSelAllFields & column.ColumnName & ","
                     ErrorFlag = False
@@ -805,7 +805,7 @@ Public Class AddApmodeg
                     End If
                 End If
                 Try
-                    iXmlProvider.AddRecord("apfield", apfield)
+                    iXmlProvider.AddRecord("apfield", FieldValues(apfield))
                 Catch ex As ConstraintException
                     Throw ex
                 Catch ex As Exception
@@ -996,7 +996,7 @@ Public Class AddApmodeg
                     End If
                 End If
                 Try
-                    iXmlProvider.AddRecord("apfield", apfield)
+                    iXmlProvider.AddRecord("apfield", FieldValues(apfield))
                 Catch ex As ConstraintException
                     Throw ex
                 Catch ex As Exception
@@ -1180,7 +1180,7 @@ Public Class AddApmodeg
                 ' Report fields always get width 1, whatever the column length.
                 apfield(43) = 1
                 Try
-                    iXmlProvider.AddRecord("apfield", apfield)
+                    iXmlProvider.AddRecord("apfield", FieldValues(apfield))
                 Catch ex As ConstraintException
                     strSelAllFields = strSelAllFields & column & ","
                     ErrorFlag = False
@@ -1246,6 +1246,18 @@ Public Class AddApmodeg
                 Return Left(strSelAllFields, Len(strSelAllFields) - 1) & iMessage.GetString("Save_Failed")
             End If
         End If
+    End Function
+    ''' <summary>
+    ''' The values of a new apfield row, one for each column of the table: a column that the values
+    ''' leave unset is "", as the runtime pages (021 Hdb) read every field column as text.
+    ''' </summary>
+    Private Shared Function FieldValues(ByVal values() As Object) As Object()
+        Dim row(iXmlProvider.GetDataTable("apfield").Columns.Count - 1) As Object
+        For i As Integer = 0 To row.Length - 1
+            row(i) = ""
+            If i < values.Length AndAlso values(i) IsNot Nothing Then row(i) = values(i)
+        Next
+        Return row
     End Function
     ''' <summary>
     ''' Doubles single quotes for use inside a quoted filter literal, so a'b becomes a''b.

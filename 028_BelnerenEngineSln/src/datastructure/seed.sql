@@ -196,3 +196,18 @@ values ('ADMIN', 'por0301', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'por0302', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 -- 021 R1: the metadata-only program R1DEMO sits in the POP menu for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'R1DEMO', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+
+-- [G1] 019 designer: the role's rights on the programs of the designer process GEN (menu 01: the
+-- designer frameset and the older single pages; the designer's own screens, not in the menu).
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'GEN0101', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GEN0102', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GEN0103', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GEN0104', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen01process', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen01model', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen01Form', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen01modelg', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen02modelg', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen08modelg', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ReportHead', '1', '1', '1', '1', '1', '1', '1', '1', '1');

@@ -164,12 +164,15 @@ Namespace UI.WebControls
         End Sub
 
         ''' <summary>
-        ''' 頁面沒有呼叫 QueryAction 時, npg=newload 的第一次載入也是新增模式
+        ''' 頁面沒有呼叫 QueryAction 時, npg=newload 的第一次載入也是新增模式;
+        ''' 沒有 DataContainer 的頁面(自己讀寫資料, 如設計器以 iXmlProcess)其他的第一次載入是修改模式
         ''' </summary>
         Private Sub iMasterFormToolBar_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
-            If Not Page.IsPostBack AndAlso PgMode = PageMode.NoSet AndAlso DataContainer IsNot Nothing _
-               AndAlso HttpContext.Current.Request.QueryString("npg") = "newload" Then
-                PasteQueryString()
+            If Page.IsPostBack OrElse PgMode <> PageMode.NoSet Then Return
+            If HttpContext.Current.Request.QueryString("npg") = "newload" Then
+                If DataContainer IsNot Nothing Then PasteQueryString() Else PgMode = PageMode.Add
+            ElseIf DataContainer Is Nothing Then
+                PgMode = PageMode.Edit
             End If
         End Sub
 
