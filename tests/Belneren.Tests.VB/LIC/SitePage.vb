@@ -42,7 +42,7 @@ Namespace LIC
 
         Private Shared Sub Add(ByVal form As StringBuilder, ByVal name As String, ByVal value As String)
             If form.Length > 0 Then form.Append("&")
-            form.Append(Uri.EscapeDataString(name)).Append("=").Append(Uri.EscapeDataString(value))
+            form.Append(WebUtility.UrlEncode(name)).Append("=").Append(WebUtility.UrlEncode(value))
         End Sub
 
         Private Function Send(ByVal form As String) As String
