@@ -228,3 +228,17 @@ insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, d
 values ('ADMIN', 'R2CR', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'R2RS', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'R2STA', '1', '1', '0', '0', '0', '1', '0', '0', '0');
+-- [G1] 019 designer: the role's rights on the programs of the designer process GEN (menu 01: the
+-- designer frameset and the older single pages; the designer's own screens, not in the menu).
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'GEN0101', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GEN0102', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GEN0103', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GEN0104', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen01process', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen01model', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen01Form', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen01modelg', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen02modelg', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen08modelg', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'ReportHead', '1', '1', '1', '1', '1', '1', '1', '1', '1');
