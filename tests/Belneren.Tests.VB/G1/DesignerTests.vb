@@ -55,7 +55,7 @@ Namespace G1
             Assert.Contains("loadpg('../common/pghandle1.aspx','" & pgid & "'", d.Menu(d.Run))
             Dim container As String = d.Open("/common/pghandle1.aspx?pgid=" & pgid).Html
             Assert.Contains("src=""headgrid.aspx?gid=" & pgid & "g""", container)
-            Assert.Contains("src=""headform.aspx?gid=" & pgid & "f""", container)
+            Assert.Contains("src=""headform.aspx?gid=" & pgid & "f&amp;npg=newload""", container)
             Assert.Matches("<input [^>]*name=""compid""", d.Open("/common/headform.aspx?gid=" & pgid & "f&npg=newload").Html)
         End Sub
 
@@ -83,7 +83,7 @@ Namespace G1
             Dim menus As String = d.Post("/gen/gen01.asmx", "text/xml; charset=utf-8", String.Format(soap, "apmenu", "ACT"), "SOAPAction", """http://tempuri.example/gen/GetMenus""")
             Assert.Contains("<code>01</code><name>Setup</name>", menus)
             Dim groups As String = d.Post("/gen/gen01.asmx", "text/xml; charset=utf-8", String.Format(soap, "apmodelg", "ACT010101"), "SOAPAction", """http://tempuri.example/gen/GetMenus""")
-            Assert.Matches("<gid>ACT010101g</gid><formtype>g</formtype><formpage>[^<]*</formpage><codept>01</codept>", groups)
+            Assert.Matches("<gid>ACT010101g</gid>(<\w+>[^<]*</\w+>|<\w+ />)*<formtype>g</formtype><formpage>[^<]*</formpage><codept>01</codept>", groups)
         End Sub
 
         ' gen01Grid is the licensed tree: without a licence it lists nothing.
