@@ -41,6 +41,8 @@ Public Enum PageType
     MGridSOE1 = SingleLeftRight_B : MGridSOE2 = TreeView
     TMGridMOT = TabpeFormMul : TMGridSOT = TabpeFormSgl
     SGridNQ1 = SingleConvert_B : SGridNQ2 = DoubleConvert_B
+    '019 GEN0202(規格書)所用的名稱:表身為編輯表格(17,只有g/f/bg)、主檔為編輯表格(19,只有g)
+    MultDetailPage = DoubleLeftRight_D : MultMasterPage = SingleEditGrid
 End Enum
 
 ''' <summary>

@@ -55,7 +55,7 @@ Public Class GEN010201
         Dim rec As DataRow
         colt.ColumnName = "pname"
         colt.DataType = Type.GetType("System.String")
-        dt.Columns.Add(colt)
+        If Not dt.Columns.Contains(colt.ColumnName) Then dt.Columns.Add(colt)
 
         For i As Integer = 0 To dt.Rows.Count - 1
             ' Looks up each row's workflow by pid to fill the display name from its titlekey and

@@ -16,7 +16,7 @@ Public Class GEN0201f
         If Not IsPostBack Then
 
             Dim colct As New System.Collections.Specialized.NameValueCollection
-            colct.Add("pgid", Request.QueryString("pgid"))
+            colct.Add("pgid2", Request.QueryString("pgid"))
             btn.Head2Body = colct
             ' With npg=newload nothing is loaded and the mode is left as is. Otherwise the pgid
             ' record fills Panel1 and the mode becomes Modify.
@@ -45,7 +45,7 @@ Public Class GEN0201f
 
             ' The reload key comes from the pgid box, not the query string.
             Dim colct As New System.Collections.Specialized.NameValueCollection
-            colct.Add("pgid", pgid.iValue)
+            colct.Add("pgid2", pgid.iValue)
             btn.Head2Body = colct
             btn.LoadBody()
             btn.SetUserRight()

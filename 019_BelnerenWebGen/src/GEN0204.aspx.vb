@@ -45,10 +45,10 @@ Partial Class GEN0204
         ' Returns to the first page, since the new process may have fewer pages.
         Grid1.CurrentPageIndex = 0
         Dim sqlstr As String
-        ' Oracle and DB2 concatenate with ||, the others with +; for tbid T01, hpstr becomes
+        ' Oracle, DB2 and PostgreSQL concatenate with ||, the others with +; for tbid T01, hpstr becomes
         ' tbid=T01.
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.ORACLE, DbSelector.DBType.AS400
+            Case DbSelector.DBType.ORACLE, DbSelector.DBType.AS400, DbSelector.DBType.PgSql
                 sqlstr = "select tbid,'tbid='||tbid AS hpstr,tbname,pkey,pid from aptbl"
             Case DbSelector.DBType.SQLServer, DbSelector.DBType.Sybase
                 sqlstr = "select tbid,'tbid='+tbid AS hpstr,tbname,pkey,pid from aptbl"
@@ -69,7 +69,7 @@ Partial Class GEN0204
         Grid1.CurrentPageIndex = e.NewPageIndex
         Dim sqlstr As String
         Select Case DbSelector.DataBaseType
-            Case DbSelector.DBType.ORACLE, DbSelector.DBType.AS400
+            Case DbSelector.DBType.ORACLE, DbSelector.DBType.AS400, DbSelector.DBType.PgSql
                 sqlstr = "select tbid,'tbid='||tbid AS hpstr,tbname,pkey,pid from aptbl"
             Case DbSelector.DBType.SQLServer, DbSelector.DBType.Sybase
                 sqlstr = "select tbid,'tbid='+tbid AS hpstr,tbname,pkey,pid from aptbl"
@@ -85,7 +85,7 @@ Partial Class GEN0204
         If btn.ButtonID = iButtonID.Query Then
             Dim sqlstr As String
             Select Case DbSelector.DataBaseType
-                Case DbSelector.DBType.ORACLE, DbSelector.DBType.AS400
+                Case DbSelector.DBType.ORACLE, DbSelector.DBType.AS400, DbSelector.DBType.PgSql
                     sqlstr = "select tbid,'tbid='||tbid AS hpstr,tbname,pkey,pid from aptbl"
                 Case DbSelector.DBType.SQLServer, DbSelector.DBType.Sybase
                     sqlstr = "select tbid,'tbid='+tbid AS hpstr,tbname,pkey,pid from aptbl"

@@ -120,7 +120,25 @@ Partial Public Class GEN0208
         If btn.ButtonID = iButtonID.iQuery Then
             BindGrid()
         ElseIf btn.ButtonID = iButtonID.iExecute Then
-
+            ' The rows edited in the grid (one per key, one column per language) go back to aplanguageb.
+            For Each row As DataRow In GridView1.GetDataTable().Rows
+                If row.RowState = DataRowState.Deleted Then
+                    iXmlProvider.DeleteRecords("aplanguageb", "lgkey='" & Replace(CStr(row("lgkey", DataRowVersion.Original)), "'", "''") & "'")
+                ElseIf CStr(row("lgkey")) <> "" Then
+                    For Each lg As DataRow In iXmlProvider.SelectRecords("aplanguageh", "")
+                        If row.Table.Columns.Contains(CStr(lg("lgtype"))) Then
+                            Dim objs() As Object = {lg("lgtype"), row("lgkey"), row(CStr(lg("lgtype"))), IIf(row.Table.Columns.Contains("pid"), row("pid"), Nothing), Nothing, Nothing, Nothing, Nothing}
+                            If iXmlProvider.SelectSingleRecord("aplanguageb", New Object() {lg("lgtype"), row("lgkey")}) Is Nothing Then
+                                iXmlProvider.AddRecord("aplanguageb", objs)
+                            Else
+                                iXmlProvider.UpdateRecord("aplanguageb", objs)
+                            End If
+                        End If
+                    Next
+                End If
+            Next
+            btn.MsgBox(iMessage.GetString("Save_Success"))
+            BindGrid()
         ElseIf LCase(btn.Tag) = "export" Then
 
 

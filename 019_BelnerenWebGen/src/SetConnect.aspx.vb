@@ -14,10 +14,17 @@ Public Class setConnect
     End Sub
     Private Sub QueryAction()
         Dim oDt As DataTable
-        ' Bind a copy, so the Dispose below never touches the provider's own table.
-        oDt = iXmlProvider.GetDataTable("apconnect").Copy
+        ' Bind a copy, so the Dispose below never touches the provider's own table. Its cntid is text,
+        ' so that the blank last row can be the "NEW" one.
+        oDt = iXmlProvider.GetDataTable("apconnect").Clone
+        oDt.Columns("cntid").AutoIncrement = False
+        oDt.Columns("cntid").DataType = GetType(String)
+        For Each r As DataRow In iXmlProvider.GetDataTable("apconnect").Rows
+            oDt.ImportRow(r)
+        Next
         Dim dr As DataRow = oDt.NewRow
         dr("cntid") = "NEW"
+        oDt.Rows.Add(dr)
 
         Grid1.DataSource = oDt
         Grid1.DataBind()
@@ -43,8 +50,8 @@ Public Class setConnect
                 cntid = cID.Text
 
                 If cID.Text = "NEW" Then
-                    ' An upper bound of 4 gives five elements, all Nothing.
-                    ReDim oValues(4)
+                    ' cntid (auto-increment) and memo stay Nothing.
+                    oValues = New Object() {Nothing, cName.Text, oDropList.iValue, conStr.Text, Nothing}
                     iXmlProvider.AddRecord("apconnect", oValues)
                 Else
                     oDataRow = iXmlProvider.SelectSingleRecord("apconnect", cntid)

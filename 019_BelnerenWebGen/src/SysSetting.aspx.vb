@@ -27,11 +27,12 @@ Partial Public Class SysSetting1
 
     Private Sub RunAction()
         Dim doc As New XmlDocument
-        Dim xmlpath As String = System.IO.Path.Combine(Me.Server.MapPath("~/"), "Web.Config")
+        Dim xmlpath As String = System.IO.Path.Combine(Me.Server.MapPath("~/"), "web.config")
 
         doc.Load(xmlpath)
         Dim node As XmlNode
         For Each node In doc("configuration")("appSettings")
+            If node.NodeType <> XmlNodeType.Element Then Continue For
             Select Case node.Attributes.GetNamedItem("key").Value.ToLower
                 Case "connectstring"
                     node.Attributes.GetNamedItem("value").Value = ConnectString.iValue
@@ -63,11 +64,12 @@ Partial Public Class SysSetting1
 
     Private Sub QueryAction()
         Dim doc As New XmlDocument
-        Dim xmlpath As String = System.IO.Path.Combine(Me.Server.MapPath("~/"), "Web.Config")
+        Dim xmlpath As String = System.IO.Path.Combine(Me.Server.MapPath("~/"), "web.config")
 
         doc.Load(xmlpath)
         Dim node As XmlNode
         For Each node In doc("configuration")("appSettings")
+            If node.NodeType <> XmlNodeType.Element Then Continue For
             Select Case node.Attributes.GetNamedItem("key").Value.ToLower
                 Case "connectstring"
                     ConnectString.iValue = node.Attributes.GetNamedItem("value").Value
@@ -109,7 +111,7 @@ Partial Public Class SysSetting1
 
     Private Sub btn_ToolBarClick(sender As Object, e As EventArgs) Handles btn.ToolBarClick
         Select Case btn.ButtonID
-            Case iButtonID.Save
+            Case iButtonID.Execute
                 RunAction()
         End Select
     End Sub

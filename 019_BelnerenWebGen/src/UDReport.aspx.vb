@@ -39,7 +39,7 @@ Public Class UDReport
             np = Nothing
             ' Single quotes are doubled so a quote in the address value stays inside the filter
             ' literal.
-            temp = iXmlProvider.GetDataViewRuntime("apfield", "gid='" + Replace(DataSchema, "'", "''") + "'", "isdisplay desc,porder asc")
+            temp = iXmlProvider.GetDataViewRuntime("apfield", Programid, "gid='" + Replace(DataSchema, "'", "''") + "'", "isdisplay desc,porder asc")
 
             ReportContentView.DataSource = temp
             ReportContentView.DataBind()

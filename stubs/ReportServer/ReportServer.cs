@@ -21,6 +21,7 @@ namespace ReportServer
         {
             NameValueCollection query = context.Request.QueryString;
             string path = query[null] ?? "";                       // "/{pid}Report/{gid}"
+            if (PublishedReport.Render(context, path)) return;     // a report published to the catalog (ReportCatalog.cs)
             string gid = path.Substring(path.LastIndexOf('/') + 1);
             DataRow dr = gid == "" ? null : iXmlProvider.SelectSingleRecord("apmodelg", gid);
             if (dr == null || Convert.ToString(dr["qryfilter"]) == "")

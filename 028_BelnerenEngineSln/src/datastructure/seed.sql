@@ -196,3 +196,23 @@ values ('ADMIN', 'por0301', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'por0302', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 -- 021 R1: the metadata-only program R1DEMO sits in the POP menu for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'R1DEMO', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- [G4] 019: the designer's own programs of process GEN (menus 02 and 03) for ADMIN.
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
+values ('ADMIN', 'GEN010201', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GEN0202', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GEN0201', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GEN0203', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen010104', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen010105', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GEN0208', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'bas010197', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'GEN0204', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'bas010109', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen03Grid', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'SysSetting', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'SetConnect', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'SysError', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'gen010102', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'backupfile', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'FileManage', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
+       ('ADMIN', 'iRpsPublish', '1', '1', '1', '1', '1', '1', '1', '1', '1');

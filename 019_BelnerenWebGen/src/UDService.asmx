@@ -1,0 +1,1 @@
+<%@ WebService Language="C#" CodeBehind="UDService.asmx.vb" Class="Belneren.Web.Gen.treeviewservice" %>
