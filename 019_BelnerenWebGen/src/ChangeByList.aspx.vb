@@ -59,9 +59,9 @@ Partial Class ChangeByList
                 e.Item.Cells(2).Text = NV.Item(e.Item.DataItem("codedfg"))
                 e.Item.Cells(3).Text = e.Item.DataItem("changebyg")
                 e.Item.Cells(4).Text = e.Item.DataItem("definedfg")
-                e.Item.Cells(5).Text = e.Item.DataItem("insertdfg")
-                e.Item.Cells(6).Text = e.Item.DataItem("updatedfg")
-                e.Item.Cells(7).Text = e.Item.DataItem("alwaysdfg")
+                e.Item.Cells(5).Text = e.Item.DataItem("insertdf")
+                e.Item.Cells(6).Text = e.Item.DataItem("updatedf")
+                e.Item.Cells(7).Text = e.Item.DataItem("alwaysdf")
             Else
                 e.Item.Cells(2).Text = NV.Item(e.Item.DataItem("codedf"))
             End If

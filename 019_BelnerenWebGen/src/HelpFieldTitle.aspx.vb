@@ -77,7 +77,7 @@ Public Class HelpFieldTitle
                 Dim ff As String = row.Cells(2).Text
                 Dim gid As String = row.Cells(3).Text
                 rs = rs & ff & ":" & gid & ":" & TextBox1.Text & vbCrLf
-                Dim pk() As Object = {gid, ff}
+                Dim pk() As Object = {ff, gid}
                 Dim pt As String = ModularService.GetPageType(pgid.iValue)
                 Dim dr As DataRow
                 If "05,08,15,".IndexOf(pt & ",") > -1 Then

@@ -51,7 +51,7 @@ Partial Public Class SetNextLevelLink
             ' sourcedataschema is the gid of the source page. Its query inputs are the fields
             ' flagged isquery='1'.
             strsql = "gid='" & Replace(Request.QueryString("sourcedataschema"), "'", "''") & "' and isquery='1'"
-            Dim pagetype As String = DataAccess.ModularService.GetPageType(Request.QueryString("sourcedataschema"))
+            Dim pagetype As String = DataAccess.ModularService.GetPageType(DataAccess.ModularService.GetPgid(Request.QueryString("sourcedataschema")))
             Dim dt() As DataRow
             ' Page types 03, 05, 08 and 15 keep their query fields in apfieldquery, ordered by
             ' porderg rather than porder.
@@ -245,7 +245,7 @@ Partial Public Class SetNextLevelLink
                         Else
                             strsql = "gid='" & Replace(Request.QueryString("sourcedataschema"), "'", "''") & "'"
                         End If
-                        Dim pagetype As String = DataAccess.ModularService.GetPageType(pgid.iValue)
+                        Dim pagetype As String = DataAccess.ModularService.GetPageType(DataAccess.ModularService.GetPgid(Request.QueryString("sourcedataschema")))
                         Dim data As DataView
                         ' apfieldquery is used only for query inputs on page types 03, 05, 08 and
                         ' 15. Table values always come from apfield.

@@ -278,6 +278,16 @@ Public Class iXmlProvider
         ' Constraints are enforced, so a duplicate key on add or merge throws instead of being
         ' stored.
         ds.EnforceConstraints = True
+        ' A field row that the designer adds from fewer values than columns, or with Nothing
+        ' (Business.AddApmodeg, ReportExcute), has "" in those text columns: the field pages and
+        ' 021's Hdb read them as strings.
+        For Each name As String In New String() {"apfield", "apfieldquery"}
+            If ds.Tables.Contains(name) Then
+                For Each col As DataColumn In ds.Tables(name).Columns
+                    If col.DataType Is GetType(String) AndAlso Array.IndexOf(ds.Tables(name).PrimaryKey, col) < 0 Then col.DefaultValue = ""
+                Next
+            End If
+        Next
         Return ds
     End Function
     Public Shared Function ReadXml(ByVal filePath As String) As DataSet

@@ -344,5 +344,42 @@ Namespace UI.WebControls
             If eventArgument = "SearchData" Then RaiseEvent SearchData(Me, EventArgs.Empty)
         End Sub
 
+        Private _iUpdatePanel As UpdatePanel = Nothing
+
+        ''' <summary>
+        ''' The UpdatePanel the grid sits in (as iGridView's), set by the page before RegisterScript.
+        ''' </summary>
+        <Browsable(False)> _
+        Public Property iUpdatePanel() As UpdatePanel
+            Get
+                Return _iUpdatePanel
+            End Get
+            Set(ByVal value As UpdatePanel)
+                _iUpdatePanel = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Hands the scripts of the input controls that the page put into the grid's cells (an
+        ''' iDropDownList per row ...) to the page, through iUpdatePanel when the grid is in one, so
+        ''' a partial postback that rebinds the grid carries them too.
+        ''' </summary>
+        Public Sub RegisterScript()
+            For Each item As DataGridItem In Items
+                RegisterCellScripts(item)
+            Next
+        End Sub
+
+        Private Sub RegisterCellScripts(ByVal parent As Control)
+            For Each c As Control In parent.Controls
+                If TypeOf c Is iWebControl Then
+                    CType(c, iWebControl).iUpdatePanel = iUpdatePanel
+                    CType(c, iWebControl).RegisterScript()
+                ElseIf c.HasControls Then
+                    RegisterCellScripts(c)
+                End If
+            Next
+        End Sub
+
     End Class
 End Namespace

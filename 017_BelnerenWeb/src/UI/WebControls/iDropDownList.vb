@@ -8,8 +8,10 @@ Namespace UI.WebControls
 ''' <summary>
 ''' Drop-down list bound with DataBind from a SQL string or a DataView (iListBinder): the blank first
 ''' item when AddBlank, the texts in the format of ItemType, then the item of SelectedValue selected.
-''' iValue is the selected value; setting a value that no item has selects none. ReadOnly renders the
-''' list disabled (its value stays the one of the view state).
+''' iValue is the selected value; setting a value that no item has selects none, and the next DataBind
+''' without a SelectedValue selects it (as ListControl.SelectedValue set before its items: pages fill
+''' the panel from the record, then bind the list). ReadOnly renders the list disabled (its value stays
+''' the one of the view state).
 ''' </summary>
 Public Class iDropDownList
     Inherits DropDownList
@@ -20,8 +22,14 @@ Public Class iDropDownList
     End Sub
 
     Public Overloads Sub DataBind(ByVal dv As DataView, Optional ByVal AddBlank As Boolean = False, Optional ByVal ItemType As iItemType = iItemType.ItemIsString, Optional ByVal SelectedValue As String = "")
+        Dim pending As String = _SetValue
         iListBinder.Bind(Me, dv, AddBlank, ItemType)
-        If SelectedValue <> "" Then iValue = SelectedValue
+        If SelectedValue <> "" Then
+            iValue = SelectedValue
+        ElseIf pending IsNot Nothing Then
+            iValue = pending
+        End If
+        _SetValue = Nothing
     End Sub
 
     <Category("Belneren"), Description("iValue")> _
@@ -31,8 +39,11 @@ Public Class iDropDownList
         End Get
         Set(ByVal value As String)
             iListBinder.SelectItems(Me, value, False, True)
+            _SetValue = value
         End Set
     End Property
+
+    Private _SetValue As String = Nothing
 
     Friend Overridable Sub QueueChecks(ByVal Script As iScriptQueue)
     End Sub

@@ -164,12 +164,16 @@ Namespace UI.WebControls
         End Sub
 
         ''' <summary>
-        ''' 頁面沒有呼叫 QueryAction 時, npg=newload 的第一次載入也是新增模式
+        ''' 頁面沒有呼叫 QueryAction 時, npg=newload 的第一次載入也是新增模式; 沒有交給工具列資料容器的頁面
+        ''' (設計器的 XML 頁面自己以 iXmlProcess.db_Query 讀入資料)其餘的第一次載入為修改模式
         ''' </summary>
         Private Sub iMasterFormToolBar_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
-            If Not Page.IsPostBack AndAlso PgMode = PageMode.NoSet AndAlso DataContainer IsNot Nothing _
-               AndAlso HttpContext.Current.Request.QueryString("npg") = "newload" Then
-                PasteQueryString()
+            If Not Page.IsPostBack AndAlso PgMode = PageMode.NoSet Then
+                If HttpContext.Current.Request.QueryString("npg") = "newload" Then
+                    If DataContainer IsNot Nothing Then PasteQueryString() Else PgMode = PageMode.Add
+                ElseIf DataContainer Is Nothing Then
+                    PgMode = PageMode.Edit
+                End If
             End If
         End Sub
 

@@ -1,0 +1,118 @@
+<%@ Page Language="C#" AutoEventWireup="false" CodeBehind="gen09fieldgf.aspx.vb" Inherits="Belneren.Web.Gen.gen09fieldgf" %>
+<!DOCTYPE html>
+<html>
+<head runat="server">
+    <meta http-equiv="Content-Type" content="text/html; charset=utf-8" />
+    <title>gen09fieldgf</title>
+    <link href="../common/styles.css" rel="stylesheet" type="text/css" />
+    <script type="text/javascript" src="gendialog.js"></script>
+</head>
+<body>
+    <form id="form1" runat="server">
+        <asp:ScriptManager ID="ScriptManager1" runat="server" />
+        <belneren:iMasterFormToolBar ID="btn" runat="server" />
+        <belneren:iPanel ID="Panel1" runat="server">
+        <table class="form">
+            <tr><td class="title"><belneren:iLiteral ID="ILiteral1" runat="server" Text="系統" /></td><td><belneren:iDropDownList ID="pid" runat="server" AutoPostBack="true" DataTextField="name" DataValueField="pid"></belneren:iDropDownList></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral2" runat="server" Text="程式" /></td><td><belneren:iDropDownList ID="pgid" runat="server" AutoPostBack="true" DataTextField="name" DataValueField="pgid"></belneren:iDropDownList></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral3" runat="server" Text="群組" /></td><td><belneren:iDropDownList ID="gid" runat="server" DataTextField="gid" DataValueField="gid"></belneren:iDropDownList></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral4" runat="server" Text="欄位代號" /></td><td><belneren:iTextBox ID="fid" runat="server" AllowNull="false" Title="欄位代號" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral5" runat="server" Text="欄位名稱" /></td><td><belneren:iTextBox ID="fname" runat="server" /> <belneren:iCheckBox ID="IsDisplayTitle" runat="server" Text="顯示標題" /> <belneren:iTextBox ID="titlekey1" runat="server" />
+                <belneren:iShowDialog ID="ishow" runat="server" DialogUrl="setALLHandle.aspx" DialogWidth="500" DialogHeight="300">
+                    <Parameters>
+                        <belneren:iShowDialogParameter ParameterType="Const" ParameterHeader="pt" ParameterValue="lan1" />
+                        <belneren:iShowDialogParameter ParameterType="Const" ParameterHeader="tbname" ParameterValue="apfield" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="gid" ParameterValue="gid" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="fid" ParameterValue="fid" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="titlekey" ParameterValue="titlekey1" />
+                        <belneren:iShowDialogParameter ParameterType="ReturnValue" ParameterValue="titlekey1" />
+                    </Parameters>
+                </belneren:iShowDialog></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral8" runat="server" Text="順序" /></td><td><belneren:iTextBox ID="porder" runat="server" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral6" runat="server" Text="控制項" /></td><td><belneren:iDropDownList ID="codeft" runat="server" AutoPostBack="true"><asp:ListItem Value="01" Text="文字框" /><asp:ListItem Value="02" Text="勾選" /><asp:ListItem Value="03" Text="下拉選單" /><asp:ListItem Value="04" Text="選項按鈕" /><asp:ListItem Value="05" Text="多行文字" /><asp:ListItem Value="06" Text="空白" /><asp:ListItem Value="08" Text="標籤" /><asp:ListItem Value="09" Text="勾選清單" /><asp:ListItem Value="10" Text="按鈕" /><asp:ListItem Value="11" Text="查詢視窗" /><asp:ListItem Value="12" Text="下拉輸入" /><asp:ListItem Value="13" Text="腳本按鈕" /><asp:ListItem Value="14" Text="圖片" /><asp:ListItem Value="15" Text="日期區間" /><asp:ListItem Value="16" Text="匯入按鈕" /><asp:ListItem Value="17" Text="HTML編輯器" /></belneren:iDropDownList></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="ILiteral30" runat="server" Text="顯示方式" /></td><td><asp:UpdatePanel ID="UpdatePanel1" runat="server"><ContentTemplate><belneren:iDropDownList ID="displaytype" runat="server" DataTextField="Name" DataValueField="ID"></belneren:iDropDownList></ContentTemplate></asp:UpdatePanel><belneren:iTextBox ID="databasetype" runat="server" style="display:none" /></td></tr>
+            <tr><td class="title"><span id="maxLengthTitle" runat="server"><belneren:iLiteral ID="ILiteral12" runat="server" Text="長度" /></span></td><td><span id="maxLengthData" runat="server"><belneren:iTextBoxNumeric ID="maxlength" runat="server" NumericType="ItemIsInt" /></span></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral10" runat="server" Text="排除字元" /></td><td><belneren:iDropDownList ID="excludetype" runat="server"><asp:ListItem Value="0" /><asp:ListItem Value="1" /><asp:ListItem Value="2" /><asp:ListItem Value="3" /><asp:ListItem Value="4" /><asp:ListItem Value="5" /></belneren:iDropDownList></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral13" runat="server" Text="排除的字元" /></td><td><belneren:iTextBox ID="excludechars" runat="server" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral7" runat="server" Text="資料型態" /></td><td><belneren:iDropDownList ID="fieldtype" runat="server"><asp:ListItem Value="string" Text="字串" /><asp:ListItem Value="numeric" Text="數值" /><asp:ListItem Value="int" Text="整數" /><asp:ListItem Value="money" Text="金額" /><asp:ListItem Value="intmoney" Text="整數金額" /><asp:ListItem Value="date" Text="日期" /><asp:ListItem Value="month" Text="月份" /><asp:ListItem Value="idy" Text="自動編號" /></belneren:iDropDownList> <belneren:iTextBox ID="ITextBox1" runat="server" style="display:none" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="ILiteral49" runat="server" Text="小數位數" /></td><td><belneren:iTextBoxNumeric ID="precision" runat="server" NumericType="ItemIsInt" /> <belneren:iCheckBox ID="separator" runat="server" Text="千分位" /></td></tr>
+            <tr><td class="title"></td><td><belneren:iRadioButtonList ID="isorder" runat="server" RepeatDirection="Horizontal" RepeatLayout="Flow"><asp:ListItem Value="0" Text="不排序" /><asp:ListItem Value="1" Text="由小到大" /><asp:ListItem Value="2" Text="由大到小" /></belneren:iRadioButtonList> <belneren:iCheckBox ID="AllowNull" runat="server" Text="允許空白" /> <belneren:iCheckBox ID="IsDisplay" runat="server" /> <belneren:iCheckBox ID="isdisable" runat="server" Text="停用" /> <belneren:iCheckBox ID="autopb" runat="server" Text="自動回傳" />
+                <belneren:iShowDialog ID="autopbDia" runat="server" DialogUrl="ChangeByList.aspx">
+                    <Parameters>
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="fid" ParameterValue="fid" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="gid" ParameterValue="gid" />
+                        <belneren:iShowDialogParameter ParameterType="Const" ParameterHeader="tbname" ParameterValue="apfield" />
+                        <belneren:iShowDialogParameter ParameterType="Const" ParameterHeader="changeby" ParameterValue="changeby" />
+                    </Parameters>
+                </belneren:iShowDialog>
+                <belneren:iCheckBox ID="isprint" runat="server" /> <belneren:iCheckBox ID="isSaveAdd" runat="server" Text="新增時存檔" /> <belneren:iCheckBox ID="isSaveEdit" runat="server" Text="修改時存檔" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral11" runat="server" Text="標題樣式" /></td><td><belneren:iTextBox ID="titleStyles" runat="server" Width="300px" />
+                <belneren:iShowDialog ID="IShowDialog1" runat="server" DialogUrl="setStyle.aspx">
+                    <Parameters>
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="styleStr" ParameterValue="titleStyles" />
+                        <belneren:iShowDialogParameter ParameterType="ReturnValue" ParameterValue="titleStyles" />
+                    </Parameters>
+                </belneren:iShowDialog></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral14" runat="server" Text="資料樣式" /></td><td><belneren:iTextBox ID="dataStyles" runat="server" Width="300px" />
+                <belneren:iShowDialog ID="IShowDialog2" runat="server" DialogUrl="setStyle.aspx">
+                    <Parameters>
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="styleStr" ParameterValue="dataStyles" />
+                        <belneren:iShowDialogParameter ParameterType="ReturnValue" ParameterValue="dataStyles" />
+                    </Parameters>
+                </belneren:iShowDialog></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral15" runat="server" Text="提示" /></td><td><belneren:iTextBox ID="fieldtip" runat="server" Width="300px" /> <belneren:iTextBox ID="titlekey3" runat="server" />
+                <belneren:iShowDialog ID="ishow3" runat="server" DialogUrl="setALLHandle.aspx" DialogWidth="500" DialogHeight="300">
+                    <Parameters>
+                        <belneren:iShowDialogParameter ParameterType="Const" ParameterHeader="pt" ParameterValue="lan3" />
+                        <belneren:iShowDialogParameter ParameterType="Const" ParameterHeader="tbname" ParameterValue="apfield" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="gid" ParameterValue="gid" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="fid" ParameterValue="fid" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="titlekey" ParameterValue="titlekey3" />
+                        <belneren:iShowDialogParameter ParameterType="ReturnValue" ParameterValue="titlekey3" />
+                    </Parameters>
+                </belneren:iShowDialog></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="ILiteral31" runat="server" Text="備註" /></td><td><belneren:iTextBox ID="memo" runat="server" Width="300px" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral16" runat="server" Text="來源資料表" /></td><td><belneren:iTextBox ID="extbname" runat="server" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral17" runat="server" Text="顯示欄位" /></td><td><belneren:iTextBox ID="datatextd" runat="server" /> <belneren:iCheckBox ID="isblankD" runat="server" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral18" runat="server" Text="值欄位" /></td><td><belneren:iTextBox ID="datavalued" runat="server" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral19" runat="server" Text="條件" /></td><td><belneren:iTextBox ID="DDLConditions" runat="server" Width="300px" /></td></tr>
+            <tr><td class="title" colspan="2"><belneren:iLiteral ID="Iliteral32" runat="server" Text="關聯" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral33" runat="server" Text="關聯欄位" /></td><td><belneren:iTextBox ID="datatextl" runat="server" Width="300px" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral34" runat="server" Text="關聯條件" /></td><td><belneren:iTextBox ID="JoinConditions" runat="server" Width="300px" /></td></tr>
+            <tr><td class="title" colspan="2"><belneren:iLiteral ID="Iliteral22" runat="server" Text="預設值" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral20" runat="server" Text="預設方式" /></td><td><belneren:iDropDownList ID="codedf" runat="server"><asp:ListItem Value="" Text="" /><asp:ListItem Value="01" Text="Session" /><asp:ListItem Value="02" Text="Table" /><asp:ListItem Value="03" Text="今天" /><asp:ListItem Value="07" Text="現在時間" /><asp:ListItem Value="04" Text="本月" /><asp:ListItem Value="05" Text="今年" /><asp:ListItem Value="06" Text="最大值" /><asp:ListItem Value="dc" Text="常數" /><asp:ListItem Value="dh" Text="自動編號" /><asp:ListItem Value="dq" Text="自動編號(SQL)" /><asp:ListItem Value="ds" Text="SQL" /></belneren:iDropDownList> <belneren:iCheckBox ID="insertdf" runat="server" Text="新增時" /> <belneren:iCheckBox ID="updatedf" runat="server" Text="修改時" /> <belneren:iCheckBox ID="alwaysdf" runat="server" Text="每次" />
+                連動欄位 <belneren:iTextBox ID="changeby" runat="server" />
+                <belneren:iShowDialog ID="changeByDia" runat="server" DialogUrl="SelectChangeByFields.aspx">
+                    <Parameters>
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="changeByStr" ParameterValue="changeby" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="gid" ParameterValue="gid" />
+                        <belneren:iShowDialogParameter ParameterType="Const" ParameterHeader="fieldtype" ParameterValue="g" />
+                        <belneren:iShowDialogParameter ParameterType="ReturnValue" ParameterValue="changeby" />
+                    </Parameters>
+                </belneren:iShowDialog></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral21" runat="server" Text="預設內容" /></td><td><belneren:iTextBox ID="definedf" runat="server" Width="300px" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral24" runat="server" Text="事件" /></td><td><belneren:iDropDownList ID="forproperty" runat="server"><asp:ListItem Value="" Text="" /><asp:ListItem Value="onchange" Text="onchange" /><asp:ListItem Value="onblur" Text="onblur" /><asp:ListItem Value="onfocus" Text="onfocus" /><asp:ListItem Value="onclick" Text="onclick" /><asp:ListItem Value="onkeydown" Text="onkeydown" /><asp:ListItem Value="onkeyup" Text="onkeyup" /></belneren:iDropDownList></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral26" runat="server" Text="函式" /></td><td><belneren:iDropDownList ID="forefunction" runat="server"><asp:ListItem Value="" Text="" /></belneren:iDropDownList><belneren:iLiteral ID="Iliteral25" runat="server" Text="" /><belneren:iLiteral ID="Iliteral27" runat="server" Text="" /><belneren:iLiteral ID="Iliteral28" runat="server" Text="" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="setjavascript" runat="server" Text="程式碼" /></td><td><belneren:iLiteral ID="Iliteral29" runat="server" Text="" /><belneren:iTextBox ID="msgval" runat="server" TextMode="MultiLine" Rows="4" Width="400px" />
+                <belneren:iShowDialog ID="IShowDialog3" runat="server" DialogUrl="setALLHandle.aspx" DialogWidth="760" DialogHeight="560">
+                    <Parameters>
+                        <belneren:iShowDialogParameter ParameterType="Const" ParameterHeader="pt" ParameterValue="js" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="gid" ParameterValue="gid" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="pgid" ParameterValue="pgid" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="fid" ParameterValue="fid" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="codeft" ParameterValue="codeft" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="pagetype" ParameterValue="pagetype" />
+                        <belneren:iShowDialogParameter ParameterType="ControlValue" ParameterHeader="forproperty" ParameterValue="forproperty" />
+                        <belneren:iShowDialogParameter ParameterType="ReturnValue" ParameterValue="msgval" />
+                        <belneren:iShowDialogParameter ParameterType="ReturnValue" ParameterValue="msgvalhead" />
+                    </Parameters>
+                </belneren:iShowDialog><belneren:iTextBox ID="pagetype" runat="server" style="display:none" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral36" runat="server" Text="表頭函式" /></td><td><belneren:iDropDownList ID="forefunctionhead" runat="server"><asp:ListItem Value="" Text="" /></belneren:iDropDownList><belneren:iLiteral ID="Iliteral35" runat="server" Text="" /></td></tr>
+            <tr><td class="title"><belneren:iLiteral ID="Iliteral9" runat="server" Text="表頭程式碼" /></td><td><belneren:iTextBox ID="msgvalhead" runat="server" TextMode="MultiLine" Rows="4" Width="400px" /></td></tr>
+        </table>
+        </belneren:iPanel>
+        <oish:iHtmlInputHidden ID="bodyno" runat="server" />
+        <belneren:iButton ID="btnSave" runat="server" Text="存檔" />
+    </form>
+</body>
+</html>

@@ -1,0 +1,221 @@
+Imports System.Net
+Imports System.Text.RegularExpressions
+Imports Xunit
+Imports Belneren.Tests.LIC
+Imports Belneren.Tests.R1.ProgramContainerTests
+
+Namespace G2
+    ''' <summary>
+    ''' The designer's field pages and their dialogs (/gen/) on the running site, behind the login, at the
+    ''' addresses the tree (gen01g) and the group pages open them with. They change the metadata of the
+    ''' program R1DEMO (pages made from it by 021's headform/headgrid) and of ACT010101, and put it back:
+    ''' a field of R1DEMOf that a test adds (FieldG2) is deleted again; a changed field gets its values
+    ''' back (an empty autopb/isdisplaytitle means "on", so these go back checked).
+    ''' </summary>
+    Public Class DesignerFieldTests
+
+        Private Const FormField As String = "/gen/gen01fieldf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid="
+        Private Const Saved As String = "alert('儲存成功!')"
+
+        Private Shared Function Click(ByVal page As SitePage, ByVal tag As String, ByVal ParamArray changes() As String) As String
+            Return Submit(page, changes.Concat({"__EVENTTARGET", "btn", "__EVENTARGUMENT", tag}).ToArray())
+        End Function
+
+        ''' <summary>
+        ''' A new field g2 of R1DEMOf through the field page opened as new (npg=newload, after a field of
+        ''' the group set the selection), deleted from its toolbar at the end.
+        ''' </summary>
+        Private Class FieldG2
+            Implements IDisposable
+            Private ReadOnly _cookies As CookieContainer
+            Friend Sub New(ByVal cookies As CookieContainer, ByVal ParamArray settings() As String)
+                _cookies = cookies
+                Dim opened As New SitePage(FormField & "code", cookies)
+                Dim page As New SitePage("/gen/gen01fieldf.aspx?npg=newload", cookies)
+                Assert.Equal("R1DEMOf", Regex.Match(page.Html, "<select name=""gid""[^>]*>.*?<option selected=""selected"" value=""([^""]*)""", RegexOptions.Singleline).Groups(1).Value)
+                Click(page, "Save", {"fid", "g2", "fname", "G2", "porder", "9", "IsDisplay", "on", "IsDisplayTitle", "on", "AllowNull", "on"}.Concat(settings).ToArray())
+                Assert.Contains(Saved, page.Html)
+            End Sub
+            Friend Function Page() As SitePage
+                Return New SitePage(FormField & "g2", _cookies)
+            End Function
+            Public Sub Dispose() Implements IDisposable.Dispose
+                Click(Page(), "Del")
+                Assert.DoesNotContain("<td>g2</td>", New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=R1DEMOf&fieldtype=f", _cookies).Html)
+            End Sub
+        End Class
+
+        ' gen01modelg / gen01Handle open gen01SelectFields with the group: the columns of its table come
+        ' from PostgreSQL (fn_apcol over information_schema); the picked ones become its fields.
+        <Fact>
+        Public Sub FieldsOfAFormGroupArePickedFromTheTableColumnsAndSaved()
+            Dim cookies As CookieContainer = LoggedIn()
+            Dim pick As New SitePage("/gen/gen01SelectFields.aspx?gid=ACT010101f", cookies)
+            Assert.Equal("actgroup", Value(pick.Html, "tbname"))
+            Assert.Equal("groupid;name;cdit;", Options(pick.Html, "fid"))
+            Assert.Equal("", Options(pick.Html, "fid2"))
+            Try
+                pick.PostBack("selectedValue", "groupid,name", "SaveBtn", "存檔")
+                Assert.Contains("CloseAndReturnValue('actgroup')", pick.Html)
+                pick = New SitePage("/gen/gen01SelectFields.aspx?gid=ACT010101f", cookies)
+                Assert.Equal("cdit;", Options(pick.Html, "fid"))
+                Assert.Equal("groupid;name;", Options(pick.Html, "fid2"))
+                Dim field As New SitePage("/gen/gen01fieldf.aspx?pid=ACT&pgid=ACT010101&gid=ACT010101f&fid=name", cookies)
+                Assert.Equal("name", Value(field.Html, "fname"))
+            Finally
+                pick.PostBack("selectedValue", "", "SaveBtn", "存檔")
+            End Try
+            Assert.Equal("", Options(New SitePage("/gen/gen01SelectFields.aspx?gid=ACT010101f", cookies).Html, "fid2"))
+        End Sub
+
+        ' A form field's title, width (its data style) and required flag, seen in R1DEMO's container.
+        <Fact>
+        Public Sub FormFieldSettingsShowInTheProgram()
+            Dim cookies As CookieContainer = LoggedIn()
+            Dim field As New SitePage(FormField & "name", cookies)
+            Dim title As String = Value(field.Html, "fname")
+            Try
+                Click(field, "Save", "fname", "Name G2", "dataStyles", "width:222px;", "AllowNull", Nothing, "IsDisplayTitle", "on")
+                Assert.Contains(Saved, field.Html)
+                Dim container As New SitePage("/common/pghandle1.aspx?pgid=R1DEMO", cookies)
+                Dim src As String = Regex.Match(container.Html, "<iframe name=""headform"" id=""headform"" src=""([^""]*)""").Groups(1).Value
+                Dim form As New SitePage("/common/" & WebUtility.HtmlDecode(src), cookies)
+                Assert.Contains(">Name G2</td>", form.Html)
+                Assert.Matches("name=""name"" id=""name"" style=""[^""]*width:222px;", form.Html)
+                Assert.Contains("AddSubmit(document.getElementById(""name""),""Name G2"")", form.Html)
+            Finally
+                Click(New SitePage(FormField & "name", cookies), "Save", "fname", title, "dataStyles", "", "AllowNull", "on", "IsDisplayTitle", "on", "autopb", "on")
+            End Try
+            Assert.DoesNotContain("Name G2", New SitePage("/common/headform.aspx?gid=R1DEMOf", cookies).Html)
+        End Sub
+
+        ' A grid field's title, width and required flag: the query input of R1DEMO's grid and its column.
+        <Fact>
+        Public Sub GridFieldSettingsShowInTheProgram()
+            Dim cookies As CookieContainer = LoggedIn()
+            Const Url As String = "/gen/gen01fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOg&fid=name"
+            Dim field As New SitePage(Url, cookies)
+            Dim title As String = Value(field.Html, "fname")
+            Dim row As New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies)
+            row.PostBack("code", "G2", "name", "g2 row", "qty", "1", "btnupdate", "save")
+            Try
+                Click(field, "Save", "fname", "Name G2g", "dataStyles", "width:123px;", "AllowNull", Nothing)
+                Assert.Contains(Saved, field.Html)
+                Dim grid As New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
+                grid.PostBack("code", "G2", "name", "", "btnquery", "query")
+                Assert.Contains("AllowEmpty=""0"" TitleName=""Name G2g""", grid.Html)
+                Assert.Contains("DataTextField=""name"">Name G2g</td>", grid.Html)
+                Assert.Contains("<td align=""left"" style=""width:123px;"">g2 row</td>", grid.Html)
+            Finally
+                Click(New SitePage(Url, cookies), "Save", "fname", title, "dataStyles", "", "AllowNull", "on", "isdisplayqr", "on", "autopb", "on")
+                row = New SitePage("/common/headform.aspx?gid=R1DEMOf&code='G2'", cookies)
+                row.PostBack("code", "G2", "name", "g2 row", "qty", "1", "btndelete", "delete")
+            End Try
+        End Sub
+
+        ' The "..." of a field's title opens setALLHandle?pt=lan1, which frames setLanguage: the texts of
+        ' the key in each language (aplanguageb) are stored and the key goes to the field (titlekey1).
+        <Fact>
+        Public Sub LanguageTitleIsSetThroughSetLanguage()
+            Dim cookies As CookieContainer = LoggedIn()
+            Using g2 As New FieldG2(cookies)
+                Dim frame As New SitePage("/gen/setALLHandle.aspx?pt=lan1&tbname=apfield&gid=R1DEMOf&fid=g2&titlekey=&ctlid=ishow", cookies)
+                Dim src As String = WebUtility.HtmlDecode(Regex.Match(frame.Html, "<iframe src=""\.\./gen/([^""]*)""").Groups(1).Value)
+                Assert.StartsWith("setLanguage.aspx?pt=lan1&", src)
+                Dim lang As New SitePage("/gen/" & src, cookies)
+                Assert.Equal("FD1_R1DEMOf_g2", Value(lang.Html, "lgkey"))
+                Dim rows As MatchCollection = Regex.Matches(lang.Html, "<td>([a-z]{2}-[a-z]{2})</td><td>[^<]*</td><td><input[^>]*name=""([^""]*lgvalue)""")
+                Assert.Equal(3, rows.Count)
+                Dim post As New List(Of String)
+                For Each r As Match In rows
+                    post.AddRange({r.Groups(2).Value, "G2 " & r.Groups(1).Value})
+                Next
+                post.AddRange({"btnSave", "x"})
+                Submit(lang, post.ToArray())
+                Assert.Contains("imd.returnValue('FD1_R1DEMOf_g2')", lang.Html)
+                Assert.Equal("FD1_R1DEMOf_g2", Value(g2.Page().Html, "titlekey1"))
+                Dim again As New SitePage("/gen/setLanguage.aspx?pt=lan1&tbname=apfield&gid=R1DEMOf&fid=g2&titlekey=FD1_R1DEMOf_g2", cookies)
+                For Each r As Match In rows
+                    Assert.Contains("value=""G2 " & r.Groups(1).Value & """ name=""" & r.Groups(2).Value & """", again.Html)
+                Next
+            End Using
+        End Sub
+
+        ' A drill-down link from SetNextLevelLinkSta (the "..." of a statistics field, gen02field) and a
+        ' change-by list from SelectChangeByFields are stored with the field; ChangeByList shows it.
+        <Fact>
+        Public Sub NextLevelLinkAndChangeByListAreSetAndStored()
+            Dim cookies As CookieContainer = LoggedIn()
+            Using g2 As New FieldG2(cookies)
+                Dim sta As New SitePage("/gen/SetNextLevelLinkSta.aspx?gid=ACT010301", cookies)
+                Submit(sta, "BtnOK", "OK")
+                Dim link As String = Regex.Match(sta.Html, "LinkStr='([^']+)'").Groups(1).Value
+                Assert.Equal("../ACT/ACT010301.aspx?gid=ACT010301&", link)
+                Assert.Contains("window.opener.document.getElementById('NextLevelLink').value=LinkStr;", sta.Html)
+                Dim stat As New SitePage("/gen/gen02field.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=g2", cookies)
+                Click(stat, "Save", "NextLevelLink", link, "NextLevelLink2", link)
+                Assert.Contains(Saved, stat.Html)
+                Assert.Equal(link, Value(New SitePage("/gen/gen02field.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=g2", cookies).Html, "NextLevelLink"))
+
+                Dim pick As New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=R1DEMOf&fieldtype=f&ctlid=changeByDia", cookies)
+                Dim code As String = Regex.Match(pick.Html, "name=""([^""]*selected)""[^>]*/>[^<]*</td><td>code</td>").Groups(1).Value
+                pick.PostBack(code, "on", "btnOK", "OK")
+                Assert.Contains("closeDialog('code,')", pick.Html)
+                Dim field As SitePage = g2.Page()
+                Click(field, "Save", "changeby", "code,")
+                Assert.Contains(Saved, field.Html)
+                Dim list As New SitePage("/gen/ChangeByList.aspx?fid=code&gid=R1DEMOf&tbname=apfield&changeby=changeby", cookies)
+                Assert.Contains("<td>g2</td><td>G2</td>", list.Html)
+            End Using
+        End Sub
+
+        ' The detail setting of a select-form field (codeft 11) and of an import button (16): built in
+        ' SetiSelectForm / SetImportData (XML RVOTHER/RVFIELD/RVQUERY, read back into the dialog), stored
+        ' in the field's msgval and used by R1DEMO's form for its dialog.
+        <Fact>
+        Public Sub ImportButtonAndSelectFormSettingsAreBuiltAndStored()
+            Dim cookies As CookieContainer = LoggedIn()
+            Const Sql As String = "select code, name from r1demo where code like '@@code#r@@%'"
+            Dim selectForm As New SitePage("/gen/SetiSelectForm.aspx?DataSchema=R1DEMOf", cookies)
+            Submit(selectForm, "DDLConditions", Sql, "ExecuteBtn", "x")
+            Assert.Equal("code;name;", Options(selectForm.Html, "datatextd"))
+            Assert.Matches("<td>code</td><td><input type=""text"" value=""code"" name=""QueryGrid", selectForm.Html)
+            Dim xml As String = "<SelectForm><RVOTHER><DataSchema></DataSchema><tWidth>640</tWidth><tHeight>480</tHeight><IsQuery>1</IsQuery>" &
+                "<SettingType>0</SettingType><DataSource>" & WebUtility.HtmlEncode(Sql) & "</DataSource><DataTextD>name</DataTextD><DataValueD>code</DataValueD>" &
+                "<DataTextL></DataTextL><ExtbName>r1demo</ExtbName><JoinConditions></JoinConditions></RVOTHER>" &
+                "<RVFIELD><fid>code</fid><fname>Code</fname><porder>010</porder></RVFIELD></SelectForm>"
+            selectForm = New SitePage("/gen/SetiSelectForm.aspx?DataSchema=R1DEMOf", cookies)
+            Submit(selectForm, "XmlSetting", xml, "XmlBtn", "x")
+            Assert.Equal("640", Value(selectForm.Html, "tWidth"))
+            Assert.Contains("<option selected=""selected"" value=""name"">", selectForm.Html)
+            Assert.Contains("value=""Code"" name=""ContentGrid", selectForm.Html)
+
+            Dim import As String = "<ImportData><RVOTHER><DataSchema>R1DEMOg</DataSchema><tWidth>700</tWidth><tHeight>400</tHeight><IsQuery>1</IsQuery>" &
+                "<TargetDataSchema></TargetDataSchema></RVOTHER><RVQUERY><fid>code</fid><fid2>code</fid2><isdisplay>0</isdisplay></RVQUERY></ImportData>"
+            Dim importData As New SitePage("/gen/SetImportData.aspx?DataSchema=R1DEMOf", cookies)
+            Submit(importData, "XmlSetting", import, "XmlBtn", "x")
+            Assert.Equal("700", Value(importData.Html, "tWidth"))
+            Assert.Contains("<option selected=""selected"" value=""R1DEMOg"">", importData.Html)
+            Assert.Matches(New Regex("<td>code</td><td>[^<]*</td><td><select[^>]*>((?!</select>).)*<option selected=""selected"" value=""code"">", RegexOptions.Singleline), importData.Html)
+
+            Using g2 As New FieldG2(cookies, "codeft", "11", "msgval", xml)
+                Assert.Contains("SelectForm(&#39;g2&#39;,&#39;../common/QueryHandle.aspx?gid=R1DEMOf&amp;fid=g2&#39;,640,480,false)", New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies).Html)
+                Dim field As SitePage = g2.Page()
+                Assert.Contains(">明細設定<", field.Html)
+                Click(field, "Save", "codeft", "16", "msgval", import)
+                Dim form As New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies)
+                Assert.Contains("Array_Parameters+='code=code,';", form.Html)
+                Assert.Contains("BelnerenScript_WebControls_ImportButton_ShowModelDailogs(""g2"",""g2"",""R1DEMOf"",""700"",""400"", Array_Parameters)", form.Html)
+            End Using
+        End Sub
+
+        ' ReportExcute runs the SQL of a group's report or batch: with that field empty it says so with
+        ' its own message (NotSettingSql, NotSave) and closes.
+        <Fact>
+        Public Sub EmptyReportSqlShowsThePagesOwnMessage()
+            Dim page As New SitePage("/gen/ReportExcute.aspx?currentgid=R1DEMOg&fid=report_qryfilter", LoggedIn())
+            Assert.Contains("alert('Ex.\n1.未設定報表的查詢語句!\n2.資料尚未儲存，是否離開?');window.close();", page.Html)
+        End Sub
+
+    End Class
+End Namespace
