@@ -52,10 +52,10 @@ Public Class imagePreviewSelect
                     ext = tmp(tmp.Length - 1)
                 End If
                 filename = ViewState("modelpgid") + "_" + Now.ToString("yyyyMMddHHmmss") + "." + ext
-                Dim baseDir As String = Path.GetFullPath(Request.PhysicalApplicationPath + "GenSpecImage" + "\")
-                Dim folder As String = Path.GetFullPath(Request.PhysicalApplicationPath + "GenSpecImage" + "\" + ViewState("pgid") + "\")
+                Dim baseDir As String = Path.GetFullPath(Request.PhysicalApplicationPath + "GenSpecImage" + Path.DirectorySeparatorChar)
+                Dim folder As String = Path.GetFullPath(Request.PhysicalApplicationPath + "GenSpecImage" + Path.DirectorySeparatorChar + ViewState("pgid") + Path.DirectorySeparatorChar)
                 Dim myfile As String = Path.GetFullPath(folder + filename)
-                If Not folder.StartsWith(baseDir, StringComparison.OrdinalIgnoreCase) OrElse Not String.Equals(Path.GetDirectoryName(myfile) + "\", folder, StringComparison.OrdinalIgnoreCase) Then
+                If Not folder.StartsWith(baseDir, StringComparison.OrdinalIgnoreCase) OrElse Not String.Equals(Path.GetDirectoryName(myfile) + Path.DirectorySeparatorChar, folder, StringComparison.OrdinalIgnoreCase) Then
                     Msgbox("Invalid file path")
                     Exit Sub
                 End If

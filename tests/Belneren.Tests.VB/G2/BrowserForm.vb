@@ -57,6 +57,32 @@ Namespace G2
             Return s
         End Function
 
+        ''' <summary>
+        ''' A postback of the page as a browser sends a form with a file input (multipart/form-data):
+        ''' its hidden fields, the button pressed and the file (an empty name: no file chosen).
+        ''' </summary>
+        Friend Function PostFile(ByVal path As String, ByVal cookies As CookieContainer, ByVal html As String, ByVal button As String, ByVal field As String, ByVal fileName As String, ByVal content As String) As String
+            Dim boundary As String = "----g2" & Guid.NewGuid().ToString("N")
+            Dim body As New Text.StringBuilder
+            For Each m As Match In Regex.Matches(html, "<input[^>]*type=""hidden""[^>]*>")
+                body.Append("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & Attr(m.Value, "name") & """" & vbCrLf & vbCrLf & Attr(m.Value, "value") & vbCrLf)
+            Next
+            body.Append("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & button & """" & vbCrLf & vbCrLf & "x" & vbCrLf)
+            body.Append("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & field & """; filename=""" & fileName & """" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf & content & vbCrLf)
+            body.Append("--" & boundary & "--" & vbCrLf)
+            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & path), HttpWebRequest)
+            request.CookieContainer = cookies
+            request.Method = "POST"
+            request.ContentType = "multipart/form-data; boundary=" & boundary
+            Dim bytes() As Byte = Text.Encoding.UTF8.GetBytes(body.ToString())
+            Using s As IO.Stream = request.GetRequestStream()
+                s.Write(bytes, 0, bytes.Length)
+            End Using
+            Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream(), Text.Encoding.UTF8)
+                Return reader.ReadToEnd()
+            End Using
+        End Function
+
         Private Function Attr(ByVal tag As String, ByVal name As String) As String
             Dim m As Match = Regex.Match(tag, "(?:^|\s)" & name & "(?:=""([^""]*)"")?(?=[\s/]|$)")
             If Not m.Success Then Return ""

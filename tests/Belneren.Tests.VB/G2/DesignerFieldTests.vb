@@ -209,6 +209,61 @@ Namespace G2
             End Using
         End Sub
 
+        ' A link set from a grid field (gen01fieldg's "..."): its parameters take values from the grid's
+        ' query fields; the target is the program's own page (codeap not 01).
+        <Fact>
+        Public Sub NextLevelLinkOfAGridFieldOffersItsQueryFields()
+            Dim page As New SitePage("/gen/SetNextLevelLink.aspx?sourcedataschema=R1DEMOg&gid=ACT010306&courseid=code@Q&ctlid=nextlevellink", LoggedIn())
+            Assert.Equal("../ACT/ACT010306.aspx", Value(page.Html, "NextLevelLink"))
+            Assert.Equal(";code;name;", Options(page.Html, "QueryDDL"))
+            Dim row As Match = Regex.Match(page.Html, "<td>courseid</td><td>[^<]*</td><td iValue=""Q"">.*?</td><td iValue=""code"">(.*?)</td>", RegexOptions.Singleline)
+            Assert.True(row.Success, page.Html)
+            Assert.Contains("<option selected=""selected"" value=""code"">", row.Groups(1).Value)
+        End Sub
+
+        ' gen09fieldg's grid defaults (codedfg, changebyg) and their list: the fields whose grid value
+        ' changes by a field, with the default flags the grid shares with the form.
+        <Fact>
+        Public Sub ChangeByListShowsTheGridDefaults()
+            Dim cookies As CookieContainer = LoggedIn()
+            Using g2 As New FieldG2(cookies)
+                Dim grid As New SitePage("/gen/gen09fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=g2", cookies)
+                Click(grid, "Save", "codedfg", "dc", "changebyg", "code,", "definedfg", "G2 default", "insertdf", "on")
+                Assert.Contains(Saved, grid.Html)
+                Dim list As New SitePage("/gen/ChangeByList.aspx?fid=code&gid=R1DEMOf&tbname=apfield&changeby=changebyg", cookies)
+                Assert.Contains("<td>g2</td><td>G2</td><td>Constant</td><td>code,</td><td>G2 default</td><td>1</td><td>0</td><td>0</td>", list.Html)
+            End Using
+        End Sub
+
+        ' HelpFieldTitle: the tooltips of a program's displayed fields, saved for the ticked rows.
+        <Fact>
+        Public Sub HelpFieldTitleSavesTheTooltipOfAField()
+            Dim cookies As CookieContainer = LoggedIn()
+            Using g2 As New FieldG2(cookies)
+                Dim help As New SitePage("/gen/HelpFieldTitle.aspx?pgid=R1DEMO", cookies)
+                Dim row As Match = Regex.Match(help.Html, "name=""([^""]*)\$ck""[^>]*/></td><td>G2</td><td>g2</td><td>R1DEMOf</td>")
+                Assert.True(row.Success, help.Html)
+                Submit(help, row.Groups(1).Value & "$ck", "on", row.Groups(1).Value & "$ft", "g2 tip", "SaveBtn", "存檔")
+                Assert.Equal("g2 tip", Value(g2.Page().Html, "fieldtip"))
+            End Using
+        End Sub
+
+        ' imagePreviewSelect: the spec image of a form goes to ~/GenSpecImage/<gid>/ and its name back to
+        ' the opener; without a file the page says so.
+        <Fact>
+        Public Sub SpecImageIsUploadedAndAnEmptyFileIsRefused()
+            Dim cookies As CookieContainer = LoggedIn()
+            Const Url As String = "/gen/imagePreviewSelect.aspx?gid=R1DEMOf&imagefilename=&modelpgid=R1DEMO"
+            Dim page As New SitePage(Url, cookies)
+            Dim html As String = PostFile(Url, cookies, page.Html, "UploadBtn", "File1", "g2.png", "g2 image")
+            Dim name As String = Regex.Match(html, "ReturnV\(""(R1DEMO_\d{14}\.png)""\)").Groups(1).Value
+            Assert.NotEqual("", name)
+            Assert.Equal("g2 image", New SitePage("/GenSpecImage/R1DEMOf/" & name, cookies).Html)
+            Assert.Contains("src=""../GenSpecImage/R1DEMOf/" & name & """", New SitePage("/gen/imagePreviewSelect.aspx?gid=R1DEMOf&imagefilename=" & name & "&modelpgid=R1DEMO", cookies).Html)
+            html = PostFile(Url, cookies, page.Html, "UploadBtn", "File1", "", "")
+            Assert.Contains("var errmsg=""Please Select a file that you want to upload"";", html)
+        End Sub
+
         ' ReportExcute runs the SQL of a group's report or batch: with that field empty it says so with
         ' its own message (NotSettingSql, NotSave) and closes.
         <Fact>
