@@ -10,7 +10,7 @@
 <body>
     <form id="form1" runat="server">
         <asp:TextBox ID="gid" runat="server" />
-        <belneren:iShowDialog ID="ishowmt" runat="server" DialogUrl="setStyle.aspx" />
+        <belneren:iShowDialog ID="ishowmt" runat="server" />
     </form>
 </body>
 </html>

@@ -264,6 +264,28 @@ Namespace G2
             Assert.Contains("var errmsg=""Please Select a file that you want to upload"";", html)
         End Sub
 
+        ' The other field pages and dialogs at the addresses the tree and the group pages open them with,
+        ' each showing the metadata it is for (a query field of ACT010105 is one the XML file leaves
+        ' columns out of).
+        <Theory>
+        <InlineData("gen03field.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name", "value=""Name"" name=""fname""")>
+        <InlineData("gen08fieldg.aspx?pid=ACT&pgid=ACT010105&gid=ACT010105&fid=groupid&menucode=q", "value=""groupid"" name=""fname""")>
+        <InlineData("gen09fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name", "value=""Name"" name=""fname""")>
+        <InlineData("gen09fieldgf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name", "value=""Name"" name=""fname""")>
+        <InlineData("ReportField.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name", "value=""Name"" name=""fname""")>
+        <InlineData("setJavaScript.aspx?pt=js&gid=R1DEMOf&pgid=R1DEMO&fid=name&codeft=01&pagetype=f", "TrFieldShow(&#39;01&#39;,&#39;f&#39;,&#39;&#39;,&#39;qty&#39;)")>
+        <InlineData("setJavascriptAll.aspx?gid=R1DEMOf", "<td>qty</td><td>Qty</td>")>
+        <InlineData("setStyle.aspx?styleStr=width:100px;", "value=""width:100px;"" name=""styleText""")>
+        <InlineData("selectTableName.aspx?queryName=r1", "<option value=""r1demo"">r1demo</option>")>
+        <InlineData("setRequestQueryString.aspx?pgid=R1DEMO", "new Array('R1DEMOg','R1DEMOf');")>
+        <InlineData("gen01PageSelectFields.aspx?gid=R1DEMOf&tabid=1", "<td>qty</td><td>Qty</td><td>1</td><td>3</td>")>
+        <InlineData("gen01PageDesigner.aspx?gid=R1DEMOf", "tdClick('0',document.getElementById('layoutTable').rows[0].cells[0]);")>
+        <InlineData("gen01PageHtmlForm.aspx?gid=R1DEMOf", "name=""document""")>
+        <InlineData("SetExpression.aspx", "name=""gid""")>
+        Public Sub PageOpensWithItsMetadata(ByVal url As String, ByVal shown As String)
+            Assert.Contains(shown, New SitePage("/gen/" & url, LoggedIn()).Html)
+        End Sub
+
         ' ReportExcute runs the SQL of a group's report or batch: with that field empty it says so with
         ' its own message (NotSettingSql, NotSave) and closes.
         <Fact>
