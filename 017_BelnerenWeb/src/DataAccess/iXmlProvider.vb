@@ -51,6 +51,16 @@ Public Class iXmlProvider
             xmlfile = Path.Combine(XmlDirPath, str & ".xml")
             If File.Exists(xmlfile) Then
                 Dim xds As DataSet = ReadXml(xmlfile)
+                ' A field row read without a text column that other rows of its file have takes ""
+                ' there, as a new field row does (ReadXmlSchema).
+                If (str = "apfield" Or str = "apfieldquery") AndAlso xds.Tables.Contains(str) Then
+                    For Each row As DataRow In xds.Tables(str).Rows
+                        For Each col As DataColumn In xds.Tables(str).Columns
+                            If row.IsNull(col) AndAlso tmpds.Tables(str).Columns.Contains(col.ColumnName) AndAlso "".Equals(tmpds.Tables(str).Columns(col.ColumnName).DefaultValue) Then row(col) = ""
+                        Next
+                    Next
+                    xds.AcceptChanges()
+                End If
                 Try
                     MergeDataSet(tmpds, xds)
                     ' Only base files are recorded in the map, so a store load never changes where
