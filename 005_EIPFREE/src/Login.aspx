@@ -16,6 +16,9 @@
             <tr><td>Password</td><td><input id="userpwd" type="password" autocomplete="current-password" /></td></tr>
             <tr><td>Language</td><td><asp:DropDownList ID="LanguageType" runat="server" DataTextField="lgname" DataValueField="lgtype" /></td></tr>
             <tr><td>Store</td><td><input id="storeid" type="text" value="<%= HttpUtility.HtmlAttributeEncode(_CompanyCode ?? "") %>" /></td></tr>
+            <%-- the verification code (VerifyCode.aspx keeps it in the session); a click shows a new one --%>
+            <tr><td>Code</td><td><input id="verifycode" type="text" autocomplete="off" style="width: 80px" />
+                <img id="codeimg" src="VerifyCode.aspx" alt="" onclick="newCode();" style="vertical-align: middle; cursor: pointer" /></td></tr>
             <tr><td></td><td><input id="btnlogin" type="button" value="Login" onclick="login();" /></td></tr>
         </table>
         <div id="errmsg" class="errmsg"></div>
@@ -24,21 +27,25 @@
         var errorEmptyUser = "<%= HttpUtility.JavaScriptStringEncode(errorEmptyUser) %>";
         var errorSelectLg = "<%= HttpUtility.JavaScriptStringEncode(errorSelectLg) %>";
         var errorPassward = "<%= HttpUtility.JavaScriptStringEncode(errorPassward) %>";
+        var errorVerifyCode = "<%= HttpUtility.JavaScriptStringEncode(errorVerifyCode) %>";
         function showMsg(msg) {
             document.getElementById('errmsg').innerHTML = '';
             document.getElementById('errmsg').appendChild(document.createTextNode(msg));
         }
+        function newCode() { document.getElementById('codeimg').src = 'VerifyCode.aspx?' + new Date().getTime(); }
         // LoginInSystem(Userid, userpwd, LicenseKey, LgType, VerifyCode, _StoreId): EIPFREE sends no
-        // licence key and no verify code; on success the desktop Default.aspx opens.
+        // licence key; on success the desktop Default.aspx opens.
         function login() {
             var uid = document.getElementById('userid').value;
             var pwd = document.getElementById('userpwd').value;
             var lg = document.getElementById('<%= LanguageType.ClientID %>').value;
             var store = document.getElementById('storeid').value;
+            var code = document.getElementById('verifycode').value;
             if (uid.replace(/\s/g, '') == '') { showMsg(errorEmptyUser); return; }
             if (lg == '') { showMsg(errorSelectLg); return; }
+            if (code == '') { showMsg(errorVerifyCode); return; }
             showMsg('');
-            PageMethods.LoginInSystem(uid, pwd, '', lg, '', store, loginSucceeded, loginFailed);
+            PageMethods.LoginInSystem(uid, pwd, '', lg, code, store, loginSucceeded, loginFailed);
         }
         function loginSucceeded(result) {
             if (result) {
@@ -48,6 +55,7 @@
             }
         }
         function loginFailed(error) {
+            newCode();
             showMsg(error && error.get_message ? error.get_message() : errorPassward);
         }
     </script>

@@ -14,6 +14,8 @@
         EIP
         <span style="float: right">
             <a href="javascript:showDesk();">Desktop</a>
+            <a href="javascript:openHandle('Alerts');">Messages</a>
+            <a href="javascript:openHandle('set');">Settings</a>
             <a href="javascript:logout();">Logout</a>
         </span>
     </div>
@@ -82,7 +84,11 @@
             refreshDesk();
         }
         function refreshDesk() { __doPostBack('<%= RefreshBtn.UniqueID %>', ''); }
-        function logout() { top.document.location.href = '../EIPFREE/Logout.aspx'; }
+        function logout() { top.document.location.href = 'Logout.aspx'; }
+        // dialogs of EisHandle.aspx: RiCheng, GongGao, Alerts, set, tmp, RoleSet
+        function openHandle(hd) {
+            window.open('EisHandle.aspx?HD=' + hd, 'eishandle', 'width=640,height=480');
+        }
         function locationSys(pid) {
             PageMethods.getMenus(pid, 'apmenu', function (html) { byId('submenu').innerHTML = html; }, pageError);
         }

@@ -21,6 +21,9 @@
                     <asp:ListItem Value="en-us">English</asp:ListItem>
                 </belneren:iDropDownList></td></tr>
             <tr><td>Store</td><td><input id="storeid" type="text" value="<%= HttpUtility.HtmlAttributeEncode(_CompanyCode ?? "") %>" /></td></tr>
+            <%-- the verification code (../EIPFREE/VerifyCode.aspx keeps it in the session); a click shows a new one --%>
+            <tr><td>Code</td><td><input id="verifycode" type="text" autocomplete="off" style="width: 80px" />
+                <img id="codeimg" src="../EIPFREE/VerifyCode.aspx" alt="" onclick="newCode();" style="vertical-align: middle; cursor: pointer" /></td></tr>
             <tr><td></td><td><input id="btnlogin" type="button" value="Login" onclick="login();" /></td></tr>
         </table>
         <div id="errmsg" class="errmsg"></div>
@@ -29,6 +32,8 @@
         var errorEmptyUser = "<%= HttpUtility.JavaScriptStringEncode(errorEmptyUser) %>";
         var errorSelectLg = "<%= HttpUtility.JavaScriptStringEncode(errorSelectLg) %>";
         var errorPassward = "<%= HttpUtility.JavaScriptStringEncode(errorPassward) %>";
+        var errorVerifyCode = "<%= HttpUtility.JavaScriptStringEncode(errorVerifyCode) %>";
+        function newCode() { document.getElementById('codeimg').src = '../EIPFREE/VerifyCode.aspx?' + new Date().getTime(); }
         function showMsg(msg) {
             document.getElementById('errmsg').innerHTML = '';
             document.getElementById('errmsg').appendChild(document.createTextNode(msg));
@@ -44,12 +49,15 @@
             var pwd = document.getElementById('userpwd').value;
             var lg = document.getElementById('<%= LanguageType.ClientID %>').value;
             var store = document.getElementById('storeid').value;
+            var code = document.getElementById('verifycode').value;
             if (uid.replace(/\s/g, '') == '') { showMsg(errorEmptyUser); return; }
             if (lg == '') { showMsg(errorSelectLg); return; }
+            if (code == '') { showMsg(errorVerifyCode); return; }
             showMsg('');
-            PageMethods.LoginInSystem(uid, pwd, '', lg, '', store, loginSucceeded, function (error) {
+            PageMethods.LoginInSystem(uid, pwd, '', lg, code, store, loginSucceeded, function (error) {
                 var msg = error && error.get_message ? error.get_message() : errorPassward;
                 if (msg == 'verifysend') { thisLoginRedirect(uid, lg, store); return; }
+                newCode();
                 showMsg(msg);
             });
         }

@@ -400,7 +400,11 @@ Public Class iUserInfo
     End Property
     Public Shared ReadOnly Property ApplicationId() As String
         Get
-            Return TicketUserData()(1)
+            ' Without a ticket TicketUserData has sent the request to the login page and gives
+            ' Nothing: there is no store.
+            Dim _userdata() As String = TicketUserData()
+            If _userdata Is Nothing Then Return ""
+            Return _userdata(1)
         End Get
     End Property
     ''' <summary>

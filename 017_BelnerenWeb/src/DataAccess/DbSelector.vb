@@ -154,6 +154,9 @@ Namespace DataAccess
         ''' </summary>
         ''' <returns>BaseDataProvider</returns>
         Public Shared Function GetDbClass(ByVal ConnectionString As String) As BaseDataProvider
+            ' An empty connect string (a store whose stores.connectstring is empty, or no store row)
+            ' takes the database a provider made without one takes: BaseDataProvider.ConnectString.
+            If String.IsNullOrEmpty(ConnectionString) Then Return GetDbClass()
             ' The configured type is resolved on each call, so this overload also updates
             ' ParameterHead.
             Return GetDbClass(ConnectionString, DbSelector.DataBaseType)

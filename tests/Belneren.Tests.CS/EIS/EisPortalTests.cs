@@ -11,7 +11,7 @@ namespace Belneren.Tests.EIS
     // page methods, the login hand-off LogVerify.aspx and logout.aspx.
     public class EisPortalTests
     {
-        static Reply LoginInSystem(string user, string pwd, string store, CookieContainer cookies)
+        internal static Reply LoginInSystem(string user, string pwd, string store, CookieContainer cookies)
         {
             string json = "{\"Userid\":\"" + user + "\",\"userpwd\":\"" + pwd + "\",\"LicenseKey\":\"\",\"LgType\":\"zh-tw\",\"VerifyCode\":\"\",\"_StoreId\":\"" + store + "\"}";
             return Send("POST", "/EIS/default.aspx/LoginInSystem", json, cookies, false);
@@ -110,12 +110,12 @@ namespace Belneren.Tests.EIS
             Assert.Contains("top.close();", r.Body);
             Assert.DoesNotContain("id=\"username\">Administrator<", Send("GET", "/EIS/MainMenu.aspx", null, cookies, false).Body);
         }
-        static string ViewState(string body)
+        internal static string ViewState(string body)
         {
             return Regex.Match(body, "id=\"__VIEWSTATE\" value=\"([^\"]*)\"").Groups[1].Value;
         }
 
-        static Reply PostForm(string path, string body, string fields, CookieContainer cookies)
+        internal static Reply PostForm(string path, string body, string fields, CookieContainer cookies)
         {
             return Send("POST", path, "__VIEWSTATE=" + Uri.EscapeDataString(ViewState(body)) + "&" + fields, cookies, false, "application/x-www-form-urlencoded");
         }

@@ -87,7 +87,7 @@ namespace Belneren.Tests.S1
             return resource.SelectSingleNode("/Resource/*[@name='" + key + "']").InnerText;
         }
 
-        static string JsonMessage(string body)
+        internal static string JsonMessage(string body)
         {
             Match m = Regex.Match(body, "\"Message\":\"((?:[^\"\\\\]|\\\\.)*)\"");
             Assert.True(m.Success, body);
