@@ -619,6 +619,10 @@ Public Class iUserInfo
             Else
                 System.Web.Security.FormsAuthentication.RedirectToLoginPage()
             End If
+        Catch ex As System.Threading.ThreadAbortException
+            ' The redirect ends the request by aborting its thread: that is no failure to redirect,
+            ' and a second redirect here would abort it again while the first abort is handled.
+            Throw
         Catch ex As Exception
             Utility.iMessage.ErrMsgLog("Belneren.Web.iUserInfo.LogOut:" & ex.ToString)
             Try
