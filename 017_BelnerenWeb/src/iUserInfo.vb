@@ -400,7 +400,11 @@ Public Class iUserInfo
     End Property
     Public Shared ReadOnly Property ApplicationId() As String
         Get
-            Return TicketUserData()(1)
+            ' Without a ticket TicketUserData has sent the request to the login page and gives
+            ' Nothing: there is no store.
+            Dim _userdata() As String = TicketUserData()
+            If _userdata Is Nothing Then Return ""
+            Return _userdata(1)
         End Get
     End Property
     ''' <summary>
@@ -615,6 +619,10 @@ Public Class iUserInfo
             Else
                 System.Web.Security.FormsAuthentication.RedirectToLoginPage()
             End If
+        Catch ex As System.Threading.ThreadAbortException
+            ' The redirect ends the request by aborting its thread: that is no failure to redirect,
+            ' and a second redirect here would abort it again while the first abort is handled.
+            Throw
         Catch ex As Exception
             Utility.iMessage.ErrMsgLog("Belneren.Web.iUserInfo.LogOut:" & ex.ToString)
             Try
