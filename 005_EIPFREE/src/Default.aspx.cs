@@ -162,6 +162,7 @@ namespace EIPFREE
 
             dtrs = Business.GetSysMenuDataRow(Business.Userid);//得到SYS菜单
             bool IsWizard = false;
+            if (dtrs != null)
             foreach (DataRow subdtr in dtrs)
             {
                 DataTable programTable = Belneren.Web.DataAccess.iXmlProvider.GetDataTableProgramm();

@@ -150,6 +150,7 @@ Namespace P1
             Opened(f(0), role).PostBack("RoleID", role, "RoleName", "", "TextValue", member, "btnhandle1$buttonclick", "yes")
             Assert.DoesNotContain(">" & role & "</a>", New SitePage(f(0), admin).Html)
             Assert.Equal("", Programs(cookies, "ACT") & Programs(cookies, "POR"))
+            Assert.DoesNotContain("id=""mod_", New SitePage("/EIPFREE/Default.aspx", cookies).Html)
             Opened(Frames("pop010101")(0), member).PostBack("empid", member, "empname", "", "TextValue", "", "btnhandle1$buttonclick", "yes")
         End Sub
 
