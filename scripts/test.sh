@@ -40,7 +40,12 @@ for p in $PROJECTS; do
   # one process per test folder (= namespace Belneren.Tests.<folder>): once a test hosts the site in
   # its process, Mono's System.Web takes over the configuration and AppSettings read empty for the rest
   for ns in $(cd "$(dirname "$p")" && ls -d */ | tr -d / | grep -vxE 'bin|obj'); do
-    (cd "$root/bin" && mono "$RUNNER" "$root/bin/$name.dll" -noshadow -nologo -parallel none -namespace "Belneren.Tests.$ns" -xml "$RES/$name.$ns.xml" "$@")
+    # Mono may hang for good when it unloads the tests' AppDomain after the last test (its timer thread
+    # aborted in mid-sort), before xunit writes the results: such a run is stopped and run once more
+    for try in 1 2; do
+      (cd "$root/bin" && timeout 300 mono "$RUNNER" "$root/bin/$name.dll" -noshadow -nologo -parallel none -namespace "Belneren.Tests.$ns" -xml "$RES/$name.$ns.xml" "$@")
+      [ -f "$RES/$name.$ns.xml" ] && break
+    done
     # a runner that died wrote no results: that folder counts as one failure
     [ -f "$RES/$name.$ns.xml" ] || { echo "$name.$ns: no results" >&2; crashed=$((crashed + 1)); }
   done
