@@ -11,26 +11,12 @@ Namespace C1
     Public Class MenuProgramTests
         Private ReadOnly cookies As CookieContainer = R1.ProgramContainerTests.LoggedIn()
 
-        Private Function Menu(ByVal pid As String, ByVal tbName As String, ByVal code As String) As String
-            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Default.aspx/getMenus"), HttpWebRequest)
-            request.CookieContainer = cookies
-            request.Method = "POST"
-            request.ContentType = "application/json; charset=utf-8"
-            Dim body() As Byte = Encoding.UTF8.GetBytes("{""pid"":""" & pid & """,""tbName"":""" & tbName & """,""apMenuCode"":""" & code & """}")
-            Using s As IO.Stream = request.GetRequestStream()
-                s.Write(body, 0, body.Length)
-            End Using
-            Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
-                Return Regex.Unescape(reader.ReadToEnd())
-            End Using
-        End Function
-
         ' pgid -> container of every program of the module's menu (its first group, then each group).
         Private Function MenuLinks(ByVal pid As String) As Dictionary(Of String, String)
-            Dim first As String = Menu(pid, "apmenu", "")
+            Dim first As String = R1.ProgramContainerTests.Menu(cookies, pid, "apmenu", "")
             Dim html As String = first
             For Each code As Match In Regex.Matches(first, "clickSubMenu\('[^']*','([^']*)'\)")
-                html &= Menu(pid, "apmodel", code.Groups(1).Value)
+                html &= R1.ProgramContainerTests.Menu(cookies, pid, "apmodel", code.Groups(1).Value)
             Next
             Dim links As New Dictionary(Of String, String)
             For Each m As Match In Regex.Matches(html, "loadpg\('\.\./common/([^']*)','([^']*)'")

@@ -63,7 +63,7 @@ Namespace G3
             Dim tbid As String = Regex.Match(MakeTable(cookies).Html, "tbid=(vt[0-9a-f]{5})").Groups(1).Value
             Dim pgid As String = NewId("SP")
             Dim form As New SitePage("/gen/SpecForm.aspx?npg=newload", cookies)
-            form.PostBack("pgid", pgid, "name", "spec program", "pid", "ACT", "codept", "01", "porder", "1", "tbnamem", tbid, "tbnames", "", "isdisplay", "1", "codeap", "01", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "save")
+            form.PostBack("pgid", pgid, "name", "spec program", "pid", "ACT", "codept", "01", "porder", "1", "tbnamem", tbid, "tbnames", "", "isdisplay", "0", "codeap", "01", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "save")
 
             Dim handle As New SitePage("/gen/SpecHandle.aspx?gid=" & pgid & "g", cookies)
             Assert.Contains("src=""SpecSelectFields.aspx?gid=" & pgid & "g""", handle.Html)

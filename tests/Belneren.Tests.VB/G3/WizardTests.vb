@@ -13,24 +13,9 @@ Namespace G3
     ''' </summary>
     Public Class WizardTests
 
-        ' The EIPFREE menu (005 getMenus) of a process: the loadpg links of its programs.
-        Friend Shared Function Menu(ByVal cookies As CookieContainer, ByVal pid As String, ByVal tbName As String, ByVal menuCode As String) As String
-            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Default.aspx/getMenus"), HttpWebRequest)
-            request.CookieContainer = cookies
-            request.Method = "POST"
-            request.ContentType = "application/json; charset=utf-8"
-            Dim body() As Byte = Encoding.UTF8.GetBytes("{""pid"":""" & pid & """,""tbName"":""" & tbName & """,""apMenuCode"":""" & menuCode & """}")
-            Using s As IO.Stream = request.GetRequestStream()
-                s.Write(body, 0, body.Length)
-            End Using
-            Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
-                Return Regex.Unescape(reader.ReadToEnd())
-            End Using
-        End Function
-
         ' A program as its user opens it: its link in the menu, its container, the container's frames.
         Friend Shared Function Frames(ByVal cookies As CookieContainer, ByVal pid As String, ByVal menuCode As String, ByVal pgid As String) As String()
-            Dim link As Match = Regex.Match(Menu(cookies, pid, IIf(menuCode = "", "apmenu", "apmodel"), menuCode), "loadpg\('\.\./common/([^']*)','" & pgid & "'")
+            Dim link As Match = Regex.Match(ProgramContainerTests.Menu(cookies, pid, IIf(menuCode = "", "apmenu", "apmodel"), menuCode), "loadpg\('\.\./common/([^']*)','" & pgid & "'")
             Assert.True(link.Success, pgid & " is not in the menu of " & pid)
             Dim container As New SitePage("/common/" & link.Groups(1).Value & "?pgid=" & pgid, cookies)
             Dim found As New List(Of String)
@@ -112,7 +97,7 @@ Namespace G3
             Assert.Contains("gen02modelg.aspx?pid=" & pid & "&amp;pgid=" & pgid & "&amp;gid=" & pgid & "'", groups.Html)
             groups.PostBack("Btn1", "下一步")
             Assert.Contains("genw_fieldg.aspx?pid=" & pid & "&pgid=" & pgid, groups.Html)
-            Assert.Matches("loadpg\('\.\./common/pghandles\.aspx','" & pgid & "'", Menu(cookies, pid, "apmenu", ""))
+            Assert.Matches("loadpg\('\.\./common/pghandles\.aspx','" & pgid & "'", ProgramContainerTests.Menu(cookies, pid, "apmenu", ""))
         End Sub
 
         ' Each step answers an empty required field with its own message and stays where it is.

@@ -13,18 +13,7 @@ Namespace G4
     Friend Class DesignerSite
 
         Friend Shared Function Program(ByVal cookies As CookieContainer, ByVal menu As String, ByVal pgid As String, ByVal page As String) As SitePage
-            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Default.aspx/getMenus"), HttpWebRequest)
-            request.CookieContainer = cookies
-            request.Method = "POST"
-            request.ContentType = "application/json; charset=utf-8"
-            Dim body() As Byte = Encoding.UTF8.GetBytes("{""pid"":""GEN"",""tbName"":""apmodel"",""apMenuCode"":""" & menu & """}")
-            Using s As IO.Stream = request.GetRequestStream()
-                s.Write(body, 0, body.Length)
-            End Using
-            Dim links As String
-            Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
-                links = Regex.Unescape(reader.ReadToEnd())
-            End Using
+            Dim links As String = ProgramContainerTests.Menu(cookies, "GEN", "apmodel", menu)
             Dim link As Match = Regex.Match(links, "loadpg\('\.\./common/([^']*)','" & pgid & "'")
             Assert.True(link.Success, links)
             Dim container As New SitePage("/common/" & link.Groups(1).Value & "?pgid=" & pgid, cookies)

@@ -26,6 +26,21 @@ Namespace R1
             Return cookies
         End Function
 
+        ' The EIPFREE menu (005 getMenus) of a process: the loadpg links of its programs.
+        Friend Shared Function Menu(ByVal cookies As CookieContainer, ByVal pid As String, ByVal tbName As String, ByVal menuCode As String) As String
+            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Default.aspx/getMenus"), HttpWebRequest)
+            request.CookieContainer = cookies
+            request.Method = "POST"
+            request.ContentType = "application/json; charset=utf-8"
+            Dim body() As Byte = Encoding.UTF8.GetBytes("{""pid"":""" & pid & """,""tbName"":""" & tbName & """,""apMenuCode"":""" & menuCode & """}")
+            Using s As IO.Stream = request.GetRequestStream()
+                s.Write(body, 0, body.Length)
+            End Using
+            Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
+                Return Regex.Unescape(reader.ReadToEnd())
+            End Using
+        End Function
+
         Private Shared Function Message(ByVal html As String) As String
             Return WebUtility.HtmlDecode(Regex.Match(html, "id=""msg""[^>]*>([^<]*)<").Groups(1).Value)
         End Function
@@ -42,20 +57,9 @@ Namespace R1
         <Fact>
         Public Sub MetadataOnlyProgramOpensInPghandle1WithTheCommonPages()
             Dim cookies As CookieContainer = LoggedIn()
-            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Default.aspx/getMenus"), HttpWebRequest)
-            request.CookieContainer = cookies
-            request.Method = "POST"
-            request.ContentType = "application/json; charset=utf-8"
-            Dim body() As Byte = Encoding.UTF8.GetBytes("{""pid"":""POP"",""tbName"":""apmenu"",""apMenuCode"":""""}")
-            Using s As IO.Stream = request.GetRequestStream()
-                s.Write(body, 0, body.Length)
-            End Using
-            Dim menu As String
-            Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
-                menu = Regex.Unescape(reader.ReadToEnd())
-            End Using
-            Dim link As Match = Regex.Match(menu, "loadpg\('\.\./common/([^']*)','R1DEMO'")
-            Assert.True(link.Success, menu)
+            Dim links As String = Menu(cookies, "POP", "apmenu", "")
+            Dim link As Match = Regex.Match(links, "loadpg\('\.\./common/([^']*)','R1DEMO'")
+            Assert.True(link.Success, links)
             Dim page As New SitePage("/common/" & link.Groups(1).Value & "?pgid=R1DEMO", cookies)
             Assert.Contains("<iframe name=""headgrid"" id=""headgrid"" src=""headgrid.aspx?gid=R1DEMOg""", page.Html)
             Assert.Contains("<iframe name=""headform"" id=""headform"" src=""headform.aspx?gid=R1DEMOf&amp;npg=newload""", page.Html)

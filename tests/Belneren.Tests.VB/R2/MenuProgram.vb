@@ -11,18 +11,7 @@ Namespace R2
     Friend Class MenuProgram
 
         Friend Shared Function Open(ByVal pgid As String, ByVal cookies As CookieContainer) As SitePage
-            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Default.aspx/getMenus"), HttpWebRequest)
-            request.CookieContainer = cookies
-            request.Method = "POST"
-            request.ContentType = "application/json; charset=utf-8"
-            Dim body() As Byte = Encoding.UTF8.GetBytes("{""pid"":""POP"",""tbName"":""apmenu"",""apMenuCode"":""""}")
-            Using s As IO.Stream = request.GetRequestStream()
-                s.Write(body, 0, body.Length)
-            End Using
-            Dim menu As String
-            Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
-                menu = Regex.Unescape(reader.ReadToEnd())
-            End Using
+            Dim menu As String = R1.ProgramContainerTests.Menu(cookies, "POP", "apmenu", "")
             Dim link As Match = Regex.Match(menu, "loadpg\('\.\./common/([^']*)','" & pgid & "'")
             Assert.True(link.Success, menu)
             Dim container As New SitePage("/common/" & link.Groups(1).Value & "?pgid=" & pgid, cookies)
