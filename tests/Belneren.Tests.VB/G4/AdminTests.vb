@@ -11,7 +11,9 @@ Namespace G4
     Public Class AdminTests
 
         ' SysSetting writes the site's web.config; the portal then reads the new HelpUrl. The test puts the
-        ' old value back through the same page.
+        ' old value back through the same page. Mono unloads the site as soon as web.config changes, even
+        ' while the request that wrote it still runs: the answer to that postback may be lost (500 or cut),
+        ' so the save is seen in what the site reads afterwards.
         <Fact>
         Public Sub SettingChangedInSysSettingIsReadByTheSite()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
@@ -46,8 +48,10 @@ Namespace G4
             Next
             If Regex.IsMatch(page.Html, "name=""SingleUserLogin""[^>]*checked") Then fields.AddRange({"SingleUserLogin", "on"})
             fields.AddRange({"HelpUrl", helpUrl, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Execute"})
-            page.PostBack(fields.ToArray)
-            Assert.Equal("儲存成功!;", DesignerSite.Alerts(page.Html))
+            Try
+                page.PostBack(fields.ToArray)
+            Catch ex As WebException When CType(ex.Response, HttpWebResponse)?.StatusCode = HttpStatusCode.InternalServerError
+            End Try
         End Sub
 
         ' 010102 dumps the database (pg_dump) into the backup path setting; backupfile lists the file.
