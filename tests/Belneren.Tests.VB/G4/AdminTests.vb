@@ -12,7 +12,7 @@ Namespace G4
 
         ' SysSetting writes the site's web.config; the portal then reads the new HelpUrl. The test puts the
         ' old value back through the same page. Mono unloads the site as soon as web.config changes, even
-        ' while the request that wrote it still runs: the answer to that postback may be lost (500 or cut),
+        ' while the request that wrote it still runs: the answer to that postback may be lost (500, 502 or cut),
         ' so the save is seen in what the site reads afterwards.
         <Fact>
         Public Sub SettingChangedInSysSettingIsReadByTheSite()
@@ -28,10 +28,14 @@ Namespace G4
             Assert.True(PortalReads(old))
         End Sub
 
-        ' The portal's page script gives HelpUrl; the site reads web.config again once it has restarted.
+        ' The portal's page script gives HelpUrl; the site reads web.config again once it has restarted (a
+        ' request that meets the restart may fail: it is asked again).
         Private Shared Function PortalReads(ByVal helpUrl As String) As Boolean
             For i As Integer = 1 To 30
-                If New SitePage("/EIPFREE/Default.aspx", ProgramContainerTests.LoggedIn()).Html.Contains("var HelpUrl = """ & helpUrl & """;") Then Return True
+                Try
+                    If New SitePage("/EIPFREE/Default.aspx", ProgramContainerTests.LoggedIn()).Html.Contains("var HelpUrl = """ & helpUrl & """;") Then Return True
+                Catch ex As WebException
+                End Try
                 Threading.Thread.Sleep(1000)
             Next
             Return False
@@ -50,7 +54,7 @@ Namespace G4
             fields.AddRange({"HelpUrl", helpUrl, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Execute"})
             Try
                 page.PostBack(fields.ToArray)
-            Catch ex As WebException When CType(ex.Response, HttpWebResponse)?.StatusCode = HttpStatusCode.InternalServerError
+            Catch ex As WebException
             End Try
         End Sub
 
