@@ -43,7 +43,7 @@ Namespace G1
 
         ' The EIPFREE menu of a process (005 getMenus), as the portal's script asks for it.
         Friend Function Menu(ByVal pid As String) As String
-            Return Regex.Unescape(Post("/EIPFREE/Default.aspx/getMenus", "application/json; charset=utf-8", "{""pid"":""" & pid & """,""tbName"":""apmenu"",""apMenuCode"":""""}"))
+            Return R1.ProgramContainerTests.Menu(Cookies, pid, "apmenu", "")
         End Function
 
         ' A new process (gen01process, npg=newload).

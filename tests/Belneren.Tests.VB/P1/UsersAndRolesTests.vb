@@ -1,5 +1,4 @@
 Imports System.Net
-Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
 Imports Belneren.Tests.LIC
@@ -17,33 +16,19 @@ Namespace P1
         ' The cookies of a login with the login page's method, or Nothing when it is refused.
         Private Shared Function Login(ByVal user As String, ByVal pwd As String) As CookieContainer
             Dim cookies As New CookieContainer
-            Return If(Send("/EIPFREE/Login.aspx/LoginInSystem", "{""Userid"":""" & user & """,""userpwd"":""" & pwd & """,""LicenseKey"":"""",""LgType"":""zh-tw"",""VerifyCode"":"""",""_StoreId"":""""}", cookies) = "{""d"":true}", cookies, Nothing)
-        End Function
-
-        Private Shared Function Send(ByVal path As String, ByVal json As String, ByVal cookies As CookieContainer) As String
-            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & path), HttpWebRequest)
-            request.CookieContainer = cookies
-            request.Method = "POST"
-            request.ContentType = "application/json; charset=utf-8"
-            Dim body() As Byte = Encoding.UTF8.GetBytes(json)
-            Using s As IO.Stream = request.GetRequestStream()
-                s.Write(body, 0, body.Length)
-            End Using
             Try
-                Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
-                    Return Regex.Unescape(reader.ReadToEnd())
-                End Using
+                Return If(R1.ProgramContainerTests.PageMethod("/EIPFREE/Login.aspx/LoginInSystem", "{""Userid"":""" & user & """,""userpwd"":""" & pwd & """,""LicenseKey"":"""",""LgType"":""zh-tw"",""VerifyCode"":"""",""_StoreId"":""""}", cookies) = "{""d"":true}", cookies, Nothing)
             Catch ex As WebException
-                Return ""
+                Return Nothing
             End Try
         End Function
 
         ' The programs that the menus of a module (each of its menu groups) link for the user.
         Private Shared Function Programs(ByVal cookies As CookieContainer, ByVal pid As String) As String
             Dim s As String = ""
-            Dim groups As String = Send("/EIPFREE/Default.aspx/getMenus", "{""pid"":""" & pid & """,""tbName"":""apmenu"",""apMenuCode"":""""}", cookies)
+            Dim groups As String = R1.ProgramContainerTests.Menu(cookies, pid, "apmenu", "")
             For Each g As Match In Regex.Matches(groups, "clickSubMenu\('" & pid & "','([^']*)'\)")
-                Dim menu As String = Send("/EIPFREE/Default.aspx/getMenus", "{""pid"":""" & pid & """,""tbName"":""apmodel"",""apMenuCode"":""" & g.Groups(1).Value & """}", cookies)
+                Dim menu As String = R1.ProgramContainerTests.Menu(cookies, pid, "apmodel", g.Groups(1).Value)
                 For Each m As Match In Regex.Matches(menu, "loadpg\('[^']*','([^']*)'")
                     s &= m.Groups(1).Value & ";"
                 Next
@@ -53,7 +38,7 @@ Namespace P1
 
         ' The program's container from the POP menu: its list and form frames (paths of the site).
         Private Function Frames(ByVal pgid As String) As String()
-            Dim menu As String = Send("/EIPFREE/Default.aspx/getMenus", "{""pid"":""POP"",""tbName"":""apmenu"",""apMenuCode"":""""}", admin)
+            Dim menu As String = R1.ProgramContainerTests.Menu(admin, "POP", "apmenu", "")
             Dim link As Match = Regex.Match(menu, "loadpg\('\.\./common/([^']*)','" & pgid & "'")
             Assert.True(link.Success, menu)
             Dim container As New SitePage("/common/" & link.Groups(1).Value & "?pgid=" & pgid, admin)

@@ -12,27 +12,22 @@ Namespace R1
 
         Friend Shared Function LoggedIn() As CookieContainer
             Dim cookies As New CookieContainer
-            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Login.aspx/LoginInSystem"), HttpWebRequest)
-            request.CookieContainer = cookies
-            request.Method = "POST"
-            request.ContentType = "application/json; charset=utf-8"
-            Dim body() As Byte = Encoding.UTF8.GetBytes("{""Userid"":""admin"",""userpwd"":""admin"",""LicenseKey"":"""",""LgType"":""zh-tw"",""VerifyCode"":"""",""_StoreId"":""""}")
-            Using s As IO.Stream = request.GetRequestStream()
-                s.Write(body, 0, body.Length)
-            End Using
-            Using response As WebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream())
-                Assert.Equal("{""d"":true}", reader.ReadToEnd())
-            End Using
+            Assert.Equal("{""d"":true}", PageMethod("/EIPFREE/Login.aspx/LoginInSystem", "{""Userid"":""admin"",""userpwd"":""admin"",""LicenseKey"":"""",""LgType"":""zh-tw"",""VerifyCode"":"""",""_StoreId"":""""}", cookies))
             Return cookies
         End Function
 
         ' The EIPFREE menu (005 getMenus) of a process: the loadpg links of its programs.
         Friend Shared Function Menu(ByVal cookies As CookieContainer, ByVal pid As String, ByVal tbName As String, ByVal menuCode As String) As String
-            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/EIPFREE/Default.aspx/getMenus"), HttpWebRequest)
+            Return PageMethod("/EIPFREE/Default.aspx/getMenus", "{""pid"":""" & pid & """,""tbName"":""" & tbName & """,""apMenuCode"":""" & menuCode & """}", cookies)
+        End Function
+
+        ' A page method of the site called as the pages' scripts call it (JSON), its answer unescaped.
+        Friend Shared Function PageMethod(ByVal path As String, ByVal json As String, ByVal cookies As CookieContainer) As String
+            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & path), HttpWebRequest)
             request.CookieContainer = cookies
             request.Method = "POST"
             request.ContentType = "application/json; charset=utf-8"
-            Dim body() As Byte = Encoding.UTF8.GetBytes("{""pid"":""" & pid & """,""tbName"":""" & tbName & """,""apMenuCode"":""" & menuCode & """}")
+            Dim body() As Byte = Encoding.UTF8.GetBytes(json)
             Using s As IO.Stream = request.GetRequestStream()
                 s.Write(body, 0, body.Length)
             End Using
