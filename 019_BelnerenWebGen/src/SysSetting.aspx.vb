@@ -46,9 +46,6 @@ Partial Public Class SysSetting1
                     node.Attributes.GetNamedItem("value").Value = UseLanguage.iValue
             End Select
         Next
-        doc.Save(xmlpath)
-        doc = Nothing
-
         SystemSettings.SaveSetting("longname", LongName.iValue)
         SystemSettings.SaveSetting("shortname", ShortName.iValue)
         SystemSettings.UserField = UserField.iValue
@@ -57,6 +54,9 @@ Partial Public Class SysSetting1
         SystemSettings.isSingleUserLogin = SingleUserLogin.Checked
         SystemSettings.CookieTimeOut = CookiesTimeOut.iValue
         SystemSettings.SaveSetting("EIP", EIP.iValue)
+        ' web.config last: the host restarts the site as soon as it changes
+        doc.Save(xmlpath)
+        doc = Nothing
 
         btn.MsgBox(iMessage.GetString("Save_Success"))
 
