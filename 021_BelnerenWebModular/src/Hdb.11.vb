@@ -35,8 +35,9 @@ Partial Public Class Hdb
         Dim lvAllowNull As String
         Dim lvSearchType = ModularService.GetPageType(Pgid)
         Dim lvig As NameValueCollection
-        ' On the first GET the form is empty, so Count is 0 and only defaults apply.
-        lvig = HttpContext.Current.Request.Form
+        ' On the first GET nothing is posted: the values handed in (headgrid: the address, as a drill-down
+        ' link gives them) fill the fields that have no default. Once posted, the form.
+        lvig = If(HttpContext.Current.Request.Form.Count = 0 AndAlso objRequestValue IsNot Nothing, objRequestValue, HttpContext.Current.Request.Form)
         Dim lvTableName As String
         Dim lvSeparator As String
         Dim lvMainTableName As String
@@ -176,7 +177,7 @@ Partial Public Class Hdb
             ' replacing the default chosen above. Defaults therefore show only on the first load,
             ' while hidden fields keep them on every request. A displayed field missing from the
             ' post ends up as Nothing, not as its default.
-            If lvig.Count > 0 And lvIsDisplayQR = "1" Then
+            If HttpContext.Current.Request.Form.Count > 0 And lvIsDisplayQR = "1" Then
                 RequestValue(lvTableName) = lvig.Item(lvTableName)
                 RequestValue("end" & lvTableName) = lvig.Item("end" & lvTableName)
             End If
