@@ -262,7 +262,9 @@ Public Class ModularService
     Public Shared Function GetApModel(ByVal pgid As String) As DataRow
         ' Unlike the other getters, this returns Nothing when pgid is absent. GetPid and
         ' GetPageType turn that into an exception.
-        Dim dataRow As DataRow = iXmlProvider.SelectDataRowProgramm(pgid)
+        ' The store's row, else the base row, as SelectDataRowProgramm looks them up (which throws when both miss).
+        Dim dataRow As DataRow = iXmlProvider.SelectSingleRecordStore("apmodel", pgid, iUserInfo.ApplicationId)
+        If dataRow Is Nothing Then dataRow = iXmlProvider.SelectSingleRecord("apmodel", pgid)
         Return dataRow
     End Function
     '获取 apfield Records by filterExpression
