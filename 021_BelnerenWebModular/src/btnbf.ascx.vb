@@ -279,6 +279,9 @@ Public MustInherit Class btnbf
             ShowMessage("0003")
             ' After deleting, a blank entry page for the same schema is opened.
             Server.Transfer(DataSchema + ".aspx?npg=newload")
+        Catch ex As System.Threading.ThreadAbortException
+            ' The transfer ends the request by aborting its thread: no failure of the delete.
+            Throw
         Catch ex As Exception
             MsgBox(ex.Message, Belneren.Web.PageMode.NoSet)
         End Try

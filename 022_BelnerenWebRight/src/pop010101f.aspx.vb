@@ -69,6 +69,7 @@ Public Class POP010101f
                         Try
                             popright.InsertUser(Me.empid.iValue, Me.empname.iValue, Me.userpwd.iValue)
                             btnhandle1.MsgBox(iMessage.GetMessage("0002"), PageMode.Edit)
+                            fUpdate()
                         Catch ex As Exception
                             btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.newload)
                         End Try
@@ -76,13 +77,13 @@ Public Class POP010101f
                         Try
                             popright.UpdateUser(Me.empid.iValue, Me.empname.iValue, Me.userpwd.iValue)
                             btnhandle1.MsgBox(iMessage.GetMessage("0002"), PageMode.Edit)
+                            fUpdate()
                         Catch ex As Exception
                             btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.newload)
                         End Try
                     End If
-                    ' The role assignment is saved whatever the outcome of the insert or update
-                    ' above, then the lists are rebound and the user list frame is reloaded.
-                    fUpdate()
+                    ' The role assignment is saved with the user (a refused insert leaves the existing
+                    ' user's roles alone), then the lists are rebound and the user list frame is reloaded.
                     BindUsers(True)
                 Case ButtionID.ConfirmDel
                     fdel()
@@ -124,6 +125,9 @@ Public Class POP010101f
             ' After deleting, the form restarts in new mode with r=1 so the user list frame
             ' reloads.
             Server.Transfer("pop010101f.aspx?npg=newload&r=1")
+        Catch ex As System.Threading.ThreadAbortException
+            ' The transfer ends the request by aborting its thread: no failure of the delete.
+            Throw
         Catch ex As Exception
             btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.newload)
         End Try

@@ -57,9 +57,9 @@ Public Class POP010102f
             btnhandle1.btnClick()
             Select Case (btnhandle1.Btnid)
                 Case ButtionID.Save
-                    ' The membership is saved first, then both lists are reloaded from the
-                    ' database, so they show the stored state even when the save failed.
-                    fupdate()
+                    ' The membership is saved when the role was (a refused insert stays in Add and leaves
+                    ' the existing role's members alone), then both lists are reloaded from the database.
+                    If btnhandle1.PGmode = PageMode.Edit Then fupdate()
                     BindUsers(True)
             End Select
         End If
