@@ -237,7 +237,7 @@ Namespace UI.WebControls
         End Sub
 
         ''' <summary>
-        ''' 以 Head2Body 的鍵值重新載入表身框架(bodyform/bodygrid)
+        ''' 以 Head2Body 的鍵值重新載入表身框架(bodyform/bodygrid), 兩者都以 npg=newload 開啟
         ''' </summary>
         Public Sub LoadBody()
             Dim keys As String = ""
@@ -250,7 +250,7 @@ Namespace UI.WebControls
             For Each formtype As String In New String() {"bf", "bg"}
                 For Each gid As String In ModularService.GetGids(ProgramID, formtype)
                     Dim frame As String = IIf(formtype = "bf", "bodyform", "bodygrid")
-                    script &= "var f=parent.document.getElementById('" & frame & "');if(f){f.src='" & gid & ".aspx?" & IIf(formtype = "bf", "npg=newload", "") & keys & "';}" & vbCrLf
+                    script &= "var f=parent.document.getElementById('" & frame & "');if(f){f.src='" & gid & ".aspx?npg=newload" & keys & "';}" & vbCrLf
                     Exit For
                 Next
             Next
