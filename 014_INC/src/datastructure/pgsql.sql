@@ -264,3 +264,50 @@ create or replace function fn_subscription(p_compid varchar, p_custid varchar, p
 language sql as $$ select 0::numeric $$;
 create or replace function fn_reserve(p_compid varchar, p_custid varchar, p_ordid varchar) returns numeric
 language sql as $$ select 0::numeric $$;
+
+-- The asset purchases (002 assmeans, payable source AM) keep what is already offset, as the other sources do.
+alter table assmeans add column if not exists scredit numeric(18,2) default 0;
+
+-- What a saved offset uses: an offset line (incorecb of a receipt, incpayb of a payment) adds its amount to
+-- the offset column of its source line that INC010104 names (screditname, and takes it from ncreditname),
+-- a payment item (incorecc) its amount to its cheque's scredit (astrecchk for 're', astpaychk for 'pa');
+-- a deleted one gives it back.
+create or replace function fn_inc_offsetline() returns trigger
+language plpgsql as $$
+declare
+    l record;
+    s record;
+    part numeric;
+begin
+    if tg_op = 'INSERT' then l := new; part := coalesce(new.scredit, 0);
+    else l := old; part := -coalesce(old.scredit, 0); end if;
+    select * into s from incset where compid = l.compid and hid = l.incsethid;
+    if found and coalesce(s.tablename, '') <> '' and coalesce(s.hidname, '') <> '' and coalesce(s.screditname, '') <> '' then
+        execute format('update %I set %I = coalesce(%I, 0) + $1%s where compid = $2 and %I = $3%s',
+                       s.tablename, s.screditname, s.screditname,
+                       case when coalesce(s.ncreditname, '') = '' then '' else format(', %I = coalesce(%I, 0) - $1', s.ncreditname, s.ncreditname) end,
+                       s.hidname,
+                       case when coalesce(s.bodynoname, '') = '' then '' else format(' and %I::text = $4::text', s.bodynoname) end)
+        using part, l.compid, l.ichid, l.icbodyno;
+    end if;
+    return null;
+end $$;
+create or replace trigger tr_incorecb_offset after insert or delete on incorecb for each row execute function fn_inc_offsetline();
+create or replace trigger tr_incpayb_offset after insert or delete on incpayb for each row execute function fn_inc_offsetline();
+
+create or replace function fn_inc_offsetcheque() returns trigger
+language plpgsql as $$
+declare
+    c record;
+    part numeric;
+begin
+    if tg_op = 'INSERT' then c := new; part := coalesce(new.amt, 0);
+    else c := old; part := -coalesce(old.amt, 0); end if;
+    if c.type = 're' then
+        update astrecchk set scredit = coalesce(scredit, 0) + part where compid = c.compid and recchkid = c.recchkid;
+    elsif c.type = 'pa' then
+        update astpaychk set scredit = coalesce(scredit, 0) + part where compid = c.compid and paychkid = c.recchkid;
+    end if;
+    return null;
+end $$;
+create or replace trigger tr_incorecc_offset after insert or delete on incorecc for each row execute function fn_inc_offsetcheque();

@@ -202,7 +202,7 @@ insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, d
 -- the amount in purchaseamt; one asset bought from V01 and still owed.
 insert into apsetidh (prg_name, hid, name, codent, compid) values ('ass0102', 'AM', '資產購置', '02', '01');
 insert into incset (compid, hid, name, codent, tablename, hidname, bodynoname, custidname, ddatename, creditname, screditname, ncreditname, ordidname)
-values ('01', 'AM', '資產購置', '02', 'assmeans', 'meansid', '', 'vendid', 'purchasedate', 'purchaseamt', '', '', '');
+values ('01', 'AM', '資產購置', '02', 'assmeans', 'meansid', '', 'vendid', 'purchasedate', 'purchaseamt', 'scredit', '', '');
 insert into assmeans (compid, meansid, meansname, qty, purchasedate, vendid, purchaseamt)
 values ('01', 'AM0001', '影印機', 1, '2026/11/10', 'V01', 800);
 -- M1 003 CRM: the contact groups (oap) of the contact picker CRM010303Con, and the administrator in the

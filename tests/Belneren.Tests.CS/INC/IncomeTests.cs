@@ -4,6 +4,7 @@ using System.Text;
 using System.Text.RegularExpressions;
 using System.Web;
 using Belneren.Tests.S1;
+using Belneren.Tests.WorkFlow;
 using Xunit;
 
 namespace Belneren.Tests.INC
@@ -73,7 +74,7 @@ namespace Belneren.Tests.INC
 
         // Every input of the page as the browser posts it (text and hidden boxes, ticked check boxes),
         // then the given fields over them.
-        string[] Inputs(string html, params string[] fields)
+        internal static string[] Inputs(string html, params string[] fields)
         {
             var values = new System.Collections.Generic.List<string>();
             foreach (Match m in Regex.Matches(html, "<input [^>]*>"))
@@ -96,18 +97,22 @@ namespace Belneren.Tests.INC
             return values.ToArray();
         }
 
-        // Offsets customer C01's cheque of 1000 against its export order EX0001 (of 1500, still owed) and
-        // returns the receipt's number; a save whose offset amount does not match the total is refused.
+        // Offsets the cheque of 1000 of this run's customer C<run> against its export order E<run> (of 1500,
+        // still owed; a saved offset uses both up) and returns the receipt's number; a save whose offset
+        // amount does not match the total is refused.
         string SaveReceipt()
         {
+            ApprovalTests.Sql("insert into cust (compid, custid, shortname, empid) values ('01', 'C" + run + "', '客戶 " + run + "', 'admin')");
+            ApprovalTests.Sql("insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'K" + run + "', 'C" + run + "', 1000, 0)");
+            ApprovalTests.Sql("insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed) values ('01', 'E" + run + "', '2026/11/05', 'C" + run + "', 1500, 1500, 0, 1500, '0')");
             const string form = "/INC/INC010201f.aspx?npg=newload";
             string html = Get(form);
             Assert.StartsWith("OC", Value(html, "hid"));
-            html = Post(form, html, "custid", "", Inputs(html, "custid", "C01", "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
-            Assert.Equal("CHK001", Value(html, "grid2_ctl02_recchkid"));
+            html = Post(form, html, "custid", "", Inputs(html, "custid", "C" + run, "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
+            Assert.Equal("K" + run, Value(html, "grid2_ctl02_recchkid"));
             Assert.Equal(1000m, decimal.Parse(Value(html, "total").Replace(",", "")));
             html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
-            Assert.Equal("EX0001", Value(html, "Grid1_ctl01_ordid1"));
+            Assert.Equal("E" + run, Value(html, "Grid1_ctl01_ordid1"));
             Assert.Equal(1000m, decimal.Parse(Value(html, "seltotal").Replace(",", "")));
 
             Assert.Equal("沖帳金額不符合!", Alert(Click(form, html, "Save", Inputs(html, "seltotal", "400"))));
@@ -125,32 +130,37 @@ namespace Belneren.Tests.INC
             string hid = SaveReceipt();
 
             const string grid = "/INC/INC010201g.aspx";
-            string html = Click(grid, Get(grid), "Query", "begddate", "", "endddate", "", "begcustid", "C01", "endcustid", "C01", "empid", "");
+            string html = Click(grid, Get(grid), "Query", "begddate", "", "endddate", "", "begcustid", "C" + run, "endcustid", "C" + run, "empid", "");
             Assert.Contains("INC010201f.aspx?hid=" + hid + "&amp;compid=01", html);
 
             string saved = "/INC/INC010201f.aspx?hid=" + hid + "&compid=01";
             html = Get(saved);
-            Assert.Equal("EX0001", Value(html, "Grid1_ctl01_ordid1"));
-            Assert.Equal("CHK001", Value(html, "grid2_ctl02_recchkid"));
+            Assert.Equal("E" + run, Value(html, "Grid1_ctl01_ordid1"));
+            Assert.Equal("K" + run, Value(html, "grid2_ctl02_recchkid"));
             html = Click(saved, html, "Delete", Inputs(html));
-            html = Click(grid, Get(grid), "Query", "begddate", "", "endddate", "", "begcustid", "C01", "endcustid", "C01", "empid", "");
+            html = Click(grid, Get(grid), "Query", "begddate", "", "endddate", "", "begcustid", "C" + run, "endcustid", "C" + run, "empid", "");
             Assert.DoesNotContain("hid=" + hid + "&amp;", html);
         }
 
-        // Vendor V01 has an open cheque of 800 paid to it (the total to offset) and owes the asset AM0001
-        // it sold (800, a payable source of kind '02'); a save whose offset amount does not match is
-        // refused, and the offset is saved under its own OP series and shown by the three vendor reports.
+        // This run's vendor V<run> has an open cheque of 800 paid to it (the total to offset) and owes the
+        // asset M<run> it sold (800, a payable source of kind '02'; a saved offset uses both up); a save
+        // whose offset amount does not match is refused, and the offset is saved under its own OP series
+        // and shown by the three vendor reports.
         [Fact]
         public void PaymentOffsetIsSavedAndShownByTheVendorReportsAndAMismatchIsRefused()
         {
+            string vend = "V" + run;
+            ApprovalTests.Sql("insert into vend (compid, vendid, shortname) values ('01', '" + vend + "', '廠商一')");
+            ApprovalTests.Sql("insert into astpaychk (compid, paychkid, vendid, chkval, scredit) values ('01', 'P" + run + "', '" + vend + "', 800, 0)");
+            ApprovalTests.Sql("insert into assmeans (compid, meansid, meansname, qty, purchasedate, vendid, purchaseamt) values ('01', 'M" + run + "', '影印機', 1, '2026/11/10', '" + vend + "', 800)");
             const string form = "/INC/INC010202f.aspx?npg=newload";
             string html = Get(form);
             Assert.StartsWith("OP", Value(html, "hid"));
-            html = Post(form, html, "vendid", "", Inputs(html, "vendid", "V01", "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
-            Assert.Equal("PCHK001", Value(html, "grid2_ctl02_recchkid"));
+            html = Post(form, html, "vendid", "", Inputs(html, "vendid", vend, "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
+            Assert.Equal("P" + run, Value(html, "grid2_ctl02_recchkid"));
             Assert.Equal(800m, decimal.Parse(Value(html, "total").Replace(",", "")));
             html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
-            Assert.Equal("AM0001", Value(html, "Grid1_ctl01_ordid1"));
+            Assert.Equal("M" + run, Value(html, "Grid1_ctl01_ordid1"));
             Assert.Equal("沖帳金額不符合!", Alert(Click(form, html, "Save", Inputs(html, "seltotal", "300"))));
 
             html = Click(form, html, "Save", Inputs(html));
@@ -159,14 +169,14 @@ namespace Belneren.Tests.INC
             foreach (string[] report in new[] { new[] { "INC010302a", "vendid" }, new[] { "INC010305a", "begvendid" } })
             {
                 string page = "/INC/" + report[0] + ".aspx";
-                Assert.Contains(">" + hid + "<", Click(page, Get(page), "Query", report[1], "V01", "endvendid", "V01"));
+                Assert.Contains(">" + hid + "<", Click(page, Get(page), "Query", report[1], vend, "endvendid", vend));
             }
             // the vendors' balance sums what the vendor's offsets took
             const string sums = "/INC/inc010313.aspx";
-            Assert.Matches(">V01<(.|\\n)*>廠商一<", Click(sums, Get(sums), "Query", "vendid", "V01", "endvendid", "V01", "endyymm", "9999/12"));
+            Assert.Matches(">" + vend + "<(.|\\n)*>廠商一<", Click(sums, Get(sums), "Query", "vendid", vend, "endvendid", vend, "endyymm", "9999/12"));
         }
 
-        // The reports of the receipts list a saved offset of customer C01 (criteria left empty are open).
+        // The reports of the receipts list a saved offset of this run's customer (criteria left empty are open).
         [Theory]
         [InlineData("inc010301a", "custid", "endcustid")]
         [InlineData("INC010303a", "begcustid", "endcustid")]
@@ -177,7 +187,7 @@ namespace Belneren.Tests.INC
         {
             string hid = SaveReceipt();
             string page = "/INC/" + report + ".aspx";
-            string html = Click(page, Get(page), "Query", from, "C01", to, "C01");
+            string html = Click(page, Get(page), "Query", from, "C" + run, to, "C" + run);
             Assert.Contains(">" + hid + "<", html);
         }
     }
