@@ -224,7 +224,6 @@ namespace CRM
                         dr.Close();
 
                         SmtpClient smtp = new SmtpClient(mailsmtp, Convert.ToInt32(mailport));
-                        smtp.UseDefaultCredentials = true;
                         smtp.Credentials = new NetworkCredential(mailuser, mailpwd);    // 認証加入
                         smtp.EnableSsl = false;
 
