@@ -215,7 +215,7 @@ namespace DorviRix
       catch (Exception ex)
       {
         eMsg = ex.Message;
-        if (!eMsg.Equals("執行緒已經中止。"))
+        if (!(ex is System.Threading.ThreadAbortException))
         {
           GotoErrorPage("SSO_1003", ex.Message);
           MyPage.Response.Write("Exception: " + ex.Message + "<br/>");
