@@ -32,7 +32,7 @@ namespace Belneren.Tests.Jobs029
             Assert.Contains("The import has finished.", received.Result);
         }
 
-        static string ReceiveOneMail(TcpListener listener)
+        internal static string ReceiveOneMail(TcpListener listener)
         {
             StringBuilder all = new StringBuilder();
             using (TcpClient client = listener.AcceptTcpClient())
