@@ -597,8 +597,8 @@ Public Class iPgSqlHdb
                     reStr = db.ExecuteScalar(sql).ToString
                     sql = "insert into BatchService(batchid,sqlstr)values(@batchid,@sqlstr);"
                     cmd = CType(db.GetCommand(sql), NpgsqlCommand)
-                    cmd.Parameters.Add("@batchid", reStr)
-                    cmd.Parameters.Add("@sqlstr", ExecSqlstring)
+                    cmd.Parameters.AddWithValue("@batchid", CInt(reStr))
+                    cmd.Parameters.AddWithValue("@sqlstr", ExecSqlstring)
                     reObj = db.ExecuteSQL(sql)
                     db.Disconnect()
                     db.Dispose()

@@ -4,3 +4,10 @@ create table if not exists r1demo (
     name varchar(50) default '',
     qty numeric(10,2) default 0
 );
+
+-- 批次佇列(iPgSqlHdb.SendMessage寫入、CheckIsFinished讀取):batchid為max+1,errmessage空白為未完成
+create table if not exists batchservice (
+    batchid integer not null primary key,
+    sqlstr text,
+    errmessage text
+);
