@@ -10,6 +10,8 @@
     <form id="form1" runat="server">
     <asp:HyperLink ID="HyperLink1" runat="server" />
     <asp:Button ID="Button1" runat="server" Text="Logout" OnClick="Button1_Click" />
+    <%-- also the SSO error page of the settings (SSO/ErrorPage): the code and message of a refused check --%>
+    <div><%: Request.QueryString["code"] %> <%: Request.QueryString["msg"] %></div>
     </form>
 </body>
 </html>

@@ -100,7 +100,7 @@ namespace Belneren.Tests.M2b
             Assert.Equal(302, check.Status);
             Assert.Equal("/EIS/CheckSSO.aspx?code=SSO_1002&title=/EIS/CheckSSO.aspx&msg=" +
                          HttpUtility.UrlEncode("SSO Store service is not available here."), check.Location);
-            Assert.Contains("登入成功否：False", Get(check.Location));
+            Assert.Contains("<div>SSO_1002 SSO Store service is not available here.</div>", Get(check.Location));
         }
     }
 }
