@@ -27,11 +27,11 @@ Partial Class ReportExcute
             eft = iXmlProvider.SelectSingleRecord("apmodelg", Me.ViewState("gid"))
             If Not eft Is Nothing Then
                 If Strings.LCase(Request("fid")) = "batch_insertsql" Then
-                    sqlstr = eft("insertsql")
+                    sqlstr = eft("insertsql").ToString
                 ElseIf Strings.LCase(Request("fid")) = "batch_deletesql" Then
-                    sqlstr = eft("deletesql")
+                    sqlstr = eft("deletesql").ToString
                 ElseIf Strings.LCase(Request("fid")) = "report_qryfilter" Or Strings.LCase(Request("fid")) = "reportquery_qryfilter" Then
-                    sqlstr = eft("qryfilter")
+                    sqlstr = eft("qryfilter").ToString
                 End If
             End If
             eft = Nothing
