@@ -489,6 +489,16 @@ Public Class AddApmodeg
     ''' no fields, and a failed add does not stop the loop.
     ''' </summary>
     Private Shared Sub apfieldSaveKey(ByVal tbname As String)
+        ' A virtual table of the spec store (aptable) is no database table: its key fields are its
+        ' aptablefields marked fkeys "1", added as the spec path adds picked fields.
+        If iXmlProvider.SelectSingleRecord("aptable", tbname) IsNot Nothing Then
+            Dim keys As New List(Of String)
+            For Each keyrow As DataRow In iXmlProvider.SelectRecords("aptablefields", "tbid='" & EscapeFilterValue(tbname) & "' and fkeys='1'")
+                keys.Add(keyrow("fid"))
+            Next
+            apfieldSaveSelSpec(_pid, _pgid, _gid, tbname, keys.ToArray, "")
+            Return
+        End If
         Dim objDBHelperGen As BaseDataProvider
         Dim tb As DataTable
         Dim strSelAllFields As String = ""

@@ -22,7 +22,7 @@ Namespace G3
 
         ' A virtual table with the fields code (its key) and title, made on the page SpecHandle frames:
         ' the head in Panel1, the lines as the edit grid's script posts them.
-        Private Shared Function MakeTable(ByVal cookies As CookieContainer) As SitePage
+        Friend Shared Function MakeTable(ByVal cookies As CookieContainer) As SitePage
             Dim tbid As String = NewId("vt")
             Dim handle As New SitePage("/gen/SpecHandle.aspx?mode=table&tbid=" & tbid, cookies)
             Dim src As String = WebUtility.HtmlDecode(Regex.Match(handle.Html, "<iframe[^>]*src=""([^""]*)""").Groups(1).Value)
@@ -68,11 +68,11 @@ Namespace G3
             Dim handle As New SitePage("/gen/SpecHandle.aspx?gid=" & pgid & "g", cookies)
             Assert.Contains("src=""SpecSelectFields.aspx?gid=" & pgid & "g""", handle.Html)
             Dim pick As New SitePage("/gen/SpecSelectFields.aspx?gid=" & pgid & "g", cookies)
-            Assert.Contains("<option value=""code"">Code</option>", pick.Html)
+            ' code, the table's key, is the group's field from the save on (D2)
+            Assert.Contains("<option value=""code"">Code(code)</option>", pick.Html)
             Assert.Contains("<option value=""title"">Title</option>", pick.Html)
             pick.PostBack("selectedValue", "code,title", "DeletedID", "", "SaveBtn", "存檔")
             Assert.Contains("window.close();", pick.Html)
-            Assert.DoesNotContain("<option value=""code"">Code</option>", pick.Html)
             Assert.Contains("<option value=""code"">Code(code)</option>", pick.Html)
             Assert.Contains("<option value=""title"">Title(title)</option>", pick.Html)
         End Sub
