@@ -44,14 +44,14 @@ Partial Class FileTree
             '建一个含文件连接的列，目标窗口为formframe
             firctCell = New HtmlTableCell : firctCell.VAlign = "bottom" : firctCell.Width = "95%" : firctCell.Align = "left"
             firctCell.NoWrap = True
-            firctCell.InnerHtml = "<a href='FileList.aspx?dir=" & strPath & "' target='formframe' style='color:black'>" & Split(strPath, "\")(Split(strPath, "\").Length - 1) & "</a>"
+            firctCell.InnerHtml = "<a href='FileList.aspx?dir=" & strPath & "' target='formframe' style='color:black'>" & Split(strPath, Path.DirectorySeparatorChar)(Split(strPath, Path.DirectorySeparatorChar).Length - 1) & "</a>"
             newRow.Cells.Add(firctCell)
             tree.Rows.Add(newRow)
         Next
     End Sub
     <WebMethod()> _
     <ScriptMethod()> _
-    Public Shared Function getServerResponse(ByVal requestValue As String) As DataTable
+    Public Shared Function getServerResponse(ByVal requestValue As String) As Object()
         ''进来一个文件目录 出去文件夹信息；请注意这个文件夹信息是表一类的。
         Dim _dataTable As New DataTable("tt")
         _dataTable.Columns.Add("sPath", GetType(String))
@@ -70,7 +70,8 @@ Partial Class FileTree
             _dataTable.Rows.Add(_dataRow)
         Next
         _dir = Nothing
-        Return _dataTable
+        ' The page-method JSON serializes no DataTable: its rows go out as objects of the same columns.
+        Return (From r As DataRow In _dataTable.Rows Select New With {.sPath = r("sPath"), .DirName = r("DirName"), .SubCount = r("SubCount")}).ToArray
     End Function
 
 End Class
