@@ -52,7 +52,7 @@ Public Class bas010109f
                             End Try
                         End If
                     End If
-                Case ButtionID.Delete
+                Case ButtionID.ConfirmDel
                     Dim errmsg As Exception
                     Try
                         BelnerenXmlDB.db_Delete(Panel1, btn.DataSchema)

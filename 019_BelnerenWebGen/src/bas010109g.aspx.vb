@@ -52,7 +52,7 @@ Public Class bas010109g
                 Me.Grid1.CurrentPageIndex = 0
                 BindGrid(Me.ViewState("sqlstr"))
             End If
-            If btn.btnid = Belneren.Web.Modular.ButtionID.Delete Then
+            If btn.btnid = Belneren.Web.Modular.ButtionID.ConfirmDel Then
                 ' delRecord holds comma-separated ids. The first failure stops the loop, and
                 ' records already deleted stay deleted.
                 Dim strArr As String() = Split(Request("delRecord"), ",")

@@ -35,6 +35,8 @@ Public MustInherit Class btnbg
                     Return ButtionID.Save
                 Case "yes"
                     Return ButtionID.ConfirmDel
+                Case "qry"
+                    Return ButtionID.Query
                 Case Else
                     Return ButtionID.None
             End Select
@@ -56,6 +58,8 @@ Public MustInherit Class btnbg
                     Return ButtionID.Save
                 Case "yes"
                     Return ButtionID.ConfirmDel
+                Case "qry"
+                    Return ButtionID.Query
                 Case Else
                     Return ButtionID.None
             End Select
