@@ -177,6 +177,9 @@ Partial Public Class gen01fieldf
                     ' process, model and group kept in Session.
                     Server.Transfer(btn.DataSchema + ".aspx?npg=newload")
 
+                Catch ex As System.Threading.ThreadAbortException
+                    ' The transfer ends the request by aborting its thread: the delete went through.
+                    Throw
                 Catch ex As Exception
                     btn.MsgBox(ex.Message, PageMode.EditMode)
                 End Try
