@@ -33,8 +33,9 @@ namespace ACT
 				if(Request.QueryString["npg"] != "newload")
 				{
 					btn.QueryAction();
-					// the account of the head goes to the body: its balances (act010220bg) and form
+					// the account of the head goes to the body: its balances (act010220bg, queried with npg=newload) and form
 					System.Collections.Specialized.NameValueCollection keys = new System.Collections.Specialized.NameValueCollection();
+					keys.Add("npg", "newload");
 					keys.Add("courseid", courseid.iValue);
 					keys.Add("compid", compid.iValue);
 					btn.Head2Body = keys;

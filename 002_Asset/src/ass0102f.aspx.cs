@@ -110,6 +110,12 @@ namespace Asset
                     // This must run before the caption lookups below, because they read the codes
                     // this query puts into the controls.
                     btn.QueryAction();
+                    // the asset of the head goes to its custody lines (ass0102bg, ass0102bf)
+                    System.Collections.Specialized.NameValueCollection keys = new System.Collections.Specialized.NameValueCollection();
+                    keys.Add("compid", compid.iValue);
+                    keys.Add("meansid", meansid.iValue);
+                    btn.Head2Body = keys;
+                    btn.LoadBody();
 
                     //處理bindtext
                     dbClass = DbSelector.GetDbClass();

@@ -40,10 +40,10 @@ namespace Belneren.Tests.M2
             Assert.True(head.Success, course);
             string form = Get("/ACT/" + HttpUtility.HtmlDecode(head.Groups[1].Value));
             Assert.Equal("Balances " + run, Value(form, "name"));
-            Match body = Regex.Match(form, "getElementById\\('bodygrid'\\);if\\(f\\)\\{f\\.src='([^']*)'");
+            Match body = Regex.Match(form, "getElementById\\('bodygrid'\\);if\\(f\\)\\{f\\.src='(/ACT/act010220bg\\.aspx\\?[^']*)'");
             Assert.True(body.Success, form);
 
-            string html = Get("/ACT/" + body.Groups[1].Value);
+            string html = Get(body.Groups[1].Value);
             Assert.Contains("href=\"act010220bf.aspx?compid=01&amp;courseid=" + course + "&amp;yymm=2026/10&amp;deptid=D1\"", html);
             Assert.Contains("href=\"act010220bf.aspx?compid=01&amp;courseid=" + course + "&amp;yymm=2026/11&amp;deptid=D2\"", html);
         }

@@ -39,14 +39,20 @@ namespace Belneren.Tests.M2b
                 "compid", "01", "meansid", means, "meansname", "Desk " + run, "qty", "1", "purchasedate", "2026/01/15",
                 "codeuni", "01", "codeasv", "01", "codeasw", "01", "codeasc", "01")));
 
-            // the body frames with the keys of the asset in the head form
-            string keys = "&compid=01&meansid=" + means;
-            string line = frames["bodyform"] + keys;
+            // the asset opened in the head form (as its grid's link opens it) hands its keys on to the body frames
+            string form = Get("/ASS/ass0102f.aspx?compid=01&meansid=" + means);
+            string line = Regex.Match(form, "getElementById\\('bodyform'\\);if\\(f\\)\\{f\\.src='(/ASS/ass0102bf\\.aspx\\?[^']*)'").Groups[1].Value;
+            string grid = Regex.Match(form, "getElementById\\('bodygrid'\\);if\\(f\\)\\{f\\.src='(/ASS/ass0102bg\\.aspx\\?[^']*)'").Groups[1].Value;
+            Assert.True(line != "" && grid != "", form);
             foreach (string[] l in new[] { new[] { "1", "01", "01" }, new[] { "2", "02", "02" } })
-                Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(Click(line, Get(line), "Save",
+            {
+                string blank = Get(line);
+                Assert.Contains("id=\"meansid\" type=\"hidden\" value=\"" + means + "\"", blank);
+                Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(Click(line, blank, "Save",
                     "compid", "01", "meansid", means, "bodyno", l[0], "deptid", "", "codeasw", l[1], "codeasc", l[2], "userid", "admin")));
+            }
 
-            string lines = Get(frames["bodygrid"] + keys);
+            string lines = Get(grid);
             Assert.Contains("href=\"ass0102bf.aspx?compid=01&amp;meansid=" + means + "&amp;bodyno=1\"", lines);
             Assert.Contains("href=\"ass0102bf.aspx?compid=01&amp;meansid=" + means + "&amp;bodyno=2\"", lines);
             Assert.Contains("倉庫", lines);

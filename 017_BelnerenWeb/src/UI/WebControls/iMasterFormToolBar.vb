@@ -237,20 +237,21 @@ Namespace UI.WebControls
         End Sub
 
         ''' <summary>
-        ''' 以 Head2Body 的鍵值重新載入表身框架(bodyform/bodygrid), 兩者都以 npg=newload 開啟
+        ''' 以 Head2Body 的鍵值重新載入表身框架(bodyform/bodygrid): 表身表單以 npg=newload 開啟, 表身格線的 npg 取 Head2Body("npg")
+        ''' (路徑以本頁所在資料夾解析: 框架屬於上層容器頁)
         ''' </summary>
         Public Sub LoadBody()
-            Dim keys As String = ""
+            Dim keys As String = "", npg As String = ""
             If Head2Body IsNot Nothing Then
                 For Each key As String In Head2Body.Keys
-                    keys &= "&" & key & "=" & HttpUtility.UrlEncode(Head2Body(key))
+                    If key = "npg" Then npg = Head2Body(key) Else keys &= "&" & key & "=" & HttpUtility.UrlEncode(Head2Body(key))
                 Next
             End If
             Dim script As String = ""
             For Each formtype As String In New String() {"bf", "bg"}
                 For Each gid As String In ModularService.GetGids(ProgramID, formtype)
                     Dim frame As String = IIf(formtype = "bf", "bodyform", "bodygrid")
-                    script &= "var f=parent.document.getElementById('" & frame & "');if(f){f.src='" & gid & ".aspx?npg=newload" & keys & "';}" & vbCrLf
+                    script &= "var f=parent.document.getElementById('" & frame & "');if(f){f.src='" & Page.ResolveUrl(gid & ".aspx") & "?npg=" & IIf(formtype = "bf", "newload", npg) & keys & "';}" & vbCrLf
                     Exit For
                 Next
             Next
