@@ -191,6 +191,7 @@ Public Class AddApmodeg
             workdr(8) = "1"
             workdr(9) = "1"
             workdr(11) = "1"
+            workdr(15) = "1"
             workdr(24) = "1"
             workdr(25) = "bf"
             workdr(26) = _codeap
