@@ -53,6 +53,7 @@ Public Class headform
             gen.FormTable = FormTable
             gen.GenerateFormTable(values, PGmode, Not IsPostBack, btnid)
             gen.Dispose()
+            If Not IsPostBack And PGmode = PageMode.Edit Then LoadBody(values)
         Catch ex As Exception
             msg.Text = HttpUtility.HtmlEncode(ex.Message)
         End Try
@@ -86,6 +87,30 @@ Public Class headform
         End Try
     End Function
 
+    ''' <summary>
+    ''' 表頭(f)讀出或存檔後,容器的表身列表與表身單筆(bodygrid、bodyform)帶表頭主鍵(&amp;key=v)重新開啟
+    ''' </summary>
+    Private Sub LoadBody(ByVal values As NameValueCollection)
+        If ModularService.GetFormType(Gid) <> "f" Then Return
+        Dim keys As String = ""
+        Dim db As BaseDataProvider = DbSelector.GetDbClass
+        Try
+            For Each dc As DataColumn In db.GetDataTableSchemaOnly(ModularService.GetTableName(Gid)).PrimaryKey
+                keys &= "&" & dc.ColumnName & "=" & HttpUtility.UrlEncode(values(dc.ColumnName))
+            Next
+        Finally
+            db.Dispose()
+        End Try
+        Dim script As String = ""
+        For Each bg As String In ModularService.GetGids(ModularService.GetPgid(Gid), "bg")
+            script &= "if (parent.frames['bodygrid']) parent.frames['bodygrid'].location.href='bodygrid.aspx?gid=" & HttpUtility.UrlEncode(bg) & keys & "';"
+        Next
+        For Each bf As String In ModularService.GetGids(ModularService.GetPgid(Gid), "bf")
+            script &= "if (parent.frames['bodyform']) parent.frames['bodyform'].location.href='bodyform.aspx?gid=" & HttpUtility.UrlEncode(bf) & "&npg=newload" & keys & "';"
+        Next
+        ClientScript.RegisterStartupScript(GetType(String), "LoadBody", script, True)
+    End Sub
+
     Protected Sub btnupdate_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnupdate.Click
         Try
             Dim dp As BaseDataProcess = DbSelector.GetDbProcess()
@@ -96,6 +121,7 @@ Public Class headform
                 dp.db_Update(FormTable, Gid)
             End If
             msg.Text = iMessage.GetTitle("pghandle_Saved", "存檔完成")
+            LoadBody(Request.Form)
         Catch ex As Exception
             msg.Text = HttpUtility.HtmlEncode(ex.Message)
         End Try

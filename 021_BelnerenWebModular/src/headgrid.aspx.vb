@@ -27,6 +27,8 @@ Public Class headgrid
             If IsPostBack Then values.Add(Request.Form)
             gen.RequestValue = values
             gen.GenerateInputTable()
+            '查詢欄位另起RequestValue,表身列表再帶上網址的表頭主鍵
+            If gen.FormType = "bg" Then gen.RequestValue.Add(Request.QueryString)
             '表身列表(bg)的新增開表身單筆(bf),帶上網址的表頭主鍵;程式沒有單筆頁時沒有新增
             Dim forms As List(Of String) = ModularService.GetGids(gen.Pgid, IIf(gen.FormType = "bg", "bf", "f"))
             addnew.Visible = forms.Count > 0
