@@ -62,7 +62,7 @@ Partial Public Class Hdb
 
         If Not drTable Is Nothing Then
             strsql = drTable("qryfilter")
-            If strsql = "" Then
+            If strsql.Trim = "" Then
                 strsql = GenerateGridSQL(Gid)
             Else
                 Dim newwhere As String = ""

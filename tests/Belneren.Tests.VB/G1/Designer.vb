@@ -66,11 +66,11 @@ Namespace G1
             Assert.Contains("保存完成!", page.Html)
         End Sub
 
-        ' A program model (gen01model, npg=newload) on a table; AddApmodeg gives it its form groups.
-        Friend Function NewProgram(ByVal pid As String, ByVal pgid As String, ByVal codept As String, ByVal table As String) As SitePage
+        ' A program model (gen01model, npg=newload) on a table (and a detail table); AddApmodeg gives it its form groups.
+        Friend Function NewProgram(ByVal pid As String, ByVal pgid As String, ByVal codept As String, ByVal table As String, Optional ByVal detailTable As String = "") As SitePage
             Dim page As SitePage = Open("/gen/gen01model.aspx?npg=newload")
             page.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "pgid", pgid, "name", "Program " & pgid, "pid", pid, "apmenucode", "01",
-                          "porder", "1", "codept", codept, "codeap", "01", "isdisplay", "on", "tbnamem", table,
+                          "porder", "1", "codept", codept, "codeap", "01", "isdisplay", "on", "tbnamem", table, "tbnames", detailTable,
                           "qrycheck", "on", "inscheck", "on", "updcheck", "on", "delcheck", "on")
             Assert.Equal("儲存成功!", Alert(page.Html))
             Return page
