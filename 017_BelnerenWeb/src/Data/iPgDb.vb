@@ -85,8 +85,11 @@ Public Class iPgdb
         Try
             Dim command As New NpgsqlCommand(SqlStr, CType(ConnStr, NpgsqlConnection))
             MyBase.Open()
-            ' Closing the reader closes the connection.
-            Return command.ExecuteReader(CommandBehavior.CloseConnection)
+            ' Closing the reader closes the connection (not CommandBehavior.CloseConnection: see
+            ' DataAccess.iPgSqlProvider.GetDataReader).
+            Dim reader As NpgsqlDataReader = command.ExecuteReader()
+            AddHandler reader.ReaderClosed, Sub(sender, e) Disconnect()
+            Return reader
         Catch ex As NpgsqlException
             Disconnect()
             Throw New Exception(SqlStr, ex)

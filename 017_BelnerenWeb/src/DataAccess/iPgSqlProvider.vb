@@ -118,8 +118,12 @@ Public Class iPgSqlProvider
             Dim objCommand As NpgsqlCommand = GetCommand(SqlStr)
             Open()
             ' The connection stays open after this returns and closes only when the caller closes
-            ' the reader, so Disconnect runs here only on failure.
-            Return objCommand.ExecuteReader(CommandBehavior.CloseConnection)
+            ' the reader, so Disconnect runs here only on failure. Not CommandBehavior.CloseConnection:
+            ' with it Npgsql 4.1 gives a failing statement's connection back to the pool while the
+            ' error still runs through it, and a concurrent request then gets a broken connection.
+            Dim reader As NpgsqlDataReader = objCommand.ExecuteReader()
+            AddHandler reader.ReaderClosed, Sub(sender, e) Disconnect()
+            Return reader
         Catch exp As NpgsqlException
             Disconnect()
             Throw exp

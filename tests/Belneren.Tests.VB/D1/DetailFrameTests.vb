@@ -82,5 +82,48 @@ Namespace D1
             Assert.Equal(FrameScript(master.Html, "bodygrid"), FrameScript(d.Open(form.Replace("npg=newload", "hid='" & pgid & "'")).Html, "bodygrid"))
         End Sub
 
+        ' Codept 20 (NTabPageFormMul): masters edited by several users while others open a detail form at the
+        ' same time (btnhandleb's rights query is one PostgreSQL refuses) all save. A reader that failed gave
+        ' its pooled connection back while Npgsql still used it, and the next request's transaction broke.
+        <Fact>
+        Public Sub TabbedMasterEditsSaveWhileOtherRequestsRun()
+            Dim pgid As String = d.Run & "P20"
+            d.NewProcess(d.Run, "Process " & d.Run)
+            d.MenuCodes(d.Run, "01", "Setup")
+            d.NewProgram(d.Run, pgid, "20", "d1head", "d1body")
+            Dim group As SitePage = d.Open("/gen/gen01modelg.aspx?pgid=" & pgid & "&pig=" & d.Run & "&gid=" & pgid & "f")
+            G2.BrowserForm.Submit(group, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "numonpage", "2", "selectedValue", "name")
+            Assert.Equal("儲存成功!", G1.Designer.Alert(group.Html))
+            Assert.Contains("loadpg('../common/pghandle7.aspx','" & pgid & "'", d.Menu(d.Run))
+            Dim form As String = "/common/" & Frames(d.Open("/common/pghandle7.aspx?pgid=" & pgid).Html)("formframe")
+
+            ServicePointManager.DefaultConnectionLimit = 20
+            Dim failures As New Concurrent.ConcurrentBag(Of String)
+            Threading.Tasks.Parallel.For(0, 16, New Threading.Tasks.ParallelOptions With {.MaxDegreeOfParallelism = 16},
+                Sub(i)
+                    Try
+                        Dim cookies As CookieContainer = R1.ProgramContainerTests.LoggedIn()
+                        If i Mod 2 = 1 Then
+                            For j As Integer = 1 To 40
+                                Dim other As New SitePage("/common/bodyform.aspx?gid=R1DEMOf&npg=newload", cookies)
+                                If Not other.Html.Contains("name=""code""") Then failures.Add(Message(other.Html, "btnhandle1_msg1"))
+                            Next
+                            Return
+                        End If
+                        Dim master As New SitePage(form, cookies)
+                        master.PostBack("hid", pgid & i, "name", "new", "btnupdate", "save")
+                        For j As Integer = 1 To 20
+                            ' the address the grid's link of a tabbed program opens (Hdb.4)
+                            Dim edit As New SitePage("/common/NTabPageFormMul.aspx?gid=" & pgid & "f&hid='" & pgid & i & "'", cookies)
+                            edit.PostBack("hid", pgid & i, "name", "edit " & j, "btnupdate", "save")
+                            If Message(edit.Html, "msg") <> "存檔完成" Then failures.Add(Message(edit.Html, "msg"))
+                        Next
+                    Catch ex As WebException
+                        failures.Add(ex.Message)
+                    End Try
+                End Sub)
+            Assert.Empty(failures)
+        End Sub
+
     End Class
 End Namespace
