@@ -43,6 +43,19 @@ namespace Belneren.Tests
             return Post(path, html, "btn", button, fields);
         }
 
+        // The frames of a program of the module's menu group as its container frames them: name -> path.
+        protected System.Collections.Generic.Dictionary<string, string> Frames(string pid, string menuCode, string pgid)
+        {
+            string menu = Regex.Unescape(EipFreePortalTests.Send("POST", "/EIPFREE/Default.aspx/getMenus",
+                "{\"pid\":\"" + pid + "\",\"tbName\":\"apmodel\",\"apMenuCode\":\"" + menuCode + "\"}", cookies, false).Body);
+            Match link = Regex.Match(menu, "loadpg\\('\\.\\./common/([^']*)','" + pgid + "'");
+            Assert.True(link.Success, menu);
+            var frames = new System.Collections.Generic.Dictionary<string, string>();
+            foreach (Match m in Regex.Matches(Get("/common/" + link.Groups[1].Value + "?pgid=" + pgid), "<iframe name=\"([^\"]*)\" id=\"[^\"]*\" src=\"\\.\\.([^\"]*)\""))
+                frames[m.Groups[1].Value] = HttpUtility.HtmlDecode(m.Groups[2].Value);
+            return frames;
+        }
+
         protected static string Alert(string html)
         {
             Match m = Regex.Match(html, "alert\\('((?:[^'\\\\]|\\\\.)*)'\\)");

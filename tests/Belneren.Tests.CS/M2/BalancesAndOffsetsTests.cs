@@ -12,19 +12,6 @@ namespace Belneren.Tests.M2
     // the running site behind the login as the seeded admin (company 01), each with keys of its own run.
     public class BalancesAndOffsetsTests : ModulePageTests
     {
-        // The frames of a program of the module's menu group as its container frames them: name -> path.
-        Dictionary<string, string> Frames(string pid, string menuCode, string pgid)
-        {
-            string menu = Regex.Unescape(EipFreePortalTests.Send("POST", "/EIPFREE/Default.aspx/getMenus",
-                "{\"pid\":\"" + pid + "\",\"tbName\":\"apmodel\",\"apMenuCode\":\"" + menuCode + "\"}", cookies, false).Body);
-            Match link = Regex.Match(menu, "loadpg\\('\\.\\./common/([^']*)','" + pgid + "'");
-            Assert.True(link.Success, menu);
-            var frames = new Dictionary<string, string>();
-            foreach (Match m in Regex.Matches(Get("/common/" + link.Groups[1].Value + "?pgid=" + pgid), "<iframe name=\"([^\"]*)\" id=\"[^\"]*\" src=\"\\.\\.([^\"]*)\""))
-                frames[m.Groups[1].Value] = HttpUtility.HtmlDecode(m.Groups[2].Value);
-            return frames;
-        }
-
         // An account found in the head form hands itself on to the body grid (iMasterFormToolBar.LoadBody),
         // which lists its balances by month and department.
         [Fact]

@@ -14,24 +14,10 @@ namespace Belneren.Tests.M2b
     // through its container, and the SSO check of the store portal, on the running site as the seeded admin.
     public class ModuleJobTests : ModulePageTests
     {
-        // The frames of a program, from its module's menu through its container: frame name -> page path.
-        System.Collections.Generic.Dictionary<string, string> Frames(string pid, string pgid)
-        {
-            string menu = Regex.Unescape(EipFreePortalTests.Send("POST", "/EIPFREE/Default.aspx/getMenus",
-                "{\"pid\":\"" + pid + "\",\"tbName\":\"apmodel\",\"apMenuCode\":\"01\"}", cookies, false).Body);
-            Match link = Regex.Match(menu, "loadpg\\('\\.\\./common/([^']*)','" + pgid + "'");
-            Assert.True(link.Success, menu);
-            string container = Get("/common/" + link.Groups[1].Value + "?pgid=" + pgid);
-            var frames = new System.Collections.Generic.Dictionary<string, string>();
-            foreach (Match m in Regex.Matches(container, "<iframe name=\"(\\w+)\"[^>]* src=\"\\.\\.([^\"]*)\""))
-                frames[m.Groups[1].Value] = HttpUtility.HtmlDecode(m.Groups[2].Value);
-            return frames;
-        }
-
         [Fact]
         public void TwoCustodyLinesOfAnAssetAreSavedListedAndOpened()
         {
-            var frames = Frames("ASS", "ass0102");
+            var frames = Frames("ASS", "01", "ass0102");
             Assert.StartsWith("/ASS/ass0102bf.aspx?", frames["bodyform"]);
             string means = "C" + run;
             string head = frames["headform"];
@@ -64,7 +50,7 @@ namespace Belneren.Tests.M2b
         [Fact]
         public void OutsideMailReachesTheSmtpServerOfTheMailSettings()
         {
-            string mails = Frames("CRM", "CRM010303")["batch"];
+            string mails = Frames("CRM", "01", "CRM010303")["batch"];
             string box = Get(mails);
             Assert.Contains("showBox('CRM010303Set.aspx')", box);
             Assert.Contains("showBox('CRM010303New.aspx')", box);
