@@ -95,7 +95,8 @@ namespace DorviRix
 
     public void Login()
     {
-      //
+      // Mono's Response.End does not always abort the request: an error page already chosen (GotoErrorPage) stays
+      if (MyPage.Response.IsRequestBeingRedirected) return;
       MyPage.Response.Redirect(LoginPage, false);
       return;
     }
