@@ -71,10 +71,10 @@ Namespace UI.WebControls
         End Sub
 
         ''' <summary>
-        ''' 重新載入表頭(上層框架)
+        ''' 重新載入表頭(容器的 headform 框架, 以它自己的網址; 表頭再以 LoadBody 把鍵值交給表身)
         ''' </summary>
         Public Sub LoadHead()
-            Page.ClientScript.RegisterStartupScript(GetType(iToolBar), Me.ClientID & "_LoadHead", "if(parent!=window){parent.location.href=parent.location.href;}", True)
+            Page.ClientScript.RegisterStartupScript(GetType(iToolBar), Me.ClientID & "_LoadHead", "if(parent!=window&&parent.frames['headform']){parent.frames['headform'].location.href=parent.frames['headform'].location.href;}", True)
         End Sub
 
     End Class
