@@ -11,7 +11,7 @@
     <Belneren:sDetailGridToolBar ID="btn" runat="server" OnToolBarClick="btn_ToolBarClick" />
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ass0104bf.aspx?{0}" DataTextField="bodyno" HeaderText="bodyno" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ass0104bf.aspx?{0}" DataTextField="bodyno" HeaderText="bodyno" Target="bodyform" />
             <belneren:iBoundColumn DataTextField="apcodeb_othername" HeaderText="apcodeb_othername" />
             <belneren:iBoundColumn DataTextField="purchasedate" HeaderText="purchasedate" />
             <belneren:iBoundColumn DataTextField="purchaseamt" HeaderText="purchaseamt" />

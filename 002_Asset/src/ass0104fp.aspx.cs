@@ -43,6 +43,12 @@ namespace Asset
                 if (Request.QueryString["npg"] != "newload")
                 {
                     btn.QueryAction();
+                    // the asset of the head goes to its improvement lines (ass0104bg, ass0104bf)
+                    System.Collections.Specialized.NameValueCollection keys = new System.Collections.Specialized.NameValueCollection();
+                    keys.Add("compid", compid.iValue);
+                    keys.Add("meansid", meansid.iValue);
+                    btn.Head2Body = keys;
+                    btn.LoadBody();
                 }
 
 

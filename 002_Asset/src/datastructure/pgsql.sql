@@ -86,7 +86,7 @@ create table if not exists assmeansb (
 create table if not exists assmeansimp (
     compid       varchar(50) not null,
     meansid      varchar(20) not null,
-    bodyno       integer not null,
+    bodyno       serial,
     codeasi      varchar(20),
     purchasedate varchar(10),
     purchaseamt  numeric(18,2) default 0,

@@ -151,15 +151,17 @@ namespace Belneren.Tests.ASS
             string form = "/ASS/ass0104bf.aspx?npg=newload&compid=01&meansid=" + means;
             html = Get(form);
             Assert.Matches("<option selected=\"selected\" value=\"01\">改良</option>", html);
-            html = Click(form, html, "Save", "compid", "01", "meansid", means, "bodyno", "1", "mntfixhid", "NEW", "codeasi", "01",
+            html = Click(form, html, "Save", "compid", "01", "meansid", means, "bodyno", "", "mntfixhid", "NEW", "codeasi", "01",
                          "purchasedate", "2026/04/01", "purchaseamt", "600", "usefixed", "2", "useperiod", "0", "overmeasure", "0",
                          "begdismonth", "2026/04", "enddismonth", "", "perioddis", "0", "cumulatedis", "0", "netvalue", "600", "memo", run);
             Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
 
             html = Get("/ASS/ass0104bg.aspx?compid=01&meansid=" + means);
-            Assert.Contains("href=\"ass0104bf.aspx?compid=01&amp;meansid=" + means + "&amp;bodyno=1\"", html);
+            // the line got its number from the table's serial (the form's bodyno is hidden)
+            string line = Regex.Match(html, "href=\"ass0104bf\\.aspx\\?(compid=01&amp;meansid=" + means + "&amp;bodyno=\\d+)\"").Groups[1].Value;
+            Assert.True(line != "", html);
             Assert.Contains("改良", html);
-            Assert.Equal("600.00", Value(Get("/ASS/ass0104bf.aspx?compid=01&meansid=" + means + "&bodyno=1"), "purchaseamt"));
+            Assert.Equal("600.00", Value(Get("/ASS/ass0104bf.aspx?" + line.Replace("&amp;", "&")), "purchaseamt"));
         }
 
         // An asset bought on a day of its own, with a value record and a hand-over of that day, saved once
