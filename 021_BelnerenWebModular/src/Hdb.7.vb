@@ -50,17 +50,17 @@ Partial Public Class Hdb
                 ElseIf TabId = "Hidden" Then
                     _filter &= " and isdisplay='0'"
                 End If
-                ' Grid columns per row. Null means 6 for the whole form and the pseudo tabs, 4
-                ' for a named tab. A field takes a title and a data column, so 6 fits three
-                ' colspan-1 fields.
-                numonpage = IIf(IsDBNull(arowGid("numonpage")), 6, arowGid("numonpage"))
+                ' Grid columns per row. Null or empty means 6 for the whole form and the pseudo
+                ' tabs, Null 4 for a named tab. A field takes a title and a data column, so 6 fits
+                ' three colspan-1 fields.
+                numonpage = IIf(arowGid("numonpage").ToString = "", 6, arowGid("numonpage"))
                 drAttr = DataAccess.iXmlProvider.SelectRecordsRunTime("apfield", Pgid, _filter, "porder asc")
             Else
                 numonpage = IIf(IsDBNull(arowTab("num")), 4, arowTab("num"))
                 drAttr = DataAccess.iXmlProvider.SelectRecordsRunTime("apfield", Pgid, "gid='" & Gid & "' and tabid='" & TabId & "'", "porder asc")
             End If
         Else
-            numonpage = IIf(IsDBNull(arowGid("numonpage")), 6, arowGid("numonpage"))
+            numonpage = IIf(arowGid("numonpage").ToString = "", 6, arowGid("numonpage"))
             drAttr = DataAccess.iXmlProvider.SelectRecordsRunTime("apfield", Pgid, "gid='" & Gid & "'", "porder asc")
         End If
         ' The schema supplies length, primary key, read-only and nullability per field. The
