@@ -59,6 +59,9 @@ Public Class bas010109f
                         ' The page is only reloaded after db_Delete returns. A failed delete keeps
                         ' the page in Modify mode with the error text.
                         Server.Transfer(btn.DataSchema & ".aspx?npg=newload")
+                    Catch ex As System.Threading.ThreadAbortException
+                        ' The transfer ends the request by aborting its thread: the delete went through.
+                        Throw
                     Catch errmsg
                         btn.MsgBox(errmsg.Message, PageMode.Modify, "")
                     End Try

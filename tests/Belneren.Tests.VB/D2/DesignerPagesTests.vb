@@ -52,7 +52,9 @@ Namespace D2
 
         ' Auto numbers (bas010109, from the GEN menu): two series saved in the form are listed in the
         ' list for their hid range, one is deleted from the list (checked, confirmed), the other from
-        ' its form.
+        ' its form, ten times (saved again in between): each delete answers one page, the blank form.
+        ' After the site had answered an error (a browser's /favicon.ico: 404), Mono often did not raise
+        ' the transfer's abort again once caught: the old form followed, 'Thread was being aborted.'
         <Fact>
         Public Sub AutoNumberSeriesAreListedFilteredAndDeleted()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
@@ -69,10 +71,17 @@ Namespace D2
             Assert.Equal({hid & "2"}, Listed(list.Html))
             list.PostBack("delRecord", hid & "2", "btnhandle1$buttonclick", "yes")
             Assert.Empty(Listed(list.Html))
-            Dim series1 As New SitePage("/gen/bas010109f.aspx?hid=" & hid & "1", cookies)
-            Assert.Equal("series 1", DesignerSite.Value(series1.Html, "name"))
-            series1.PostBack("btnhandle1$buttonclick", "yes")
-            Assert.Equal("", DesignerSite.Alerts(series1.Html))
+            For i As Integer = 1 To 10
+                If i > 1 Then Call New SitePage("/gen/bas010109f.aspx?npg=newload", cookies).PostBack("hid", hid & "1", "name", "series 1", "maxid", "0", "idlength", "4", "btnhandle1$buttonclick", "upd")
+                Dim series1 As New SitePage("/gen/bas010109f.aspx?hid=" & hid & "1", cookies)
+                Assert.Equal("series 1", DesignerSite.Value(series1.Html, "name"))
+                Assert.Throws(Of WebException)(Function() New SitePage("/favicon.ico", cookies))
+                series1.PostBack("btnhandle1$buttonclick", "yes")
+                Assert.Equal("", DesignerSite.Alerts(series1.Html))
+                Assert.Single(Regex.Matches(series1.Html, "<html"))
+                Assert.DoesNotContain("Thread was being aborted", series1.Html)
+                Assert.Equal("", DesignerSite.Value(series1.Html, "hid"))
+            Next
             list.PostBack("beghid", hid & "1", "endhid", hid & "2", "btnhandle1$buttonclick", "qry")
             Assert.Empty(Listed(list.Html))
         End Sub
