@@ -218,14 +218,10 @@ Public MustInherit Class btnbf
             btnyes.Enabled = True
         End If
 
-        ' btnyes is set again here, so the fifth character decides its final state; "11101" leaves
-        ' it enabled while btndel is disabled.
         If Mid(indisstr, 5, 1) = "0" Then
             jScript &= "document.all.btngrid.disabled=true;" & vbCrLf
-            btnyes.Enabled = False
         Else
             jScript &= "document.all.btngrid.disabled=false;" & vbCrLf
-            btnyes.Enabled = True
         End If
 
         jScript &= "</script>" & vbCrLf

@@ -52,7 +52,8 @@ Namespace D2
 
         ' Auto numbers (bas010109, from the GEN menu): two series saved in the form are listed in the
         ' list for their hid range, one is deleted from the list (checked, confirmed), the other from
-        ' its form, ten times (saved again in between): each delete answers one page, the blank form.
+        ' its form, ten times (saved again in between): the form's hidden confirm button, which its delete
+        ' button clicks, is enabled for a program without a list switch; each delete answers one page, the blank form.
         ' After the site had answered an error (a browser's /favicon.ico: 404), Mono often did not raise
         ' the transfer's abort again once caught: the old form followed, 'Thread was being aborted.'
         <Fact>
@@ -75,6 +76,7 @@ Namespace D2
                 If i > 1 Then Call New SitePage("/gen/bas010109f.aspx?npg=newload", cookies).PostBack("hid", hid & "1", "name", "series 1", "maxid", "0", "idlength", "4", "btnhandle1$buttonclick", "upd")
                 Dim series1 As New SitePage("/gen/bas010109f.aspx?hid=" & hid & "1", cookies)
                 Assert.Equal("series 1", DesignerSite.Value(series1.Html, "name"))
+                Assert.DoesNotMatch("name=""btnhandle1\$btnyes""[^>]*disabled", series1.Html)
                 Assert.Throws(Of WebException)(Function() New SitePage("/favicon.ico", cookies))
                 series1.PostBack("btnhandle1$buttonclick", "yes")
                 Assert.Equal("", DesignerSite.Alerts(series1.Html))
