@@ -12,6 +12,12 @@ namespace Belneren.Web.jsManager
         /// </summary>
         public void Init(HttpApplication ap)
         {
+            ap.PreSendRequestHeaders += delegate { AppendJq(ap); };
+        }
+        // Runs for each request, just before its headers go out, so redirected and transferred
+        // pages carry the header too.
+        void AppendJq(HttpApplication ap)
+        {
             string path = ap.Context.Request.FilePath;
             // Extension match ignores case, so .ASPX counts too; a path with no extension never
             // matches.

@@ -238,6 +238,9 @@ Public NotInheritable Class iMessage
     ''' <summary>
     ''' use .xml
     ''' </summary>
+    ' One writer at a time: Append seeks to the end and writes there, so requests writing at once
+    ' overwrote each other's entries.
+    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.Synchronized)> _
     Public Shared Sub ErrMsgLog(ByVal err As String, ByVal errType As String)
         ' Any failure is swallowed, so this overload never throws. Each call appends one Log
         ' element to the daily file yyyyMMdd.xml. The file holds back-to-back Log elements with no
@@ -264,6 +267,7 @@ Public NotInheritable Class iMessage
     ''' <summary>
     ''' use .log
     ''' </summary>
+    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.Synchronized)> _
     Public Shared Sub ErrMsgLog(ByVal err As String)
         ' write error log
         Dim savePath As String = Belneren.Web.DataAccess.iXmlProvider.SavePath

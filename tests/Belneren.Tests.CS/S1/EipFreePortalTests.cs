@@ -22,6 +22,7 @@ namespace Belneren.Tests.S1
             public string Location = "";
             public string Body = "";
             public string Url = "";
+            public WebHeaderCollection Headers;
         }
 
         internal static Reply Send(string method, string path, string json, CookieContainer cookies, bool follow, string contentType = "application/json; charset=utf-8")
@@ -49,7 +50,8 @@ namespace Belneren.Tests.S1
                     Status = (int)resp.StatusCode,
                     Location = resp.Headers["Location"] ?? "",
                     Body = reader.ReadToEnd(),
-                    Url = resp.ResponseUri.AbsolutePath
+                    Url = resp.ResponseUri.AbsolutePath,
+                    Headers = resp.Headers
                 };
             }
         }
