@@ -16,7 +16,7 @@
     </table>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ACT010101f.aspx?{0}" DataTextField="groupid" HeaderText="groupid" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ACT010101f.aspx?{0}" DataTextField="groupid" HeaderText="groupid" Target="headform" />
             <belneren:iBoundColumn DataTextField="name" HeaderText="name" />
             <belneren:iBoundColumn DataTextField="apcodeb_othername" HeaderText="apcodeb_othername" />
         </Columns>

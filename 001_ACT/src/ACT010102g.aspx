@@ -14,7 +14,7 @@
     </table>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ACT010102f.aspx?{0}" DataTextField="compid" HeaderText="compid" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ACT010102f.aspx?{0}" DataTextField="compid" HeaderText="compid" Target="headform" />
             <belneren:iBoundColumn DataTextField="comp_name" HeaderText="comp_name" />
             <belneren:iBoundColumn DataTextField="comp_longname" HeaderText="comp_longname" />
             <belneren:iBoundColumn DataTextField="closeddate" HeaderText="closeddate" />

@@ -17,7 +17,7 @@
     </table>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ACT010106f.aspx?{0}" DataTextField="courseid" HeaderText="courseid" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ACT010106f.aspx?{0}" DataTextField="courseid" HeaderText="courseid" Target="headform" />
             <belneren:iBoundColumn DataTextField="name" HeaderText="name" />
             <belneren:iBoundColumn DataTextField="actgroup_name" HeaderText="actgroup_name" />
             <belneren:iBoundColumn DataTextField="shortname" HeaderText="shortname" />

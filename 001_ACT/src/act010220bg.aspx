@@ -13,7 +13,7 @@
     </table>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="act010220bf.aspx?{0}" DataTextField="yymm" HeaderText="yymm" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="act010220bf.aspx?{0}" DataTextField="yymm" HeaderText="yymm" Target="bodyform" />
             <belneren:iBoundColumn DataTextField="deptid" HeaderText="deptid" />
             <belneren:iBoundColumn DataTextField="dept_name" HeaderText="dept_name" />
             <belneren:iBoundColumn DataTextField="deval" HeaderText="deval" />

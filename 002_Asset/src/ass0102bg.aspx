@@ -20,7 +20,7 @@
     </div>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ass0102bf.aspx?{0}" DataTextField="bodyno" HeaderText="bodyno" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ass0102bf.aspx?{0}" DataTextField="bodyno" HeaderText="bodyno" Target="bodyform" />
             <belneren:iBoundColumn DataTextField="dept_name" HeaderText="dept_name" />
             <belneren:iBoundColumn DataTextField="apcodeb_othername" HeaderText="apcodeb_othername" />
             <belneren:iBoundColumn DataTextField="u1_othername" HeaderText="u1_othername" />

@@ -20,7 +20,7 @@
     </table>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ass0102f.aspx?{0}" DataTextField="meansid" HeaderText="meansid" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ass0102f.aspx?{0}" DataTextField="meansid" HeaderText="meansid" Target="headform" />
             <belneren:iBoundColumn DataTextField="meansname" HeaderText="meansname" />
             <belneren:iBoundColumn DataTextField="spec" HeaderText="spec" />
             <belneren:iBoundColumn DataTextField="purchasedate" HeaderText="purchasedate" />

@@ -19,7 +19,7 @@
     </table>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ass0201f.aspx?{0}" DataTextField="hid" HeaderText="hid" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ass0201f.aspx?{0}" DataTextField="hid" HeaderText="hid" Target="headform" />
             <belneren:iBoundColumn DataTextField="ddate" HeaderText="ddate" />
             <belneren:iBoundColumn DataTextField="apcodeb_othername" HeaderText="apcodeb_othername" />
             <belneren:iBoundColumn DataTextField="meansid" HeaderText="meansid" />

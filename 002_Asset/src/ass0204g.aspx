@@ -21,7 +21,7 @@
     </table>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ass0204f.aspx?{0}" DataTextField="hid" HeaderText="hid" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="ass0204f.aspx?{0}" DataTextField="hid" HeaderText="hid" Target="headform" />
             <belneren:iBoundColumn DataTextField="ddate" HeaderText="ddate" />
             <belneren:iBoundColumn DataTextField="meansid" HeaderText="meansid" />
             <belneren:iBoundColumn DataTextField="assmeans_meansname" HeaderText="assmeans_meansname" />

@@ -20,7 +20,7 @@
     </table>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="INC010106f.aspx?{0}" DataTextField="hid" HeaderText="hid" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="INC010106f.aspx?{0}" DataTextField="hid" HeaderText="hid" Target="headform" />
             <belneren:iBoundColumn DataTextField="compid" HeaderText="compid" />
             <belneren:iBoundColumn DataTextField="pagesize" HeaderText="pagesize" />
             <belneren:iBoundColumn DataTextField="rownum" HeaderText="rownum" />

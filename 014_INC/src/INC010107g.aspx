@@ -18,7 +18,7 @@
     </table>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="INC010107f.aspx?{0}" DataTextField="hid" HeaderText="hid" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="INC010107f.aspx?{0}" DataTextField="hid" HeaderText="hid" Target="headform" />
             <belneren:iBoundColumn DataTextField="name" HeaderText="name" />
             <belneren:iBoundColumn DataTextField="codeias" HeaderText="codeias" />
             <belneren:iBoundColumn DataTextField="courseid" HeaderText="courseid" />

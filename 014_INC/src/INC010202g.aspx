@@ -15,7 +15,7 @@
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged" OnSearchData="Grid1_SearchData">
         <Columns>
             <asp:TemplateColumn><ItemTemplate><asp:CheckBox ID="sel" runat="server" /></ItemTemplate></asp:TemplateColumn>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="INC010202f.aspx?{0}" DataTextField="hid" HeaderText="hid" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="INC010202f.aspx?{0}" DataTextField="hid" HeaderText="hid" Target="headform" />
             <belneren:iBoundColumn DataTextField="ddate" HeaderText="ddate" />
             <belneren:iBoundColumn DataTextField="vendid" HeaderText="vendid" />
             <belneren:iBoundColumn DataTextField="precheck" HeaderText="precheck" />

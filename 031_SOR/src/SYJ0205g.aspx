@@ -17,7 +17,7 @@
     </table>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="SYJ0205f.aspx?{0}" DataTextField="matid" HeaderText="matid" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="SYJ0205f.aspx?{0}" DataTextField="matid" HeaderText="matid" Target="headform" />
             <belneren:iBoundColumn DataTextField="matname" HeaderText="matname" />
             <belneren:iBoundColumn DataTextField="safeqty" HeaderText="safeqty" />
             <belneren:iBoundColumn DataTextField="memo" HeaderText="memo" />

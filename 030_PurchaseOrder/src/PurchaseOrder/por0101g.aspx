@@ -17,7 +17,7 @@
     </table>
     <belneren:iDataGrid ID="Grid1" runat="server" AutoGenerateColumns="false" ShowCheckBox="true" AllowPaging="true" PageSize="15" OnPageIndexChanged="Grid1_PageIndexChanged">
         <Columns>
-            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="por0101f.aspx?{0}" DataTextField="productid" HeaderText="productid" />
+            <belneren:iHyperLinkColumn DataNavigateUrlField="hpstr" DataNavigateUrlFormatString="por0101f.aspx?{0}" DataTextField="productid" HeaderText="productid" Target="headform" />
             <belneren:iBoundColumn DataTextField="productname" HeaderText="productname" />
             <belneren:iBoundColumn DataTextField="spec" HeaderText="spec" />
             <belneren:iBoundColumn DataTextField="apcodeb_othername" HeaderText="apcodeb_othername" />
