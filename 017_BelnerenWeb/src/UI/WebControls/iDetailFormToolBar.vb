@@ -74,7 +74,24 @@ Namespace UI.WebControls
         ''' 重新載入表頭(容器的 headform 框架, 以它自己的網址; 表頭再以 LoadBody 把鍵值交給表身)
         ''' </summary>
         Public Sub LoadHead()
-            Page.ClientScript.RegisterStartupScript(GetType(iToolBar), Me.ClientID & "_LoadHead", "if(parent!=window&&parent.frames['headform']){parent.frames['headform'].location.href=parent.frames['headform'].location.href;}", True)
+            LoadHead("")
+        End Sub
+
+        Private Sub LoadHead(ByVal otherwise As String)
+            Page.ClientScript.RegisterStartupScript(GetType(iToolBar), Me.ClientID & "_LoadHead", "if(parent!=window&&parent.frames['headform']){parent.frames['headform'].location.href=parent.frames['headform'].location.href;}" & otherwise, True)
+        End Sub
+
+        ''' <summary>
+        ''' 新增與刪除後的空白表身: 要重新整理表頭時不轉址(轉址會丟掉表頭的鍵值, 回應中的腳本也不會執行),
+        ''' 而是重新載入表頭, 表頭的 LoadBody 以它的鍵值開啟空白表身並重新整理表身格線; 不在容器中時照舊開啟本頁的新增畫面
+        ''' </summary>
+        Protected Overrides Sub NewLoad()
+            If Not RefreshHead Then
+                MyBase.NewLoad()
+                Return
+            End If
+            PgMode = PageMode.Add
+            LoadHead("else{location.href='" & HttpContext.Current.Request.Path & "?npg=newload';}")
         End Sub
 
     End Class

@@ -231,7 +231,7 @@ Namespace UI.WebControls
         ''' <summary>
         ''' 重新開啟本頁為空白新增畫面
         ''' </summary>
-        Protected Sub NewLoad()
+        Protected Overridable Sub NewLoad()
             PgMode = PageMode.Add
             HttpContext.Current.Response.Redirect(HttpContext.Current.Request.Path & "?npg=newload", False)
         End Sub
