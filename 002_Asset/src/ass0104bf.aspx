@@ -21,8 +21,8 @@
             <tr><td class="title">usefixed</td><td><belneren:iTextBoxNumeric ID="usefixed" runat="server" /></td></tr>
             <tr><td class="title">useperiod</td><td><belneren:iTextBoxNumeric ID="useperiod" runat="server" /></td></tr>
             <tr><td class="title">overmeasure</td><td><belneren:iTextBoxNumeric ID="overmeasure" runat="server" /></td></tr>
-            <tr><td class="title">begdismonth</td><td><belneren:iTextBoxDate ID="begdismonth" runat="server" /></td></tr>
-            <tr><td class="title">enddismonth</td><td><belneren:iTextBoxDate ID="enddismonth" runat="server" /></td></tr>
+            <tr><td class="title">begdismonth</td><td><belneren:iTextBoxDate ID="begdismonth" runat="server" DateType="ItemIsMonth" /></td></tr>
+            <tr><td class="title">enddismonth</td><td><belneren:iTextBoxDate ID="enddismonth" runat="server" DateType="ItemIsMonth" /></td></tr>
             <tr><td class="title">perioddis</td><td><belneren:iTextBoxNumeric ID="perioddis" runat="server" /></td></tr>
             <tr><td class="title">cumulatedis</td><td><belneren:iTextBoxNumeric ID="cumulatedis" runat="server" /></td></tr>
             <tr><td class="title">netvalue</td><td><belneren:iTextBoxNumeric ID="netvalue" runat="server" /></td></tr>
