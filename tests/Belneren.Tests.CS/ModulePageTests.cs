@@ -56,6 +56,14 @@ namespace Belneren.Tests
             return frames;
         }
 
+        // the addresses a head page gives its body frames (iMasterFormToolBar.LoadBody): { bodyform, bodygrid }
+        protected string[] Body(string head)
+        {
+            string html = Get(head);
+            return new[] { Regex.Match(html, "getElementById\\('bodyform'\\);if\\(f\\)\\{f\\.src='([^']*)'").Groups[1].Value,
+                           Regex.Match(html, "getElementById\\('bodygrid'\\);if\\(f\\)\\{f\\.src='([^']*)'").Groups[1].Value };
+        }
+
         protected static string Alert(string html)
         {
             Match m = Regex.Match(html, "alert\\('((?:[^'\\\\]|\\\\.)*)'\\)");

@@ -20,14 +20,6 @@ namespace Belneren.Tests.A2
             return head;
         }
 
-        // the addresses the head gives its body frames: { bodyform, bodygrid }
-        string[] Body(string head)
-        {
-            string html = Get(head);
-            return new[] { Regex.Match(html, "getElementById\\('bodyform'\\);if\\(f\\)\\{f\\.src='([^']*)'").Groups[1].Value,
-                           Regex.Match(html, "getElementById\\('bodygrid'\\);if\\(f\\)\\{f\\.src='([^']*)'").Groups[1].Value };
-        }
-
         static string Hidden(string html, string id)
         {
             return Regex.Match(html, "id=\"" + id + "\" type=\"hidden\"(?: value=\"([^\"]*)\")?").Groups[1].Value;

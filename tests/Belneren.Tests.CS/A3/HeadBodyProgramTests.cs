@@ -20,14 +20,6 @@ namespace Belneren.Tests.A3
             return "/" + folder + "/" + HttpUtility.HtmlDecode(m.Groups[1].Value);
         }
 
-        // the addresses the head gives its body frames: { bodyform, bodygrid }
-        string[] Body(string head)
-        {
-            string html = Get(head);
-            return new[] { Regex.Match(html, "getElementById\\('bodyform'\\);if\\(f\\)\\{f\\.src='([^']*)'").Groups[1].Value,
-                           Regex.Match(html, "getElementById\\('bodygrid'\\);if\\(f\\)\\{f\\.src='([^']*)'").Groups[1].Value };
-        }
-
         // a saved asset, opened from the list (headgrid) in the headform frame
         string Asset(Dictionary<string, string> frames, string page, string means)
         {
