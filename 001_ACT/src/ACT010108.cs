@@ -67,6 +67,7 @@ namespace ACT
                         }
                         catch (Exception)
                         {                            
+                            this.btn.MsgBox("執行失敗!");
                         }
                         BDP.Disconnect();
                     }
