@@ -46,6 +46,7 @@ namespace ACT
                         }
                         catch (Exception ex)
                         {
+                            btn.MsgBox("執行失敗!");
                         }
                         myDb.Disconnect();
                     }
