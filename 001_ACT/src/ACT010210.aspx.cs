@@ -55,6 +55,7 @@ namespace ACT
                         }
                         catch (Exception ex)
                         {
+                            btn.MsgBox("執行失敗!");
                         }
                         myDb.Disconnect();
                     }
