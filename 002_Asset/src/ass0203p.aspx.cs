@@ -50,7 +50,7 @@ namespace Asset
                             btn.MsgBox("執行成功!" );
                         }
                         catch (Exception)
-                        { }
+                        { btn.MsgBox("執行失敗!"); }
                         dbclsss.Disconnect();
                     }
                     break;
