@@ -33,7 +33,7 @@ namespace CRM
                 ArrayList sql=new ArrayList();
                 foreach (string quansz in Request["delRecord"].Split(','))
                 {
-                    sql.Add("delete from crmmails where mailid=" + SqlText.Number(quansz));
+                    sql.Add("delete from crmmails where mailid=" + SqlText.Number(quansz) + " and rcuser='" + SqlText.Quote(Business.Userid) + "'");
                 }
                 try
                 {
