@@ -33,11 +33,11 @@ namespace CRM
                 snl = "";
                 if (Request["SentOrIN"] == "IN")
                 {
-                    snl = "select title,memo,sessionid from crmmails where mailid=" + SqlText.Number(Request["MailID"]);
+                    snl = "select title,memo,sessionid from crmmails where mailid=" + SqlText.Number(Request["MailID"]) + " and rcuser='" + SqlText.Quote(Business.Userid) + "'";
                 }
                 else if (Request["SentOrIN"] == "Sent")
                 {
-                    snl = "select title,memo,sessionid from crmsentmails where backupid=" + SqlText.Number(Request["MailID"]);
+                    snl = "select title,memo,sessionid from crmsentmails where backupid=" + SqlText.Number(Request["MailID"]) + " and senduser='" + SqlText.Quote(Business.Userid) + "'";
                 }
                 if (snl != "")
                 {
@@ -173,7 +173,7 @@ namespace CRM
                 try
                 {
                     string toMail = null;
-                    foreach (string ady in addrstr.Split(','))
+                    foreach (string ady in addrstr.Split(',').Select(s => s.Trim()))
                     {
                         if (isEmail(ady))
                         {
@@ -237,7 +237,7 @@ namespace CRM
                         message.Subject = mailSubject;    //郵件標題
                         message.SubjectEncoding = System.Text.Encoding.UTF8;    //郵件標題的編碼
                         //收件人
-                        foreach (string ady in addrstr.Split(','))
+                        foreach (string ady in addrstr.Split(',').Select(s => s.Trim()))
                         {
                             if (isEmail(ady))
                             {
