@@ -118,7 +118,7 @@ namespace CRM
                     for (int i = 1; dr2.Read(); i++)
                     {
                         fileLis += i.ToString()+
-                            ".<a href='javascript:downFile(\""+sessionId+"\",\""+dr2[1].ToString()+"\")'>"+dr2[0]+"</a><br>";
+                            ".<a href='javascript:downFile(\""+sessionId+"\",\""+dr2[1].ToString()+"\")'>"+HttpUtility.HtmlEncode(dr2[0].ToString())+"</a><br>";
                     }
                     dr2.Close();
                     if (fileLis != "")
