@@ -46,7 +46,7 @@ namespace CRM
                     long backupId;
                     if (long.TryParse(de, out backupId))
                     {
-                        sqllist.Add("delete from crmsentmails where backupid=" + backupId);
+                        sqllist.Add("delete from crmsentmails where backupid=" + backupId + " and senduser='" + SqlText.Quote(Business.Userid) + "'");
                     }
                 }
 
