@@ -119,6 +119,13 @@ namespace CRM
                     return;
                 }
 
+                string strExt = (uFileInfo.strExtensionName ?? "").TrimEnd();
+                if (Regex.IsMatch(strExt, "^(aspx?|asmx|ashx|ascx|asax|axd|master|config|cshtml|vbhtml|svc|soap|rem|xamlx|xoml|cer|asa|cdx|shtml?|stm)$", RegexOptions.IgnoreCase))
+                {
+                    iMessage.MsgBox(this, "上傳失敗！");
+                    return;
+                }
+
                 string strPath = Path.Combine(MapPath("."), "UploadedFiles");
                 string FileName = DateTime.Now.ToString("yyyyMMddHHmmss") + "_" + uFileInfo.strFileGuid + "." + uFileInfo.strExtensionName;
 
@@ -210,6 +217,11 @@ namespace CRM
                     iMessage.MsgBox(this, ex.Message);
 
                     throw ex;
+                }
+                finally
+                {
+                    cmd.Connection.Close();
+                    cmd.Dispose();
                 }
 
                 string script = "var imd = new iModalDialog();" +
