@@ -119,10 +119,11 @@ namespace DataAccess
 		}
 		public SqlDataAdapter GetDataAdapter(SqlCommand _Cmd)
 		{
-			// The adapter keeps the first command. Since that command object never changes, it
-			// always runs the latest text.
+			// The adapter is created once and runs the command passed on each call.
 			if( sda == null )
 				sda=new SqlDataAdapter(_Cmd);
+			else
+				sda.SelectCommand=_Cmd;
 			return sda;
 		}
 
