@@ -77,14 +77,13 @@ namespace EIPFREE
             string sqlcmd = "select coalesce(connectstring,'') from stores where storeid='" + (_StoreID ?? "").Replace("'", "''") + "' ";
             BaseDataProvider dbc = DbSelector.GetDbClass(ConnectString);
             IDataReader dr = dbc.GetDataReader(sqlcmd);
+            string storeConnectString = "";
             if (dr.Read())
-                _ConnectString = dr[0].ToString();
-            else
-                _ConnectString = "";
+                storeConnectString = dr[0].ToString();
             dr.Close();
             dbc.Disconnect();
             dbc.Dispose();
-            return _ConnectString;
+            return storeConnectString;
         }
         [WebMethod(EnableSession = true)]
         public static bool LoginInSystem(string Userid, string userpwd,string LicenseKey,string LgType, string VerifyCode, string _StoreId)
@@ -147,9 +146,10 @@ namespace EIPFREE
         public static bool LoginRedirect(string Userid,string LgType, string _StoreId)
         {
             string _single = SystemSettings.GetSetting("singleuserlogin");
-            if (LoginUser.LoginRedirect(Userid, LgType, _ConnectString, _StoreId,_single=="1"))
+            string connectString = string.IsNullOrEmpty(_StoreId) ? "" : getConnectString(_StoreId);
+            if (LoginUser.LoginRedirect(Userid, LgType, connectString, _StoreId,_single=="1"))
             {
-                EisShare.WriteLoginLog(Userid, "B", true, _ConnectString);
+                EisShare.WriteLoginLog(Userid, "B", true, connectString);
                 return true;
             }
             else
@@ -177,7 +177,7 @@ namespace EIPFREE
             BaseDataProvider _dataProvider;
             try
             {
-                _dataProvider = DbSelector.GetDbClass(_ConnectString);
+                _dataProvider = DbSelector.GetDbClass(getConnectString(_StoreId));
             }catch(Exception er)
             {
                 throw new Exception("Database connection failed! \n" + er.Message.ToString());
