@@ -15,13 +15,13 @@ namespace EIS
             string 系統編號= Request.Params["sys"];
             string 會員帳號 = Request.Params["uid"];
 
-            Response.Write(string.Format("傳入 sys = {0}, uid = {1}", 系統編號, 會員帳號)); Response.Write("<br/>");
+            Response.Write(string.Format("傳入 sys = {0}, uid = {1}", HttpUtility.HtmlEncode(系統編號), HttpUtility.HtmlEncode(會員帳號))); Response.Write("<br/>");
 
             Response.Write(string.Format("設定 SSO/CookieExpires ={0}", ConfigurationManager.AppSettings["SSO/CookieExpires"])); Response.Write("<br/>");
-            Response.Write(string.Format("設定 SSO/Certificate ={0}", Request.Params["SSO/Store/Certificate"])); Response.Write("<br/>");
-            Response.Write(string.Format("設定 SSO/Store/Data ={0}", Request.Params["SSO/Store/Data"])); Response.Write("<br/>");
-            Response.Write(string.Format("設定 justgogo/loginsys ={0}", Request.Params["justgogo/loginsys"])); Response.Write("<br/>");
-            Response.Write(string.Format("設定 justgogo/loginid ={0}", Request.Params["justgogo/loginid"])); Response.Write("<br/>");
+            Response.Write(string.Format("設定 SSO/Certificate ={0}", HttpUtility.HtmlEncode(Request.Params["SSO/Store/Certificate"]))); Response.Write("<br/>");
+            Response.Write(string.Format("設定 SSO/Store/Data ={0}", HttpUtility.HtmlEncode(Request.Params["SSO/Store/Data"]))); Response.Write("<br/>");
+            Response.Write(string.Format("設定 justgogo/loginsys ={0}", HttpUtility.HtmlEncode(Request.Params["justgogo/loginsys"]))); Response.Write("<br/>");
+            Response.Write(string.Format("設定 justgogo/loginid ={0}", HttpUtility.HtmlEncode(Request.Params["justgogo/loginid"]))); Response.Write("<br/>");
 
 
 
