@@ -18,7 +18,7 @@ namespace EIS
             {
                 if (Request["url"] != null && (Request["url"] != ""))
                 {
-                    Literal1.Text = "<img src=\"" + Request["url"] + "\"><br><p align=center>" + Request["url"]+"</p>";
+                    Literal1.Text = "<img src=\"" + HttpUtility.HtmlAttributeEncode(Request["url"]) + "\"><br><p align=center>" + HttpUtility.HtmlEncode(Request["url"])+"</p>";
                 }
                 string strUploadDir = Server.MapPath("TempUpload");
 
@@ -54,7 +54,7 @@ namespace EIS
         protected void UpBtn_Click(object sender, EventArgs e)
         {
             string webpath = Request["storeid"];
-            string filedir = "http://" + Request.UserHostAddress + Request.ApplicationPath + "/ProductImages/" + webpath + "/";
+            string filedir = "http://" + Request.Url.Authority + Request.ApplicationPath + "/ProductImages/" + webpath + "/";
             string strSavePath = "";
             if (webpath != null && webpath != "")
             {
@@ -76,6 +76,11 @@ namespace EIS
                 }
                 DateTime t = System.DateTime.Now;
                 string strDateTime = t.ToString("yyyyMMddHHmmss");
+                if (Array.IndexOf(new string[] { "jpg", "jpeg", "gif", "png", "bmp" }, (uFileInfo.strExtensionName ?? "").ToLowerInvariant()) < 0)
+                {
+                    iMessage.MsgBox(this, "請選擇一個你要上傳的文件!");
+                    return;
+                }
                 string strMyfilename = strDateTime + "." + uFileInfo.strExtensionName;
                 uFileInfo.SaveAs(strSavePath, strMyfilename); //要保存的物理路徑和文件名。 
                 string strSourceFilepath = System.IO.Path.Combine(strSavePath, strMyfilename);
