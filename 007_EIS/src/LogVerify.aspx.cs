@@ -31,7 +31,7 @@ namespace EIS
             }
             else
             {
-                iMessage.MsgBox(this, "您還沒有開帳請到開帳頁面開帳！", "document.location.href='" + toUrlPath(pageurl) + "'");
+                iMessage.MsgBox(this, "您還沒有開帳請到開帳頁面開帳！", "document.location.href='" + HttpUtility.JavaScriptStringEncode(toUrlPath(pageurl)) + "'");
             }
         }
 
@@ -39,7 +39,7 @@ namespace EIS
         {
             string mainurl;
             mainurl = System.Configuration.ConfigurationManager.AppSettings["tourl"];
-            mainurl = mainurl + "?storeid=" + Request["StoreID"]+"&page="+_SystemID;
+            mainurl = mainurl + "?storeid=" + HttpUtility.UrlEncode(Request["StoreID"])+"&page="+HttpUtility.UrlEncode(_SystemID);
             return mainurl;
 
         }
