@@ -37,7 +37,7 @@ namespace EIS
         }
         protected void btnVerify_Click(object sender, EventArgs e)
         {
-            if (string.Equals(Session["verifyrandom"].ToString(), dpwd.Text))
+            if (Session["verifyrandom"] != null && string.Equals(Session["verifyrandom"].ToString(), dpwd.Text))
             {
                 Session.Remove("verifyuserid");
                 Session.Remove("verifystoreid");
@@ -48,6 +48,8 @@ namespace EIS
             }
             else
             {
+                Session["verifytries"] = Convert.ToInt32(Session["verifytries"]) + 1;
+                if ((int)Session["verifytries"] >= 5) Session.Remove("verifyrandom");
                 iMessage.MsgBox(this, "動態密碼錯誤!");
             }
         }

@@ -103,6 +103,7 @@ namespace EIS
             db.Dispose();
             string verifycode = NextSecureInt(100000, 999999).ToString();
             Session["verifyrandom"] = verifycode;
+            Session.Remove("verifytries");
             if (sexty == "0")
             {
                 sexty = "小姐";
