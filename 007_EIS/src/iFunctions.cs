@@ -30,7 +30,9 @@ namespace EIS
             Image.GetThumbnailImageAbort callb = new Image.GetThumbnailImageAbort(ThumbnailCallback);
 
             System.Drawing.Image img = srcImag.GetThumbnailImage(myWidth, myHeight, callb, IntPtr.Zero);
+            srcImag.Dispose();
             img.Save(DescPath, System.Drawing.Imaging.ImageFormat.Jpeg);
+            img.Dispose();
         }
 
         public static bool ThumbnailCallback()
