@@ -81,6 +81,7 @@ namespace INC
                 }
                 catch (Exception)
                 {
+                    ScriptManager.RegisterStartupScript(this, typeof(string), "onDeleteFail", " alert('刪除失敗');", true);
                 }
             }
             btnquery();
