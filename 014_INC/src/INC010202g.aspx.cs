@@ -81,7 +81,10 @@ namespace INC
 				try{
 					dbClass.RunSqlTransaction(sSql); 
 				}
-				catch (Exception){}
+				catch (Exception)
+				{
+					btn.MsgBox("刪除失敗");
+				}
 			}
 
 			// Requeries even when nothing was deleted, so the grid reflects the current rows.
