@@ -348,13 +348,13 @@ namespace DorviRix
           {
             continue;
           }
-          if (i == 0)
+          if (String.IsNullOrEmpty(destURL))
           {
-            destURL = String.Format("?{0}={1}", queryKey, MyPage.Server.HtmlEncode(MyPage.Request.QueryString[queryKey]));
+            destURL = String.Format("?{0}={1}", queryKey, MyPage.Server.UrlEncode(MyPage.Request.QueryString[queryKey]));
           }
           else
           {
-            destURL += String.Format("&{0}={1}", queryKey, MyPage.Server.HtmlEncode(MyPage.Request.QueryString[queryKey]));
+            destURL += String.Format("&{0}={1}", queryKey, MyPage.Server.UrlEncode(MyPage.Request.QueryString[queryKey]));
           }
         }
         return String.Format("{0}://{1}{2}{3}{4}",
