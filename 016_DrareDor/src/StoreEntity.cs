@@ -302,6 +302,7 @@ namespace DrareDor
                 _LocalDatabase = string.Format(_LocalDatabase, DR["DataSource"], DR["InitialCatalog"], DR["UserID"], DR["Password"]);
                 _LocalDatabase = Security.EncryptText(_LocalDatabase);
             }
+            DML.Close();
         }
         #endregion
         #region "Get Setting"
@@ -619,6 +620,7 @@ namespace DrareDor
                 // judged by the database server's clock rather than the web server's.
                 myLog.DBSVRDATE = Convert.ToDateTime(DR["DBSVRDATE"]);
             }
+            DML.Close();
             return myLog;
         }
         private static void WriteLoginLog(string ConnectionString ,int Account, string LogonID, string Name,
@@ -655,7 +657,7 @@ namespace DrareDor
             Command.Parameters.Add(new SqlParameter("Authority", Authority));
             Command.Parameters.Add(new SqlParameter("IsLocal", true));
             // When no row in the window matched, a new row starts the count at 1.
-            if (DML.Execute( Command) > 0) return;
+            if (DML.Execute( Command) > 0) { DML.Close(); return; }
             //否則
             Command = new SqlCommand("INSERT INTO usrLogbook " +
                 "(Account, LogonID, Name, UserName, Password, Passkey, UrlOriginalString, " +
@@ -704,7 +706,7 @@ namespace DrareDor
             Command.Parameters.Add(new SqlParameter("ExistResult", ExistResult));
             Command.Parameters.Add(new SqlParameter("LoginResult", LoginResult));
             // Otherwise a new row starts with StartDate and EndDate both now and LoginTimes at 0.
-            if (DML.Execute(Command) > 0) return;
+            if (DML.Execute(Command) > 0) { DML.Close(); return; }
             //否則
             string strSQL2 = "INSERT INTO LogExist " +
                 "(Name, Account, StartDate, EndDate, UserName, Password, Passkey, " +
