@@ -1,7 +1,7 @@
 // Stand-in for Microsoft Excel's COM automation (Microsoft.Office.Interop.Excel, which needs an installed
 // Excel on Windows). It has only the members that 018_ExReport ExportForm.CreateTemplateExcel calls: open
-// .xls workbooks, copy a worksheet after another one (also into another workbook), delete a worksheet and
-// save. The work is done on the files with NPOI's HSSF (.xls) classes.
+// .xls workbooks, copy a worksheet after another one (also into another workbook), delete a worksheet,
+// save and close. The work is done on the files with NPOI's HSSF (.xls) classes.
 using System;
 using System.IO;
 using NPOI.HSSF.UserModel;
@@ -50,6 +50,9 @@ namespace Microsoft.Office.Interop.Excel
             using (FileStream fs = new FileStream(FileName, FileMode.Create))
                 Book.Write(fs);
         }
+
+        /// <summary>Nothing stays open (Open reads the whole file); changes are kept only by Save.</summary>
+        public void Close(object SaveChanges, object Filename, object RouteWorkbook) { }
     }
 
     public class Sheets

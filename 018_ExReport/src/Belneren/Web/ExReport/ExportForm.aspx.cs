@@ -405,7 +405,8 @@ namespace Belneren.Web.ExReport
                         rowIndex = Convert.ToInt32(oexcelcoly) - 1;
                         if (ftype != "string")
                         {
-                            value = string.Format(iFunctions.GetDataGridFormatString(presion, seperate), double.Parse(value));
+                            double number;
+                            value = double.TryParse(value, out number) ? string.Format(iFunctions.GetDataGridFormatString(presion, seperate), number) : "";
                         }
                         SetCellValue(sheet, rowIndex, colIndex, value);
                     }
@@ -460,12 +461,17 @@ namespace Belneren.Web.ExReport
 
                 for (int i = dv.Tables.Count - 1; i >= 0;i-- )
                 {
-                    tempworkbook = excel.Workbooks.Open(TemplateFilePaths[i].ToString(), missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing);
+                    tempworkbook = workbooks.Open(TemplateFilePaths[i].ToString(), missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing);
                     tempsheet = (Microsoft.Office.Interop.Excel.Worksheet)(tempworkbook.Sheets[1]);
                     for (int j = dv.Tables[i].Rows.Count; j > 0; j--)
                     {
                         tempsheet.Copy(missing, sheet);
                     }
+                    ReleaseObj(tempsheet);
+                    tempsheet = null;
+                    tempworkbook.Close(false, missing, missing);
+                    ReleaseObj(tempworkbook);
+                    tempworkbook = null;
                 }
                 sheet.Delete();
                 //保存 
@@ -484,6 +490,8 @@ namespace Belneren.Web.ExReport
                 }
 
                 //释放资源       
+                ReleaseObj(tempsheet);
+                ReleaseObj(tempworkbook);
                 ReleaseObj(sheet);
                 ReleaseObj(workbook);
                 ReleaseObj(workbooks);
