@@ -161,6 +161,12 @@ namespace Belneren.Web.WorkFlow
                 case DataAccess.DbSelector.DBType.PgSql:
                     sql = "select count(*) from pg_tables where tablename='apbrancb'";
                     break;
+                case DataAccess.DbSelector.DBType.MySql:
+                    sql = "select count(*) from information_schema.tables where table_schema=database() and table_name='apbrancb'";
+                    break;
+                case DataAccess.DbSelector.DBType.Oracle:
+                    sql = "select count(*) from user_tables where upper(table_name)='APBRANCB'";
+                    break;
                 default:
                     sql = "select COUNT(*) from sysobjects where id = object_id('apbrancb')";
                     break;
