@@ -27,7 +27,7 @@ namespace BelnerenEngineSln
                     {
                         QueryString = QueryString + "&";
                     }
-                    QueryString = QueryString + sKey + "=" + Request.QueryString[sKey];
+                    QueryString = QueryString + sKey + "=" + HttpUtility.UrlEncode(Request.QueryString[sKey]);
                 }
             }
 
