@@ -171,7 +171,7 @@ namespace BelnerenWebBusiness
         private void _ProcessOnChanged(ProcessMessage _ProcessMessage)
         {
 
-            if (_ProcessMessage.Message != "" && _ProcessMessage.Message != null)
+            if (ProcessOnChanged != null && _ProcessMessage.Message != "" && _ProcessMessage.Message != null)
             {
                 ProcessOnChanged(this, new ProcessEventArgs(_ProcessMessage));
             }
@@ -179,6 +179,7 @@ namespace BelnerenWebBusiness
 
         private void SaveDataTable(SqlProvider db, DataTable FieldValues, string TableName)
         {
+            CheckTableName(TableName);
             DataTable tb = new DataTable();
             tb = FieldValues.Copy();
             DataTable dt = new DataTable();
@@ -273,7 +274,7 @@ namespace BelnerenWebBusiness
                                         case "System.Int64":
                                             if (IsNumeric(o))
                                             {
-                                                o = Convert.ToInt64(o);
+                                                o = Convert.ToInt64(Convert.ToDecimal(o));
                                             }
                                             else
                                             {
@@ -341,6 +342,7 @@ namespace BelnerenWebBusiness
         }
         private void SaveDataTable(PgSqlProvider db, DataTable FieldValues, string TableName)
         {
+            CheckTableName(TableName);
             DataTable tb = new DataTable();
             tb = FieldValues.Copy();
             DataTable dt = new DataTable();
@@ -437,7 +439,7 @@ namespace BelnerenWebBusiness
                                         case "System.Int64":
                                             if (IsNumeric(o))
                                             {
-                                                o = Convert.ToInt64(o);
+                                                o = Convert.ToInt64(Convert.ToDecimal(o));
                                             }
                                             else
                                             {
@@ -504,11 +506,21 @@ namespace BelnerenWebBusiness
                 }
             }
         }
+        private static void CheckTableName(string TableName)
+        {
+            foreach (char ch in TableName)
+            {
+                if (!char.IsLetterOrDigit(ch) && ch != '_' && ch != '.')
+                {
+                    throw new ArgumentException("TableName");
+                }
+            }
+        }
         private bool IsNumeric(object oText)
         {
             try
             {
-                Convert.ToInt32(oText);
+                Convert.ToDecimal(oText);
                 return true;
             }
             catch
