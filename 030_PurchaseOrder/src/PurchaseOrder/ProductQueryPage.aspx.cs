@@ -79,7 +79,7 @@ namespace PurchaseOrder
 
             string SqlWhere2 = "";
 
-            SqlWhere2 += "products.compid='" + SqlEscape(compid.iValue) + "' and ";
+            SqlWhere2 += "products.compid='" + SqlEscape(Business.Compid) + "' and ";
             SqlWhere2 = SqlWhere2.Substring(0, SqlWhere2.Length - 5);
 
             if (SqlWhere != "")
