@@ -183,7 +183,7 @@ namespace PurchaseOrder
                 object ss2 = dt2.ExecuteScalar(SqlStr2);
                 if (ss2 != null)
                 {
-                    uniprice_GridViewEdit.iValue = (string)ss2;
+                    uniprice_GridViewEdit.iValue = ss2.ToString();
                 }
                 ss2 = null;
                 dt2.Dispose();
@@ -274,7 +274,7 @@ namespace PurchaseOrder
             addr.FieldID = "addr";
             addr.Parameters = "&custid=" + custid.iValue;
             string SqlStr = " select empid from cust where custid='" + SqlEscape(custid.iValue) + "'";
-            userid.iValue = (provider.ExecuteScalar(SqlStr)).ToString();
+            userid.iValue = Convert.ToString(provider.ExecuteScalar(SqlStr));
         }
     }
 }
