@@ -65,7 +65,7 @@ namespace SOR
             }
             if (matname.iValue != "") strWhere += "material.matname like '%" + EscapeSql(matname.iValue) + "%' and ";
 
-            strWhere = strWhere + "material.compid ='" + EscapeSql(compid.iValue) + "' and material.codebsi='s' and ";
+            strWhere = strWhere + "material.compid ='" + EscapeSql(Business.Compid) + "' and material.codebsi='s' and ";
 
 
             strWhere += strWhere;
