@@ -73,7 +73,7 @@ namespace POR
         
         
         wh1 = "";
-        wh1 += "reparations.compid='"+ SqlQuote(compid.iValue) +"' and ";
+        wh1 += "reparations.compid='"+ SqlQuote(Business.Compid) +"' and ";
         
         wh1 = wh1.Substring(0,wh1.Length-5);
 
