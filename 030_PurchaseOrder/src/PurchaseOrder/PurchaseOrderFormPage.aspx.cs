@@ -335,7 +335,7 @@ namespace PurchaseOrder
             addrid.Parameters = "&custid=" + custid.iValue;
             ordid.Parameters = "&custid=" + custid.iValue;
             string SqlStr = " select empid from cust where custid='" + SqlEscape(custid.iValue) + "'";
-            userid.iValue = dp.ExecuteScalar(SqlStr).ToString();
+            userid.iValue = Convert.ToString(dp.ExecuteScalar(SqlStr));
 
         }
 
