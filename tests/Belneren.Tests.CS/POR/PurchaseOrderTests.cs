@@ -4,6 +4,7 @@ using System.Text;
 using System.Text.RegularExpressions;
 using System.Web;
 using Belneren.Tests.S1;
+using Belneren.Tests.WorkFlow;
 using Xunit;
 
 namespace Belneren.Tests.POR
@@ -176,6 +177,32 @@ namespace Belneren.Tests.POR
             html = Click(grid, Get(grid), "Query", "ddate", ddate, "endddate", ddate, "custid", "C001", "userid", "");
             Assert.Contains("por0201f.aspx?compid=01&amp;hid=" + first + "\"", html);
             Assert.Contains("por0201f.aspx?compid=01&amp;hid=" + second + "\"", html);
+        }
+
+        // POR0201: a new order's line takes its unit price from the machine price with no machine and
+        // colour (mrpmacb, a numeric column).
+        [Fact]
+        public void NewOrderLineTakesTheMachinePrice()
+        {
+            ApprovalTests.Sql("insert into mrpmacb (compid, machid, codecol, uniprice) values ('" + run + "', '', '', 12.5)");
+            try
+            {
+                Assert.Equal("12.50", Value(Get("/PurchaseOrder/por0201f.aspx?npg=newload"), "uniprice_GridViewEdit"));
+            }
+            finally
+            {
+                ApprovalTests.Sql("delete from mrpmacb where compid = '" + run + "'");
+            }
+        }
+
+        // POR0201: choosing a customer fills in its salesman; clearing the customer again clears him.
+        [Fact]
+        public void ClearingTheCustomerClearsTheSalesman()
+        {
+            string form = "/PurchaseOrder/por0201f.aspx?npg=newload";
+            string html = Post(form, Get(form), "", "", "custid", "C001");
+            Assert.Contains("id=\"userid\" value=\"admin\"", html);
+            Assert.Contains("id=\"userid\" value=\"\"", Post(form, html, "", "", "custid", ""));
         }
     }
 }
