@@ -176,6 +176,7 @@ namespace INC
                 this.nextcheck.iValue = "none";
                 this.precheck.iValue = UserProfile.get_Items("userid").ToString();
             }
+            dr.Close();
         }
 
 
