@@ -117,10 +117,11 @@ namespace DataAccess
 		}
 		public OleDbDataAdapter GetDataAdapter(OleDbCommand _Cmd)
 		{
-			// The adapter is tied to the shared command on first use. New text still applies
-			// because that command object is reused.
+			// The adapter is created once and runs the command passed on each call.
 			if( sda == null )
 				sda=new OleDbDataAdapter(_Cmd);
+			else
+				sda.SelectCommand=_Cmd;
 			return sda;
 		}
 

@@ -135,10 +135,11 @@ namespace DataAccess
 		/// <returns></returns>
 		public OracleDataAdapter GetDataAdapter(OracleCommand _Cmd)
 		{
-			// The adapter is built once around the shared command. Later texts still reach it
-			// because the command object never changes.
+			// The adapter is created once and runs the command passed on each call.
 			if( sda == null )
 				sda=new OracleDataAdapter(_Cmd);
+			else
+				sda.SelectCommand=_Cmd;
 			return sda;
 		}
 

@@ -135,10 +135,11 @@ namespace DataAccess
 		/// <returns></returns>
 		public NpgsqlDataAdapter GetDataAdapter(NpgsqlCommand _Cmd)
 		{
-			// The adapter wraps the first command. Because GetCommand always returns that same
-			// object, later calls still run the new text.
+			// The adapter is created once and runs the command passed on each call.
 			if( sda == null )
 				sda=new NpgsqlDataAdapter(_Cmd);
+			else
+				sda.SelectCommand=_Cmd;
 			return sda;
 		}
 
