@@ -14,7 +14,7 @@ namespace EIPFREE
         protected HtmlForm form1;
         protected void Page_Load(object sender, EventArgs e)
         {
-            Response.Redirect("Login.aspx?apid="+Request["apid"], true);
+            Response.Redirect("Login.aspx?apid="+HttpUtility.UrlEncode(Request["apid"]), true);
         }
     }
 }
