@@ -42,7 +42,7 @@ namespace CRM
                     strsql = @"select c.title,c.ddatetime,apuser.uname as senduser,c.memo,c.sessionid
                                 from crmmails c
                                 left join apuser on apuser.userid=c.senduser
-                                where c.mailid="+mailId+" ";
+                                where c.mailid="+mailId+" and c.rcuser='" + SqlText.Quote(Business.Userid) + "' ";
                    SendUserLBL.iValue = "寄件人：";
                    KFBtn.Visible = true;
                    KSBtn.Visible = true;
@@ -51,7 +51,7 @@ namespace CRM
                 {
                     strsql = @"select title,ddatetime,rcuser as senduser,memo,sessionid
                                 from crmsentmails 
-                                where backupid=" + mailId + " ";
+                                where backupid=" + mailId + " and senduser='" + SqlText.Quote(Business.Userid) + "' ";
                     SendUserLBL.iValue = "收件人：";
                     KFBtn.Visible = false;
                     KSBtn.Visible = false;
@@ -129,7 +129,7 @@ namespace CRM
 
                 if (Request["SentOrIN"] == "IN")
                 {
-                    UrlDB.ExecuteSQL("update crmmails set isreader='1' where mailid=" + mailId);
+                    UrlDB.ExecuteSQL("update crmmails set isreader='1' where mailid=" + mailId + " and rcuser='" + SqlText.Quote(Business.Userid) + "'");
                 }
                 UrlDB.Disconnect();
                 UrlDB.Dispose();
@@ -158,7 +158,7 @@ namespace CRM
 
             long mailId;
             long.TryParse(Request["MailId"], out mailId);
-            string sql = "select sp_crm010303('"+hCode+"',"+mailId+")";
+            string sql = "select sp_crm010303('"+hCode+"',(select mailid from crmmails where mailid="+mailId+" and rcuser='"+SqlText.Quote(Business.Userid)+"'))";
             try
             {
                 UrlDB.ExecuteSQL(sql);
