@@ -2,6 +2,7 @@ using System.Collections;
 using System.Configuration;
 using System.Data;
 using DataAccess;
+using Npgsql;
 using Xunit;
 
 namespace Belneren.Tests.DataAccess004
@@ -30,6 +31,18 @@ namespace Belneren.Tests.DataAccess004
             {
                 db.ExecuteSQL("drop table t004_provider");
             }
+        }
+
+        // A command of the caller's own, passed to GetDataAdapter once the provider's adapter exists,
+        // is the one the adapter runs.
+        [Fact]
+        public void DataAdapterRunsTheCommandPassedToIt()
+        {
+            PgSqlProvider db = new PgSqlProvider(ConfigurationManager.AppSettings["ConnectString"]);
+            Assert.Equal(1, db.GetDataTable("select userid from apuser where userid='admin'").Rows.Count);
+            DataTable dt = new DataTable();
+            db.GetDataAdapter(new NpgsqlCommand("select 2 as n", db.getConnection())).Fill(dt);
+            Assert.Equal(2, dt.Rows[0]["n"]);
         }
     }
 }
