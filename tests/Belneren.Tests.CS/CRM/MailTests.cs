@@ -1,8 +1,11 @@
 using System;
 using System.Net;
+using System.Net.Sockets;
 using System.Text;
 using System.Text.RegularExpressions;
+using System.Threading.Tasks;
 using System.Web;
+using Belneren.Tests.Jobs029;
 using Belneren.Tests.S1;
 using Xunit;
 
@@ -78,6 +81,33 @@ namespace Belneren.Tests.CRM
             Assert.Equal("郵件[主旨]必須要有内容！", Send(" "));
         }
 
+        // An outside mail to a list with a space after its comma reaches every address of the list.
+        [Fact]
+        public void AnOutsideMailReachesEachAddressOfItsList()
+        {
+            TcpListener listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            Task<string> received = Task.Run(() => ProcessDataTests.ReceiveOneMail(listener));
+            try
+            {
+                const string settings = "/CRM/CRM010303Set.aspx";
+                Post(settings, Get(settings), "mail", "admin@example.test", "mailuser", "", "mailpwd", "",
+                     "mailsmtp", "127.0.0.1", "mailport", ((IPEndPoint)listener.LocalEndpoint).Port.ToString(), "OKBtn", "存檔");
+                const string page = "/CRM/CRM010303New.aspx";
+                string html = Get(page);
+                string guid = Regex.Match(html, "value=\"([^\"]*)\" name=\"GUIDTxt\"").Groups[1].Value;
+                html = Post(page, html, "MailType", "02", "rcusertext", "a" + run + "@example.test, b" + run + "@example.test",
+                            "title", "Offer " + run, "memo", "body " + run, "GUIDTxt", guid, "SendBtn", "send");
+                Assert.True(received.Wait(10000), html);
+                Assert.Contains("RCPT TO:<a" + run + "@example.test>", received.Result);
+                Assert.Contains("RCPT TO:<b" + run + "@example.test>", received.Result);
+            }
+            finally
+            {
+                listener.Stop();
+            }
+        }
+
         [Fact]
         public void TickedMailsAreDeletedFromTheInbox()
         {
@@ -90,6 +120,34 @@ namespace Belneren.Tests.CRM
             Assert.DoesNotContain(">" + title + "<", html);
             // nothing ticked: the box stays as it is
             Assert.Contains("CRM010303In", Post(page, Get(page), "DelBtn", "x"));
+        }
+
+        // The mails of another user stay in their boxes and open neither on the reader nor as a reply,
+        // whatever ids are posted.
+        [Fact]
+        public void AnotherUsersMailIsNotDeletedFromTheInbox()
+        {
+            object id = Belneren.Tests.WorkFlow.ApprovalTests.Sql("insert into crmmails(title,senduser,rcuser) values('kept " + run + "','admin','other" + run + "') returning mailid");
+            const string page = "/CRM/CRM010303In.aspx";
+            Post(page, Get(page), "delRecord", id.ToString(), "DelBtn", "x");
+            Assert.Equal("kept " + run, Belneren.Tests.WorkFlow.ApprovalTests.Sql("select title from crmmails where mailid=" + id));
+        }
+
+        [Fact]
+        public void AnotherUsersSentMailIsNotDeletedFromTheSentBox()
+        {
+            object id = Belneren.Tests.WorkFlow.ApprovalTests.Sql("insert into crmsentmails(title,senduser,rcuser) values('kept " + run + "','other" + run + "','admin') returning backupid");
+            const string page = "/CRM/CRM010303Sent.aspx";
+            Post(page, Get(page), "delRecord", id.ToString(), "DelBtn", "x");
+            Assert.Equal("kept " + run, Belneren.Tests.WorkFlow.ApprovalTests.Sql("select title from crmsentmails where backupid=" + id));
+        }
+
+        [Fact]
+        public void AnotherUsersMailDoesNotOpen()
+        {
+            object id = Belneren.Tests.WorkFlow.ApprovalTests.Sql("insert into crmmails(title,senduser,rcuser) values('theirs " + run + "','admin','other" + run + "') returning mailid");
+            Assert.DoesNotContain("theirs " + run, Get("/CRM/CRM010303Reader.aspx?SentOrIN=IN&MailId=" + id));
+            Assert.DoesNotContain("theirs " + run, Get("/CRM/CRM010303New.aspx?SentOrIN=IN&MailID=" + id));
         }
 
         // The upload form of a mail's attachments (UploadHttpModule takes the file).
