@@ -104,6 +104,7 @@ namespace EIS
         }
 		protected void Page_Load(object sender, System.EventArgs e)
 		{
+            string _ConnectString;
             dCulture = Request.UserLanguages[0].ToLower();
             if (dCulture.ToLower() == "zh-cn")
             {
@@ -614,9 +615,9 @@ namespace EIS
                 throw new Exception("Database connection failed!");
             }
 
-            string connectString = getConnectString(_StoreId);
+            string _ConnectString = getConnectString(_StoreId);
             //校验当前IP是否在商家允许IP范围内
-            if (!checkIP(connectString, _StoreId))
+            if (!checkIP(_ConnectString, _StoreId))
             {
                 if (LgType.ToLower() == "zh-cn")
                 {
@@ -677,7 +678,7 @@ namespace EIS
                     throw ex;
                 }
             }
-            else if (LoginUser.Login(Userid, userpwd, LgType, connectString, LicenseKey, _StoreId, false))
+            else if (LoginUser.Login(Userid, userpwd, LgType, _ConnectString, LicenseKey, _StoreId, false))
             {
                 try
                 {
@@ -754,7 +755,8 @@ namespace EIS
 
             string _Single = SystemSettings.GetSetting("singleuserlogin");
 
-            if (LoginUser.LoginRedirect(Userid, LgType, getConnectString(_StoreId), _StoreId, (_Single == "1")))
+            string _ConnectString = getConnectString(_StoreId);
+            if (LoginUser.LoginRedirect(Userid, LgType, _ConnectString, _StoreId, (_Single == "1")))
             {
                 EisShare.WriteLoginLog(Userid, "B", true, _ConnectString);
                 return true;
