@@ -74,7 +74,7 @@ namespace EIS
         {
             string url = "";
             url = System.Configuration.ConfigurationManager.AppSettings["tourl"];
-            url = url + "?storeid=" + Request["StoreID"] + "&page=" + _SystemID;
+            url = url + "?storeid=" + HttpUtility.UrlEncode(Request["StoreID"]) + "&page=" + HttpUtility.UrlEncode(_SystemID);
             return url;
         }
         private void RequestFormFromMyEIP()
