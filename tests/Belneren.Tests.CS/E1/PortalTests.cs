@@ -85,6 +85,20 @@ namespace Belneren.Tests.E1
             Get("/EIPFREE/Logout.aspx", cookies);
         }
 
+        // The hand-off to store 01 reads store 01's database, also just after a login to another store
+        // (here one whose database, the schema jxwfree alone, has no users).
+        [Fact]
+        public void LoginRedirectReadsTheDatabaseOfItsOwnStore()
+        {
+            string store = "D" + run;
+            ApprovalTests.Sql("insert into stores (storeid, storename, connectstring) select '" + store + "', '" + store + "', connectstring || ';Search Path=jxwfree' from stores where storeid = '01'");
+            string json = "{\"Userid\":\"admin\",\"userpwd\":\"admin\",\"LicenseKey\":\"\",\"LgType\":\"zh-tw\",\"VerifyCode\":\"\",\"_StoreId\":\"" + store + "\"}";
+            Assert.NotEqual("{\"d\":true}", Send("POST", "/EIPFREE/Login.aspx/LoginInSystem", json, new CookieContainer(), false).Body);
+            var cookies = new CookieContainer();
+            Assert.Equal("{\"d\":true}", Send("POST", "/EIPFREE/Login.aspx/LoginRedirect", "{\"Userid\":\"admin\",\"LgType\":\"zh-tw\",\"_StoreId\":\"01\"}", cookies, false).Body);
+            Get("/EIPFREE/Logout.aspx", cookies);
+        }
+
         [Fact]
         public void LoginWithAnUnknownStoreAnswersTheLoginError()
         {

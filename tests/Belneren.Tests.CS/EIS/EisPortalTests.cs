@@ -110,6 +110,16 @@ namespace Belneren.Tests.EIS
             Assert.Contains("top.close();", r.Body);
             Assert.DoesNotContain("id=\"username\">Administrator<", Send("GET", "/EIS/MainMenu.aspx", null, cookies, false).Body);
         }
+
+        // The single sign-on logout (jky=logout) sends back to the page with its other parameters,
+        // also when the key comes first.
+        [Fact]
+        public void SsoLogoutSendsBackToThePageWithItsOtherParameters()
+        {
+            Reply r = Send("GET", "/EIS/CheckSSO.aspx?jky=logout&sys=EIS&uid=01", null, new CookieContainer(), false);
+            Assert.Equal(302, r.Status);
+            Assert.EndsWith("/EIS/CheckSSO.aspx?sys=EIS&uid=01", r.Location);
+        }
         internal static string ViewState(string body)
         {
             return Regex.Match(body, "id=\"__VIEWSTATE\" value=\"([^\"]*)\"").Groups[1].Value;
