@@ -250,7 +250,7 @@ namespace EIS
                 {
                     msg = " hasn't found!";
                 }
-                iMessage.MsgBox(this, "[" + _CompanyCode + "]" + msg, "document.location.href='http://erp.example/erp/';");
+                iMessage.MsgBox(this, "[" + HttpUtility.HtmlEncode(_CompanyCode) + "]" + msg, "document.location.href='http://erp.example/erp/';");
                 return;
             }
             //校验url
