@@ -54,7 +54,7 @@ namespace EIS
         protected void UpBtn_Click(object sender, EventArgs e)
         {
             string webpath = Request["storeid"];
-            string filedir = "http://" + Request.Url.Authority + Request.ApplicationPath + "/ProductImages/" + webpath + "/";
+            string filedir = "http://" + Request.Url.Authority + Request.ApplicationPath + "/ProductImages/" + Uri.EscapeDataString(webpath ?? "") + "/";
             string strSavePath = "";
             if (webpath != null && webpath != "")
             {
