@@ -194,10 +194,10 @@ values ('ADMIN', 'SOR0203', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'por0301', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'por0302', '1', '1', '1', '1', '1', '1', '1', '1', '1');
--- 021 R1: the metadata-only program R1DEMO sits in the POP menu for ADMIN.
+-- 021: the metadata-only program R1DEMO sits in the POP menu for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'R1DEMO', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 
--- M1 014 INC: what a vendor's payables come from (INC010202, sp_inc010201 kind '3'): the purchases of
+-- 014 INC: what a vendor's payables come from (INC010202, sp_inc010201 kind '3'): the purchases of
 -- fixed assets (002 ass0102, number kind AM, document kind nt '02' purchases), the vendor in vendid and
 -- the amount in purchaseamt; one asset bought from V01 and still owed.
 insert into apsetidh (prg_name, hid, name, codent, compid) values ('ass0102', 'AM', '資產購置', '02', '01');
@@ -205,11 +205,11 @@ insert into incset (compid, hid, name, codent, tablename, hidname, bodynoname, c
 values ('01', 'AM', '資產購置', '02', 'assmeans', 'meansid', '', 'vendid', 'purchasedate', 'purchaseamt', 'scredit', '', '');
 insert into assmeans (compid, meansid, meansname, qty, purchasedate, vendid, purchaseamt)
 values ('01', 'AM0001', '影印機', 1, '2026/11/10', 'V01', 800);
--- M1 003 CRM: the contact groups (oap) of the contact picker CRM010303Con, and the administrator in the
+-- 003 CRM: the contact groups (oap) of the contact picker CRM010303Con, and the administrator in the
 -- first of them.
 insert into apcodeb (otherid, code, othername) values ('oap', '01', '同事'), ('oap', '02', '客戶'), ('oap', '03', '廠商');
 insert into crmcontect (userid, email, codeoap, memo) values ('admin', 'admin@localhost', '01', '');
--- [G3] 019: the designer's wizard, spec mode, virtual tables and page generator sit in the GEN menu 01 for ADMIN.
+-- 019: the designer's wizard, spec mode, virtual tables and page generator sit in the GEN menu 01 for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'genw01', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'genw02', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
@@ -217,18 +217,18 @@ values ('ADMIN', 'genw01', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'SpecFrame', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'SpecTable', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'GenSource', '1', '1', '1', '1', '1', '1', '1', '1', '1');
--- P1 (#19): the role's rights on the POR report programs por0303a, por0305 and por0306.
+-- 030 POR: the role's rights on the POR report programs por0303a, por0305 and por0306.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'por0303a', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'por0305', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'por0306', '1', '1', '0', '0', '0', '1', '0', '0', '0');
--- R2 (#20): the report programs with criteria (R2CR Crystal Reports, R2RS Reporting Services) and the
+-- 008, 023, 024: the report programs with criteria (R2CR Crystal Reports, R2RS Reporting Services) and the
 -- statistics program R2STA, over the rows of R1DEMO's table r1demo, in the POP menu for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'R2CR', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'R2RS', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'R2STA', '1', '1', '0', '0', '0', '1', '0', '0', '0');
--- [G1] 019 designer: the role's rights on the programs of the designer process GEN (menu 01: the
+-- 019 designer: the role's rights on the programs of the designer process GEN (menu 01: the
 -- designer frameset and the older single pages; the designer's own screens, not in the menu).
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'GEN0101', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
@@ -242,7 +242,7 @@ values ('ADMIN', 'GEN0101', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'gen02modelg', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'gen08modelg', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'ReportHead', '1', '1', '1', '1', '1', '1', '1', '1', '1');
--- [G4] 019: the designer's own programs of process GEN (menus 02 and 03) for ADMIN.
+-- 019: the designer's own programs of process GEN (menus 02 and 03) for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'GEN010201', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'GEN0202', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
