@@ -5,7 +5,7 @@ using System.Web;
 using Belneren.Tests.EIS;
 using Belneren.Tests.WorkFlow;
 using Xunit;
-using static Belneren.Tests.S1.EipFreePortalTests;
+using static Belneren.Tests.EIPFREE.EipFreePortalTests;
 
 namespace Belneren.Tests.E1
 {

@@ -2,7 +2,7 @@ using System;
 using System.Net;
 using System.Text.RegularExpressions;
 using Xunit;
-using static Belneren.Tests.S1.EipFreePortalTests;
+using static Belneren.Tests.EIPFREE.EipFreePortalTests;
 
 namespace Belneren.Tests.EIPPAD
 {

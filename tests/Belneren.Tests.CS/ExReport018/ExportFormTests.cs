@@ -1,6 +1,6 @@
 using System.IO;
 using System.Net;
-using Belneren.Tests.S1;
+using Belneren.Tests.EIPFREE;
 using NPOI.HSSF.UserModel;
 using Xunit;
 

@@ -4,7 +4,7 @@ using System.Net;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Threading.Tasks;
-using Belneren.Tests.S1;
+using Belneren.Tests.EIPFREE;
 using Xunit;
 
 namespace Belneren.Tests.G5

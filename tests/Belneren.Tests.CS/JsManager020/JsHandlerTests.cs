@@ -1,5 +1,5 @@
 using System.Net;
-using Belneren.Tests.S1;
+using Belneren.Tests.EIPFREE;
 using Xunit;
 
 namespace Belneren.Tests.JsManager020

@@ -2,7 +2,7 @@ using System.Collections.Generic;
 using System.Text.RegularExpressions;
 using System.Web;
 using Belneren.Tests.INC;
-using Belneren.Tests.S1;
+using Belneren.Tests.EIPFREE;
 using Belneren.Tests.WorkFlow;
 using Xunit;
 

@@ -4,8 +4,8 @@ using System.Net.Sockets;
 using System.Text.RegularExpressions;
 using System.Threading.Tasks;
 using System.Web;
+using Belneren.Tests.EIPFREE;
 using Belneren.Tests.Jobs029;
-using Belneren.Tests.S1;
 using Xunit;
 
 namespace Belneren.Tests.M2b

@@ -1,5 +1,5 @@
 using System.Text.RegularExpressions;
-using Belneren.Tests.S1;
+using Belneren.Tests.EIPFREE;
 using Belneren.Tests.WorkFlow;
 using Xunit;
 

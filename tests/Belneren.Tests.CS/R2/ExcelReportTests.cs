@@ -3,7 +3,7 @@ using System.IO;
 using System.Net;
 using System.Text.RegularExpressions;
 using System.Web;
-using Belneren.Tests.S1;
+using Belneren.Tests.EIPFREE;
 using NPOI.HSSF.UserModel;
 using Xunit;
 

@@ -3,7 +3,7 @@ using System.Net;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Web;
-using Belneren.Tests.S1;
+using Belneren.Tests.EIPFREE;
 using Xunit;
 
 namespace Belneren.Tests.WorkFlow

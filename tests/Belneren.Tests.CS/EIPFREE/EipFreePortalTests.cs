@@ -6,7 +6,7 @@ using System.Text.RegularExpressions;
 using System.Xml;
 using Xunit;
 
-namespace Belneren.Tests.S1
+namespace Belneren.Tests.EIPFREE
 {
     // The portal /EIPFREE/ (005) on the running site: the start, the login page method, the desktop,
     // shortcuts and logout. The seeded administrator is admin / admin with the role ADMIN, which has
