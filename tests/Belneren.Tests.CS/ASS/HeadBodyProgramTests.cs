@@ -5,7 +5,7 @@ using Belneren.Tests.EIPFREE;
 using Belneren.Tests.WorkFlow;
 using Xunit;
 
-namespace Belneren.Tests.A3
+namespace Belneren.Tests.ASS
 {
     // Issue 35: head–body programs (ass0102, ass0104, act010220) from the EIPFREE menu through their container, as a
     // browser runs them: a link opens in the frame its target names, and a head reload (the body form's RefreshHead)

@@ -2,7 +2,7 @@ using System.Text.RegularExpressions;
 using Belneren.Tests.EIPFREE;
 using Xunit;
 
-namespace Belneren.Tests.A2
+namespace Belneren.Tests.ASS
 {
     // Issue 31: the improvements of an asset (ass0104) from the EIPFREE menu through its container, as a user
     // walks them: the list opens an asset in the head, the head hands it on to the body frames, lines are added,
