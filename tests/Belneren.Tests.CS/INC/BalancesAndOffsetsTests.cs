@@ -1,12 +1,11 @@
 using System.Collections.Generic;
 using System.Text.RegularExpressions;
 using System.Web;
-using Belneren.Tests.INC;
 using Belneren.Tests.EIPFREE;
 using Belneren.Tests.WorkFlow;
 using Xunit;
 
-namespace Belneren.Tests.M2
+namespace Belneren.Tests.INC
 {
     // Issue #27 (M2), ACT and INC: the programs opened from the EIPFREE menu through their container, on
     // the running site behind the login as the seeded admin (company 01), each with keys of its own run.
