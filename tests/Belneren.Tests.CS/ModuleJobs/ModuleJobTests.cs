@@ -8,7 +8,7 @@ using Belneren.Tests.EIPFREE;
 using Belneren.Tests.Jobs029;
 using Xunit;
 
-namespace Belneren.Tests.M2b
+namespace Belneren.Tests.ModuleJobs
 {
     // Issue 27 (this share): the ASS custody lines and the CRM outside mail, each from the EIPFREE menu
     // through its container, and the SSO check of the store portal, on the running site as the seeded admin.
