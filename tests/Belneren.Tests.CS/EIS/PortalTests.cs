@@ -2,12 +2,11 @@ using System;
 using System.Net;
 using System.Text.RegularExpressions;
 using System.Web;
-using Belneren.Tests.EIS;
 using Belneren.Tests.WorkFlow;
 using Xunit;
 using static Belneren.Tests.EIPFREE.EipFreePortalTests;
 
-namespace Belneren.Tests.E1
+namespace Belneren.Tests.EIS
 {
     // The portals on the running site as a user reaches them: the tablet portal /EIPPAD/ (006, on the
     // classes of 005 and 007), the first login of an EIS store (007), the pages' titles, the login's
