@@ -7,7 +7,7 @@ using System.Threading.Tasks;
 using Belneren.Tests.EIPFREE;
 using Xunit;
 
-namespace Belneren.Tests.G5
+namespace Belneren.Tests.JsManager020
 {
     // 020's JsHttpModule (registered in the site's web.config) on the running site: every .aspx response
     // carries its jq header, the login page's (which sends the unlicensed site on to the activation page)
