@@ -3,7 +3,7 @@ using Belneren.Tests.EIPFREE;
 using Belneren.Tests.WorkFlow;
 using Xunit;
 
-namespace Belneren.Tests.P1
+namespace Belneren.Tests.POR
 {
     // The POR report pages of 030 whose code names a report (DataSchema) and its criteria but no query:
     // ProductReportPage (por0303a), BatchReportPage (por0305), BatchListReportPage (por0306), opened as
