@@ -7,7 +7,7 @@ using Belneren.Tests.EIPFREE;
 using NPOI.HSSF.UserModel;
 using Xunit;
 
-namespace Belneren.Tests.R2
+namespace Belneren.Tests.ExReport018
 {
     // Excel reports (018): the user form pop0302 opens from the POP menu in its container, on
     // /ExReport/ReportExcel.aspx with its criteria (apfieldquery). Its toolbar queries (the criteria go into
