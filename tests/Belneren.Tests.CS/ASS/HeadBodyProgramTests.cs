@@ -7,7 +7,7 @@ using Xunit;
 
 namespace Belneren.Tests.ASS
 {
-    // Issue 35: head–body programs (ass0102, ass0104, act010220) from the EIPFREE menu through their container, as a
+    // Head–body programs (ass0102, ass0104, act010220) from the EIPFREE menu through their container, as a
     // browser runs them: a link opens in the frame its target names, and a head reload (the body form's RefreshHead)
     // reloads the headform frame at the address it holds, whose LoadBody points the body frames at its record.
     public class HeadBodyProgramTests : ModulePageTests

@@ -4,7 +4,7 @@ using Xunit;
 
 namespace Belneren.Tests.ASS
 {
-    // Issue 31: the improvements of an asset (ass0104) from the EIPFREE menu through its container, as a user
+    // The improvements of an asset (ass0104) from the EIPFREE menu through its container, as a user
     // walks them: the list opens an asset in the head, the head hands it on to the body frames, lines are added,
     // listed, opened from the grid's link and edited; each line save reloads the head, which hands the asset on again.
     public class ImprovementLinesTests : ModulePageTests

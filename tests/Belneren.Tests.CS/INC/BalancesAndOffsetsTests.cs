@@ -7,7 +7,7 @@ using Xunit;
 
 namespace Belneren.Tests.INC
 {
-    // Issue #27 (M2), ACT and INC: the programs opened from the EIPFREE menu through their container, on
+    // ACT and INC: the programs opened from the EIPFREE menu through their container, on
     // the running site behind the login as the seeded admin (company 01), each with keys of its own run.
     public class BalancesAndOffsetsTests : ModulePageTests
     {

@@ -10,7 +10,7 @@ using Xunit;
 
 namespace Belneren.Tests.ModuleJobs
 {
-    // Issue 27 (this share): the ASS custody lines and the CRM outside mail, each from the EIPFREE menu
+    // The ASS custody lines and the CRM outside mail, each from the EIPFREE menu
     // through its container, and the SSO check of the store portal, on the running site as the seeded admin.
     public class ModuleJobTests : ModulePageTests
     {
