@@ -1,4 +1,5 @@
 using System.Net;
+using Belneren.Tests.EIPFREE;
 using Xunit;
 
 namespace Belneren.Tests.EngineSln028
@@ -12,7 +13,7 @@ namespace Belneren.Tests.EngineSln028
         {
             using (WebClient web = new WebClient())
             {
-                string body = web.DownloadString("http://127.0.0.1:8080/WebForm1.aspx");
+                string body = web.DownloadString(EipFreePortalTests.Site + "/WebForm1.aspx");
                 Assert.Contains("functionid<br>pgid<br>storeid<br>", body);
             }
         }

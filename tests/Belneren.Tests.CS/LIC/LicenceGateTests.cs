@@ -1,6 +1,7 @@
 using System.IO;
 using System.Net;
 using System.Text;
+using Belneren.Tests.EIPFREE;
 using Xunit;
 
 namespace Belneren.Tests.LIC
@@ -9,13 +10,11 @@ namespace Belneren.Tests.LIC
     // licence file ships.
     public class LicenceGateTests
     {
-        const string Site = "http://127.0.0.1:8080";
-
         // 005 Login.aspx asks 017 iLicenseReader.isActivate and sends an unlicensed site to 019's page.
         [Fact]
         public void LoginPageSendsTheUnlicensedSiteToActivate()
         {
-            var request = (HttpWebRequest)WebRequest.Create(Site + "/EIPFREE/Login.aspx");
+            var request = (HttpWebRequest)WebRequest.Create(EipFreePortalTests.Site + "/EIPFREE/Login.aspx");
             request.AllowAutoRedirect = false;
             using (var response = (HttpWebResponse)request.GetResponse())
             {
@@ -28,7 +27,7 @@ namespace Belneren.Tests.LIC
         [Fact]
         public void ValidateLicenseIsFalseWithoutALicenceFile()
         {
-            var request = (HttpWebRequest)WebRequest.Create(Site + "/EIS/ApLicense.asmx");
+            var request = (HttpWebRequest)WebRequest.Create(EipFreePortalTests.Site + "/EIS/ApLicense.asmx");
             request.Method = "POST";
             request.ContentType = "text/xml; charset=utf-8";
             request.Headers["SOAPAction"] = "\"http://tempuri.org/ValidateLicense\"";
