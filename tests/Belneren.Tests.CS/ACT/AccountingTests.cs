@@ -150,9 +150,9 @@ namespace Belneren.Tests.ACT
             const string form = "/ACT/ACT010102f.aspx?compid=01";
             string html = Click(form, Get(form), "Save", "compid", "01", "codeact", "01", "codeaci", "01", "codeacz", "01", "closeddate", "");
             Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(html));
-            Assert.Contains("name=\"isprotr\" id=\"isprotr\" type=\"hidden\" value=\"1\"", Get("/ACT/ACT0202f.aspx?npg=newload"));
 
             const string page = "/ACT/ACT0202f.aspx?npg=newload";
+            Assert.Contains("name=\"isprotr\" id=\"isprotr\" type=\"hidden\" value=\"1\"", Get(page));
             html = Click(page, Get(page), "Save", "compid", "01", "isprotr", "1", "ddate", "2026/10/05", "hid", "", "codeacc", "03",
                          "empid", "admin", "deval", "5", "crval", "5", "Grid1_Data", Lines(VoucherLine("1", "T" + run, "t", "5", "0")));
             string hid = Value(html, "hid");
