@@ -1,7 +1,7 @@
 Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Belneren.Tests.LIC
-Imports Belneren.Tests.R1
+Imports Belneren.Tests.Modular021
 Imports Xunit
 
 Namespace CrReport008

@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
 Imports Belneren.Tests.LIC
-Imports Belneren.Tests.R1
+Imports Belneren.Tests.Modular021
 Imports Belneren.Tests.G4
 
 Namespace D2

@@ -10,7 +10,7 @@ Namespace G1
     ' AddApmodeg), the fields of a form group picked in gen01modelg. The toolbars post
     ' __doPostBack('btn', tag).
     Friend Class Designer
-        Friend ReadOnly Cookies As CookieContainer = R1.ProgramContainerTests.LoggedIn()
+        Friend ReadOnly Cookies As CookieContainer = Modular021.ProgramContainerTests.LoggedIn()
         ' The key of this run: the store keeps the rows of earlier runs as long as the site runs.
         Friend ReadOnly Run As String = "G" & Guid.NewGuid().ToString("N").Substring(0, 5).ToUpperInvariant()
 
@@ -43,7 +43,7 @@ Namespace G1
 
         ' The EIPFREE menu of a process (005 getMenus), as the portal's script asks for it.
         Friend Function Menu(ByVal pid As String) As String
-            Return R1.ProgramContainerTests.Menu(Cookies, pid, "apmenu", "")
+            Return Modular021.ProgramContainerTests.Menu(Cookies, pid, "apmenu", "")
         End Function
 
         ' A new process (gen01process, npg=newload).

@@ -4,7 +4,7 @@ Imports System.Reflection
 Imports System.Collections.Specialized
 Imports Belneren.Tests.Grid
 Imports Belneren.Tests.LIC
-Imports Belneren.Tests.R1
+Imports Belneren.Tests.Modular021
 Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Gen
 Imports Xunit

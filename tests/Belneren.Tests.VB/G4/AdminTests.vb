@@ -3,7 +3,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
 Imports Belneren.Tests.LIC
-Imports Belneren.Tests.R1
+Imports Belneren.Tests.Modular021
 
 Namespace G4
     ' Menu GEN 03 of the designer (019): system settings, backup, files and report publishing, on the

@@ -3,7 +3,7 @@ Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
 Imports Belneren.Tests.LIC
-Imports Belneren.Tests.R1
+Imports Belneren.Tests.Modular021
 
 Namespace G4
     ' The designer's programs of the process GEN (019) on the running site, opened as the admin opens them:

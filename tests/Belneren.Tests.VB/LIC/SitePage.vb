@@ -17,7 +17,7 @@ Namespace LIC
             Html = Send(Nothing)
         End Sub
 
-        ' The same, with the cookies of a browser that has logged in (R1.ProgramContainerTests.LoggedIn).
+        ' The same, with the cookies of a browser that has logged in (Modular021.ProgramContainerTests.LoggedIn).
         Friend Sub New(ByVal path As String, ByVal cookies As CookieContainer)
             _url = Site & path
             _cookies = cookies

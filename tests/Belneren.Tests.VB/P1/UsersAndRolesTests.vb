@@ -11,13 +11,13 @@ Namespace P1
     Public Class UsersAndRolesTests
 
         Private ReadOnly run As String = Guid.NewGuid().ToString("N").Substring(0, 6)
-        Private ReadOnly admin As CookieContainer = R1.ProgramContainerTests.LoggedIn()
+        Private ReadOnly admin As CookieContainer = Modular021.ProgramContainerTests.LoggedIn()
 
         ' The cookies of a login with the login page's method, or Nothing when it is refused.
         Private Shared Function Login(ByVal user As String, ByVal pwd As String) As CookieContainer
             Dim cookies As New CookieContainer
             Try
-                Return If(R1.ProgramContainerTests.PageMethod("/EIPFREE/Login.aspx/LoginInSystem", "{""Userid"":""" & user & """,""userpwd"":""" & pwd & """,""LicenseKey"":"""",""LgType"":""zh-tw"",""VerifyCode"":"""",""_StoreId"":""""}", cookies) = "{""d"":true}", cookies, Nothing)
+                Return If(Modular021.ProgramContainerTests.PageMethod("/EIPFREE/Login.aspx/LoginInSystem", "{""Userid"":""" & user & """,""userpwd"":""" & pwd & """,""LicenseKey"":"""",""LgType"":""zh-tw"",""VerifyCode"":"""",""_StoreId"":""""}", cookies) = "{""d"":true}", cookies, Nothing)
             Catch ex As WebException
                 Return Nothing
             End Try
@@ -26,9 +26,9 @@ Namespace P1
         ' The programs that the menus of a module (each of its menu groups) link for the user.
         Private Shared Function Programs(ByVal cookies As CookieContainer, ByVal pid As String) As String
             Dim s As String = ""
-            Dim groups As String = R1.ProgramContainerTests.Menu(cookies, pid, "apmenu", "")
+            Dim groups As String = Modular021.ProgramContainerTests.Menu(cookies, pid, "apmenu", "")
             For Each g As Match In Regex.Matches(groups, "clickSubMenu\('" & pid & "','([^']*)'\)")
-                Dim menu As String = R1.ProgramContainerTests.Menu(cookies, pid, "apmodel", g.Groups(1).Value)
+                Dim menu As String = Modular021.ProgramContainerTests.Menu(cookies, pid, "apmodel", g.Groups(1).Value)
                 For Each m As Match In Regex.Matches(menu, "loadpg\('[^']*','([^']*)'")
                     s &= m.Groups(1).Value & ";"
                 Next
@@ -38,7 +38,7 @@ Namespace P1
 
         ' The program's container from the POP menu: its list and form frames (paths of the site).
         Private Function Frames(ByVal pgid As String) As String()
-            Dim menu As String = R1.ProgramContainerTests.Menu(admin, "POP", "apmenu", "")
+            Dim menu As String = Modular021.ProgramContainerTests.Menu(admin, "POP", "apmenu", "")
             Dim link As Match = Regex.Match(menu, "loadpg\('\.\./common/([^']*)','" & pgid & "'")
             Assert.True(link.Success, menu)
             Dim container As New SitePage("/common/" & link.Groups(1).Value & "?pgid=" & pgid, admin)

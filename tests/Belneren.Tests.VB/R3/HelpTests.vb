@@ -1,6 +1,6 @@
 Imports System.Net
 Imports Belneren.Tests.LIC
-Imports Belneren.Tests.R1
+Imports Belneren.Tests.Modular021
 Imports Xunit
 
 Namespace R3

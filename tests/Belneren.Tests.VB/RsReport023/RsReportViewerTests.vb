@@ -1,6 +1,6 @@
 Imports System.Text.RegularExpressions
 Imports Belneren.Tests.LIC
-Imports Belneren.Tests.R1
+Imports Belneren.Tests.Modular021
 Imports Xunit
 
 Namespace RsReport023

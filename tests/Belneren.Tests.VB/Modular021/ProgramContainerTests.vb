@@ -4,7 +4,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 Imports Belneren.Tests.LIC
 
-Namespace R1
+Namespace Modular021
     ' The program containers (/common/pghandle*.aspx?pgid=) and the generic runtime pages of 021 on the
     ' running site, behind the login (LoginInSystem, as the login page's script calls it). R1DEMO is a
     ' program defined only in the metadata (xmldata apmodel/apmodelg/apfield, table r1demo), page type 01.

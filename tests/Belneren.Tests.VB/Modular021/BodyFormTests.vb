@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 Imports Belneren.Tests.LIC
 
-Namespace C1
+Namespace Modular021
     ' The detail form bodyform.aspx as a container frames a program's bf group (&npg=newload), with its
     ' toolbar btnhandleb, on the running site: its messages come from the store's message table
     ' (xmldata/message.xml, Message.iMessage.GetMessage). R1DEMO's form group is the seeded metadata-only
@@ -12,7 +12,7 @@ Namespace C1
 
         <Fact>
         Public Sub ToolbarShowsTheStoreMessagesOfAnInsertAndAnUpdate()
-            Dim cookies As CookieContainer = R1.ProgramContainerTests.LoggedIn()
+            Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
             Dim code As String = "C" & Guid.NewGuid().ToString("N").Substring(0, 6)
             Dim form As New SitePage("/common/bodyform.aspx?gid=R1DEMOf&npg=newload", cookies)
             Try

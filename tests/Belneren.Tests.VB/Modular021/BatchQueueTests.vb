@@ -2,7 +2,7 @@ Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Modular
 Imports Xunit
 
-Namespace M2b
+Namespace Modular021
     ''' <summary>
     ''' 021's batch queue on PostgreSQL, through the provider iSelector hands out (DatabaseType pgsql): a
     ''' statement sent is stored in batchservice under the next batch id and is unfinished while its row

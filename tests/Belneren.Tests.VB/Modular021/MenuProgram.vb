@@ -4,14 +4,14 @@ Imports System.Text.RegularExpressions
 Imports Belneren.Tests.LIC
 Imports Xunit
 
-Namespace R2
+Namespace Modular021
     ' A program of the POP menu opened as the portal opens it: the menu link (005 getMenus, loadpg) gives
     ' the container (/common/pghandle*.aspx?pgid=), whose frame holds the program's page. The programs of
     ' R2 report on R1DEMO's table r1demo; Rows adds rows of a test's own there (codes of one run).
     Friend Class MenuProgram
 
         Friend Shared Function Open(ByVal pgid As String, ByVal cookies As CookieContainer) As SitePage
-            Dim menu As String = R1.ProgramContainerTests.Menu(cookies, "POP", "apmenu", "")
+            Dim menu As String = ProgramContainerTests.Menu(cookies, "POP", "apmenu", "")
             Dim link As Match = Regex.Match(menu, "loadpg\('\.\./common/([^']*)','" & pgid & "'")
             Assert.True(link.Success, menu)
             Dim container As New SitePage("/common/" & link.Groups(1).Value & "?pgid=" & pgid, cookies)

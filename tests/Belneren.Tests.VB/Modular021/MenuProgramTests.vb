@@ -4,19 +4,19 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 Imports Belneren.Tests.LIC
 
-Namespace C1
+Namespace Modular021
     ' The programs of the EIPFREE menu on the running site, opened as the menu opens them: the link that
     ' 005 getMenus gives (loadpg('../common/pghandle*.aspx','<pgid>')), the container, then the pages it
     ' frames, behind the login as the seeded admin.
     Public Class MenuProgramTests
-        Private ReadOnly cookies As CookieContainer = R1.ProgramContainerTests.LoggedIn()
+        Private ReadOnly cookies As CookieContainer = ProgramContainerTests.LoggedIn()
 
         ' pgid -> container of every program of the module's menu (its first group, then each group).
         Private Function MenuLinks(ByVal pid As String) As Dictionary(Of String, String)
-            Dim first As String = R1.ProgramContainerTests.Menu(cookies, pid, "apmenu", "")
+            Dim first As String = ProgramContainerTests.Menu(cookies, pid, "apmenu", "")
             Dim html As String = first
             For Each code As Match In Regex.Matches(first, "clickSubMenu\('[^']*','([^']*)'\)")
-                html &= R1.ProgramContainerTests.Menu(cookies, pid, "apmodel", code.Groups(1).Value)
+                html &= ProgramContainerTests.Menu(cookies, pid, "apmodel", code.Groups(1).Value)
             Next
             Dim links As New Dictionary(Of String, String)
             For Each m As Match In Regex.Matches(html, "loadpg\('\.\./common/([^']*)','([^']*)'")

@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 Imports Belneren.Tests.LIC
 
-Namespace D1
+Namespace Modular021
     ' Programs with a detail table made in the designer (gen01process, SetMenuCode, gen01model on d1head with
     ' the detail table d1body, gen01modelg, gen01fieldg) and opened from the EIPFREE menu through their
     ' container, as a user does: the master form hands its key to the detail grid and form frames.
@@ -102,7 +102,7 @@ Namespace D1
             Threading.Tasks.Parallel.For(0, 16, New Threading.Tasks.ParallelOptions With {.MaxDegreeOfParallelism = 16},
                 Sub(i)
                     Try
-                        Dim cookies As CookieContainer = R1.ProgramContainerTests.LoggedIn()
+                        Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
                         If i Mod 2 = 1 Then
                             For j As Integer = 1 To 40
                                 Dim other As New SitePage("/common/bodyform.aspx?gid=R1DEMOf&npg=newload", cookies)
