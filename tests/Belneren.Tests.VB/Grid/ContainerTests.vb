@@ -1,11 +1,10 @@
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports System.Web.UI.WebControls
-Imports Belneren.Tests.Grid
 Imports Belneren.Web.DataAccess
 Imports Xunit
 
-Namespace C1
+Namespace Grid
     ''' <summary>
     ''' The container class of /common/pghandle*.aspx with the one control its markup gives it.
     ''' </summary>
