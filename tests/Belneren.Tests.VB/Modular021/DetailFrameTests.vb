@@ -9,7 +9,7 @@ Namespace Modular021
     ' container, as a user does: the master form hands its key to the detail grid and form frames.
     Public Class DetailFrameTests
 
-        Private ReadOnly d As New G1.Designer
+        Private ReadOnly d As New Gen019.Designer
 
         ' The frames of the container (name, address).
         Private Shared Function Frames(ByVal html As String) As Dictionary(Of String, String)
@@ -49,16 +49,16 @@ Namespace Modular021
             d.NewProgram(d.Run, pgid, codept, "d1head", "d1body")
             If codept = "17" Or codept = "20" Then
                 Dim group As SitePage = d.Open("/gen/gen01modelg.aspx?npg=newload")
-                G2.BrowserForm.Submit(group, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "gid", pgid & "bf", "formtype", "bf", "tbname", "d1body",
+                Gen019.BrowserForm.Submit(group, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "gid", pgid & "bf", "formtype", "bf", "tbname", "d1body",
                                       "numonpage", "2", "isadd", "on", "isupd", "on", "isdel", "on", "isswitch", "on", "selectedValue", "hid,bodyno")
-                Assert.Equal("儲存成功!", G1.Designer.Alert(group.Html))
+                Assert.Equal("儲存成功!", Gen019.Designer.Alert(group.Html))
             End If
             Dim grid As SitePage = d.Open("/gen/gen01modelg.aspx?pgid=" & pgid & "&pig=" & d.Run & "&gid=" & pgid & "bg")
-            G2.BrowserForm.Submit(grid, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "selectedValue", "item")
-            Assert.Equal("儲存成功!", G1.Designer.Alert(grid.Html))
+            Gen019.BrowserForm.Submit(grid, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "selectedValue", "item")
+            Assert.Equal("儲存成功!", Gen019.Designer.Alert(grid.Html))
             Dim field As SitePage = d.Open("/gen/gen01fieldg.aspx?pid=" & d.Run & "&pgid=" & pgid & "&gid=" & pgid & "bg&fid=bodyno")
-            G2.BrowserForm.Submit(field, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "ishplink", "on")
-            Assert.Equal("儲存成功!", G1.Designer.Alert(field.Html))
+            Gen019.BrowserForm.Submit(field, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "ishplink", "on")
+            Assert.Equal("儲存成功!", Gen019.Designer.Alert(field.Html))
 
             Assert.Contains("loadpg('../common/" & container & ".aspx','" & pgid & "'", d.Menu(d.Run))
             Dim frameOf As Dictionary(Of String, String) = Frames(d.Open("/common/" & container & ".aspx?pgid=" & pgid).Html)
@@ -92,8 +92,8 @@ Namespace Modular021
             d.MenuCodes(d.Run, "01", "Setup")
             d.NewProgram(d.Run, pgid, "20", "d1head", "d1body")
             Dim group As SitePage = d.Open("/gen/gen01modelg.aspx?pgid=" & pgid & "&pig=" & d.Run & "&gid=" & pgid & "f")
-            G2.BrowserForm.Submit(group, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "numonpage", "2", "selectedValue", "name")
-            Assert.Equal("儲存成功!", G1.Designer.Alert(group.Html))
+            Gen019.BrowserForm.Submit(group, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "numonpage", "2", "selectedValue", "name")
+            Assert.Equal("儲存成功!", Gen019.Designer.Alert(group.Html))
             Assert.Contains("loadpg('../common/pghandle7.aspx','" & pgid & "'", d.Menu(d.Run))
             Dim form As String = "/common/" & Frames(d.Open("/common/pghandle7.aspx?pgid=" & pgid).Html)("formframe")
 

@@ -17,7 +17,7 @@ Namespace R3
         Public Sub StatisticsCellLinkListsTheRowsOfItsCell()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
             Dim run As String = MenuProgram.Rows({"A", "north", "2"}, {"B", "north", "3"}, {"C", "south", "5"})
-            G2.Submit(New SitePage(Field, cookies), "NextLevelLink", "../common/headgrid.aspx?gid=R1DEMOg&", "NextLevelLink2", "../common/headgrid.aspx?gid=R1DEMOg&", "btnSave", "存檔")
+            Gen019.BrowserForm.Submit(New SitePage(Field, cookies), "NextLevelLink", "../common/headgrid.aspx?gid=R1DEMOg&", "NextLevelLink2", "../common/headgrid.aspx?gid=R1DEMOg&", "btnSave", "存檔")
             Try
                 Dim page As SitePage = MenuProgram.Open("R2STA", cookies)
                 page.PostBack("code", run, "endcode", run & "Z", "AllQueryField", "code", "AllQueryField", "name", "SumField", "qty",
@@ -28,7 +28,7 @@ Namespace R3
                 Dim grid As New SitePage(New Uri(New Uri(SitePage.Site & "/sta/"), WebUtility.HtmlDecode(cell.Groups(1).Value)).PathAndQuery, cookies)
                 Assert.Equal(run & "B;", String.Join("", Regex.Matches(grid.Html, ">(" & run & "\w)</a>").Cast(Of Match).Select(Function(m) m.Groups(1).Value & ";")))
             Finally
-                G2.Submit(New SitePage(Field, cookies), "NextLevelLink", "", "NextLevelLink2", "", "btnSave", "存檔")
+                Gen019.BrowserForm.Submit(New SitePage(Field, cookies), "NextLevelLink", "", "NextLevelLink2", "", "btnSave", "存檔")
             End Try
         End Sub
 

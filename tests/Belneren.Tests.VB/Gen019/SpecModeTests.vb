@@ -4,7 +4,7 @@ Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021
 Imports Xunit
 
-Namespace G3
+Namespace Gen019
     ''' <summary>
     ''' Spec mode (019 SpecFrame: SpecGrid, SpecProcess, SpecForm; SpecTable/SpecTablef through
     ''' SpecHandle; SpecSelectFields): processes, virtual tables (xmldata aptable, aptablefields) and

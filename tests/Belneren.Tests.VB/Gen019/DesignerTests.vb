@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 Imports Belneren.Tests.LIC
 
-Namespace G1
+Namespace Gen019
     ' The designer of 019 on the running site, behind the login: the frameset /gen/gen01.aspx that the
     ' GEN menu opens, its trees and their service, processes and menu codes, program models and their
     ' form groups, step maps. The site has no licence.

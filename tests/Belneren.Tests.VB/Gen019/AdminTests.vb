@@ -5,7 +5,7 @@ Imports Xunit
 Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021
 
-Namespace G4
+Namespace Gen019
     ' Menu GEN 03 of the designer (019): system settings, backup, files and report publishing, on the
     ' running site behind the login.
     Public Class AdminTests

@@ -5,7 +5,7 @@ Imports Xunit
 Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021
 
-Namespace G4
+Namespace Gen019
     ' Menu GEN 02 of the designer (019): listings, documents, help texts, settings export/import,
     ' languages and the table dictionary, on the running site behind the login.
     Public Class ListingTests

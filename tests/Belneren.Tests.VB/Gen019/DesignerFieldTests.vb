@@ -4,7 +4,7 @@ Imports Xunit
 Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021.ProgramContainerTests
 
-Namespace G2
+Namespace Gen019
     ''' <summary>
     ''' The designer's field pages and their dialogs (/gen/) on the running site, behind the login, at the
     ''' addresses the tree (gen01g) and the group pages open them with. They change the metadata of the

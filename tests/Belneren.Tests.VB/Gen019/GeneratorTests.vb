@@ -9,7 +9,7 @@ Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Gen
 Imports Xunit
 
-Namespace G3
+Namespace Gen019
     ''' <summary>
     ''' Runs the page generator in the hosted site as GenSource runs it behind its licence gate:
     ''' GeneratePage(pid, pgid, the program's codept, user) of GenerateCode (lang=vb) or

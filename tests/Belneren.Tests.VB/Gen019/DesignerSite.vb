@@ -5,7 +5,7 @@ Imports Xunit
 Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021
 
-Namespace G4
+Namespace Gen019
     ' The designer's programs of the process GEN (019) on the running site, opened as the admin opens them:
     ' the EIPFREE menu (getMenus, menu code 02 or 03) links a program to its container, which frames the
     ' program's own page (apmodelg.formpage ../gen/<page>). A container without that frame yet opens the

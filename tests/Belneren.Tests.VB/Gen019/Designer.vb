@@ -4,7 +4,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 Imports Belneren.Tests.LIC
 
-Namespace G1
+Namespace Gen019
     ' The designer's pages as its user works them: a process saved in gen01process with its menu codes
     ' in SetMenuCode, a program model saved in gen01model (its default form groups come from
     ' AddApmodeg), the fields of a form group picked in gen01modelg. The toolbars post

@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Belneren.Tests.LIC
 
-Namespace G2
+Namespace Gen019
     ''' <summary>
     ''' What a browser posts back from a designer page (SitePage.PostBack adds only the hidden fields):
     ''' every enabled text box, checked box, selected option and text area of the form, with the given

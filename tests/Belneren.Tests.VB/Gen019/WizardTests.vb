@@ -5,7 +5,7 @@ Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021
 Imports Xunit
 
-Namespace G3
+Namespace Gen019
     ''' <summary>
     ''' The designer's programs of the GEN menu 01, and the wizard (019 genw01 → genw_model1 →
     ''' genw_modelg1/genw_modelg1g → genw_fieldg) from genw01, the page its program frames, on the

@@ -3,9 +3,8 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021
-Imports Belneren.Tests.G4
 
-Namespace D2
+Namespace Gen019
     ''' <summary>
     ''' Designer pages (019 on the 021 toolbars) that stopped short, on the running site behind the login:
     ''' the report SQL probe, spec programs on virtual tables, the file tree, the auto-number list and form,
@@ -25,7 +24,7 @@ Namespace D2
         <Fact>
         Public Sub SpecProgramOnAVirtualTableGetsItsGroupsAndKeyFields()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
-            Dim tbid As String = Regex.Match(G3.SpecModeTests.MakeTable(cookies).Html, "tbid=(vt[0-9a-f]{5})").Groups(1).Value
+            Dim tbid As String = Regex.Match(SpecModeTests.MakeTable(cookies).Html, "tbid=(vt[0-9a-f]{5})").Groups(1).Value
             Dim pgid As String = "D2" & Guid.NewGuid().ToString("N").Substring(0, 5)
             Dim form As New SitePage("/gen/SpecForm.aspx?npg=newload", cookies)
             form.PostBack("pgid", pgid, "name", "spec program", "pid", "ACT", "codept", "01", "porder", "1", "tbnamem", tbid, "tbnames", "", "isdisplay", "0", "codeap", "01", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "save")
