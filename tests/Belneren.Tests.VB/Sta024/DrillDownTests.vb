@@ -4,7 +4,7 @@ Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021
 Imports Xunit
 
-Namespace R3
+Namespace Sta024
     ' A statistics cell's drill-down: the designer gives R2STA's total qty a next-level link (gen02field's
     ' NextLevelLink, the form SetNextLevelLinkSta writes for a grid: ../common/headgrid.aspx?gid=&), each
     ' cell of the cross-tab links it with its row and column values (iAnalyzer.GetTrueUrl), and the grid
