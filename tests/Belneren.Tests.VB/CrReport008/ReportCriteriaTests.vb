@@ -4,7 +4,7 @@ Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021
 Imports Xunit
 
-Namespace R2
+Namespace CrReport008
     ' Reports with criteria: the criteria form is 021 Hdb's from the program's apfieldquery rows (isquery),
     ' the report is apmodelg.qryfilter with @code#r@ / @endcode#e@ filled from it. R2CR opens in the
     ' Crystal Reports viewer (008, its stand-in shows the rows), R2RS in the Reporting Services viewer
