@@ -3,7 +3,7 @@ Imports Xunit
 Namespace R2
     ' 017's older data layer (Belneren.Web.Data) on DatabaseType=pgsql, as 024's toolbar (btncuber.SelectStr)
     ' and the other old callers use it: Data.DbSelector gives the PostgreSQL iMdb.
-    Public Class DbSelectorTests
+    Public Class DataDbSelectorTests
 
         <Fact>
         Public Sub OldDbSelectorRunsQueriesOnPostgreSql()

@@ -6,7 +6,7 @@ Imports Xunit
 Namespace R3
     ' 010's help of a program that the metadata does not hold (a help link of a program since deleted):
     ' Conten.aspx sends the logged-in user to the system overview (main/system.htm) instead of a 500.
-    Public Class HelpTests
+    Public Class UnknownProgramHelpTests
 
         <Fact>
         Public Sub HelpOfAnUnknownProgramShowsTheSystemOverview()

@@ -8,7 +8,7 @@ Namespace R2
     ' The help of a program (010): its toolbar's help button opens /help/help.aspx?pid=&pgid=, whose main
     ' frame (Conten.aspx) shows the texts that the designer's help maintenance (019 GEN0201) writes: the
     ' program's description (apmodel.playmemo) and its help items (xmldata aphelp, by codetype, porder).
-    Public Class HelpTests
+    Public Class ProgramHelpTests
 
         <Fact>
         Public Sub ProgramHelpShowsTheTextsOfTheHelpMaintenance()

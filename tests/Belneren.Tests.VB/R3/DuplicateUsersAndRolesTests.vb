@@ -8,7 +8,7 @@ Namespace R3
     ' 022's Users (pop010101) and Roles (pop010102) from the POP menu (container pghandle1, its headgrid
     ' and headform frames): an add of an id that exists is refused and leaves that user's roles or that
     ' role's members as they were; a delete answers with one page, the form's new entry.
-    Public Class UsersAndRolesTests
+    Public Class DuplicateUsersAndRolesTests
 
         Private ReadOnly run As String = Guid.NewGuid().ToString("N").Substring(0, 6)
         Private ReadOnly admin As CookieContainer = ProgramContainerTests.LoggedIn()
