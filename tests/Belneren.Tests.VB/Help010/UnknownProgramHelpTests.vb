@@ -3,7 +3,7 @@ Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021
 Imports Xunit
 
-Namespace R3
+Namespace Help010
     ' 010's help of a program that the metadata does not hold (a help link of a program since deleted):
     ' Conten.aspx sends the logged-in user to the system overview (main/system.htm) instead of a 500.
     Public Class UnknownProgramHelpTests

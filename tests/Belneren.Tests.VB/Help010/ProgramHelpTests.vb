@@ -4,7 +4,7 @@ Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021
 Imports Xunit
 
-Namespace R2
+Namespace Help010
     ' The help of a program (010): its toolbar's help button opens /help/help.aspx?pid=&pgid=, whose main
     ' frame (Conten.aspx) shows the texts that the designer's help maintenance (019 GEN0201) writes: the
     ' program's description (apmodel.playmemo) and its help items (xmldata aphelp, by codetype, porder).
