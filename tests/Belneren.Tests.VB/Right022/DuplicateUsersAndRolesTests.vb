@@ -4,7 +4,7 @@ Imports Belneren.Tests.LIC
 Imports Belneren.Tests.Modular021
 Imports Xunit
 
-Namespace R3
+Namespace Right022
     ' 022's Users (pop010101) and Roles (pop010102) from the POP menu (container pghandle1, its headgrid
     ' and headform frames): an add of an id that exists is refused and leaves that user's roles or that
     ' role's members as they were; a delete answers with one page, the form's new entry.

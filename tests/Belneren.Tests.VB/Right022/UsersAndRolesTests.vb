@@ -4,7 +4,7 @@ Imports Xunit
 Imports Belneren.Tests.LIC
 Imports Belneren.Web.DataAccess
 
-Namespace P1
+Namespace Right022
     ' The POP module's Users (pop010101) and Roles (pop010102) of 022 on the running site, opened as the
     ' menu opens them: the menu's link, the container (pghandle1) and its frames, the form's New button
     ' (btnbf: the same page with npg=newload), Save (upd) and the confirmed Delete (yes).
