@@ -3,7 +3,7 @@ Imports Belneren.Web.Business
 Imports Belneren.Web.DataAccess
 Imports Xunit
 
-Namespace S1
+Namespace Business011
     ''' <summary>
     ''' The rights SQL of the menus (011 Business) on PostgreSQL, run on the site's database with its
     ''' seed: admin has no rows of its own in apuserright and holds pop010101/pop010102 through the
