@@ -5,8 +5,8 @@ Namespace Start
     Public Class DbSelectorTests
 
         ' With DatabaseType pgsql the provider made without a connect string runs its query on the
-        ' site's PostgreSQL database and returns the rows (the seeded administrator). The test has a
-        ' folder of its own, so it runs in a process where no hosted site has taken the configuration.
+        ' site's PostgreSQL database and returns the rows (the seeded administrator). No test of its
+        ' folder hosts the site, so it runs in a process where no hosted site has taken the configuration.
         <Fact>
         Public Sub GetDbClassRunsAQueryOnPostgreSQL()
             Assert.Equal(DbSelector.DBType.PgSql, DbSelector.DataBaseType)

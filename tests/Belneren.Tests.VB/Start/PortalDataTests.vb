@@ -1,7 +1,7 @@
 Imports Belneren.Web.DataAccess
 Imports Xunit
 
-Namespace E1
+Namespace Start
     Public Class PortalDataTests
 
         ' A store whose connect string is empty (stores.connectstring empty, or no stores row: the

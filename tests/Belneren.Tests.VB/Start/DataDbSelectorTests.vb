@@ -1,6 +1,6 @@
 Imports Xunit
 
-Namespace R2
+Namespace Start
     ' 017's older data layer (Belneren.Web.Data) on DatabaseType=pgsql, as 024's toolbar (btncuber.SelectStr)
     ' and the other old callers use it: Data.DbSelector gives the PostgreSQL iMdb.
     Public Class DataDbSelectorTests
