@@ -9,7 +9,7 @@ Namespace Gen019
     ''' The designer's field pages and their dialogs (/gen/) on the running site, behind the login, at the
     ''' addresses the tree (gen01g) and the group pages open them with. They change the metadata of the
     ''' program R1DEMO (pages made from it by 021's headform/headgrid) and of ACT010101, and put it back:
-    ''' a field of R1DEMOf that a test adds (FieldG2) is deleted again; a changed field gets its values
+    ''' a field of R1DEMOf that a test adds (AddedField) is deleted again; a changed field gets its values
     ''' back (an empty autopb/isdisplaytitle means "on", so these go back checked).
     ''' </summary>
     Public Class DesignerFieldTests
@@ -25,7 +25,7 @@ Namespace Gen019
         ''' A new field g2 of R1DEMOf through the field page opened as new (npg=newload, after a field of
         ''' the group set the selection), deleted from its toolbar at the end.
         ''' </summary>
-        Private Class FieldG2
+        Private Class AddedField
             Implements IDisposable
             Private ReadOnly _cookies As CookieContainer
             Friend Sub New(ByVal cookies As CookieContainer, ByVal ParamArray settings() As String)
@@ -118,7 +118,7 @@ Namespace Gen019
         <Fact>
         Public Sub LanguageTitleIsSetThroughSetLanguage()
             Dim cookies As CookieContainer = LoggedIn()
-            Using g2 As New FieldG2(cookies)
+            Using added As New AddedField(cookies)
                 Dim frame As New SitePage("/gen/setALLHandle.aspx?pt=lan1&tbname=apfield&gid=R1DEMOf&fid=g2&titlekey=&ctlid=ishow", cookies)
                 Dim src As String = WebUtility.HtmlDecode(Regex.Match(frame.Html, "<iframe src=""\.\./gen/([^""]*)""").Groups(1).Value)
                 Assert.StartsWith("setLanguage.aspx?pt=lan1&", src)
@@ -133,7 +133,7 @@ Namespace Gen019
                 post.AddRange({"btnSave", "x"})
                 Submit(lang, post.ToArray())
                 Assert.Contains("imd.returnValue('FD1_R1DEMOf_g2')", lang.Html)
-                Assert.Equal("FD1_R1DEMOf_g2", Value(g2.Page().Html, "titlekey1"))
+                Assert.Equal("FD1_R1DEMOf_g2", Value(added.Page().Html, "titlekey1"))
                 Dim again As New SitePage("/gen/setLanguage.aspx?pt=lan1&tbname=apfield&gid=R1DEMOf&fid=g2&titlekey=FD1_R1DEMOf_g2", cookies)
                 For Each r As Match In rows
                     Assert.Contains("value=""G2 " & r.Groups(1).Value & """ name=""" & r.Groups(2).Value & """", again.Html)
@@ -146,7 +146,7 @@ Namespace Gen019
         <Fact>
         Public Sub NextLevelLinkAndChangeByListAreSetAndStored()
             Dim cookies As CookieContainer = LoggedIn()
-            Using g2 As New FieldG2(cookies)
+            Using added As New AddedField(cookies)
                 Dim sta As New SitePage("/gen/SetNextLevelLinkSta.aspx?gid=ACT010301", cookies)
                 Submit(sta, "BtnOK", "OK")
                 Dim link As String = Regex.Match(sta.Html, "LinkStr='([^']+)'").Groups(1).Value
@@ -161,7 +161,7 @@ Namespace Gen019
                 Dim code As String = Regex.Match(pick.Html, "name=""([^""]*selected)""[^>]*/>[^<]*</td><td>code</td>").Groups(1).Value
                 pick.PostBack(code, "on", "btnOK", "OK")
                 Assert.Contains("closeDialog('code,')", pick.Html)
-                Dim field As SitePage = g2.Page()
+                Dim field As SitePage = added.Page()
                 Click(field, "Save", "changeby", "code,")
                 Assert.Contains(Saved, field.Html)
                 Dim list As New SitePage("/gen/ChangeByList.aspx?fid=code&gid=R1DEMOf&tbname=apfield&changeby=changeby", cookies)
@@ -198,9 +198,9 @@ Namespace Gen019
             Assert.Contains("<option selected=""selected"" value=""R1DEMOg"">", importData.Html)
             Assert.Matches(New Regex("<td>code</td><td>[^<]*</td><td><select[^>]*>((?!</select>).)*<option selected=""selected"" value=""code"">", RegexOptions.Singleline), importData.Html)
 
-            Using g2 As New FieldG2(cookies, "codeft", "11", "msgval", xml)
+            Using added As New AddedField(cookies, "codeft", "11", "msgval", xml)
                 Assert.Contains("SelectForm(&#39;g2&#39;,&#39;../common/QueryHandle.aspx?gid=R1DEMOf&amp;fid=g2&#39;,640,480,false)", New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies).Html)
-                Dim field As SitePage = g2.Page()
+                Dim field As SitePage = added.Page()
                 Assert.Contains(">明細設定<", field.Html)
                 Click(field, "Save", "codeft", "16", "msgval", import)
                 Dim form As New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies)
@@ -226,7 +226,7 @@ Namespace Gen019
         <Fact>
         Public Sub ChangeByListShowsTheGridDefaults()
             Dim cookies As CookieContainer = LoggedIn()
-            Using g2 As New FieldG2(cookies)
+            Using added As New AddedField(cookies)
                 Dim grid As New SitePage("/gen/gen09fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=g2", cookies)
                 Click(grid, "Save", "codedfg", "dc", "changebyg", "code,", "definedfg", "G2 default", "insertdf", "on")
                 Assert.Contains(Saved, grid.Html)
@@ -239,12 +239,12 @@ Namespace Gen019
         <Fact>
         Public Sub HelpFieldTitleSavesTheTooltipOfAField()
             Dim cookies As CookieContainer = LoggedIn()
-            Using g2 As New FieldG2(cookies)
+            Using added As New AddedField(cookies)
                 Dim help As New SitePage("/gen/HelpFieldTitle.aspx?pgid=R1DEMO", cookies)
                 Dim row As Match = Regex.Match(help.Html, "name=""([^""]*)\$ck""[^>]*/></td><td>G2</td><td>g2</td><td>R1DEMOf</td>")
                 Assert.True(row.Success, help.Html)
                 Submit(help, row.Groups(1).Value & "$ck", "on", row.Groups(1).Value & "$ft", "g2 tip", "SaveBtn", "存檔")
-                Assert.Equal("g2 tip", Value(g2.Page().Html, "fieldtip"))
+                Assert.Equal("g2 tip", Value(added.Page().Html, "fieldtip"))
             End Using
         End Sub
 

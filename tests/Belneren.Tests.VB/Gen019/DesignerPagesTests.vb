@@ -100,11 +100,11 @@ Namespace Gen019
             Dim page As New SitePage("/gen/gen01fieldf.aspx?npg=newload", cookies)
             page.PostBack("fid", "d2", "fname", "D2", "porder", "9", "IsDisplay", "on", "IsDisplayTitle", "on", "AllowNull", "on", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save")
             Assert.Equal("儲存成功!;", DesignerSite.Alerts(page.Html))
-            Dim d2 As New SitePage("/gen/gen01fieldf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=d2", cookies)
-            Assert.Equal("D2", DesignerSite.Value(d2.Html, "fname"))
-            d2.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Del")
-            Assert.Equal("", DesignerSite.Alerts(d2.Html))
-            Assert.Equal("", DesignerSite.Value(d2.Html, "fid"))
+            Dim added As New SitePage("/gen/gen01fieldf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=d2", cookies)
+            Assert.Equal("D2", DesignerSite.Value(added.Html, "fname"))
+            added.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Del")
+            Assert.Equal("", DesignerSite.Alerts(added.Html))
+            Assert.Equal("", DesignerSite.Value(added.Html, "fid"))
             Assert.DoesNotContain("<td>d2</td>", New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=R1DEMOf&fieldtype=f", cookies).Html)
         End Sub
 
