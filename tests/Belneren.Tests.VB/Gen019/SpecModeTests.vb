@@ -68,7 +68,7 @@ Namespace Gen019
             Dim handle As New SitePage("/gen/SpecHandle.aspx?gid=" & pgid & "g", cookies)
             Assert.Contains("src=""SpecSelectFields.aspx?gid=" & pgid & "g""", handle.Html)
             Dim pick As New SitePage("/gen/SpecSelectFields.aspx?gid=" & pgid & "g", cookies)
-            ' code, the table's key, is the group's field from the save on (D2)
+            ' code, the table's key, is the group's field from the save on
             Assert.Contains("<option value=""code"">Code(code)</option>", pick.Html)
             Assert.Contains("<option value=""title"">Title</option>", pick.Html)
             pick.PostBack("selectedValue", "code,title", "DeletedID", "", "SaveBtn", "存檔")

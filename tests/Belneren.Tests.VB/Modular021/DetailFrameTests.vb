@@ -113,7 +113,7 @@ Namespace Modular021
                         Dim master As New SitePage(form, cookies)
                         master.PostBack("hid", pgid & i, "name", "new", "btnupdate", "save")
                         For j As Integer = 1 To 20
-                            ' the address the grid's link of a tabbed program opens (Hdb.4)
+                            ' the address the grid's link of a tabbed program opens (Hdb.GenerateGrid)
                             Dim edit As New SitePage("/common/NTabPageFormMul.aspx?gid=" & pgid & "f&hid='" & pgid & i & "'", cookies)
                             edit.PostBack("hid", pgid & i, "name", "edit " & j, "btnupdate", "save")
                             If Message(edit.Html, "msg") <> "存檔完成" Then failures.Add(Message(edit.Html, "msg"))

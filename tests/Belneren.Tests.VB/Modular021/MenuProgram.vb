@@ -6,8 +6,9 @@ Imports Xunit
 
 Namespace Modular021
     ' A program of the POP menu opened as the portal opens it: the menu link (005 getMenus, loadpg) gives
-    ' the container (/common/pghandle*.aspx?pgid=), whose frame holds the program's page. The programs of
-    ' R2 report on R1DEMO's table r1demo; Rows adds rows of a test's own there (codes of one run).
+    ' the container (/common/pghandle*.aspx?pgid=), whose frame holds the program's page. The report
+    ' programs R2CR, R2RS and R2STA report on R1DEMO's table r1demo; Rows adds rows of a test's own
+    ' there (codes of one run).
     Friend Class MenuProgram
 
         Friend Shared Function Open(ByVal pgid As String, ByVal cookies As CookieContainer) As SitePage
