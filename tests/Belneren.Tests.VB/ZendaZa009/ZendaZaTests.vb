@@ -15,7 +15,7 @@ Namespace ZendaZa009
             Assert.Equal(1, dt.Rows.Count)
         End Sub
 
-        ' The FTP client downloads a folder with its sub-folder from the FTP server that .ci/run
+        ' The FTP client downloads a folder with its sub-folder from the FTP server that scripts/start.sh
         ' starts on 127.0.0.1:2121 (pure-ftpd, user belneren, root /tmp/belneren-ftp/root).
         <Fact>
         Public Sub FtpClientDownloadsAFolder()
