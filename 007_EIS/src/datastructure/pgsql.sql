@@ -53,7 +53,7 @@ create table if not exists apmessageh (
     ddate    varchar(10)
 );
 
--- Desktop of a user (default.2.aspx, tmpPerset.aspx, MainMenu): front menu closed, chosen role
+-- Desktop of a user (EisSetting.aspx, tmpPerset.aspx, MainMenu): front menu closed, chosen role
 -- template (dstype) and the four areas with their program lists, links and graph programs.
 create table if not exists desktoph (
     userid         varchar(50) not null primary key,
@@ -71,7 +71,7 @@ create table if not exists desktopb (
     tmptype varchar(10)
 );
 
--- Desktop templates by role (Role.aspx / tmpRole, tmpPerset.aspx).
+-- Desktop templates by role (tmpRole.aspx, tmpPerset.aspx).
 create table if not exists desktoprole (
     roleid   varchar(50) not null primary key,
     rolename varchar(100)
