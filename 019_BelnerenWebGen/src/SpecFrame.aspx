@@ -1,4 +1,4 @@
-<%@ Page Language="C#" AutoEventWireup="false" CodeBehind="Specform.2.aspx.vb" Inherits="Belneren.Web.Gen.SpecFrame" %>
+<%@ Page Language="C#" AutoEventWireup="false" CodeBehind="SpecFrame.aspx.vb" Inherits="Belneren.Web.Gen.SpecFrame" %>
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
 <html xmlns="http://www.w3.org/1999/xhtml">
 <head runat="server">
