@@ -13,7 +13,7 @@ Public Class pghandle
 
     Protected WithEvents Frames As System.Web.UI.WebControls.Literal
 
-    '通用頁面與其框架名稱(Hdb.4的超連結以框架名稱為target)
+    '通用頁面與其框架名稱(Hdb.GenerateGrid的超連結以框架名稱為target)
     '批次(b)與報表(r)只有程式自己的頁面;分析tj、RS報表rs、水晶報表cr沒有時用/sta/、/RsReport/、/CrReport/的條件報表頁
     Private Shared ReadOnly FormTypes() As String = {"g", "f", "bg", "bf", "b", "r", "tj", "rs", "cr"}
     Private Shared ReadOnly CommonPages() As String = {"headgrid", "headform", "bodygrid", "bodyform", "", "", "../sta/ReportForm", "../RsReport/rsReportViewerWithCretiria", "../CrReport/CrReportViewerWithCretiria"}
