@@ -12,7 +12,7 @@ create table if not exists batchservice (
     errmessage text
 );
 
--- D1: 表頭與表身的示範資料表,設計工具做的表頭表身程式(頁面類型07、09、10、11、12、13、17、20)以表頭主鍵hid連到表身
+-- 表頭與表身的示範資料表,設計工具做的表頭表身程式(頁面類型07、09、10、11、12、13、17、20)以表頭主鍵hid連到表身
 create table if not exists d1head (
     hid varchar(20) not null primary key,
     name varchar(50) default ''
