@@ -1,4 +1,0 @@
-Partial Public Class gen01Form
-    Inherits System.Web.UI.Page
-
-End Class
