@@ -35,12 +35,12 @@ Public Class POP010101f
             'Bind Data
             btnhandle1.DataSchema = "POP010101f"
             ' Modify mode takes the user from the query string and locks the id, so a save updates
-            ' that same user; PGmode 2 marks update, PGmode 1 marks insert.
+            ' that same user; PGmode Edit marks update, PGmode Add marks insert.
             If Not Request.QueryString("npg") = "newload" Then ' Modify Mode
                 empid.iValue = Request.QueryString("userid")
                 empname.iValue = Request.QueryString("username")
                 empid.ReadOnly = True
-                btnhandle1.PGmode = 2
+                btnhandle1.PGmode = PageMode.Edit
             Else
                 ' r=1 comes from the transfer after a delete and reloads the user list frame so
                 ' the deleted user disappears from it.
@@ -54,7 +54,7 @@ Public Class POP010101f
                 roleid.DataSource = popright.GetRoles()
                 roleid.DataBind()
                 roleid.SelectedIndex = -1
-                btnhandle1.PGmode = 1
+                btnhandle1.PGmode = PageMode.Add
             End If
             ' Role lists are bound only when a userid arrives with the request.
             If Request("userid") <> "" Then
@@ -65,7 +65,7 @@ Public Class POP010101f
                 Case ButtionID.Save
                     ' Insert or update is chosen by PGmode; success shows message 0002 in edit
                     ' mode, failure shows 0032 in new mode.
-                    If btnhandle1.PGmode = 1 Then ' New mode
+                    If btnhandle1.PGmode = PageMode.Add Then ' New mode
                         Try
                             popright.InsertUser(Me.empid.iValue, Me.empname.iValue, Me.userpwd.iValue)
                             btnhandle1.MsgBox(iMessage.GetMessage("0002"), PageMode.Edit)
@@ -73,7 +73,7 @@ Public Class POP010101f
                         Catch ex As Exception
                             btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.newload)
                         End Try
-                    ElseIf btnhandle1.PGmode = 2 Then 'Update Mode
+                    ElseIf btnhandle1.PGmode = PageMode.Edit Then 'Update Mode
                         Try
                             popright.UpdateUser(Me.empid.iValue, Me.empname.iValue, Me.userpwd.iValue)
                             btnhandle1.MsgBox(iMessage.GetMessage("0002"), PageMode.Edit)
