@@ -145,7 +145,7 @@ namespace ReportServer
             rdl.Load(file);
             string folder = path.Substring(0, path.TrimEnd('/').LastIndexOf('/'));
             Dictionary<string, string> connections = new Dictionary<string, string>();
-            foreach (XmlElement ds in rdl.SelectNodes("//" + X("DataSource")))
+            foreach (XmlElement ds in rdl.SelectNodes("//" + AnyNamespaceXPath("DataSource")))
             {
                 string reference = Text(ds, "DataSourceReference");
                 if (reference == "")
@@ -162,14 +162,14 @@ namespace ReportServer
             w.Charset = "utf-8";
             w.Write("<html><head><meta charset=\"utf-8\"><title>" + HttpUtility.HtmlEncode(path) + "</title></head><body>");
             w.Write("<h3>" + HttpUtility.HtmlEncode(path) + "</h3>");
-            foreach (XmlElement set in rdl.SelectNodes("//" + X("DataSet")))
+            foreach (XmlElement set in rdl.SelectNodes("//" + AnyNamespaceXPath("DataSet")))
             {
                 BaseDataProvider db = DbSelector.GetDbClass(connections[Text(set, "Query/DataSourceName")]);
                 DataTable t;
                 try
                 {
                     IDbCommand cmd = db.GetCommand(Text(set, "Query/CommandText"));
-                    foreach (XmlElement p in set.SelectNodes(X("Query/QueryParameters/QueryParameter")))
+                    foreach (XmlElement p in set.SelectNodes(AnyNamespaceXPath("Query/QueryParameters/QueryParameter")))
                     {
                         // Value "=Parameters!userid.Value" reads the report parameter userid from the address
                         string value = Text(p, "Value"), name = p.GetAttribute("Name").TrimStart('@');
@@ -189,7 +189,7 @@ namespace ReportServer
                     db.Dispose();
                 }
                 w.Write("<table border=\"1\" cellspacing=\"0\" id=\"" + HttpUtility.HtmlAttributeEncode(set.GetAttribute("Name")) + "\"><tr>");
-                XmlNodeList fields = set.SelectNodes(X("Fields/Field"));
+                XmlNodeList fields = set.SelectNodes(AnyNamespaceXPath("Fields/Field"));
                 foreach (XmlElement f in fields) w.Write("<th>" + HttpUtility.HtmlEncode(f.GetAttribute("Name")) + "</th>");
                 w.Write("</tr>");
                 foreach (DataRow r in t.Rows)
@@ -208,11 +208,11 @@ namespace ReportServer
         // report definition's schema version.
         static string Text(XmlElement e, string path)
         {
-            XmlNode n = e.SelectSingleNode(X(path));
+            XmlNode n = e.SelectSingleNode(AnyNamespaceXPath(path));
             return n == null ? "" : n.InnerText.Trim();
         }
 
-        static string X(string path)
+        static string AnyNamespaceXPath(string path)
         {
             return "*[local-name()='" + path.Replace("/", "']/*[local-name()='") + "']";
         }
