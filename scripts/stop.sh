@@ -1,5 +1,5 @@
 #!/bin/bash
-# Stops what scripts/start.sh started: nginx, fastcgi-mono-server4 and PostgreSQL (by their pid files).
+# Stops what scripts/start.sh started: nginx, fastcgi-mono-server4, the activation stand-in, the FTP server and PostgreSQL (by their pid files).
 ROOT=$(cd "$(dirname "$0")/.." && pwd)
 OUT=$ROOT/out
 cd /
