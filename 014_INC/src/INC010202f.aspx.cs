@@ -135,18 +135,16 @@ namespace INC
 				nextcheck.iValue=Convert.ToString(myReader.GetValue(0));
 				precheck.iValue=Belneren.Web.Business.UserProfile.get_Items("userid").ToString();
 				checkcode.iValue="0";
-				myReader.Close();
-				db.Dispose();
 			}
 			else
 			{
 				checkcode.iValue="1";
-				myReader.Close();
-				db.Dispose();
 				nextcheck.iValue="none";
 				precheck.iValue=Belneren.Web.Business.UserProfile.get_Items("userid").ToString();
 				
 			}
+			myReader.Close();
+			db.Dispose();
 		}
 		  
 		protected void fdel_incorech() {
