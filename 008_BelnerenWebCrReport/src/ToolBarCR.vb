@@ -277,14 +277,14 @@ Public Class ToolBarCR
             Report.ExportOptions.ExportFormatType = ExportFormatType.Excel
             Report.ExportOptions.FormatOptions = l_excelFormatOpt
             Report.ExportOptions.ExportDestinationType = ExportDestinationType.DiskFile
-            reportFileName = ProgramID + "_" + DateTime.Now.ToString("yyyyMMddHHmmss") + ".xls"
+            reportFileName = ProgramID + "_" + DateTime.Now.ToString("yyyyMMddHHmmss") + "_" + Guid.NewGuid().ToString("N") + ".xls"
             l_diskfileopt.DiskFileName = HttpContext.Current.Server.MapPath("..\CrReport\tmp") + "\" + reportFileName
             Report.ExportOptions.DestinationOptions = l_diskfileopt
         ElseIf iExportFormat = ReportFormat.Word Then
             Dim exportOpts As New ExportOptions
             Dim l_wordoption As New DiskFileDestinationOptions
             Report.SetDataSource(ds)
-            reportFileName = ProgramID + "_" + DateTime.Now.ToString("yyyyMMddHHmmss") + ".doc"
+            reportFileName = ProgramID + "_" + DateTime.Now.ToString("yyyyMMddHHmmss") + "_" + Guid.NewGuid().ToString("N") + ".doc"
             l_wordoption.DiskFileName = HttpContext.Current.Server.MapPath("..\CrReport\tmp") + "\" + reportFileName
             exportOpts = Report.ExportOptions
             With exportOpts
@@ -296,7 +296,7 @@ Public Class ToolBarCR
             Dim exportOpts As New ExportOptions
             Dim l_diskfileopt As New DiskFileDestinationOptions
             Report.SetDataSource(ds)
-            reportFileName = ProgramID + "_" + DateTime.Now.ToString("yyyyMMddHHmmss") + ".pdf"
+            reportFileName = ProgramID + "_" + DateTime.Now.ToString("yyyyMMddHHmmss") + "_" + Guid.NewGuid().ToString("N") + ".pdf"
             l_diskfileopt.DiskFileName = HttpContext.Current.Server.MapPath("..\CrReport\tmp") + "\" + reportFileName
             exportOpts = Report.ExportOptions
             With exportOpts
