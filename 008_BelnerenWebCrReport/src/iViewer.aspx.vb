@@ -65,7 +65,10 @@ Public Class CrReportViewer
 
         TableName = ""
         dr = iXmlProvider.SelectSingleRecord("apmodelg", btn.DataSchema)
-        TimeOut = CType(dr.Item("TimeOut"), String)
+        TimeOut = ""
+        If Not dr Is Nothing Then
+            TimeOut = CType(IIf(IsDBNull(dr.Item("TimeOut")), "", dr.Item("TimeOut")), String)
+        End If
         If TimeOut = "" Then
             TimeOut = "10"
         End If
@@ -81,6 +84,7 @@ Public Class CrReportViewer
 
         TableName = "table"
         DbProvider = DbSelector.GetDbClass
+        Try
 
         'Create Talbe
         j = 0
@@ -123,8 +127,10 @@ Public Class CrReportViewer
 
         btn.DataSourceDataSet = ds
         btn.BtnClick()
+        Finally
         DbProvider.Disconnect()
         DbProvider.Dispose()
+        End Try
 
 
     End Sub
