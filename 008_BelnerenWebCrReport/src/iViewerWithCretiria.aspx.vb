@@ -80,7 +80,7 @@ Public Class CrReportViewerWithCretiria
 
         TableName = ""
         dr = iXmlProvider.SelectSingleRecord("apmodelg", btn.DataSchema)
-        TimeOut = CType(dr.Item("TimeOut"), String)
+        If Not dr Is Nothing Then TimeOut = CType(IIf(IsDBNull(dr.Item("TimeOut")), "", dr.Item("TimeOut")), String)
         If TimeOut = "" Then
             TimeOut = "10"
         End If
@@ -96,6 +96,7 @@ Public Class CrReportViewerWithCretiria
 
         TableName = "table"
         DbProvider = DbSelector.GetDbClass
+        Try
 
         'Create Talbe
         j = 0
@@ -138,8 +139,10 @@ Public Class CrReportViewerWithCretiria
         End Try
         btn.DataSourceDataSet = ds
         btn.BtnClick()
+        Finally
         DbProvider.Disconnect()
         DbProvider.Dispose()
+        End Try
 
 
     End Sub
