@@ -70,11 +70,13 @@ Public Class Common
         If isTrue Then
             lRegKey = lRegKeyBnr.OpenSubKey(ServiceName, False)
             GetServiceExePath = CStr(lRegKey.GetValue("ImagePath"))
+            lRegKey.Close()
             ' Expects ImagePath to be wrapped in double quotes: the quoted "C:\svc\a.exe" becomes
             ' C:\svc\a.exe. The first and last characters are dropped whatever they are.
             GetServiceExePath = Left(GetServiceExePath, GetServiceExePath.Length - 1)
             GetServiceExePath = Right(GetServiceExePath, GetServiceExePath.Length - 1)
         End If
+        lRegKeyBnr.Close()
     End Function
 
     ' 安裝 service安裝程式
@@ -96,6 +98,7 @@ Public Class Common
         myProcess.Start()
         ' Blocks until installutil exits; its exit code is not checked.
         myProcess.WaitForExit()
+        myProcess.Dispose()
     End Sub
 
     ' 設定Service Status狀況
@@ -111,6 +114,7 @@ Public Class Common
             ElseIf Not Status And cvalue = "01" Then
                 service.Stop()
             End If
+            service.Dispose()
         Catch ex As Exception
             ' Failures are logged and swallowed, so callers get no exception.
             iMessage.WriteLog("catch SetServiceStatus" & ex.Message)
@@ -135,9 +139,9 @@ Public Class Common
             xmlstr += "<hid>{8}</hid><siteid>{9}</siteid><ddate>{10}</ddate><dtime>{11}</dtime>"
             xmlstr += "</maclog></maclog>"
             Dim nowTime As Date = Now
-            ' A "/" in a format string becomes the culture's date separator; the Replace turns a
-            ' "-" separator back into "/".
-            ddate = nowTime.ToString("yyyy/MM/dd").Replace("-", "/")
+            ' A quoted "/" in a format string stays a slash whatever the culture's date separator
+            ' is, so the Replace finds no "-" to change.
+            ddate = nowTime.ToString("yyyy'/'MM'/'dd").Replace("-", "/")
             nowTime = Now
             dtime = nowTime.ToString("HH:mm:ss")
             ' Placeholders 2 and 3 (beforeversion and version) are always sent empty.
