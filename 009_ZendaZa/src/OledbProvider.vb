@@ -226,7 +226,9 @@ Public Class OledbProvider
         Catch ex As OleDbException
             Throw New Exception(SqlStr, ex)
         Finally
-            CloseConnection()
+            If dbCommand.Transaction Is Nothing OrElse dbCommand.Transaction.Connection Is Nothing Then
+                CloseConnection()
+            End If
         End Try
 
         Return RecordsAffected
