@@ -303,7 +303,9 @@ Public Class PgSqlProvider
         Catch e As NpgsqlException
             Throw New Exception(SqlStr, e)
         Finally
-            CloseConnection()
+            If dbCommand.Transaction Is Nothing OrElse dbCommand.Transaction.Connection Is Nothing Then
+                CloseConnection()
+            End If
         End Try
     End Function
 
