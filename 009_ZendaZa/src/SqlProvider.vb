@@ -300,7 +300,10 @@ Public Class SqlProvider
         Catch e As SqlException
             Throw New Exception(SqlStr, e)
         Finally
-            CloseConnection()
+            ' An open transaction keeps the connection open until commit or rollback.
+            If dbCommand.Transaction Is Nothing OrElse dbCommand.Transaction.Connection Is Nothing Then
+                CloseConnection()
+            End If
         End Try
     End Function
 
