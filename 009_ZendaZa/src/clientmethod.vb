@@ -16,7 +16,7 @@ Public Class EnOrDecCode
             Dim des As DESCryptoServiceProvider
             des = New DESCryptoServiceProvider()
             Dim inputByteArray As Byte()
-            inputByteArray = Encoding.ASCII.GetBytes(stringToEncrypt)
+            inputByteArray = Encoding.UTF8.GetBytes(stringToEncrypt)
             Dim ms As New MemoryStream()
             des.Key = key
             des.IV = IV
@@ -29,27 +29,27 @@ Public Class EnOrDecCode
             ret = Convert.ToBase64String(ms.ToArray)
             Return ret
         Catch ex As Exception
-            Return ex.Message
+            Throw
         End Try
 
     End Function
 
     Public Shared Function StringEnCode(stringToEncrypt As String, SEncryptionKey As String) As String
         Try
-            key = System.Text.ASCIIEncoding.UTF8.GetBytes(Left(SEncryptionKey, 8))
+            Dim keyBytes As Byte() = System.Text.ASCIIEncoding.UTF8.GetBytes(Left(SEncryptionKey, 8))
             Dim des As DESCryptoServiceProvider
             des = New DESCryptoServiceProvider()
             Dim inputByteArray As Byte()
             inputByteArray = Encoding.UTF8.GetBytes(stringToEncrypt)
             Dim ms As New MemoryStream()
-            Dim cs As New CryptoStream(ms, des.CreateEncryptor(key, IV), CryptoStreamMode.Write)
+            Dim cs As New CryptoStream(ms, des.CreateEncryptor(keyBytes, IV), CryptoStreamMode.Write)
             cs.Write(inputByteArray, 0, inputByteArray.Length)
             cs.FlushFinalBlock()
             Dim ret As String
             ret = Convert.ToBase64String(ms.ToArray)
             Return ret
         Catch ex As Exception
-            Return ex.Message
+            Throw
         End Try
 
 
@@ -69,18 +69,18 @@ Public Class EnOrDecCode
             ret = encoding.GetString(ms.ToArray())
             Return ret
         Catch ex As Exception
-            Return ex.Message
+            Throw
         End Try
 
     End Function
     Public Shared Function StringDecCode(stringToDecrypt As String, sEncryptionKey As String) As String
         Dim inputByteArray As Byte() = New Byte((stringToDecrypt.Length())) {}
         Try
-            key = System.Text.ASCIIEncoding.UTF8.GetBytes(Left(sEncryptionKey, 8))
+            Dim keyBytes As Byte() = System.Text.ASCIIEncoding.UTF8.GetBytes(Left(sEncryptionKey, 8))
             Dim des As New DESCryptoServiceProvider()
             inputByteArray = Convert.FromBase64String(stringToDecrypt)
             Dim ms As New MemoryStream()
-            Dim cs As New CryptoStream(ms, des.CreateDecryptor(key, IV), CryptoStreamMode.Write)
+            Dim cs As New CryptoStream(ms, des.CreateDecryptor(keyBytes, IV), CryptoStreamMode.Write)
             cs.Write(inputByteArray, 0, inputByteArray.Length)
             cs.FlushFinalBlock()
             Dim encoding As System.Text.Encoding
@@ -89,7 +89,7 @@ Public Class EnOrDecCode
             ret = encoding.GetString(ms.ToArray())
             Return ret
         Catch ex As Exception
-            Return ex.Message
+            Throw
         End Try
 
     End Function
@@ -149,6 +149,7 @@ Public Class SystemSettings
         Try
             configxml.SelectSingleNode("SystemSettings/" & SettingKey).InnerText = SettingValue
         Catch ex As Exception
+            Throw
         End Try
         configxml.Save(configpath)
         configxml = Nothing
@@ -193,6 +194,7 @@ Public Class SystemSettings
     Public Shared Property LoginPassword As String
         Get
             Dim tempStr As String = GetSetting("LoginPassword")
+            If tempStr = "" Then Return ""
             Return EnOrDecCode.StringDecCode(tempStr)
         End Get
         Set(value As String)
@@ -647,7 +649,10 @@ Public Class SystemSettings
         Dim ObjMC As ManagementObjectCollection = mc.GetInstances()
         For Each mo As ManagementObject In ObjMC
             Try
-                Return mo.Properties("Model").Value.ToString()
+                Dim model As String = mo.Properties("Model").Value.ToString()
+                ObjMC.Dispose()
+                mc.Dispose()
+                Return model
             Catch ex As Exception
 
             End Try
@@ -676,7 +681,7 @@ Public Class SystemSettings
             If node.Name = "LanguageType" Then
                 i = i + 1
             End If
-            sb.Append(String.Format(templatestr, macid, node.Name, fname, node.InnerText))
+            sb.Append(String.Format(templatestr, System.Security.SecurityElement.Escape(macid), node.Name, System.Security.SecurityElement.Escape(fname), System.Security.SecurityElement.Escape(node.InnerText)))
         Next
 
         Return sb.ToString
