@@ -45,7 +45,7 @@ Public Class iXmlProvider
         If (_ModularDataSet.Tables.Contains(TableName)) Then
 
             '如果datatable已经加载，并已更新，但没有保存将导致冲突，统一将所有的datatable都在更新后接收更新
-            _ModularDataSet.Tables.Add(table)
+            _ModularDataSet.Merge(table)
             _ModularDataSet.Tables(TableName).AcceptChanges()
 
             '将datatable添加到缓存列表，表示数据已加载
@@ -422,6 +422,7 @@ Public Class iXmlProvider
                         _Dataset.DataSetName = dt.TableName
                         '如果保存不成功需要重试，超过重试次数就跳出循环，并记录到log备查
                         i = 0
+                        hasSaved = False
                         Do
                             Try
                                 _Dataset.WriteXml(SavePath & "xmldata/" & dt.TableName & ".xml", XmlWriteMode.WriteSchema)
