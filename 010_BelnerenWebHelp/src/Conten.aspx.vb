@@ -20,7 +20,7 @@ Public Class Conten : Inherits System.Web.UI.Page
         Dim pid As String = Request.QueryString("pid")
         Dim pgid As String = Request.QueryString("pgid")
 
-        If pid <> "" And pgid <> "" Then
+        If pid <> "" AndAlso pgid <> "" AndAlso pid.IndexOf(":") < 0 AndAlso Not pid.Replace("\", "/").StartsWith("//") Then
             If File.Exists(Server.MapPath(pid & "/" & pgid & ".htm")) Then
                 Response.Redirect(pid & "/" & pgid & ".htm")
             Else
