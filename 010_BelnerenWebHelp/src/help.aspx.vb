@@ -17,8 +17,8 @@ Public Class help : Inherits System.Web.UI.Page
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim pid, pgid As String
-        pid = Request.QueryString("pid").ToLower
-        pgid = Request.QueryString("pgid").ToLower
+        pid = ("" & Request.QueryString("pid")).ToLower
+        pgid = ("" & Request.QueryString("pgid")).ToLower
         Response.Write("<input type=hidden id=pid value=""" & Server.HtmlEncode(pid) & """>" & "<input type=hidden id=pgid value=""" & Server.HtmlEncode(pgid) & """>")
 
         '将用户代码放入下面以初始化页
