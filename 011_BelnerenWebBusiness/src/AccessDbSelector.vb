@@ -34,12 +34,12 @@ Public Class AccessDbSelector
             Return sqlstr
         End If
         UserCompField = ConfigurationManager.AppSettings("UserCompField").Trim
-        Dim array() As String = sqlstr.Split("("c)
+        Dim array() As String = sqlstr.Split(New Char() {"("c}, 3)
         ' Example: "insert into t (a) values ('x')" with field comp and id 7 gives "insert into t
         ' (comp,a) values ('7','x')". With fewer than two "(", array(2) throws
         ' IndexOutOfRangeException.
-        sqlstr = array(0) + "({0}," + array(1) + "('{1}'," + array(2)
-        Return String.Format(sqlstr, UserCompField, SqlValue(LoginUser.ApplicationId))
+        sqlstr = array(0) + "(" + UserCompField + "," + array(1) + "('" + SqlValue(LoginUser.ApplicationId) + "'," + array(2)
+        Return sqlstr
     End Function
 
     ''' <summary>
