@@ -54,10 +54,10 @@ Public Class Business
                         drSp = iXmlProvider.SelectSingleRecordRunTime("apmodelg", Progid, nRowSp)
                         ' A non-empty servername replaces the user field and dbname replaces the
                         ' company field; the group field is never overridden here.
-                        If Not IsDBNull(drSp.Item("servername")) And drSp.Item("servername") <> "" Then
+                        If Not IsDBNull(drSp.Item("servername")) AndAlso drSp.Item("servername") <> "" Then
                             tableUserField = drSp.Item("servername")
                         End If
-                        If Not IsDBNull(drSp.Item("dbname")) And drSp.Item("dbname") <> "" Then
+                        If Not IsDBNull(drSp.Item("dbname")) AndAlso drSp.Item("dbname") <> "" Then
                             tableCompField = drSp.Item("dbname")
                         End If
                     End If
@@ -105,9 +105,9 @@ Public Class Business
             tmpString = myBaseDataProvider.ExecuteScalar(sqlString)
             myBaseDataProvider.Disconnect()
         Catch ex As Exception
-            ' Any failure returns "", the same as setting "2", so callers cannot tell an error
-            ' from no filter.
-            tmpString = ""
+            ' Any failure is passed on to the caller, so an error is never mistaken for
+            ' no filter.
+            Throw
         End Try
         Return tmpString
     End Function
