@@ -58,8 +58,8 @@ Public Class LoginUser
                         vdr.Item("svalue") = value
                         _Apuser.Rows.Add(vdr)
                     End If
+                    _Apuser.AcceptChanges()
                 End SyncLock
-                _Apuser.AcceptChanges()
             Catch ex As Exception
 
             End Try
@@ -225,7 +225,11 @@ Public Class LoginUser
             Catch ex As Exception
                 Throw New Exception(iMessage.GetStringLanguage("EIS_confailed", _LanguageType))
             End Try
-            If _Userid.IndexOf("'") > -1 Then Return False
+            If _Userid.IndexOf("'") > -1 Then
+                db_Login.Disconnect()
+                db_Login.Dispose()
+                Return False
+            End If
             If LCase(_Userid) = LCase(Business.ManagerUserID) Then
                 Dim dsid As New DataSet
                 Try
@@ -293,6 +297,9 @@ Public Class LoginUser
                         bln_LogVerify = True
                     Else
                         If isOnline(StoreID, _Userid) And (Not _SingleLogin) Then
+                            rdr.Close()
+                            db_Login.Disconnect()
+                            db_Login.Dispose()
                             Throw New Exception("LoginUser_ReLogin_" + iMessage.GetStringLanguage("LoginUser_ReLogin", _LanguageType))
                         Else
                             bln_LogVerify = True
@@ -481,7 +488,7 @@ Public Class LoginUser
                 End Try
             End SyncLock
         Else
-            SyncLock vdr
+            SyncLock tUS
                 Try
                     vdr.BeginEdit()
                     vdr("dbtype") = _DBType
