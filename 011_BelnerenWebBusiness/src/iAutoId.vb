@@ -65,7 +65,7 @@ Public Class iAutoID
         Dim chid As Integer
         Dim cserial As String
 
-        Dim dr As System.Data.IDataReader
+        Dim dr As System.Data.IDataReader = Nothing
         Dim sql As String
         ' Each database spells the null-to-empty function differently. Access reads hid as stored.
         Select Case DbSelector.DataBaseType
@@ -84,6 +84,7 @@ Public Class iAutoID
                 sql = "select codegd,hidsno,isnull(hid,'') from apsetidh where prg_name = '" & SqlQuote(objAutoID.Pgid) & "'"
         End Select
 
+        Try
         dr = DBClass.GetDataReader(sql)
         If dr.Read() Then
             ' codegd must read back as a string and hidsno as a 32-bit integer.
@@ -139,9 +140,13 @@ Public Class iAutoID
 
             Return objAutoID
         Else
-            objAutoID.AutoID = ""
+            objAutoID.AutoID = objAutoID.Hid
             Return objAutoID
         End If
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            DBClass.Disconnect()
+        End Try
 
     End Function
     Public Shared Sub UpddateHid(ByVal objAutoID As iAutoID)
