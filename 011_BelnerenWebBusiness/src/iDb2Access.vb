@@ -24,7 +24,7 @@ Public Class iDb2Access
             RightTemp = "111"
         Else
             Dim sqlstr As String = ""
-            Dim DBAccess As BaseDataProvider
+            Dim DBAccess As BaseDataProvider = Nothing
             ' Any exception inside the Try is discarded, and the default string is returned.
             Try
                 'check user Group 
@@ -57,9 +57,10 @@ Public Class iDb2Access
                     str2 = row.Item(0) + row.Item(1) + row.Item(2)
                     RightTemp = do_Or(RightTemp, str2)
                 Next
-                DBAccess.Dispose()
             Catch ex As Exception
 
+            Finally
+                If DBAccess IsNot Nothing Then DBAccess.Dispose()
             End Try
         End If
 
