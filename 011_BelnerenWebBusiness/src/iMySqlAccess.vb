@@ -32,8 +32,9 @@ Public Class iMySqlAccess
             strCmd = ""
             ' Any exception is swallowed, so the caller gets the defaults, or whatever rows were
             ' merged before the failure.
+            Dim dbProvider As BaseDataProvider = Nothing
             Try
-                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                dbProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
                 Dim rtab As DataTable
                 Dim Rights As String = ""
                 '個別使用者有作用權限
@@ -59,8 +60,9 @@ Public Class iMySqlAccess
                     ' row or by any role row is kept.
                     RightStr = iStringFunctions.do_Or(RightStr, onerow)
                 Next
-                dbProvider.Dispose()
             Catch ex As Exception
+            Finally
+                If dbProvider IsNot Nothing Then dbProvider.Dispose()
             End Try
 
         End If
