@@ -26,7 +26,7 @@ Public Class iOracleAccess
         ' The manager ID is matched case-sensitively and the superuser ID ignoring case. Neither
         ' triggers a database call.
         If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
-            RightStr = "1111"
+            RightStr = "111"
         Else
             strCmd = ""
             ' Any exception is swallowed, so the caller gets the defaults, or the rows merged
@@ -73,7 +73,7 @@ Public Class iOracleAccess
         Dim RightStr As String = "00010"
         Dim strCmd As String
         If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
-            RightStr = "111111"
+            RightStr = "11111"
         Else
             strCmd = ""
             Try
@@ -113,7 +113,7 @@ Public Class iOracleAccess
         Dim strCmd As String
         '系統經理及超級使用者有所有權限
         If Userid.Equals(Business.ManagerUserID) Or LCase(Userid) = LCase(Business.SuperUserID) Then
-            RightStr = "11111111111"
+            RightStr = "1111111111"
         Else
             strCmd = ""
             Try
