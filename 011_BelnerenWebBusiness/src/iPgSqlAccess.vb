@@ -54,7 +54,7 @@ Public Class iPgSqlAccess
                 rtab = dbProvider.GetDataTable(strCmd)
                 Dim onerow As String = ""
                 For Each r As DataRow In rtab.Rows
-                    onerow = r(0) + r(1) + r(2) + r(2)
+                    onerow = r(0) + r(1) + r(2)
                     ' Each row is merged into the running string, so a flag from the user's row or
                     ' any role row is kept.
                     RightStr = iStringFunctions.do_Or(RightStr, onerow)
@@ -100,6 +100,7 @@ Public Class iPgSqlAccess
                 rtab.Dispose()
                 dbProvider.Dispose()
             Catch ex As Exception
+                iMessage.ErrMsgLog(ex.Message)
             End Try
         End If
         Return New AccessReport(RightStr)
@@ -145,7 +146,7 @@ Public Class iPgSqlAccess
                 rtab.Dispose()
                 dbProvider.Dispose()
             Catch ex As Exception
-                ' Only this method logs the failure. The caller still receives the defaults, or
+                ' This method logs the failure. The caller still receives the defaults, or
                 ' the rows merged before the error.
                 iMessage.ErrMsgLog(ex.Message)
             End Try
