@@ -54,9 +54,9 @@ Public Class iSqlAccess
                     strRight = drow.Item(0) + drow.Item(1) + drow.Item(2)
                     strResult = iStringFunctions.do_Or(strResult, strRight)
                 Next
-                DB.Dispose()
-
             Catch ex
+            Finally
+                If Not DB Is Nothing Then DB.Dispose()
             End Try
         End If
         Return New Belneren.Web.Access.AccessBatch(strResult)
