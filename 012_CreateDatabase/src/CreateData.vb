@@ -68,11 +68,12 @@ Imports System.Xml
             End If
             ''创建数据库档案
             myCmd = New SqlCommand()
+            Dim fileObj As StreamReader = Nothing
             Try
                 myCmd.Connection = myConn
                 myCmd.Connection.Open()
                 myCmd.Connection.ChangeDatabase(dbname)
-                Dim fileObj As StreamReader = File.OpenText(GetPath() + "datastructure\CreateSql.sql")
+                fileObj = File.OpenText(GetPath() + "datastructure\CreateSql.sql")
                 Dim strTemp As String
                 ' Lines gather into a batch until a line that trims to exactly "GO" in upper case.
                 ' Lines after the last GO are collected but never run, so each script must end
@@ -104,6 +105,7 @@ Imports System.Xml
                 LogErr("创建数据库失败，安装程式被终止。请重新安装。" + Chr(13) + Chr(10) + "错误讯息:" + ex.Message)
                 Throw New InstallException("创建数据库失败，安装程式被终止。请重新安装。" + Chr(13) + Chr(10) + "错误讯息:" + ex.Message)
             Finally
+                If Not fileObj Is Nothing Then fileObj.Close()
                 myCmd.Connection.Close()
             End Try
 
@@ -137,7 +139,8 @@ Imports System.Xml
                         Catch ex As OracleException
                             ' An Oracle batch that fails is logged and skipped, and the install
                             ' carries on.
-                            LogErr(ex.Message + "**" + tSQLstr, True)
+                            LogErr(ex.Message + "**" + tSQLstr)
+                            tSQLstr = ""
                         End Try
                     End If
                 End While
