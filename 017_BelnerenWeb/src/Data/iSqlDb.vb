@@ -128,10 +128,15 @@ Public Class iSqldb
         Dim trans As SqlTransaction
 
         sc.Connection = ConnStr
-        sc.Connection.Open()
+        If ConnStr.State = ConnectionState.Closed Then sc.Connection.Open()
         ' The statement runs in its own transaction. Any exception rolls it back and is rethrown
         ' with the SQL text.
-        trans = ConnStr.BeginTransaction
+        Try
+            trans = ConnStr.BeginTransaction
+        Catch ex As Exception
+            MyBase.Disconnect()
+            Throw
+        End Try
 
         sc.Transaction = trans
         Try
