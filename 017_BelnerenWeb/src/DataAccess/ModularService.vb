@@ -152,9 +152,8 @@ Public Class ModularService
     '获取頁面gid
     Public Shared Function GetGid(ByVal pgid As String, ByVal formtype As String) As String
         Dim dataRow() As DataRow = iXmlProvider.SelectRecordsRunTime("apmodelg", pgid, "pgid='" & pgid & "' and formtype='" & formtype & "'")
-        ' Only Nothing is checked here. An empty match passes, and dataRow(0) then throws
-        ' IndexOutOfRangeException instead of this message.
-        If dataRow Is Nothing Then
+        ' Both Nothing and an empty match raise this message.
+        If dataRow Is Nothing OrElse dataRow.Length = 0 Then
             Throw New Exception("Can't find the Gid with pgid='" & pgid & "' and formtype='" & formtype & "' in apmodelg table")
         Else
             ' When several rows share pgid and formtype, only the first gid is returned. GetGids
