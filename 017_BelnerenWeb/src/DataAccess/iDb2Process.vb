@@ -164,7 +164,7 @@ Public Class iDb2Process
 
             End If
           End If
-          If fieldtype <> "idy" Then
+          If fieldtype <> "idy" And Not [ReadOnly] Then
             Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & fieldname, o)
             cmd.Parameters.Add(p)
           End If
@@ -234,6 +234,7 @@ Public Class iDb2Process
     Dim sClause As String
     Dim sFieldValues As String
     Dim hsPrimaryKeys As New Hashtable
+    Dim alKeyParams As New ArrayList
     Dim sTable As String = ModularService.GetTableName(_GID)
     Dim dtMain As DataTable
     dtMain = db.GetDataTableSchemaOnly(sTable)
@@ -301,8 +302,15 @@ Public Class iDb2Process
           End If
         End If
         Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & fieldname, fieldvalue)
-        cmd.Parameters.Add(p)
+        If isPriKey Then
+          alKeyParams.Add(p)
+        ElseIf Not bIdentity And Not [ReadOnly] Then
+          cmd.Parameters.Add(p)
+        End If
       End If
+    Next
+    For Each kp As OleDbParameter In alKeyParams
+      cmd.Parameters.Add(kp)
     Next
     dtMain.Dispose()
 
@@ -455,7 +463,7 @@ Public Class iDb2Process
             nv.Add(fieldname, CStr(o))
             hsPrimaryKeys(fieldname) = iw
           End If
-          If Not fieldtype = "idy" Then
+          If Not fieldtype = "idy" And Not [ReadOnly] Then
             Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & fieldname, o)
             cmd.Parameters.Add(p)
           End If
@@ -506,6 +514,7 @@ Public Class iDb2Process
     Dim sClause As String
     Dim sFieldValues As String
     Dim nv As New Collections.Specialized.NameValueCollection
+    Dim alKeyParams As New ArrayList
     Dim sTable As String = ModularService.GetTableName(_GID)
     Dim dtMain As DataTable
     dtMain = db.GetDataTableSchemaOnly(sTable)
@@ -569,8 +578,15 @@ Public Class iDb2Process
           ucCellValue.ReadOnly = True
         End If
         Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & fieldname, fieldvalue)
-        cmd.Parameters.Add(p)
+        If isPriKey Then
+          alKeyParams.Add(p)
+        ElseIf Not bIdentity And Not [ReadOnly] Then
+          cmd.Parameters.Add(p)
+        End If
       End If
+    Next
+    For Each kp As OleDbParameter In alKeyParams
+      cmd.Parameters.Add(kp)
     Next
     dtMain.Dispose()
 
@@ -823,6 +839,8 @@ Public Class iDb2Process
     Dim fieldvalue As Object
     Dim [ReadOnly], AutoIncrement, bFind, bIsPrimaryKey As Boolean
     Dim sqlClause, sqlValue, sqlWhere, sql, strField As String
+    Dim alKeyParams As New ArrayList
+    Dim bOwnCommand As Boolean = dbCommand Is Nothing
     If dbCommand Is Nothing Then
       dbCommand = db.GetCommand()
       dbCommand.Connection = db.GetConnection()
@@ -905,10 +923,17 @@ Public Class iDb2Process
               End If
           End Select
           Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & dc.ColumnName, fieldvalue)
-          dbCommand.Parameters.Add(p)
+          If bIsPrimaryKey Then
+            alKeyParams.Add(p)
+          Else
+            dbCommand.Parameters.Add(p)
+          End If
         End If
       End If
 
+    Next
+    For Each kp As OleDbParameter In alKeyParams
+      dbCommand.Parameters.Add(kp)
     Next
     dt.Dispose()
     sql = "update " & TableName & " set " & sqlClause & " where " & sqlWhere
@@ -926,9 +951,12 @@ Public Class iDb2Process
         Throw ex
       End If
     Finally
-      ' Unlike the other overloads, this one disposes the command even when the caller supplied
-      ' it.
-      dbCommand.Dispose()
+      ' A command supplied by the caller is not disposed, only its parameters are cleared.
+      If bOwnCommand Then
+        dbCommand.Dispose()
+      Else
+        dbCommand.Parameters.Clear()
+      End If
       db.Disconnect()
       FieldsAndValues = Nothing
 
@@ -956,6 +984,7 @@ Public Class iDb2Process
     sqlValue = ""
     strField = ""
     sqlWhere = ""
+    Dim alWhereParams As New ArrayList
     For Each s As String In WhereKeysAndValues.AllKeys
       ' Keys that are not columns of the table are ignored.
       If dt.Columns.IndexOf(s) > -1 Then
@@ -966,7 +995,7 @@ Public Class iDb2Process
         ' WHERE values are bound as the raw strings from the collection, with none of the numeric
         ' conversion applied to SET values.
         Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & s, CType(WhereKeysAndValues(s), String))
-        cmd.Parameters.Add(p)
+        alWhereParams.Add(p)
       End If
     Next
 
@@ -1023,6 +1052,9 @@ Public Class iDb2Process
         Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & dc.ColumnName, fieldvalue)
         cmd.Parameters.Add(p)
       End If
+    Next
+    For Each wp As OleDbParameter In alWhereParams
+      cmd.Parameters.Add(wp)
     Next
     dt.Dispose()
     sql = "update " & TableName & " set " & sqlClause & " where " & sqlWhere
@@ -1099,6 +1131,7 @@ Public Class iDb2Process
         IdentityField = ""
         ' One command is reused for every row, so the previous row's parameters are cleared first.
         sqlcmd.Parameters.Clear()
+        Dim iKeyCount As Integer = 0
         SQL = ""
         SQLSTR = ""
         WHEREFSTR = " Where "
@@ -1117,7 +1150,7 @@ Public Class iDb2Process
             ' Key names are compared case-insensitively.
             If sDataType.ToLower = DCP.ColumnName.ToLower Then
               Modify = True
-              WHEREFSTR = WHEREFSTR + sDataType + "=" + DbSelector.ParameterHead
+              WHEREFSTR = WHEREFSTR + sDataType + "=" + DbSelector.ParameterHead + " and "
               Exit For
             End If
           Next
@@ -1155,12 +1188,17 @@ Public Class iDb2Process
             End Select
             Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & sDataType, s)
             sqlcmd.Parameters.Add(p)
+            If Modify Then
+              sqlcmd.Parameters.Insert(iKeyCount, New OleDbParameter(DbSelector.ParameterHead & sDataType, s))
+              iKeyCount += 1
+            End If
 
           Else
             If Modify Then
               s = DR.Item(sDataType)
               Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & sDataType, s)
-              sqlcmd.Parameters.Add(p)
+              sqlcmd.Parameters.Insert(iKeyCount, p)
+              iKeyCount += 1
             End If
           End If
         Next
@@ -1243,6 +1281,7 @@ Public Class iDb2Process
       For Each DR In TempDT.Rows
         IdentityField = ""
         sqlcmd.Parameters.Clear()
+        Dim iKeyCount As Integer = 0
         SQL = ""
         SQLSTR = ""
         WHEREFSTR = " Where "
@@ -1260,7 +1299,7 @@ Public Class iDb2Process
           For Each DCP As DataColumn In TempDT2.PrimaryKey
             If sDataType.ToLower = DCP.ColumnName.ToLower Then
               Modify = True
-              WHEREFSTR = WHEREFSTR + sDataType + "=" + DbSelector.ParameterHead
+              WHEREFSTR = WHEREFSTR + sDataType + "=" + DbSelector.ParameterHead + " and "
               Exit For
             End If
           Next
@@ -1293,11 +1332,16 @@ Public Class iDb2Process
             End Select
             Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & sDataType, s)
             sqlcmd.Parameters.Add(p)
+            If Modify Then
+              sqlcmd.Parameters.Insert(iKeyCount, New OleDbParameter(DbSelector.ParameterHead & sDataType, s))
+              iKeyCount += 1
+            End If
           Else
             If Modify Then
               s = DR.Item(sDataType)
               Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & sDataType, s)
-              sqlcmd.Parameters.Add(p)
+              sqlcmd.Parameters.Insert(iKeyCount, p)
+              iKeyCount += 1
             End If
           End If
         Next
@@ -1452,8 +1496,9 @@ Public Class iDb2Process
   ''' </summary>
   Public Overrides Function NV_Delete(ByVal WhereKeysAndValues As System.Collections.Specialized.NameValueCollection, ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
     DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "bd")
-    NV_Delete(WhereKeysAndValues, TableName, dbCommand)
+    Dim bResult As Boolean = NV_Delete(WhereKeysAndValues, TableName, dbCommand)
     DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "ad")
+    Return bResult
   End Function
 
   ''' <summary>
@@ -1462,8 +1507,9 @@ Public Class iDb2Process
   ''' </summary>
   Public Overrides Function NV_Insert(ByVal FieldsAndValues As System.Collections.Specialized.NameValueCollection, ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
     DB_Behavior(dbCommand, FieldsAndValues, _GID, "bi")
-    NV_Insert(FieldsAndValues, TableName, dbCommand)
+    Dim bResult As Boolean = NV_Insert(FieldsAndValues, TableName, dbCommand)
     DB_Behavior(dbCommand, FieldsAndValues, _GID, "ai")
+    Return bResult
   End Function
 
   ''' <summary>
@@ -1472,8 +1518,9 @@ Public Class iDb2Process
   ''' </summary>
   Public Overrides Function NV_Update(ByVal FieldsAndValues As System.Collections.Specialized.NameValueCollection, ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
     DB_Behavior(dbCommand, FieldsAndValues, _GID, "bu")
-    NV_Update(FieldsAndValues, TableName, dbCommand)
+    Dim bResult As Boolean = NV_Update(FieldsAndValues, TableName, dbCommand)
     DB_Behavior(dbCommand, FieldsAndValues, _GID, "au")
+    Return bResult
   End Function
 #End Region
 
