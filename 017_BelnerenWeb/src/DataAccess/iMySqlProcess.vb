@@ -147,8 +147,8 @@ Namespace DataAccess
                 End If
                 ' htb holds only the controls of key columns that were found on the page.
                 SetReadOnly(htb)
-            Catch ex As SqlException
-                If ex.Number = 2627 Then Throw New Exception(iMessage.GetString("RecordExists")) Else Throw ex
+            Catch ex As MySqlException
+                If ex.Number = 1062 Then Throw New Exception(iMessage.GetString("RecordExists")) Else Throw ex
             Finally
                 mCmd.Dispose()
                 mk.Dispose()
@@ -347,7 +347,7 @@ Namespace DataAccess
                     sqlstr &= ";SELECT LAST_INSERT_ID();"
                     Dim aid As Object = mk.ExecuteScalar(sqlstr)
                     Dim cont As Belneren.Web.UI.WebControls.iWebControl = CType(FieldValues.FindControl(id), Belneren.Web.UI.WebControls.iWebControl)
-                    cont.iValue = aid
+                    If Not cont Is Nothing Then cont.iValue = aid
                 Else
                     mk.ExecuteSQL(sqlstr)
                 End If
@@ -527,7 +527,7 @@ Namespace DataAccess
             Catch ex As Exception
                 Throw ex
             Finally
-                dr.Close()
+                If Not dr Is Nothing Then dr.Close()
                 mCmd.Dispose()
                 mk.Dispose()
 
@@ -592,8 +592,6 @@ Namespace DataAccess
                 mCmd = mk.GetCommand
                 mCmd.Connection = mk.GetConnection
             End If
-            ' A caller's command may arrive with its connection closed, so it is opened here.
-            If mCmd.Connection.State = ConnectionState.Closed Then mCmd.Connection.Open()
 
             Dim IsSame As Boolean = False
             Dim IsPK As Boolean = False
@@ -647,6 +645,8 @@ Namespace DataAccess
 
             Dim sqlstr As String = "insert into " & TableName & "(" & whereStr & ") values (" & updateStr & ")"
             Try
+                ' A caller's command may arrive with its connection closed, so it is opened here.
+                If mCmd.Connection.State = ConnectionState.Closed Then mCmd.Connection.Open()
                 mCmd.CommandText = sqlstr
                 mCmd.ExecuteNonQuery()
             Catch ex As SqlException
@@ -678,7 +678,6 @@ Namespace DataAccess
                 mCmd = mk.GetCommand
                 mCmd.Connection = mk.GetConnection
             End If
-            If mCmd.Connection.State = ConnectionState.Closed Then mCmd.Connection.Open()
 
             Dim IsSame As Boolean = False
             Dim IsPK As Boolean = False
@@ -739,6 +738,7 @@ Namespace DataAccess
 
             sqlstr = "update " & TableName & " set " & updateStr & " where " & whereStr
             Try
+                If mCmd.Connection.State = ConnectionState.Closed Then mCmd.Connection.Open()
                 ' When there is nothing to set, no statement is sent and True is still returned.
                 If Trim(updateStr) <> "" Then
                     mCmd.CommandText = sqlstr
@@ -768,7 +768,6 @@ Namespace DataAccess
                 mCmd = mk.GetCommand
                 mCmd.Connection = mk.GetConnection
             End If
-            If mCmd.Connection.State = ConnectionState.Closed Then mCmd.Connection.Open()
 
             Dim IsSame As Boolean = False
             Dim IsPK As Boolean = False
@@ -822,6 +821,7 @@ Namespace DataAccess
 
             sqlstr = "update " & TableName & " set " & updateStr & " where " & whereStr
             Try
+                If mCmd.Connection.State = ConnectionState.Closed Then mCmd.Connection.Open()
                 If Trim(updateStr) <> "" Then
                     mCmd.CommandText = sqlstr
                     mCmd.ExecuteNonQuery()
@@ -850,7 +850,6 @@ Namespace DataAccess
                 mCmd = mk.GetCommand
                 mCmd.Connection = mk.GetConnection
             End If
-            If mCmd.Connection.State = ConnectionState.Closed Then mCmd.Connection.Open()
 
             Dim whereStr As String = ""
             Dim sqlstr As String
@@ -881,6 +880,7 @@ Namespace DataAccess
             If whereStr <> "" Then
                 sqlstr = "delete from " & TableName & " Where " & whereStr
                 Try
+                    If mCmd.Connection.State = ConnectionState.Closed Then mCmd.Connection.Open()
                     mCmd.CommandText = sqlstr
                     mCmd.ExecuteNonQuery()
                 Catch ex As SqlException
@@ -940,7 +940,7 @@ Namespace DataAccess
             'Set command connection
             mCmd.Connection = mk.GetConnection
             'Prepare to transaction
-            Dim mTrans As SqlTransaction = mk.GetConnection.BeginTransaction()
+            Dim mTrans As IDbTransaction = mk.GetConnection.BeginTransaction()
             'Set Command Transaction
             mCmd.Transaction = mTrans
 
@@ -996,13 +996,17 @@ Namespace DataAccess
                             mCmd.Parameters.Add(pr12)
                         Else
                             ' A read-only or auto-increment key column is not inserted, but its
-                            ' value is still bound for the delete's where clause. A row keyed by
-                            ' an auto-increment column is therefore deleted and inserted again
-                            ' under a newly generated id.
+                            ' value is still bound for the delete's where clause. An
+                            ' auto-increment key is inserted with its existing value, so the row
+                            ' keeps its id.
                             If p_k Then
                                 mv = dr(cn)
                                 Dim pr As New MySqlParameter("?" & cn, mv)
                                 mCmd.Parameters.Add(pr)
+                                If auto Then
+                                    If ColumnNames = "" Then ColumnNames = cn Else ColumnNames = ColumnNames & "," & cn
+                                    If ColumnValues = "" Then ColumnValues = "?" & cn Else ColumnValues = ColumnValues & ",?" & cn
+                                End If
                             End If
                         End If
                     Next
@@ -1126,6 +1130,10 @@ Namespace DataAccess
                                 mv = dr(cn)
                                 Dim pr As New MySqlParameter("?" & cn, mv)
                                 mCmd.Parameters.Add(pr)
+                                If auto Then
+                                    If ColumnNames = "" Then ColumnNames = cn Else ColumnNames = ColumnNames & "," & cn
+                                    If ColumnValues = "" Then ColumnValues = "?" & cn Else ColumnValues = ColumnValues & ",?" & cn
+                                End If
                             End If
                         End If
                     Next
@@ -1172,13 +1180,14 @@ Namespace DataAccess
         Public Overrides Function NV_Delete(ByVal WhereKeysAndValues As System.Collections.Specialized.NameValueCollection, ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
             ' Runs the "bd" hook, then the delete, then the "ad" hook, all with the same
             ' dbCommand. If a step throws, the steps after it are skipped. A False result from the
-            ' inner delete is not checked, so the after hook still runs. There is no Return
-            ' statement, so the result is always False.
+            ' inner delete is not checked, so the after hook still runs. The result is that of
+            ' the inner delete.
             Call DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "bd")
             ' The inner delete clears a supplied command's parameters, so the after hook receives
             ' the command without them.
-            Call NV_Delete(WhereKeysAndValues, TableName, dbCommand)
+            Dim res As Boolean = NV_Delete(WhereKeysAndValues, TableName, dbCommand)
             Call DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "ad")
+            Return res
 
         End Function
 
@@ -1192,13 +1201,14 @@ Namespace DataAccess
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Overrides Function NV_Insert(ByVal FieldsAndValues As System.Collections.Specialized.NameValueCollection, ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
-            ' Same before, run, after order as the delete wrapper, and this one also always
-            ' returns False.
+            ' Same before, run, after order as the delete wrapper, and this one also returns
+            ' the inner call's result.
             Call DB_Behavior(dbCommand, FieldsAndValues, _GID, "bi")
             ' The inner call sets only its own copy of FieldsAndValues to Nothing, so the after
             ' hook receives the same collection.
-            Call NV_Insert(FieldsAndValues, TableName, dbCommand)
+            Dim res As Boolean = NV_Insert(FieldsAndValues, TableName, dbCommand)
             Call DB_Behavior(dbCommand, FieldsAndValues, _GID, "ai")
+            Return res
 
         End Function
 
@@ -1215,8 +1225,9 @@ Namespace DataAccess
             Call DB_Behavior(dbCommand, FieldsAndValues, _GID, "bu")
             ' This resolves to the overload without WhereKeysAndValues, so the update is by
             ' primary key.
-            Call NV_Update(FieldsAndValues, TableName, dbCommand)
+            Dim res As Boolean = NV_Update(FieldsAndValues, TableName, dbCommand)
             Call DB_Behavior(dbCommand, FieldsAndValues, _GID, "au")
+            Return res
 
         End Function
 
