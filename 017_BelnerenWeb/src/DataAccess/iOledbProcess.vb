@@ -258,12 +258,12 @@ Public Class iOledbProcess
             Return _sqlWhere
 
         Catch oleEx As OleDbException
-            ' ErrorCodes 1 and 1401 both become the RecordExists message, with the original as
+            ' Native errors 1 and 1401 both become the RecordExists message, with the original as
             ' inner exception. An exception thrown inside this Catch is not caught by the Catch ex
             ' below, so it is not logged.
-            If oleEx.ErrorCode = 1 Then
+            If oleEx.Errors.Count > 0 AndAlso oleEx.Errors(0).NativeError = 1 Then
                 Throw New Exception(Utility.iMessage.GetString("RecordExists"), oleEx)
-            ElseIf oleEx.ErrorCode = 1401 Then
+            ElseIf oleEx.Errors.Count > 0 AndAlso oleEx.Errors(0).NativeError = 1401 Then
                 Throw New Exception(Utility.iMessage.GetString("RecordExists"), oleEx)
             Else
                 Throw oleEx
@@ -622,8 +622,8 @@ Public Class iOledbProcess
 
         Catch sqlEx As OleDbException
 
-            ' Here ErrorCode 2627 becomes RecordExists; the Table overload checks 1 and 1401.
-            If sqlEx.ErrorCode = 2627 Then
+            ' Here native error 2627 becomes RecordExists; the Table overload checks 1 and 1401.
+            If sqlEx.Errors.Count > 0 AndAlso sqlEx.Errors(0).NativeError = 2627 Then
                 Throw New Exception(Utility.iMessage.GetString("RecordExists"))
             Else
                 Throw sqlEx
@@ -862,7 +862,9 @@ Public Class iOledbProcess
         Catch ex As Exception
             Throw ex
         Finally
-            _dr.Close()
+            If Not _dr Is Nothing Then
+                _dr.Close()
+            End If
             _dbComm.Dispose()
             db.Dispose()
         End Try
@@ -889,6 +891,9 @@ Public Class iOledbProcess
             tbWc = CType(FieldValues.FindControl(ColName), Belneren.Web.UI.WebControls.iWebControl)
 
             If tbWc Is Nothing Then
+                dt.Dispose()
+                _dbComm.Dispose()
+                db.Dispose()
                 Throw New Exception(ColName & " is primary key ,but can't be found in page.Please check  whether " & ColName & " is added at page.")
             Else
                 If delKey = "" Then
@@ -1035,7 +1040,18 @@ Public Class iOledbProcess
                             ' Convert.ToInt64 parses integer text with the current culture. "12.5"
                             ' for an Int32 column throws FormatException here, before any SQL
                             ' runs.
-                            ColVal = Convert.ToInt64(ColVal)
+                            Try
+                                ColVal = Convert.ToInt64(ColVal)
+                            Catch ex As FormatException
+                                dt.Dispose()
+                                If _dbCommand Is Nothing Then
+                                    _cmd.Dispose()
+                                Else
+                                    _cmd.Parameters.Clear()
+                                End If
+                                db.Disconnect()
+                                Throw
+                            End Try
                         End If
                 End Select
                 Dim _dbPa As New OleDbParameter(DbSelector.ParameterHead & Col.ColumnName, ColVal)
@@ -1081,6 +1097,7 @@ Public Class iOledbProcess
 
         Dim dt As System.Data.DataTable = db.GetDataTableSchemaOnly(TableName)
 
+        Dim _ownsCmd As Boolean = dbCommand Is Nothing
         If dbCommand Is Nothing Then
             dbCommand = db.GetCommand()
             dbCommand.Connection = db.GetConnection()
@@ -1210,9 +1227,13 @@ Public Class iOledbProcess
         Catch SqlEx As SqlClient.SqlException
             Throw SqlEx
         Finally
-            ' dbCommand is disposed even when the caller passed it in. The other NV_ overloads
-            ' only clear a caller's parameters.
-            dbCommand.Dispose()
+            ' A command made here is disposed. A passed dbCommand only has its parameters
+            ' cleared, as in the other NV_ overloads.
+            If _ownsCmd Then
+                dbCommand.Dispose()
+            Else
+                dbCommand.Parameters.Clear()
+            End If
             db.Disconnect()
 
             FieldsAndValues = Nothing
@@ -1499,11 +1520,13 @@ Public Class iOledbProcess
                         _dbComm.Parameters.Add(_dbPa)
                     End If
                 Next
-                If Not skey = "" Then
+                If Not skey = " Where " Then
                     ' Cuts the trailing "and " but keeps its leading space. With p standing for
                     ' DbSelector.ParameterHead, " Where ID=pID and " becomes " Where ID=pID ".
                     skey = Left(skey, Len(skey) - 4)
                     skey = "Delete From " & TableName & skey & ";"
+                Else
+                    skey = ""
                 End If
 
                 ' Each row replaces any stored row with the same key. The delete and the insert go
@@ -1516,9 +1539,9 @@ Public Class iOledbProcess
                     _dbComm.CommandText = NewSql
                     _dbComm.ExecuteNonQuery()
 
-                Catch SqlEx As SqlClient.SqlException
-                    ' Error number 2627 is reported as an existing record, with the table name.
-                    If SqlEx.Number = 2627 Then
+                Catch SqlEx As OleDbException
+                    ' Native error 2627 is reported as an existing record, with the table name.
+                    If SqlEx.Errors.Count > 0 AndAlso SqlEx.Errors(0).NativeError = 2627 Then
                         Throw New Exception("TableName:" & TableName & "      Record has already Existed")
                     Else
                         Throw New Exception("Sql:" & NewSql & "<br />Err:" & SqlEx.Message)
@@ -1858,10 +1881,11 @@ Public Class iOledbProcess
         ' DB_Behavior gets the same dbCommand and collection as the delete: "bd" before it, "ad"
         ' after it.
         DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "bd")
-        NV_Delete(WhereKeysAndValues, TableName, dbCommand)
+        Dim _ret As Boolean = NV_Delete(WhereKeysAndValues, TableName, dbCommand)
         ' Runs only if NV_Delete returns normally. Its Boolean result is not checked, so "ad" also
         ' runs when no key matched and nothing was deleted.
         DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "ad")
+        Return _ret
 
     End Function
 
@@ -1870,8 +1894,9 @@ Public Class iOledbProcess
         ' The same collection reaches "bi", the insert and "ai". The insert's clearing of its own
         ' parameter does not affect what "ai" sees.
         DB_Behavior(dbCommand, FieldsAndValues, _GID, "bi")
-        NV_Insert(FieldsAndValues, TableName, dbCommand)
+        Dim _ret As Boolean = NV_Insert(FieldsAndValues, TableName, dbCommand)
         DB_Behavior(dbCommand, FieldsAndValues, _GID, "ai")
+        Return _ret
     End Function
 
     Public Overrides Function NV_Update(ByVal FieldsAndValues As System.Collections.Specialized.NameValueCollection, ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
@@ -1879,7 +1904,7 @@ Public Class iOledbProcess
 
         DB_Behavior(dbCommand, FieldsAndValues, _GID, "bu")
         ' Binds to the NV_Update overload taking (collection, table name, command), whose Finally
-        ' disposes dbCommand. The "au" call then receives that same reference.
+        ' only clears a passed dbCommand's parameters. The "au" call then receives that same reference.
         NV_Update(FieldsAndValues, TableName, dbCommand)
         DB_Behavior(dbCommand, FieldsAndValues, _GID, "au")
     End Function
