@@ -247,12 +247,13 @@ Namespace DataAccess
                 ' succeeded.
                 SetReadOnly(pKeysCtl)
             Catch ox As OracleException
-                ' Oracle errors 1 (unique constraint violated) and 1401 both reach the user as the
-                ' RecordExists message, with the Oracle exception kept as the inner exception.
+                ' Oracle error 1 (unique constraint violated) reaches the user as the RecordExists
+                ' message and 1401 as the Oracle message, with the Oracle exception kept as the
+                ' inner exception.
                 If ox.Code = 1 Then
                     Throw New Exception(iMessage.GetString("RecordExists"), ox)
                 ElseIf ox.Code = 1401 Then
-                    Throw New Exception(iMessage.GetString("RecordExists"), ox)
+                    Throw New Exception(ox.Message, ox)
 
                 Else
                     Throw ox
@@ -897,6 +898,9 @@ Namespace DataAccess
                 FReceiver = CType(FieldValues.FindControl(fieldName), iWebControl)
 
                 If FReceiver Is Nothing Then
+                    cmd.Dispose()
+                    dt.Dispose()
+                    da.Dispose()
                     Throw New Exception(fieldName & " is primary key ,but can't be found in page.Please check  whether " & fieldName & " is added at page.")
                 End If
 
@@ -959,9 +963,6 @@ Namespace DataAccess
                 cmd = dbConnection.GetCommand
                 cmd.Connection = dbConnection.GetConnection
             End If
-
-            ' A caller's command on a closed connection is opened here; an open one is used as is.
-            If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
 
             Dim HasColumn As Boolean = False
             Dim IsPK As Boolean = False
@@ -1057,6 +1058,9 @@ Namespace DataAccess
             dt.Dispose()
 
             Sql = "insert into " & TableName & "(" & FirstFieldsName & ") values (" & SecondFieldsName & ")"
+            ' A caller's command on a closed connection is opened here, once the values are
+            ' converted; an open one is used as is.
+            If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
 
             Try
                 cmd.CommandText = Sql
@@ -1092,8 +1096,6 @@ Namespace DataAccess
                 cmd = dbConnection.GetCommand
                 cmd.Connection = dbConnection.GetConnection
             End If
-
-            If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
 
             Dim HasColumn As Boolean = False
             Dim IsPK As Boolean = False
@@ -1195,6 +1197,7 @@ Namespace DataAccess
             dt.Dispose()
 
             Sql = "update " & TableName & " set " & FirstFieldsName & " where " & WhereCondition
+            If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
 
             Try
 
@@ -1233,8 +1236,6 @@ Namespace DataAccess
                 cmd.Connection = dbConnection.GetConnection
             End If
 
-            If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
-
             Dim HasColumn As Boolean = False
             Dim IsPK As Boolean = False
             Dim IsReadOnly As Boolean
@@ -1254,9 +1255,9 @@ Namespace DataAccess
 
                 If dt.Columns.IndexOf(key) > -1 Then
                     If Not WhereCondition = "" Then WhereCondition = WhereCondition & " and "
-                    WhereCondition = WhereCondition & key & "=:p" & key
+                    WhereCondition = WhereCondition & key & "=:w" & key
 
-                    PVal = New OracleParameter(":p" & key, WhereKeysAndValues(key))
+                    PVal = New OracleParameter(":w" & key, WhereKeysAndValues(key))
                     cmd.Parameters.Add(PVal)
                 End If
             Next
@@ -1328,6 +1329,7 @@ Namespace DataAccess
             dt.Dispose()
 
             Sql = "update " & TableName & " set " & FirstFieldsName & " where " & WhereCondition
+            If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
 
             Try
 
@@ -1509,13 +1511,13 @@ Namespace DataAccess
 
                     ' The command text holds a delete by the row's key, then the insert of the
                     ' full row, in one string.
-                    strSql = strDeleteSql + "insert into " & BaseTable & "(" & strField & ") " & "values (" & strValue1 & ")"
+                    strSql = "BEGIN " & strDeleteSql & " insert into " & BaseTable & "(" & strField & ") " & "values (" & strValue1 & "); END;"
 
                     Try
                         cmd.CommandText = strSql
                         cmd.ExecuteNonQuery()
-                    Catch ex As SqlClient.SqlException
-                        If ex.Number = 2627 Then
+                    Catch ex As OracleException
+                        If ex.Code = 1 Then
                             Throw New Exception("TableName:" & BaseTable & "      Record has already Existed")
                         Else
                             Throw New Exception("Sql:" & strSql & "<br />Err:" & ex.Message)
@@ -1690,13 +1692,13 @@ Namespace DataAccess
 
                     ' The delete by the row's key and the insert go out as one command text, as in
                     ' the overload above.
-                    strSql = strDeleteSql + "insert into " & BaseTable & "(" & strField & ") " & "values (" & strValue1 & ")"
+                    strSql = "BEGIN " & strDeleteSql & " insert into " & BaseTable & "(" & strField & ") " & "values (" & strValue1 & "); END;"
 
                     Try
                         cmd.CommandText = strSql
                         cmd.ExecuteNonQuery()
-                    Catch ex As SqlClient.SqlException
-                        If ex.Number = 2627 Then
+                    Catch ex As OracleException
+                        If ex.Code = 1 Then
                             Throw New Exception("TableName:" & BaseTable & "      Record has already Existed")
                         Else
                             Throw New Exception("Sql:" & strSql & "<br />Err:" & ex.Message)
@@ -1741,8 +1743,6 @@ Namespace DataAccess
                 cmd.Connection = dbConnection.GetConnection
             End If
 
-            If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
-
             Dim ColValue As Object
             Dim ColType As String
             Dim WhereCondition As String = ""
@@ -1785,6 +1785,7 @@ Namespace DataAccess
 
             If Not WhereCondition = "" Then
                 DeleteSQL = "delete from " & TableName & " Where " & WhereCondition
+                If cmd.Connection.State = System.Data.ConnectionState.Closed Then cmd.Connection.Open()
                 Try
                     cmd.CommandText = DeleteSQL
                     cmd.ExecuteNonQuery()
@@ -1825,8 +1826,9 @@ Namespace DataAccess
         ''' </summary>
         Public Overrides Function NV_Delete(ByVal WhereKeysAndValues As Specialized.NameValueCollection, ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As IDbCommand = Nothing) As Boolean
             DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "bd")
-            NV_Delete(WhereKeysAndValues, TableName, dbCommand)
+            Dim Deleted As Boolean = NV_Delete(WhereKeysAndValues, TableName, dbCommand)
             DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "ad")
+            Return Deleted
         End Function
 #End Region
 #Region "NV_Insert + _GID"
@@ -1836,8 +1838,9 @@ Namespace DataAccess
             ' Runs the "bi" hook, the insert, then the "ai" hook on the same command, so the hooks
             ' share the caller's transaction when a command is given.
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "bi")
-            NV_Insert(FieldsAndValues, TableName, dbCommand)
+            Dim Inserted As Boolean = NV_Insert(FieldsAndValues, TableName, dbCommand)
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "ai")
+            Return Inserted
         End Function
 #End Region
 #Region "NV_Update + _GID"
@@ -1847,8 +1850,9 @@ Namespace DataAccess
             ' Runs the "bu" hook, the update, then the "au" hook on the same command, so the hooks
             ' share the caller's transaction when a command is given.
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "bu")
-            NV_Update(FieldsAndValues, TableName, dbCommand)
+            Dim Updated As Boolean = NV_Update(FieldsAndValues, TableName, dbCommand)
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "au")
+            Return Updated
         End Function
 #End Region
 
