@@ -91,10 +91,8 @@ Namespace DataAccess
             If objDataAdapter Is Nothing Then
                 objDataAdapter = New OracleDataAdapter(CType(objCommand, OracleCommand))
             Else
-                ' A new adapter is built only when the passed command's text differs from the
-                ' shared command's text, ignoring case. Callers that pass the shared command
-                ' itself always compare equal and reuse the cached adapter.
-                If objCommand.CommandText.ToLower <> objDbCommand.CommandText.ToLower Then
+                ' A new adapter is built only when the cached one is bound to another command.
+                If objDataAdapter.SelectCommand IsNot objCommand Then
                     objDataAdapter = New OracleDataAdapter(CType(objCommand, OracleCommand))
                 End If
             End If
