@@ -140,14 +140,14 @@ Namespace DataAccess
                                         Case "System.Byte", "System.Int16", "System.Int32", "System.Int64", "System.Boolean", "System.Decimal", "System.Double", "System.Single"
                                             KeyInfo = fieldName & "=" & fieldValue.ToString
                                         Case Else
-                                            KeyInfo = fieldName & "='" & fieldValue.ToString & "'"
+                                            KeyInfo = fieldName & "='" & fieldValue.ToString.Replace("'", "''") & "'"
                                     End Select
                                 Else
                                     Select Case colSchema.DataType.ToString
                                         Case "System.Byte", "System.Int16", "System.Int32", "System.Int64", "System.Boolean", "System.Decimal", "System.Double", "System.Single"
                                             KeyInfo &= " and " & fieldName & "=" & fieldValue.ToString
                                         Case Else
-                                            KeyInfo &= " and " & fieldName & "='" & fieldValue.ToString & "'"
+                                            KeyInfo &= " and " & fieldName & "='" & fieldValue.ToString.Replace("'", "''") & "'"
                                     End Select
                                 End If
 
@@ -173,8 +173,8 @@ Namespace DataAccess
                 If Not String.IsNullOrEmpty(AutoKey) Then
                     ' The INSERT returns no result set, so ExecuteScalar reads the first row of
                     ' the SELECT that follows, which is the identity value just generated in this
-                    ' session.
-                    sqlStr &= ";select @@IDENTITY"
+                    ' scope.
+                    sqlStr &= ";select SCOPE_IDENTITY()"
                     dbCommand.CommandText = sqlStr
                     Dim _Keyvalue As Object = dbCommand.ExecuteScalar()
 
@@ -207,7 +207,7 @@ Namespace DataAccess
 
                 ' Any failure rolls the transaction back and is rethrown wrapped in oException.
                 ' This includes a missing key control, a conversion error or a hook error.
-                tran.Rollback()
+                If tran.Connection IsNot Nothing Then tran.Rollback()
 
                 Throw New oException(ex)
 
@@ -362,7 +362,7 @@ Namespace DataAccess
                 tran.Commit()
             Catch ex As Exception
 
-                tran.Rollback()
+                If tran.Connection IsNot Nothing Then tran.Rollback()
 
                 Throw New oException(ex)
 
@@ -535,10 +535,13 @@ Namespace DataAccess
                 Next
 
                 dtSchema.Dispose()
+                If TableName.ToLower = "order" Then
+                    TableName = """order"""
+                End If
 
                 Dim sqlStr As String = "insert into " & TableName & "(" & WhereInfo & ") values (" & WhereInfo_Values & ")"
                 If AutoKey <> "" Then
-                    sqlStr &= ";select @@IDENTITY"
+                    sqlStr &= ";select SCOPE_IDENTITY()"
                     dbCommand.CommandText = sqlStr
                     Dim _Keyvalue As Object = dbCommand.ExecuteScalar()
 
@@ -558,7 +561,7 @@ Namespace DataAccess
                 tran.Commit()
             Catch ex As Exception
 
-                tran.Rollback()
+                If tran.Connection IsNot Nothing Then tran.Rollback()
 
                 Throw New oException(ex)
 
@@ -683,6 +686,9 @@ Namespace DataAccess
                 Next
 
                 dtSchema.Dispose()
+                If TableName.ToLower = "order" Then
+                    TableName = """order"""
+                End If
 
                 Dim sqlStr As String = "update " & TableName & " set " & WhereInfo & " where " & Updates_WhereInfo
 
@@ -694,7 +700,7 @@ Namespace DataAccess
                 tran.Commit()
             Catch ex As Exception
 
-                tran.Rollback()
+                If tran.Connection IsNot Nothing Then tran.Rollback()
 
                 Throw New oException(ex)
 
@@ -920,8 +926,9 @@ Namespace DataAccess
         , ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
 
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "bi")
-            NV_Insert(FieldsAndValues, TableName, dbCommand)
+            Dim result As Boolean = NV_Insert(FieldsAndValues, TableName, dbCommand)
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "ai")
+            Return result
 
         End Function
 
@@ -942,9 +949,6 @@ Namespace DataAccess
             If dbCommand Is Nothing Then
                 dbCommand = dp.GetCommand
                 dbCommand.Connection = dp.GetConnection
-            End If
-            If dbCommand.Connection.State = ConnectionState.Closed Then
-                dbCommand.Connection.Open()
             End If
 
             Dim isfieldIn, isPrimarykey As Boolean
@@ -1031,6 +1035,9 @@ Namespace DataAccess
                 TableName = """order"""
             End If
             sqlstr = "insert into " & TableName & "(" & fieldsString & ") values (" & valuesString & ")"
+            If dbCommand.Connection.State = ConnectionState.Closed Then
+                dbCommand.Connection.Open()
+            End If
 
             Try
                 dbCommand.CommandText = sqlstr
@@ -1063,8 +1070,9 @@ Namespace DataAccess
         ByVal FieldsAndValues As System.Collections.Specialized.NameValueCollection _
         , ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "bu")
-            NV_Update(FieldsAndValues, TableName, dbCommand)
+            Dim result As Boolean = NV_Update(FieldsAndValues, TableName, dbCommand)
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "au")
+            Return result
         End Function
 
         Public Overrides Function NV_Update( _
@@ -1077,9 +1085,6 @@ Namespace DataAccess
             If dbCommand Is Nothing Then
                 dbCommand = dp.GetCommand
                 dbCommand.Connection = dp.GetConnection
-            End If
-            If dbCommand.Connection.State = ConnectionState.Closed Then
-                dbCommand.Connection.Open()
             End If
 
             Dim isfieldIn, isPrimarykey As Boolean
@@ -1176,6 +1181,9 @@ Namespace DataAccess
                 TableName = """order"""
             End If
             sqlstr = "update " & TableName & " set " & fieldsString & " where " & whereInfo
+            If dbCommand.Connection.State = ConnectionState.Closed Then
+                dbCommand.Connection.Open()
+            End If
 
             Try
                 ' When no settable column is present, no statement runs and the method still
@@ -1221,9 +1229,6 @@ Namespace DataAccess
                 dbCommand = dp.GetCommand
                 dbCommand.Connection = dp.GetConnection
             End If
-            If dbCommand.Connection.State = ConnectionState.Closed Then
-                dbCommand.Connection.Open()
-            End If
 
             Dim isfieldIn, isPrimarykey As Boolean
             isfieldIn = False
@@ -1244,9 +1249,9 @@ Namespace DataAccess
                     End If
 
                     Dim whValue As Object
-                    whereInfo &= whKey & "=@" & whKey
+                    whereInfo &= whKey & "=@wh_" & whKey
                     whValue = WhereKeysAndValues.Item(whKey)
-                    Dim whparameter As New SqlParameter("@" & whKey, whValue)
+                    Dim whparameter As New SqlParameter("@wh_" & whKey, whValue)
                     dbCommand.Parameters.Add(whparameter)
 
                 End If
@@ -1323,6 +1328,9 @@ Namespace DataAccess
                 TableName = """order"""
             End If
             sqlstr = "update " & TableName & " set " & fieldsString & " where " & whereInfo
+            If dbCommand.Connection.State = ConnectionState.Closed Then
+                dbCommand.Connection.Open()
+            End If
 
             Try
                 If Not Trim(fieldsString) = "" Then
@@ -1354,8 +1362,9 @@ Namespace DataAccess
         Public Overrides Function NV_Delete(ByVal WhereKeysAndValues As System.Collections.Specialized.NameValueCollection _
             , ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
             DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "bd")
-            NV_Delete(WhereKeysAndValues, TableName, dbCommand)
+            Dim result As Boolean = NV_Delete(WhereKeysAndValues, TableName, dbCommand)
             DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "ad")
+            Return result
         End Function
 
         ''' <summary>
@@ -1376,9 +1385,6 @@ Namespace DataAccess
                 dbCommand = dp.GetCommand
                 dbCommand.Connection = dp.GetConnection
 
-            End If
-            If dbCommand.Connection.State = ConnectionState.Closed Then
-                dbCommand.Connection.Open()
             End If
 
             Dim whereInfo, sqlstr As String
@@ -1436,6 +1442,9 @@ Namespace DataAccess
                     TableName = """order"""
                 End If
                 sqlstr = "delete from " & TableName & " Where " & whereInfo
+                If dbCommand.Connection.State = ConnectionState.Closed Then
+                    dbCommand.Connection.Open()
+                End If
 
                 Try
 
@@ -1556,7 +1565,7 @@ Namespace DataAccess
                         Next
                         If IsFieldReadonly = False And isFieldAutoIncrement = False Then
                             fieldValue = KeyValueRow(fieldName)
-                            If fieldValue <> "" Then
+                            If Not IsDBNull(fieldValue) AndAlso fieldValue.ToString <> "" Then
                                 If insertString = "" Then
                                     insertString = fieldName
                                 Else
@@ -1717,7 +1726,7 @@ Namespace DataAccess
                         Next
                         If IsFieldReadonly = False And isFieldAutoIncrement = False Then
                             fieldValue = KeyValueRow(fieldName)
-                            If fieldValue <> "" Then
+                            If Not IsDBNull(fieldValue) AndAlso fieldValue.ToString <> "" Then
                                 If insertString = "" Then
                                     insertString = fieldName
                                 Else
