@@ -110,12 +110,11 @@ Public Class iSqlProvider
     Public Overrides Function GetDataAdapter(ByVal objCommand As IDbCommand) As IDbDataAdapter
 
         ' The command passed in is normally objDbCommand itself, whose text was just set, so the
-        ' texts match and the first adapter is kept. Its SelectCommand is that same shared
-        ' command, so it runs the new text. A new adapter is built only for a different command
-        ' with different text.
+        ' first adapter is kept. Its SelectCommand is that same shared command, so it runs the
+        ' new text. A new adapter is built only when the cached one is bound to another command.
         If objDataAdapter Is Nothing Then
             objDataAdapter = New SqlDataAdapter(CType(objCommand, SqlCommand))
-        ElseIf objCommand.CommandText.ToLower() <> objDbCommand.CommandText.ToLower Then
+        ElseIf objDataAdapter.SelectCommand IsNot objCommand Then
             objDataAdapter = New SqlDataAdapter(CType(objCommand, SqlCommand))
         End If
 
