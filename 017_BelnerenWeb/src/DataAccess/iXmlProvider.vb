@@ -132,18 +132,20 @@ Public Class iXmlProvider
         ' A store copy exists only while customization is allowed for it. Otherwise callers get
         ' the base set itself, and their edits change base data.
         If iXmlProvider.AllowCustom(Storeid) Then
-            If _DataSetStores.ContainsKey(Storeid) Then
-                Return _DataSetStores(Storeid).DataSet
-            End If
-            ' The store is loaded only from its own directory, which StoreXmlPath creates. Tables
-            ' with no file there stay empty and do not fall back to base rows.
-            Dim tmpds As DataSet = ReadXmlToDataSet(StoreXmlPath(Storeid))
-            Dim newStore As EntryStore = New EntryStore
-            newStore.DataSet = tmpds
-            newStore.Storeid = Storeid
-            newStore.AllowCustom = True
-            _DataSetStores.Add(Storeid, newStore)
-            Return tmpds
+            SyncLock _DataSetStores
+                If _DataSetStores.ContainsKey(Storeid) Then
+                    Return _DataSetStores(Storeid).DataSet
+                End If
+                ' The store is loaded only from its own directory, which StoreXmlPath creates. Tables
+                ' with no file there stay empty and do not fall back to base rows.
+                Dim tmpds As DataSet = ReadXmlToDataSet(StoreXmlPath(Storeid))
+                Dim newStore As EntryStore = New EntryStore
+                newStore.DataSet = tmpds
+                newStore.Storeid = Storeid
+                newStore.AllowCustom = True
+                _DataSetStores.Add(Storeid, newStore)
+                Return tmpds
+            End SyncLock
         End If
         Return ModularDataSet
     End Function
@@ -732,7 +734,16 @@ Public Class iXmlProvider
     Public Shared Sub CopyProgramToStore(ByVal Programid As String, ByVal Storeid As String)
         ' Rows merged in keep the row state they had in the base set.
         Dim ds As DataSet = iXmlProvider.GetProgramToDataSetFromModularDataSet(Programid)
-        iXmlProvider.GetDataSet(Storeid).Merge(ds)
+        Dim storeds As DataSet = iXmlProvider.GetDataSet(Storeid)
+        storeds.Merge(ds)
+        For Each dt As DataTable In ds.Tables
+            If dt.Rows.Count > 0 AndAlso storeds.Tables.Contains(dt.TableName) Then
+                Try
+                    storeds.Tables(dt.TableName).Rows(0).SetModified()
+                Catch ex As Exception
+                End Try
+            End If
+        Next
         ds.Dispose()
     End Sub
 #End Region
@@ -862,10 +873,14 @@ Public Class iXmlProvider
     Public Shared Sub ImportXmlFromDirectory(ByVal ImportXmlDirPath As String)
         Dim Files() As String = Directory.GetFiles(ImportXmlDirPath, "*.xml")
         Dim newfile, historyfile, dirname As String
-        ' If an import throws, the loop stops and the file is neither archived nor deleted. It is
-        ' picked up again on the next pass.
+        ' If an import throws, the error is logged and the file is still archived and deleted, so
+        ' the remaining files are imported and it is not picked up again on the next pass.
         For Each f As String In Files
-            ImportXmlFromFile(f)
+            Try
+                ImportXmlFromFile(f)
+            Catch ex As Exception
+                LogErr("ImportXmlFromDirectory [" & f & "]" & vbNewLine & ex.ToString)
+            End Try
             historyfile = Path.Combine(ImportXmlDirPath, "History")
             If Not Directory.Exists(historyfile) Then
                 Directory.CreateDirectory(historyfile)
@@ -887,7 +902,11 @@ Public Class iXmlProvider
                 tmppath = Path.Combine(ImportXmlDirPath, dirname)
                 Files = Directory.GetFiles(tmppath, "*.xml")
                 For Each f As String In Files
-                    ImportXmlFromFile(f, dirname)
+                    Try
+                        ImportXmlFromFile(f, dirname)
+                    Catch ex As Exception
+                        LogErr("ImportXmlFromDirectory [" & f & "]" & vbNewLine & ex.ToString)
+                    End Try
                     historyfile = Path.Combine(tmppath, "History")
                     If Not Directory.Exists(historyfile) Then
                         Directory.CreateDirectory(historyfile)
@@ -1211,24 +1230,26 @@ Public Class iXmlProvider
                             Else
                                 ' The whole table is copied, not just GetChanges, because the file
                                 ' replaces the previous one and must hold every row.
-                                Dim dir As DataTable = table.Copy()
-                                tmpds.Tables.Add(dir)
-                                tmpds.DataSetName = table.TableName
-                                Dim isSaved As Boolean = False
-                                row = 0
-                                Do
-                                    Try
-                                        tmpds.WriteXml(Path.Combine(dirPath, table.TableName + ".xml"), XmlWriteMode.WriteSchema)
-                                        isSaved = True
-                                        ' Changes are accepted only after the file is written. A
-                                        ' table whose write fails keeps its changes and is tried
-                                        ' again on the next timer pass.
-                                        table.AcceptChanges()
-                                    Catch ex As Exception
-                                        LogErr("SaveDataSet:DO" & vbNewLine & ex.Message)
-                                    End Try
-                                    row = row + 1
-                                Loop Until isSaved = True Or row = 5
+                                SyncLock table
+                                    Dim dir As DataTable = table.Copy()
+                                    tmpds.Tables.Add(dir)
+                                    tmpds.DataSetName = table.TableName
+                                    Dim isSaved As Boolean = False
+                                    row = 0
+                                    Do
+                                        Try
+                                            tmpds.WriteXml(Path.Combine(dirPath, table.TableName + ".xml"), XmlWriteMode.WriteSchema)
+                                            isSaved = True
+                                            ' Changes are accepted only after the file is written. A
+                                            ' table whose write fails keeps its changes and is tried
+                                            ' again on the next timer pass.
+                                            table.AcceptChanges()
+                                        Catch ex As Exception
+                                            LogErr("SaveDataSet:DO" & vbNewLine & ex.Message)
+                                        End Try
+                                        row = row + 1
+                                    Loop Until isSaved = True Or row = 5
+                                End SyncLock
                             End If
 
                         End If
@@ -1259,9 +1280,13 @@ Public Class iXmlProvider
             Dim dirPath As String = BaseXmlPath
             SaveDataSet(_ModularDataSet, dirPath)
 
-            ' SaveDataSet(Storeid) finds an existing key through GetDataSet without adding one, so
-            ' the dictionary is not changed while its keys are enumerated.
-            For Each Storeid As String In _DataSetStores.Keys
+            ' The keys are copied under the lock, so stores added by requests during the pass do
+            ' not disturb the enumeration.
+            Dim storeids As List(Of String)
+            SyncLock _DataSetStores
+                storeids = New List(Of String)(_DataSetStores.Keys)
+            End SyncLock
+            For Each Storeid As String In storeids
                 SaveDataSet(Storeid)
             Next
         Catch ex As Exception
