@@ -27,7 +27,10 @@ Namespace UI.WebControls
             Dim stream As Stream = System.Type.GetType("Belneren.Web.UI.WebControls.Core").Assembly.GetManifestResourceStream(iconName)
             Dim bmp As Bitmap = Nothing
             If stream IsNot Nothing Then
-                bmp = New Bitmap(stream)
+                Dim buffered As New MemoryStream()
+                stream.CopyTo(buffered)
+                buffered.Position = 0
+                bmp = New Bitmap(buffered)
                 stream.Close()
             End If
             Return bmp
