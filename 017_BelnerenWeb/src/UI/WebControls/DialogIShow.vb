@@ -121,7 +121,9 @@ Namespace UI.WebControls
                 If s.Length = 0 Then
                     Return New iShowDialogParameter
                 Else
-                    Return "Parameter"
+                    Dim p As New iShowDialogParameter
+                    p.ParameterHeader = s
+                    Return p
                 End If
             End If
             Return MyBase.ConvertFrom(context, culture, value)
