@@ -320,6 +320,7 @@ Public Class iCheckBoxList
 
     Public Overloads Sub DataBind(ByVal SelectSql As String, Optional ByVal _Selectedvalue As String = "")
         Dim accessor As BaseDataProvider = DbSelector.GetDbClass()
+        Try
         Dim dv As DataView = accessor.GetDataView(SelectSql)
         ' Translation runs before binding so items show translated text. It writes into the view's
         ' rows, so the caller's table changes too. DataTextField and DataValueField must be set
@@ -332,7 +333,9 @@ Public Class iCheckBoxList
             ' translated item values.
             Me.SelectedValue = _Selectedvalue
         End If
-        accessor.Dispose()
+        Finally
+            accessor.Dispose()
+        End Try
     End Sub
 
     Public Overloads Sub DataBind(ByVal dv As DataView, Optional ByVal _Selectedvalue As String = "")
@@ -378,7 +381,7 @@ Public Class iCheckBoxList
             Dim _txt_style As String = "BORDER-RIGHT:0px;"
             _txt_style &= "width:" & _width & "px;"
             writer.Write("<Table border='0' cellspacing='0' cellpadding='0'><tr><td>")
-            writer.Write("<input style='" & _txt_style & "' style='background-color:#DCDCD0'  id='" & Me.UniqueID & "_Value' name='" & Me.UniqueID & "_Value' readonly  type=text value=""" & HttpUtility.HtmlAttributeEncode(iValue) & """   title=""" & HttpUtility.HtmlAttributeEncode(Title) & """>")
+            writer.Write("<input style='" & _txt_style & "background-color:#DCDCD0'  id='" & Me.UniqueID & "_Value' name='" & Me.UniqueID & "_Value' readonly  type=text value=""" & HttpUtility.HtmlAttributeEncode(iValue) & """   title=""" & HttpUtility.HtmlAttributeEncode(Title) & """>")
             writer.Write("</td><td>")
             ' ReadOnly disables the image and drops the pointer cursor, so the panel cannot be
             ' opened.
