@@ -217,7 +217,7 @@ Namespace UI.WebControls
                 If s.Length = 0 Then
                     Return New iToolBarDropDownItem()
                 Else
-                    Return "DropDownItem"
+                    Return New iToolBarDropDownItem(s)
                 End If
             End If
             Return MyBase.ConvertFrom(context, culture, value)
