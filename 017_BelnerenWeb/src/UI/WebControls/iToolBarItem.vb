@@ -204,7 +204,7 @@ Namespace UI.WebControls
 								' This 10-pixel cell beside the image holds the Webdings glyph
 								' and, when entries exist, the hidden menu table.
 								DropTD.Width = New System.Web.UI.WebControls.Unit(10)
-								DropTD.Text = "<div><font face='Webdings' size=2>6</font><div>"
+								DropTD.Text = "<div><font face='Webdings' size=2>6</font></div>"
 								If .DropDownItems.Count > 0 Then
 									If .Enabled = True Then
 										' The toggle goes on the whole outer cell, not on the
@@ -288,9 +288,11 @@ Namespace UI.WebControls
 								End If
 								Cell.Width = .Width
 								Cell.Height = .Height
-								If DownImageUrl <> "" Then Image.Attributes("onmousedown") = "this.src='" & DownImageUrl & "'"
-								Image.Attributes("onmouseup") = "this.src='" & BackImageUrl & "'"
-								Image.Attributes("onmouseout") = "this.src='" & BackImageUrl & "'"
+								If .Enabled = True Then
+									If DownImageUrl <> "" Then Image.Attributes("onmousedown") = "this.src='" & DownImageUrl & "'"
+									Image.Attributes("onmouseup") = "this.src='" & BackImageUrl & "'"
+									Image.Attributes("onmouseout") = "this.src='" & BackImageUrl & "'"
+								End If
 								Image.Alt = .Title
 								Cell.Style.Add("cursor", "pointer")
 								Cell.Controls.Add(Image)
@@ -305,6 +307,7 @@ Namespace UI.WebControls
 								If .Height.Value > 0 Then
 									Button.Attributes("style") &= "height:" & .Height.Value.ToString & "px;"
 								End If
+								Button.Disabled = Not Enabled
 								Cell.Width = .Width '按钮的宽度
 								Cell.Style.Add("cursor", "pointer")
 								Cell.Controls.Add(Button)
@@ -349,7 +352,7 @@ Namespace UI.WebControls
 								TD = New System.Web.UI.WebControls.TableCell
 								Dim ChildTable As String = ToolBar.ClientID & "_" & .Tag & "_ChildTable"
 								TD.Width = New System.Web.UI.WebControls.Unit(10)
-								TD.Text = "<div><font face='Webdings' size=2>6</font><div>"
+								TD.Text = "<div><font face='Webdings' size=2>6</font></div>"
 								If .DropDownItems.Count > 0 Then
 									If .Enabled = True Then
 										Cell.Attributes("onclick") = "javascript:var T=document.getElementById('" & ChildTable & "');if(T.style.display=='none'){T.style.display=''}else{T.style.display='none'}"
