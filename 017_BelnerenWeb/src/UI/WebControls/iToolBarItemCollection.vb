@@ -21,9 +21,13 @@ Namespace UI.WebControls
                 ' And does not short-circuit, so every test runs. In VB a Nothing tag also
                 ' compares equal to "", so it is treated as untagged.
                 If _Item.Tag = "" And Not (_Item.ItemType = ToolBarItemType.Space) And Not (_Item.ItemType = ToolBarItemType.Separator) Then
-                    ' The number is the count before adding, so the third item added untagged gets
-                    ' "ToolBarItem2".
-                    _Item.Tag = "ToolBarItem" + List.Count.ToString
+                    ' The number starts at the count before adding and rises past any tag already in
+                    ' use, so the third item added untagged normally gets "ToolBarItem2".
+                    Dim tagNumber As Integer = List.Count
+                    While HasTag("ToolBarItem" + tagNumber.ToString)
+                        tagNumber += 1
+                    End While
+                    _Item.Tag = "ToolBarItem" + tagNumber.ToString
                 End If
                 List.Add(_Item)
             End If
@@ -123,6 +127,15 @@ Namespace UI.WebControls
         Function IndexOf(ByVal _Item As iToolBarItem) As Integer
             ' Returns -1 when the item is not in the list.
             Return List.IndexOf(_Item)
+        End Function
+
+        Private Function HasTag(ByVal _Tag As String) As Boolean
+            For Each tempItem As iToolBarItem In List
+                If LCase(tempItem.Tag) = LCase(_Tag) Then
+                    Return True
+                End If
+            Next
+            Return False
         End Function
 
     End Class
