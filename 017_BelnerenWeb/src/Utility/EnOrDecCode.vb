@@ -29,7 +29,7 @@ Public Class EnOrDecCode
             cs.FlushFinalBlock()
             Return Convert.ToBase64String(ms.ToArray())
         Catch ex As Exception
-            Return ex.Message
+            Throw
         End Try
     End Function
 
@@ -45,7 +45,7 @@ Public Class EnOrDecCode
             cs.FlushFinalBlock()
             Return Convert.ToBase64String(ms.ToArray())
         Catch ex As Exception
-            Return ex.Message
+            Throw
         End Try
     End Function
 
@@ -67,7 +67,7 @@ Public Class EnOrDecCode
             Dim textEncoding As Encoding = Encoding.UTF8
             Return textEncoding.GetString(ms.ToArray())
         Catch ex As Exception
-            Return ex.Message
+            Throw
         End Try
     End Function
 
@@ -91,7 +91,7 @@ Public Class EnOrDecCode
             Dim textEncoding As Encoding = Encoding.UTF8
             Return textEncoding.GetString(ms.ToArray())
         Catch ex As Exception
-            Return ex.Message
+            Throw
         End Try
     End Function
 End Class
