@@ -33,7 +33,7 @@ Public Class ExportData
         Dim tw As New StringWriter()
         Dim hw As New HtmlTextWriter(tw)
         RepeaterSource.RenderControl(hw)
-        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & DataSysType
+        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & "_" & System.Guid.NewGuid().ToString("N") & DataSysType
         DataServerPath = Current.Server.MapPath("../") & "/common/tmp/" & FileWriteName
         Dim myFileStream As New FileStream(DataServerPath, FileMode.CreateNew, FileAccess.ReadWrite, FileShare.ReadWrite)
         Dim sw As New StreamWriter(myFileStream, System.Text.Encoding.UTF8)
@@ -90,7 +90,7 @@ Public Class ExportData
         Dim tw As New StringWriter()
         Dim hw As New HtmlTextWriter(tw)
         _NewDataGrid.RenderControl(hw)
-        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & DataSysType
+        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & "_" & System.Guid.NewGuid().ToString("N") & DataSysType
         DataServerPath = Current.Server.MapPath("../") & "/common/tmp/" & FileWriteName
         Dim myFileStream As New FileStream(DataServerPath, FileMode.CreateNew, FileAccess.ReadWrite, FileShare.ReadWrite)
         Dim sw As New StreamWriter(myFileStream, System.Text.Encoding.UTF8)
@@ -136,7 +136,7 @@ Public Class ExportData
         Dim tw As New StringWriter()
         Dim hw As New HtmlTextWriter(tw)
         DataGridSource.RenderControl(hw)
-        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & DataSysType
+        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & "_" & System.Guid.NewGuid().ToString("N") & DataSysType
         DataServerPath = Current.Server.MapPath("../") & "/common/tmp/" & FileWriteName
         Dim myFileStream As New FileStream(DataServerPath, FileMode.CreateNew, FileAccess.ReadWrite, FileShare.ReadWrite)
         Dim sw As New StreamWriter(myFileStream, System.Text.Encoding.UTF8)
