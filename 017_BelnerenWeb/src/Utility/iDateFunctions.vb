@@ -49,7 +49,7 @@ Namespace Utility
             myears = DatePart("yyyy", Now) - 1911
             mmonths = DatePart("m", Now)
             rts = Format(myears, "000") & "/"
-            rts = rts & Format(mmonths, "00") & "/"
+            rts = rts & Format(mmonths, "00")
             Return rts
         End If
         Return ""
