@@ -113,11 +113,13 @@ Public NotInheritable Class iMessage
 
         ' A missing key is stored as "" in the cached table before throwing. Later calls for that
         ' key find "" and return it without throwing, until the cache entry is reloaded.
-        If resource(key) Is Nothing Then
-            ' Avoid inserting autogen no translated values to resource xml
-            resource(key) = String.Empty
-            Throw New ApplicationException("Resource value not found for key: " & key)
-        End If
+        SyncLock resource.SyncRoot
+            If resource(key) Is Nothing Then
+                ' Avoid inserting autogen no translated values to resource xml
+                resource(key) = String.Empty
+                Throw New ApplicationException("Resource value not found for key: " & key)
+            End If
+        End SyncLock
 
         Return CType(resource(key), String)
     End Function
@@ -294,12 +296,14 @@ Public NotInheritable Class iMessage
     Public Shared Sub MsgBox(ByVal OwnerPage As Page, ByVal MsgString As String, ByVal OtherScript As String, ByVal ScriptControl As Control)
         Dim js As String = vbCrLf
         ' The order matters: doubled backslashes are collapsed first, then every backslash is
-        ' doubled, then quotes and CRLF are escaped. Example: a\\b becomes a\b, then a\\b. This
+        ' doubled, then quotes and line breaks are escaped. Example: a\\b becomes a\b, then a\\b. This
         ' lets the text sit inside a JavaScript double-quoted string.
         MsgString = Replace(MsgString, "\\", "\")
         MsgString = Replace(MsgString, "\", "\\")
         MsgString = Replace(MsgString, """", "\""")
         MsgString = Replace(MsgString, vbCrLf, "\n")
+        MsgString = Replace(MsgString, vbLf, "\n")
+        MsgString = Replace(MsgString, vbCr, "\n")
 
         ' A random suffix keeps several alerts on one page from sharing a variable name.
         Dim rd As New Random
@@ -311,9 +315,9 @@ Public NotInheritable Class iMessage
         js += "}catch(e){}" & vbCrLf
         js += "alert(errmsg" & NumStr & ")" & vbCrLf
         js += OtherScript & vbCrLf
-        ' The registration key gets a fresh random number plus the message length. Each call then
+        ' The registration key gets a fresh unique id plus the message length. Each call then
         ' registers its own block instead of being dropped as a duplicate key.
-        NumStr = rd.Next.ToString & "_" & MsgString.Length.ToString
+        NumStr = Guid.NewGuid().ToString("N") & "_" & MsgString.Length.ToString
         ' With a ScriptControl, the script goes through ScriptManager so it runs after a partial
         ' postback. Otherwise it is registered on the page.
         If ScriptControl Is Nothing Then
