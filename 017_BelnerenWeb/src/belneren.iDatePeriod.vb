@@ -140,10 +140,10 @@ Public Class iDatePeriod
                 iValueStart = iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), -1, iDateFunctions.RegionTime.CN_Region)
                 iValueEnd = iValueStart
             Case "03"
-                ' On a Wednesday (DayOfWeek 3) the start is today − 4 and the end on the next
-                ' line is today + 4.
-                iValueStart = iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), 0 - CInt(System.DateTime.Today.DayOfWeek) - 1, iDateFunctions.RegionTime.CN_Region)
-                iValueEnd = iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), 7 - CInt(System.DateTime.Today.DayOfWeek), iDateFunctions.RegionTime.CN_Region)
+                ' On a Wednesday (DayOfWeek 3) the start is today − 2 and the end on the next
+                ' line is today + 4; on a Sunday they are today − 6 and today.
+                iValueStart = iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), 0 - (CInt(System.DateTime.Today.DayOfWeek) + 6) Mod 7, iDateFunctions.RegionTime.CN_Region)
+                iValueEnd = iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), 6 - (CInt(System.DateTime.Today.DayOfWeek) + 6) Mod 7, iDateFunctions.RegionTime.CN_Region)
             Case "04"
                 iValueStart = iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), -6, iDateFunctions.RegionTime.CN_Region)
                 iValueEnd = iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region)
@@ -189,8 +189,8 @@ Public Class iDatePeriod
         Item.Attributes.Add("iValueEnd", iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), -1, iDateFunctions.RegionTime.CN_Region))
         Me.Items.Add(Item)
         Item = New ListItem("本周", "03")
-        Item.Attributes.Add("iValueStart", iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), 0 - CInt(DateTime.Today.DayOfWeek) - 1, iDateFunctions.RegionTime.CN_Region))
-        Item.Attributes.Add("iValueEnd", iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), 7 - CInt(DateTime.Today.DayOfWeek), iDateFunctions.RegionTime.CN_Region))
+        Item.Attributes.Add("iValueStart", iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), 0 - (CInt(DateTime.Today.DayOfWeek) + 6) Mod 7, iDateFunctions.RegionTime.CN_Region))
+        Item.Attributes.Add("iValueEnd", iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), 6 - (CInt(DateTime.Today.DayOfWeek) + 6) Mod 7, iDateFunctions.RegionTime.CN_Region))
         Me.Items.Add(Item)
         Item = New ListItem("最近七天", "04")
         Item.Attributes.Add("iValueStart", iDateFunctions.DateAfter(iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region), -6, iDateFunctions.RegionTime.CN_Region))
