@@ -155,7 +155,7 @@ Public Class iUserInfo
 
                     ' A null connectstring falls back to DefaultConnectString.
                     Dim _connectstring As String = IIf(IsDBNull(_row("connectstring")), DefaultConnectString, _row("connectstring"))
-                    Dim _Dbclass2 As DataAccess.BaseDataProvider
+                    Dim _Dbclass2 As DataAccess.BaseDataProvider = Nothing
                     Try
                         _Dbclass2 = DataAccess.DbSelector.GetDbClass(_connectstring)
                         _isql = "Select * from " & Belneren.Web.Utility.SystemSettings.UserTableName & " where " & Utility.SystemSettings.UserIDField & "='" & Replace(_row("userid").ToString(), "'", "''") & "'"
@@ -183,10 +183,13 @@ Public Class iUserInfo
                             Next
                         End If
                         _data2.Dispose()
-                        _Dbclass2.Disconnect()
-                        _Dbclass2.Dispose()
                     Catch ex As Exception
                         Utility.iMessage.ErrMsgLog("Import Users total:" & vbCrLf & ex.Message)
+                    Finally
+                        If Not _Dbclass2 Is Nothing Then
+                            _Dbclass2.Disconnect()
+                            _Dbclass2.Dispose()
+                        End If
                     End Try
                 Next
             End If
@@ -236,10 +239,10 @@ Public Class iUserInfo
     End Property
     Public Shared Property OnlyQuery() As Boolean
         Get
-            Return OnlyQuery(ApplicationId)
+            Return OnlyQuery(SessionID)
         End Get
         Set(ByVal value As Boolean)
-            OnlyQuery(ApplicationId) = value
+            OnlyQuery(SessionID) = value
         End Set
     End Property
     Public Shared Property StoreType(ByVal Storeid As String) As String
@@ -280,6 +283,7 @@ Public Class iUserInfo
             Dim _nowtime As String
             Dim _olddate As DateTime
 
+            SyncLock _ApuserStatus
             _ApuserStatus.AcceptChanges()
 
             For Each _row As DataRow In _ApuserStatus.Rows
@@ -307,6 +311,7 @@ Public Class iUserInfo
                                    " and ActiveDate<='" & Replace(_row("ActiveDate").ToString(), "'", "''") & "'")
                 End If
             Next
+            End SyncLock
 
             Try
                 _Dbclass = DataAccess.DbSelector.GetDbClass(DefaultConnectString)
@@ -315,6 +320,7 @@ Public Class iUserInfo
                 _Dbclass.Dispose()
 
             Catch ex As Exception
+                Utility.iMessage.ErrMsgLog("Timer_Elapsed ActiveDate:" & vbCrLf & ex.Message)
             End Try
 
             ' Sessions are collected first and removed after the scan, because removing rows from
@@ -360,9 +366,12 @@ Public Class iUserInfo
 
             Dim _Dbclass As DataAccess.BaseDataProvider
             _Dbclass = DataAccess.DbSelector.GetDbClass(DefaultConnectString)
-            _Dbclass.ExecuteSQL(_sql)
-            _Dbclass.Disconnect()
-            _Dbclass.Dispose()
+            Try
+                _Dbclass.ExecuteSQL(_sql)
+            Finally
+                _Dbclass.Disconnect()
+                _Dbclass.Dispose()
+            End Try
 
         Catch ex As Exception
             Utility.iMessage.ErrMsgLog("LoginUser.RemoveUserOnLine:" & ex.ToString)
@@ -455,7 +464,7 @@ Public Class iUserInfo
                 Dim _row As DataRow
                 _row = GetUserRow()
                 If Not _row Is Nothing Then
-                    _connectingstring = _row("connectstring")
+                    _connectingstring = _row("connectstring").ToString()
                 End If
             Else
                 Logout()
@@ -489,7 +498,7 @@ Public Class iUserInfo
                 _row = GetUserRow()
                 SyncLock _ApuserStatus
                     If Not _row Is Nothing Then
-                        _LanguageType = _row("LanguageType")
+                        _LanguageType = _row("LanguageType").ToString()
                     End If
                 End SyncLock
                 _row = Nothing
@@ -628,7 +637,7 @@ Public Class iUserInfo
             Try
                 System.Web.Security.FormsAuthentication.RedirectToLoginPage()
             Catch ex2 As Exception
-                Utility.iMessage.ErrMsgLog("Belneren.Web.iUserInfo.LogOut2:" & ex.ToString)
+                Utility.iMessage.ErrMsgLog("Belneren.Web.iUserInfo.LogOut2:" & ex2.ToString)
             End Try
 
         End Try
