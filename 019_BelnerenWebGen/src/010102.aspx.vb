@@ -53,8 +53,8 @@ Partial Class gen010102
             db.ExecuteSQL(sql)
             msg.Text = iMessage.GetString("Save_Success")
         Catch ex As Exception
-            Dim sqlE As SqlException = ex.InnerException
-            msg.Text = sqlE.Message
+            Dim sqlE As SqlException = TryCast(ex.InnerException, SqlException)
+            If sqlE IsNot Nothing Then msg.Text = sqlE.Message Else msg.Text = ex.Message
         End Try
 
     End Sub
