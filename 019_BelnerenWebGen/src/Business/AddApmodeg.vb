@@ -116,8 +116,8 @@ Public Class AddApmodeg
         apmodelg(6) = CustomGid
         apmodelg(0) = _pgid
         apmodelg(1) = _pid
-        ' Unlike the other Add methods, this one swallows any failure, including one in
-        ' apfieldSaveKey. AddPgid then goes on to the body records.
+        ' Like the other Add methods, this one rethrows any failure, including one in
+        ' apfieldSaveKey, so AddPgid stops there.
         Try
             workdr = iXmlProvider.AddRecord("apmodelg", apmodelg)
             workdr(4) = _tbnamem
@@ -138,6 +138,7 @@ Public Class AddApmodeg
             _formtype = "f"
             apfieldSaveKey(_tbnamem)
         Catch ex As Exception
+            Throw ex
         End Try
         apmodelg = Nothing
     End Sub
@@ -472,14 +473,18 @@ Public Class AddApmodeg
                         iXmlProvider.AddRecord("apfield", FieldValues(apfield))
                     Catch ex As Exception
                         ErrFields = ErrFields & fid & ","
+                        iMessage.ErrMsgLog(fid)
                     End Try
-                    iMessage.ErrMsgLog(fid)
                 End If
             End If
         Next
-        ' FieldsIn is the in-list here, so SelectedValues is expected to hold at least one
-        ' non-empty fid.
-        iXmlProvider.DeleteRecords("apfield", "gid='" & EscapeFilterValue(gid) & "' and fid not in(" & FieldsIn & ")")
+        ' FieldsIn is the in-list here. When SelectedValues holds no non-empty fid, every field
+        ' of gid is deleted.
+        If FieldsIn = "" Then
+            iXmlProvider.DeleteRecords("apfield", "gid='" & EscapeFilterValue(gid) & "'")
+        Else
+            iXmlProvider.DeleteRecords("apfield", "gid='" & EscapeFilterValue(gid) & "' and fid not in(" & FieldsIn & ")")
+        End If
         ' The result is a comma-terminated list of the fids whose add failed, such as "a,b,", or
         ' "" when every add succeeded.
         Return ErrFields
@@ -487,7 +492,7 @@ Public Class AddApmodeg
     ''' <summary>
     ''' Adds a field record for each primary-key column of tbname that gid _gid does not have yet.
     ''' They are numbered "010", "020", and so on, in key order. A table without a primary key gets
-    ''' no fields, and a failed add does not stop the loop.
+    ''' no fields. A failed add does not stop the loop, but an exception is thrown once it ends.
     ''' </summary>
     Private Shared Sub apfieldSaveKey(ByVal tbname As String)
         ' A virtual table of the spec store (aptable) is no database table: its key fields are its
@@ -514,6 +519,7 @@ Public Class AddApmodeg
         porder = 10
         objDBHelperGen = DbSelector.GetDbClass()
         tb = objDBHelperGen.GetDataTableSchemaOnly(tbname)
+        objDBHelperGen.Dispose()
         apfield(0) = _pid
         apfield(1) = _pgid
         apfield(3) = ""
@@ -650,6 +656,9 @@ Public Class AddApmodeg
         Next
         tb.Dispose()
         apfield = Nothing
+        If Not ErrorFlag Then
+            Throw New Exception(strSelAllFields & iMessage.GetString("Save_Failed"))
+        End If
     End Sub
     ''' <summary>
     ''' Works like apfieldSaveSel, but takes names, types, lengths and key flags from the
@@ -851,8 +860,10 @@ Public Class AddApmodeg
         Dim objDBHelperGen As BaseDataProvider
         Dim tb As DataTable
         Dim proworder() As DataRow
+        Dim callerTjcode As String = tjcode
         objDBHelperGen = DbSelector.GetDbClass()
         tb = objDBHelperGen.GetDataTableSchemaOnly(tbname)
+        objDBHelperGen.Dispose()
         Dim workdr As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", gid)
         apfield(0) = pid
         apfield(1) = pgid
@@ -925,6 +936,7 @@ Public Class AddApmodeg
             qstrings(0) = column
             qstrings(1) = gid
             If iXmlProvider.SelectSingleRecord("apfield", qstrings) Is Nothing Then
+                tjcode = callerTjcode
                 apfield(2) = column
                 Dim strfname As String = Trim(GetFieldName(column, tbname))
                 apfield(37) = strfname
@@ -944,8 +956,7 @@ Public Class AddApmodeg
                         apfield(36) = "string"
                         ' The caller's tjcode is overwritten for each column. On "tj" and "rs"
                         ' pages, strings and dates become query fields and numbers do not. For any
-                        ' other type, tjcode keeps the value left by the previous column or the
-                        ' caller.
+                        ' other type, tjcode keeps the caller's value.
                         tjcode = "1"
                     Case "System.Decimal", "System.Double", "System.Single"
                         'numricType
@@ -1041,6 +1052,7 @@ Public Class AddApmodeg
         Dim ErrorFlag As Boolean = True
         Dim objDBHelperGen As BaseDataProvider
         objDBHelperGen = DbSelector.GetDbClass()
+        objDBHelperGen.Dispose()
         Dim workdr As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", gid)
         apfield(0) = pid
         apfield(1) = pgid
@@ -1220,12 +1232,14 @@ Public Class AddApmodeg
                         dr("IsDisplayqr") = "0"
                     End If
                 End If
-                ' An existing field dropped from SelectedValues is hidden. Selecting it again does
-                ' not set isdisplay back to "1".
+                ' An existing field dropped from SelectedValues is hidden. Selecting it again sets
+                ' isdisplay back to "1".
                 If Array.IndexOf(SelectedValues, column) = -1 Then
                     If dr("isdisplay") = "1" Then
                         dr("isdisplay") = "0"
                     End If
+                Else
+                    dr("isdisplay") = "1"
                 End If
             End If
             dr = Nothing
