@@ -50,8 +50,8 @@ Partial Class FileList
                 sPath = copefile.Value
                 filename = System.IO.Path.GetFileName(sPath)
                 Select Case control.Value
-                    Case "delete" : System.IO.File.Delete(_Path & "\" & Me.filename.Value)  '这些参数保尔变量是必须得到调动服务器按
-                    Case "rename" : System.IO.File.Move(_Path & "\" & Me.filename.Value, _Path & "\" & Me.Request.Form("rename"))
+                    Case "delete" : System.IO.File.Delete(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value))  '这些参数保尔变量是必须得到调动服务器按
+                    Case "rename" : System.IO.File.Move(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value), _Path & "\" & System.IO.Path.GetFileName(Me.Request.Form("rename")))
                     Case "paste" :
                         '如果文件不存在的判断文件存在时进下一步操作；
                         Do While (System.IO.File.Exists(_Path & "\" & filename))  ''判断文件是否存在？
@@ -59,13 +59,13 @@ Partial Class FileList
                         Loop
                         System.IO.File.Copy(sPath, _Path & "\" & filename)
                         copefile.Value = ""
-                    Case "download" : FileDownLoad(_Path & "\" & Me.filename.Value)
+                    Case "download" : FileDownLoad(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value))
                 End Select
             End If
             If controlType.Value = "dir" Then
                 Select Case control.Value
-                    Case "delete" : System.IO.Directory.Delete(_Path & "\" & Me.filename.Value, True)
-                    Case "rename" : System.IO.Directory.Move(_Path & "\" & Me.filename.Value, _Path & "\" & Me.Request.Form("rename"))
+                    Case "delete" : System.IO.Directory.Delete(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value), True)
+                    Case "rename" : System.IO.Directory.Move(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value), _Path & "\" & System.IO.Path.GetFileName(Me.Request.Form("rename")))
                     Case "paste" : copefile.Value = ""
                     Case "create" : System.IO.Directory.CreateDirectory(_Path & "\" & Me.filename.Value)
                 End Select
@@ -149,11 +149,11 @@ Partial Class FileList
         tableCell.Controls.Add(img)
         fileHlink = New HyperLink()  ''建立一个超级连接
         fileHlink.Text = fileName    '连接内容的显示名称
-        fileHlink.Attributes("ondblclick") = "dirChange('" & Replace(Path, "\", "\\") & "')" '双击事件
+        fileHlink.Attributes("ondblclick") = "dirChange('" & System.Web.HttpUtility.JavaScriptStringEncode(Path) & "')" '双击事件
         If fileName <> "...." Then
             fileHlink.Attributes("onmousedown") = "showMenu(event,this,'dir')"  '单击事件
         End If
-        fileHlink.Attributes("onmouseover") = "onControlOver('" & fileName & "')" '鼠标靠近要改变的事件的效样式
+        fileHlink.Attributes("onmouseover") = "onControlOver('" & System.Web.HttpUtility.JavaScriptStringEncode(fileName) & "')" '鼠标靠近要改变的事件的效样式
         fileHlink.Attributes("onmouseout") = "onControlOut()" '鼠标拿开时的样式
         fileHlink.Style("cursor") = "pointer" '鼠标靠近要改变的事件的效样式
         tableCell.Controls.Add(fileHlink)
@@ -167,7 +167,7 @@ Partial Class FileList
         tableCell.InnerText = fileLastChangeTime : tableRow.Cells.Add(tableCell)
 
         fileListTable.Rows.Add(tableRow)  '把上面设的行插到用户能看到的才个表格中
-        fileListTable.Rows.Add(tableRow)  '底部再加一个，为让不知行中的6向关闭上的hr有间距
+        fileListTable.Rows.Add(New HtmlTableRow)  '底部再加一个，为让不知行中的6向关闭上的hr有间距
     End Sub
 
     Private Sub FileReader(ByVal fileName As String, ByVal fileType As String, ByVal fileSize As Long, ByVal fileLastChangeTime As String)
@@ -185,7 +185,7 @@ Partial Class FileList
         fileHlink = New HyperLink
         fileHlink.Text = fileName '有样式事件 
         fileHlink.Attributes("onmousedown") = "showMenu(event,this,'file')"
-        fileHlink.Attributes("onmouseover") = "onControlOver('" & fileName & "')"
+        fileHlink.Attributes("onmouseover") = "onControlOver('" & System.Web.HttpUtility.JavaScriptStringEncode(fileName) & "')"
         fileHlink.Attributes("onmouseout") = "onControlOut()"
         fileHlink.Style("cursor") = "pointer"
         tableCell.Controls.Add(fileHlink)
@@ -218,6 +218,7 @@ Partial Class FileList
         Response.Clear()
 
         Dim fileStream As FileStream = File.OpenRead(fileName)
+        Try
 
         Dim fileSize As Long = fileStream.Length
         Response.ContentType = "application/octet-stream"
@@ -242,9 +243,11 @@ Partial Class FileList
 
         Response.Close()
 
+        Finally
         fileStream.Close()
 
         fileStream.Dispose()
+        End Try
 
 
     End Sub
@@ -261,7 +264,7 @@ Partial Class FileList
 
         i = 0
 
-        Do While dblnumber > 1024
+        Do While dblnumber >= 1024
 
             dblnumber = dblnumber / 1024
 
@@ -310,7 +313,7 @@ Partial Class FileList
     End Function
 
     Private Sub treeviewRefresh(ByVal sPath As String) '成功后要调用主FileManager.aspx里。把树自动刷新n
-        Me.ClientScript.RegisterStartupScript(Me.[GetType](), "000", "try{parent.fames['headgrid'].startRequest('" & Replace(sPath, "\", "\\") & "')}catch(e){};", True)
+        Me.ClientScript.RegisterStartupScript(Me.[GetType](), "000", "try{parent.frames['headgrid'].startRequest('" & System.Web.HttpUtility.JavaScriptStringEncode(sPath) & "')}catch(e){};", True)
     End Sub
 
 End Class
