@@ -58,6 +58,10 @@ Partial Class FileTree
         _dataTable.Columns.Add("DirName", GetType(String))
         _dataTable.Columns.Add("SubCount", GetType(String))
 
+        Dim _root As String = Path.GetFullPath(System.Web.HttpRuntime.AppDomainAppPath).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
+        Dim _full As String = Path.GetFullPath(requestValue.Replace("\"c, Path.DirectorySeparatorChar)).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
+        If Not _full.StartsWith(_root, StringComparison.OrdinalIgnoreCase) Then Return New Object() {}
+
         Dim _dir As New DirectoryInfo(requestValue)
 
         Dim _subDir As DirectoryInfo
