@@ -17,11 +17,18 @@ Partial Class FileUpload
                 targetUrl = Request("dir").ToString
                 targetUrl = Replace(targetUrl, "\\", "\")
                 If Not targetUrl.EndsWith("\") Then targetUrl = targetUrl & "\"
+                targetUrl = System.IO.Path.GetFullPath(targetUrl)
+                Dim appRoot As String = System.IO.Path.GetFullPath(Request.PhysicalApplicationPath)
+                If Not appRoot.EndsWith(System.IO.Path.DirectorySeparatorChar) Then appRoot = appRoot & System.IO.Path.DirectorySeparatorChar
+                If Not targetUrl.StartsWith(appRoot, StringComparison.OrdinalIgnoreCase) Then
+                    Throw New HttpException(403, "Forbidden")
+                End If
                 '遍例上传文件的所有文件
                 For index As Short = 0 To filecount - 1
                     targetfile = Request.Files(index)
                     If targetfile.FileName.Trim <> "" Then
                         filename = targetfile.FileName.Substring(targetfile.FileName.LastIndexOf("\") + 1)
+                        filename = System.IO.Path.GetFileName(filename)
                         If filelist.Contains(filename) = False Then
                             filelist.Add(filename)
                             targetfile.SaveAs(targetUrl & filename)
