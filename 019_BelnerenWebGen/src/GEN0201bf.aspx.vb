@@ -45,7 +45,11 @@ Partial Class GEN0201bf
             btn.MsgBox("您上传的文件太大")
         Else
             Dim filetype() As String = Split(Me.FileUpload.PostedFile.FileName, ".")
-            Dim ext As String = filetype(filetype.Length - 1)
+            Dim ext As String = filetype(filetype.Length - 1).Trim()
+            If IsScriptExtension(ext) Then
+                btn.MsgBox("不允许上传此类型的文件")
+                Exit Sub
+            End If
             Dim newdir As System.IO.DirectoryInfo
             Dim newfilename As String = pgid2.iValue & "_" & Now.ToString("yyyyMMddHHmmss") & "." & ext
             Dim folderpath As String
@@ -91,6 +95,13 @@ Partial Class GEN0201bf
 
     End Sub
 
+    Private Function IsScriptExtension(ByVal ext As String) As Boolean
+        If ext.IndexOfAny(New Char() {":"c, "\"c, "/"c}) >= 0 OrElse ext.EndsWith(".") Then Return True
+        Dim blocked() As String = {"asp", "aspx", "ascx", "ashx", "asmx", "asa", "asax", "axd", "cer", "cdx", _
+            "config", "cs", "vb", "cshtml", "vbhtml", "svc", "rem", "soap", "xamlx", "shtml", "shtm", "stm"}
+        Return System.Array.IndexOf(blocked, ext.ToLowerInvariant()) >= 0
+    End Function
+
     Private Function IsInsideFolder(ByVal baseFolder As String, ByVal filePath As String) As Boolean
         Dim root As String = System.IO.Path.GetFullPath(baseFolder).TrimEnd("\"c, "/"c) & System.IO.Path.DirectorySeparatorChar
         Dim full As String = System.IO.Path.GetFullPath(filePath)
@@ -106,6 +117,7 @@ Partial Class GEN0201bf
             Try
                 iXmlProcess.db_Delete(Panel1, btn.DataSchema)
             Catch ex As Exception
+                btn.MsgBox(ex.Message, PageMode.EDIT)
                 Exit Sub
             End Try
             Server.Transfer("GEN0201bf.aspx?npg=newload&pgid2=" & pgid2.iValue)
