@@ -65,8 +65,14 @@ Partial Class GEN0201bg
     End Sub
     Private Sub Grid1_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles Grid1.PageIndexChanged
         Dim dv As DataView
+        Dim filter As String
         Grid1.CurrentPageIndex = e.NewPageIndex
-        dv = iXmlProvider.GetDataView("aphelp", "pgid2='" & Replace(Request.QueryString("pgid2"), "'", "''") & "'")
+        If codetype.iValue = "" Then
+            filter = "pgid2='" & Replace(Request.QueryString("pgid2"), "'", "''") & "'"
+        Else
+            filter = "pgid2='" & Replace(Request.QueryString("pgid2"), "'", "''") & "' and codetype='" & Replace(codetype.iValue, "'", "''") & "'"
+        End If
+        dv = iXmlProvider.GetDataView("aphelp", filter)
         If dv.Count > 0 Then
             Me.Grid1.DataSource = dv
             Grid1.DataBind()
@@ -76,6 +82,14 @@ Partial Class GEN0201bg
                 link = dgi.Cells(1).Controls(0)
                 link.NavigateUrl = link.NavigateUrl & "&pgid2=" & Request.QueryString("pgid2") & "&pgid=" & Request.QueryString("pgid")
                 dgi.Cells(2).Wrap = True
+
+                If dgi.Cells(4).Text = "01" Then
+                    dgi.Cells(4).Text = iMessage.GetString("GEN0201bg_opmemo")
+                ElseIf dgi.Cells(4).Text = "02" Then
+                    dgi.Cells(4).Text = iMessage.GetString("GEN0201bg_mainmemo")
+                ElseIf dgi.Cells(4).Text = "03" Then
+                    dgi.Cells(4).Text = iMessage.GetString("GEN0201bg_about")
+                End If
             Next
         Else
             Grid1.CurrentPageIndex = 0
@@ -103,6 +117,14 @@ Partial Class GEN0201bg
                 link = dgi.Cells(1).Controls(0)
                 link.NavigateUrl = link.NavigateUrl & "&pgid2=" & Request.QueryString("pgid2") & "&pgid=" & Request.QueryString("pgid")
                 dgi.Cells(2).Wrap = True
+
+                If dgi.Cells(4).Text = "01" Then
+                    dgi.Cells(4).Text = iMessage.GetString("GEN0201bg_opmemo")
+                ElseIf dgi.Cells(4).Text = "02" Then
+                    dgi.Cells(4).Text = iMessage.GetString("GEN0201bg_mainmemo")
+                ElseIf dgi.Cells(4).Text = "03" Then
+                    dgi.Cells(4).Text = iMessage.GetString("GEN0201bg_about")
+                End If
             Next
         Else
             Grid1.CurrentPageIndex = 0
