@@ -148,7 +148,11 @@ Partial Class GEN0203
             strGids = "(" & strGids & ") and fieldtip<>''"
         End If
         ' Tips are ordered by gid descending, then by porder within each gid.
-        dra = iXmlProvider.SelectRecords("apfield", strGids, "gid desc,porder asc")
+        If strGids <> "" Then
+            dra = iXmlProvider.SelectRecords("apfield", strGids, "gid desc,porder asc")
+        Else
+            dra = New DataRow() {}
+        End If
         FieldMemoRP.DataSource = dra
         FieldMemoRP.DataBind()
         dra = Nothing
