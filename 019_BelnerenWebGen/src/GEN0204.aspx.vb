@@ -32,11 +32,14 @@ Partial Class GEN0204
     Private Sub BindGrid(ByVal sqlstr As String)
         Dim objDB As BaseDataProvider = DbSelector.GetDbClass
         Dim dvInfo As DataView
-        dvInfo = objDB.GetDataView(sqlstr)
-        Grid1.DataSource = dvInfo
-        Grid1.DataBind()
-        dvInfo = Nothing
-        objDB.Disconnect()
+        Try
+            dvInfo = objDB.GetDataView(sqlstr)
+            Grid1.DataSource = dvInfo
+            Grid1.DataBind()
+            dvInfo = Nothing
+        Finally
+            objDB.Disconnect()
+        End Try
     End Sub
 
 #End Region
