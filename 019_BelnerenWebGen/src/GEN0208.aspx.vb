@@ -254,7 +254,8 @@ Partial Public Class GEN0208
         Dim dt As DataTable = getDataTable()
 
         ' A blank row keeps the grid from rendering empty.
-        If dt.Rows.Count = 0 Then
+        Dim blankAdded As Boolean = (dt.Rows.Count = 0)
+        If blankAdded Then
             Dim dr1 As DataRow = dt.NewRow
             dr1("lgkey") = ""
             dr1("pid") = ""
@@ -271,7 +272,7 @@ Partial Public Class GEN0208
         GridView1.DataBind()
         GridView1.iUpdatePanel = UpdatePanel1
         GridView1.RegisterScript()
-        If dt.Rows.Count = 0 Then
+        If blankAdded AndAlso GridView1.Rows.Count > 0 Then
             GridView1.Rows(0).Attributes("RowState") = "RowState.Add"
             GridView1.Rows(0).Attributes("bgColor") = "lightgreen"
         End If
