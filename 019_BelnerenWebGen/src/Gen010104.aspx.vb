@@ -100,6 +100,7 @@ Public Class gen010104
             ' This local shadows the page's pid drop-down, so inside this method pid is always the
             ' process id string and never the control.
             Dim pid As String = ""
+            Dim menuPids As New System.Collections.Generic.List(Of String)
 
             ' Clone copies only the schema, so every table starts empty and is filled row by row
             ' with ImportRow below.
@@ -206,6 +207,7 @@ Public Class gen010104
                         ' process, its screens, keys, tabs, fields, query fields and every
                         ' translation referred to by their title keys.
                         pid = DataAccess.ModularService.GetPid(str)
+                        If Not menuPids.Contains(pid) Then menuPids.Add(pid)
 
                         Try
                             dr = iXmlProvider.SelectSingleRecord("approcess", pid)
@@ -450,9 +452,9 @@ Public Class gen010104
 
             Select Case LCase(Code.iValue)
                 Case "settings"
-                    ' pid still holds the process of the last module handled in the loop, so menus
-                    ' come only from that one process; with no module processed it stays empty.
-                    drs = iXmlProvider.SelectRecords("apmenu", "pid='" + QuoteFilterValue(pid) + "'")
+                    ' Menus come from every process of the modules handled in the loop.
+                    For Each menuPid As String In menuPids
+                    drs = iXmlProvider.SelectRecords("apmenu", "pid='" + QuoteFilterValue(menuPid) + "'")
                     For Each dr In drs
                         ApmenuTable.ImportRow(dr)
 
@@ -466,6 +468,7 @@ Public Class gen010104
                             Next
 
                         End If
+                    Next
                     Next
 
                     filename = "export"
