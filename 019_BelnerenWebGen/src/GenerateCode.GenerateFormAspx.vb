@@ -71,6 +71,7 @@ Partial Public Class GenerateCode
                     If dtAccess.Columns.Contains(r("fid")) Then
                         maxlength = dtAccess.Columns.Item(r("fid")).maxlength
                     End If
+                    len = maxlength
                     Dim isKey As String = "0"
                     ' Matches the field id against the primary key columns, ignoring case.
                     For Each dc As DataColumn In dtAccess.PrimaryKey
