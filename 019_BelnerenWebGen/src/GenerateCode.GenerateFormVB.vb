@@ -88,7 +88,7 @@ Partial Public Class GenerateCode
         If dr("isdisable") = 1 Then sb &= " readonly ='true' "
         If dr("allownull") = "0" Then sb &= " allownull=false"
         If dr("autopb") = 1 Then sb &= " autopostback='true' "
-        If dr("fieldtip") <> "" Then sb &= " tooltip=" & dr("fieldtip")
+        If dr("fieldtip") <> "" Then sb &= " tooltip=""" & dr("fieldtip") & """"
 
         If dr("datatextd") <> "" And dr("datavalued") <> "" Then
             sb &= " datatextfield=" & dr("datatextd") & " datavaluefield=" & dr("datavalued")
@@ -116,6 +116,7 @@ Partial Public Class GenerateCode
         Dim line As String
         Dim sb As New StringBuilder
 
+        Try
         Do While sr.Peek() > -1
             line = sr.ReadLine()
             Dim bf As Boolean = False
@@ -190,8 +191,11 @@ Partial Public Class GenerateCode
             End If
             sb.Append(line & vbNewLine)
         Loop
+        Finally
+            sr.Close()
+            fs.Close()
+        End Try
         sr = Nothing
-        fs.Close()
         Return sb.ToString
     End Function
 
