@@ -170,7 +170,7 @@ Partial Public Class GenerateCode
                                         _d = _d & "Protected WithEvents " & _str_1 & "  As Global.Belneren.Web.UI.WebControls.iTextBoxMonth" & vbCrLf
 
                                         If _formtype = "g" And row("isquery") = "1" And row("codeqr") = "02" Then
-                                            _d = _d & "      Protected WithEvents end" & _str_1 & "  As Global.Belneren.Web.UI.WebControls.iTextBoxDate" & vbCrLf
+                                            _d = _d & "      Protected WithEvents end" & _str_1 & "  As Global.Belneren.Web.UI.WebControls.iTextBoxMonth" & vbCrLf
                                         End If
                                 End Select
                             Case "02" 'check box
