@@ -96,7 +96,7 @@ Partial Public Class GenerateCode
                 If Microsoft.VisualBasic.Left(DDLConditions, 5).ToLower = "xml::" Then
                     ControlCmd.Append(fid + "_RBLSqlStr =" + Chr(34) + DDLConditions.Substring(5) + Chr(34) + vbCrLf)
                 Else
-                    ControlCmd.Append(fid + "_RBLSqlStr = """ + DDLConditions + """" + vbCrLf)
+                    ControlCmd.Append(fid + "_RBLSqlStr = """ + TrueSqlString(DDLConditions) + """" + vbCrLf)
                 End If
                 ControlCmd.Append("'產生" + fid + "控件" + vbCrLf)
                 If Microsoft.VisualBasic.Left(DDLConditions, 5).ToLower = "xml::" Then
@@ -175,12 +175,12 @@ Partial Public Class GenerateCode
                 ElseIf _codept = "19" Then
                     TrueSqlStr = TrueSqlStr + ""
                 Else
-                    TrueSqlStr = TrueSqlStr + """ & " + Trim(Split(s, "#")(0)) + ".iValue & """
+                    TrueSqlStr = TrueSqlStr + """ & Replace(" + Trim(Split(s, "#")(0)) + ".iValue, ""'"", ""''"") & """
                 End If
             ElseIf InStr(s, "#s") <> 0 Then '尋找#符號
                 TrueSqlStr = TrueSqlStr + """ & " + _userid + " & """
             Else
-                TrueSqlStr = TrueSqlStr + Trim(s)
+                TrueSqlStr = TrueSqlStr + s
             End If
         Next
 
@@ -216,6 +216,7 @@ Partial Public Class GenerateCode
         Dim dis As StreamReader
         Dim disStr As String
 
+        Try
         db = DbSelector.GetDbClass
         dt = db.GetDataTableSchemaOnly(_tbname)
         xmlp = New iXmlProvider
@@ -314,7 +315,9 @@ Partial Public Class GenerateCode
                         End If
                     Next
 
-                    HPSTP = ",'" & HPSTP.Substring(3, HPSTP.Length - 3) & " as hpstr "
+                    If HPSTP <> "" Then
+                        HPSTP = ",'" & HPSTP.Substring(3, HPSTP.Length - 3) & " as hpstr "
+                    End If
                 End If
 
                 hdb = DbSelector.GetDbClass
@@ -343,8 +346,12 @@ Partial Public Class GenerateCode
 
         Dr = Nothing
         dt = Nothing
+        Finally
+        If db IsNot Nothing Then db.Disconnect()
+        sr.Close()
         sr = Nothing
         fin.Close()
+        End Try
 
         Return output.ToString
 
