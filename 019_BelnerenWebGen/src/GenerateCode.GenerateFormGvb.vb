@@ -19,6 +19,7 @@ Partial Public Class GenerateCode
         Dim fs As New IO.FileStream(_ServerMapPath & "gen\" & Language & "\" & FileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
         Dim sr As New IO.StreamReader(fs, System.Text.Encoding.Default)
         Dim sb_File As New StringBuilder
+        Try
         '第一步:连接数据库,读表结构.取主键值
         Dim dv As New DataView
         Dim stbName = ModularService.GetTableName(_gid)
@@ -191,7 +192,6 @@ Partial Public Class GenerateCode
                                                 QueryPageInit += "         else " & vbCrLf
                                                 QueryPageInit += "               WhereCondition+=""""" & vbCrLf
                                                 QueryPageInit += "         end if" & vbCrLf
-                                                QueryPageInit += "               WhereCondition+=WhereCondition" & vbCrLf
                                         End Select
                                     Case "02", "03", "04", "11", "12" 'between and >= <=
                                         QueryPageInit += "        '根據" & ParamTable("fid") & ".iValue的值寫不同的條件" & vbCrLf
@@ -436,7 +436,6 @@ Partial Public Class GenerateCode
                                                 QueryPageInit += " else " & vbCrLf
                                                 QueryPageInit += " WhereCondition+=""""" & vbCrLf
                                                 QueryPageInit += " end if" & vbCrLf
-                                                QueryPageInit += " WhereCondition+=WhereCondition" & vbCrLf
                                         End Select
                                     Case "02", "03", "04", "11", "12" 'between and >= <=
                                         QueryPageInit += "'根據" & ParamTable("fid") & ".iValue的值寫不同的條件" & vbCrLf
@@ -525,6 +524,8 @@ Partial Public Class GenerateCode
                         If QueryPageInit <> "" And QueryEvent = "" Then
                             joinSql += "If Wherecondition<>" & Chr(34) & Chr(34) & " Then " & vbCrLf
                             joinSql += "    Wherecondition=left(Wherecondition,len(Wherecondition)-5)" & vbCrLf
+                            joinSql += "Else" & vbCrLf
+                            joinSql += "    Wherecondition=""1=1""" & vbCrLf
                             joinSql += "End if" & vbCrLf
                         End If
 
@@ -563,8 +564,10 @@ Partial Public Class GenerateCode
         End While
         ParamTables = Nothing
         sch = Nothing
-        sr.Close()
-        fs.Close()
+        Finally
+            sr.Close()
+            fs.Close()
+        End Try
         Return sb_File.ToString
     End Function
 #End Region
