@@ -21,6 +21,7 @@ Partial Public Class GenerateCode
     Private Function GenerateEditGrid(ByVal FileName As String) As String
         ' _ServerMapPath is joined with no separator, so it must already end with a backslash.
         Dim _fs As New FileStream(_ServerMapPath + "gen\" + Language + "\" + FileName, FileMode.Open, FileAccess.Read, FileShare.Read)
+        Try
         Dim _streamreader As New StreamReader(_fs, System.Text.Encoding.UTF8)
         Dim _strcode As New StringBuilder
         Dim _line As String = ""
@@ -289,6 +290,9 @@ Partial Public Class GenerateCode
         _streamreader = Nothing
         _fs.Close()
         Return _strcode.ToString
+        Finally
+            _fs.Close()
+        End Try
     End Function
 
 End Class
