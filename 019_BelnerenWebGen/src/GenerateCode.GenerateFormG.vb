@@ -61,6 +61,7 @@ Partial Public Class GenerateCode
                 If dar.Length = 0 Then
                     ' This ends generation at once; text already built for earlier lines is
                     ' discarded.
+                    FileStream.Close()
                     Return "noquery"
                 End If
                 Dim ctr, headctr, footctr As String
@@ -215,16 +216,16 @@ Partial Public Class GenerateCode
             strLine = StreamReader.ReadLine
             Appended = False
 
+            If InStr(strLine, "{Directory}") Then
+                Dim page As String = _pid
+                strLine = Replace(strLine, "{Directory}", page) & vbCrLf
+            End If
+
             ' A line with {ProgID} is written right here, and Appended stops it from being written
             ' a second time below.
             If InStr(strLine, "{ProgID}") Then
                 sb.Append(Replace(strLine, "{ProgID}", _pgid) & vbCrLf)
                 Appended = True
-            End If
-
-            If InStr(strLine, "{Directory}") Then
-                Dim page As String = _pid
-                strLine = Replace(strLine, "{Directory}", page) & vbCrLf
             End If
 
             If Appended = False Then
