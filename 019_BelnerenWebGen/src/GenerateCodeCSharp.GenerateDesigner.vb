@@ -145,7 +145,7 @@ Partial Public Class GenerateCodeCSharp
 
                                         _code += "protected  global::Belneren.Web.UI.WebControls.iTextBoxMonth " & _fid & ";" & vbCrLf
                                         If _formtype = "g" And dr("isquery") = "1" And dr("codeqr") = "02" Then
-                                            _code += "      protected  global::Belneren.Web.UI.WebControls.iTextBoxDate end" & _fid & ";" & vbCrLf
+                                            _code += "      protected  global::Belneren.Web.UI.WebControls.iTextBoxMonth end" & _fid & ";" & vbCrLf
                                         End If
 
                                 End Select
