@@ -86,7 +86,7 @@ Partial Public Class GenerateCodeCSharp
                     strCode.Append( _
                         "				" & If(Left(sDDLSql, 5).ToLower = "xml::", _
                         fieldid & "_RBLSqlStr =""" & sDDLSql.Substring(5) & """" & ";" & vbCrLf, _
-                        fieldid & "_RBLSqlStr = """ & sDDLSql & """" & ";" & vbCrLf))
+                        fieldid & "_RBLSqlStr = """ & TrueSqlString(sDDLSql) & """" & ";" & vbCrLf))
                     strCode.Append( _
                         "				" & "//產生" & fieldid & "控件" & vbCrLf)
                     strCode.Append( _
@@ -140,12 +140,15 @@ Partial Public Class GenerateCodeCSharp
                 strAuto = "String " & fieldid & "_DefineSQL;" & vbCrLf
                 strAuto = strAuto & "				BaseDataProvider " & fieldid & "_DB = DbSelector.GetDbClass();" & vbCrLf
                 strAuto = strAuto & "				" & fieldid & "_DefineSQL = """ & TrueSqlString(defineField) & """;" & vbCrLf
+                strAuto = strAuto & "				try{" & vbCrLf
                 strAuto = strAuto & "				object " & fieldid & "_Value =" & fieldid & "_DB.ExecuteScalar(" & fieldid & "_DefineSQL);" & vbCrLf
                 strAuto = strAuto & "				if(!(" & fieldid & "_Value is DBNull)){" & vbCrLf
-                strAuto = strAuto & "						" & fieldid & ".iValue =(String) " & fieldid & "_Value;" & vbCrLf
+                strAuto = strAuto & "						" & fieldid & ".iValue = Convert.ToString(" & fieldid & "_Value);" & vbCrLf
                 strAuto = strAuto & " 			} " & vbCrLf
                 strAuto = strAuto & "				" & fieldid & "_Value=null;" & vbCrLf
+                strAuto = strAuto & "				} finally {" & vbCrLf
                 strAuto = strAuto & "				" & fieldid & "_DB.Dispose();" & vbCrLf
+                strAuto = strAuto & "				}" & vbCrLf
             Case "dh" 'AutoID
                 strAuto = " iAutoID " & fieldid + "_Autoid = new iAutoID();" & vbCrLf
                 strAuto = strAuto & "				" & fieldid & "_Autoid.Hid=""" & Split(defineField, ",")(0) & """;" & vbCrLf
@@ -183,7 +186,7 @@ Partial Public Class GenerateCodeCSharp
                 If _codept = "17" Then
                     GetStr = GetStr & ""
                 ElseIf _codept = "19" Then
-                    GetStr = GetStr & """ & " & GetControlID(Trim(Split(CodeStr, "#")(0)), "f") + "_GridViewEdit.iValue & """
+                    GetStr = GetStr & """ + " & GetControlID(Trim(Split(CodeStr, "#")(0)), "f") + "_GridViewEdit.iValue + """
                 Else
                     GetStr = GetStr & """ + " & GetControlID(Trim(Split(CodeStr, "#")(0)), "f") + ".iValue + """
                 End If
