@@ -30,6 +30,7 @@ Partial Public Class GenerateCodeCSharp
         Dim mystr As String
         Dim sBuilder As New StringBuilder
         Dim dbClass As DataAccess.BaseDataProvider = DataAccess.DbSelector.GetDbClass
+        Try
         Dim myDataTable As System.Data.DataTable = dbClass.GetDataTableSchemaOnly(_tbname)
         ix = New Belneren.Web.DataAccess.iXmlProvider
 
@@ -136,7 +137,7 @@ Partial Public Class GenerateCodeCSharp
                             Sql_Sel2 += spLogicStr & "'&" & mRow("Fid") & "=" & "'" & spLogicStr & " cast(" & MainTable & "." & mRow("Fid") & " as varchar)"
                         End If
                     Next
-                    Sql_Sel2 = "," & "'" & Sql_Sel2.Substring(3, Sql_Sel2.Length - 3) & " as hpstr "
+                    If Sql_Sel2 <> "" Then Sql_Sel2 = "," & "'" & Sql_Sel2.Substring(3, Sql_Sel2.Length - 3) & " as hpstr "
                 End If
 
                 Dim dbClassh As DataAccess.BaseDataProvider = DataAccess.DbSelector.GetDbClass
@@ -166,7 +167,10 @@ Partial Public Class GenerateCodeCSharp
         aRows = Nothing
         myDataTable = Nothing
         streamR = Nothing
-        fs.Close()
+        Finally
+            fs.Close()
+            dbClass.Disconnect()
+        End Try
         Return sBuilder.ToString
     End Function
 #End Region
