@@ -63,6 +63,7 @@ Partial Public Class GenerateCodeCSharp
                 If dr.Length = 0 Then
                     ' Returning here abandons the whole template, so the caller gets the
                     ' marker string and no markup.
+                    fstemp.Close()
                     Return "noquery"
                 End If
                 Dim row As String = ""
@@ -233,7 +234,7 @@ Partial Public Class GenerateCodeCSharp
             ' ox marks a line already appended with its ProgID filled, so the check below does
             ' not append it a second time.
             If InStr(tmpstr, "{ProgID}") <> 0 Then
-                stn.Append(Replace(tmpstr, "{ProgID}", _pgid) + vbCrLf)
+                stn.Append(Replace(Replace(tmpstr, "{ProgID}", _pgid), "{Directory}", _pid) + vbCrLf)
                 ox = True
             End If
 
