@@ -30,6 +30,7 @@ Partial Public Class GenerateCodeCSharp
         ' All placeholder checks below run in sequence on the same line, so one line may carry
         ' several placeholders, and text inserted by an earlier check is scanned again by the
         ' later ones.
+        Try
         While sr.Peek > -1
             curLine = sr.ReadLine
             update = False
@@ -283,7 +284,7 @@ Partial Public Class GenerateCodeCSharp
                         item += "       db.Disconnect();" & vbCrLf
 
                     Catch ex As Exception
-
+                        Throw
                     End Try
 
                 End If
@@ -318,7 +319,7 @@ Partial Public Class GenerateCodeCSharp
                         item += "       }" & vbCrLf
 
                     Catch ex As Exception
-
+                        Throw
                     End Try
 
                 End If
@@ -489,8 +490,10 @@ Partial Public Class GenerateCodeCSharp
             sb.Append(curLine + vbCrLf)
         End While
 
-        sr = Nothing
-        file.Close()
+        Finally
+            sr = Nothing
+            file.Close()
+        End Try
 
         Return sb.ToString
     End Function
