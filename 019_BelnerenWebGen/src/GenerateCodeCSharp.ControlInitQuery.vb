@@ -105,7 +105,7 @@ Partial Public Class GenerateCodeCSharp
                         myStr.Append(fid & "_RBLSqlStr =""" & querycondition.Substring(5) & """;" & vbCrLf)
 
                     Else
-                        myStr.Append(fid & "_RBLSqlStr = """ & querycondition & """;" & vbCrLf)
+                        myStr.Append(fid & "_RBLSqlStr = """ & TrueSqlString(querycondition) & """;" & vbCrLf)
                     End If
                     myStr.Append(vbTab & vbTab & vbTab & vbTab)
                     If Left(querycondition, 5).ToLower = "xml::" Then
@@ -161,8 +161,8 @@ Partial Public Class GenerateCodeCSharp
                 myStr2 = myStr2 & vbTab & vbTab & vbTab & vbTab & "BaseDataProvider " & fid & "_DB = DbSelector.GetDbClass();" & vbCrLf
                 myStr2 = myStr2 & vbTab & vbTab & vbTab & vbTab & fid & "_DefineSQL = """ & TrueSqlString(definedf) & """;" & vbCrLf
                 myStr2 = myStr2 & vbTab & vbTab & vbTab & vbTab & "object " & fid & "_Value =" & fid & "_DB.ExecuteScalar(" & fid & "_DefineSQL);" & vbCrLf
-                myStr2 = myStr2 & vbTab & vbTab & vbTab & vbTab & "if( " & fid & "_Value!=null){" & vbCrLf
-                myStr2 = myStr2 & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & fid & ".iValue =(String) " & fid & "_Value;" & vbCrLf
+                myStr2 = myStr2 & vbTab & vbTab & vbTab & vbTab & "if( " & fid & "_Value!=null && !(" & fid & "_Value is DBNull)){" & vbCrLf
+                myStr2 = myStr2 & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & fid & ".iValue = " & fid & "_Value.ToString();" & vbCrLf
                 myStr2 = myStr2 & " " & vbTab & vbTab & vbTab & "} " & vbCrLf
                 myStr2 = myStr2 & vbTab & vbTab & vbTab & vbTab & fid & "_Value=null;" & vbCrLf
                 myStr2 = myStr2 & vbTab & vbTab & vbTab & vbTab & fid & "_DB.Dispose();" & vbCrLf
