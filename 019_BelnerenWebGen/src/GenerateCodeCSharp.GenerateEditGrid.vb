@@ -45,6 +45,8 @@ Partial Public Class GenerateCodeCSharp
                     ' With no query fields the whole page source is replaced by the marker string
                     ' "noquery", so callers must check for it. This only happens if the template
                     ' contains {Condition Table Row}.
+                    tb.Dispose()
+                    sr.Close()
                     Return "noquery"
                 End If
                 '查詢條件設置
