@@ -481,7 +481,7 @@ Partial Public Class GenerateCodeCSharp
             '工具栏isDisplay
             If InStr(templine, "{btn_isDisplay}") <> 0 Then
                 Select Case _codept
-                    Case "02", "07", "01", "09"  '选择
+                    Case "02", "07", "01"  '选择
                         templine = Replace(templine, "{btn_isDisplay}", "true") & vbCrLf
                     Case "09", "10", "14", "19", "11", "17"  '新增
                         templine = Replace(templine, "{btn_isDisplay}", "false") & vbCrLf
