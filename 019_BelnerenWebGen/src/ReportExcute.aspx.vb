@@ -101,9 +101,10 @@ Partial Class ReportExcute
             Next
             Dim conn As BaseDataProvider
             conn = DbSelector.GetDbClass
+            Dim reader As System.Data.IDataReader = Nothing
+            Try
             realsql = GetRealSql(Me.ViewState("SQLstr"), nameValues)
 
-            Dim reader As System.Data.IDataReader
             reader = conn.GetDataReader(realsql)
             Dim fidType As String = ""
 
@@ -119,7 +120,7 @@ Partial Class ReportExcute
                         sqlstr = sqlstr & fid + ","
                         fidType = fidType & reader.GetFieldType(i).ToString + ","
                         If iXmlProvider.SelectRecords("apfield", "gid='" & Me.ViewState("gid") & "' and fid='" & fid & "'").Length = 0 Then
-                            Me.apfieldContent(Me.ViewState("pid"), Me.ViewState("pgid"), Me.ViewState("gid"), fid, "string", porderg)
+                            Me.apfieldContent(Me.ViewState("pid"), Me.ViewState("pgid"), Me.ViewState("gid"), fid, reader.GetFieldType(i).ToString, porderg)
                         End If
                     End If
                 Next
@@ -175,7 +176,10 @@ Partial Class ReportExcute
             End If
             nameValues = Nothing
 
-            conn.Dispose()
+            Finally
+                If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
+                conn.Dispose()
+            End Try
             Dim script As String
             script = " var imd = new iModalDialog();"
             script += "imd.returnValue('');" & vbNewLine
@@ -275,8 +279,8 @@ Partial Class ReportExcute
         fldrow(23) = "0"
         fldrow(38) = "1"
         fldrow(43) = 1
-        iXmlProvider.AddRecord("apfieldquery", fldrow)
         Try
+            iXmlProvider.AddRecord("apfieldquery", fldrow)
         Catch ex1 As System.Data.ConstraintException
             ErrFields = ErrFields & fid & ","
             norm = False
