@@ -214,9 +214,9 @@ Partial Public Class SetImportData
                 tHeight.iValue = xmlDs.Tables("RVOTHER").Rows(0)("tHeight")
                 IsQuery.iValue = xmlDs.Tables("RVOTHER").Rows(0)("IsQuery")
                 TargetSchema = xmlDs.Tables("RVOTHER").Rows(0)("TargetDataSchema")
-            Catch ex As Exception
+            Finally
+                xmlStrR.Dispose()
             End Try
-            xmlStrR.Dispose()
         End If
     End Sub
     Private Sub XmlBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles XmlBtn.Click
@@ -249,7 +249,7 @@ Partial Public Class SetImportData
                 BindGrid1()
             End If
         Catch ex As Exception
-
+            System.Web.UI.ScriptManager.RegisterStartupScript(Me, Me.GetType(), "XmlBtnError", "alert('" & System.Web.HttpUtility.JavaScriptStringEncode(ex.Message) & "');", True)
         End Try
     End Sub
     Private Sub tgid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tgid.SelectedIndexChanged
