@@ -30,6 +30,11 @@ Public Class SetNextLevelLinkSta
                     SQLstr = "pid='" & FilterValue(pid.iValue) & "' and pgid='" & FilterValue(pgid.iValue) & "' and formtype<>'f' and formtype<>'bf'"
                     gid.DataBind(iXmlProvider.GetDataView("apmodelg", SQLstr, "gid desc"), True, , Request.QueryString("gid"))
                 Catch ex As Exception
+                    System.Diagnostics.Trace.TraceError(ex.ToString())
+                    SQLstr = "pid='" & FilterValue(pid.iValue) & "'"
+                    pgid.DataBind(iXmlProvider.GetDataView("apmodel", SQLstr, "porder asc"), True)
+                    SQLstr = "pid='" & FilterValue(pid.iValue) & "' and pgid='" & FilterValue(pgid.iValue) & "' and formtype<>'f' and formtype<>'bf'"
+                    gid.DataBind(iXmlProvider.GetDataView("apmodelg", SQLstr, "gid desc"), True)
                 End Try
             Else
                 SQLstr = "pid='" & FilterValue(pid.iValue) & "'"
