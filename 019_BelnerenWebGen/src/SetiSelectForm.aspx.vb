@@ -217,7 +217,25 @@ Partial Class SetiSelectForm
         End If
     End Sub
     Protected Sub ExecuteBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExecuteBtn.Click
+        LoadXmlTables()
         BindGrid()
+    End Sub
+    Private Sub LoadXmlTables()
+        If XmlString = "" OrElse dtField IsNot Nothing OrElse dtQuery IsNot Nothing Then Return
+        Try
+            Dim ds As New DataSet
+            Dim readerSettings As New XmlReaderSettings
+            readerSettings.DtdProcessing = DtdProcessing.Prohibit
+            readerSettings.XmlResolver = Nothing
+            Using xmlread As New StringReader(XmlString)
+                Using safeReader As XmlReader = XmlReader.Create(xmlread, readerSettings)
+                    ds.ReadXml(safeReader, XmlReadMode.InferSchema)
+                End Using
+            End Using
+            dtField = ds.Tables("RVFIELD")
+            dtQuery = ds.Tables("RVQUERY")
+        Catch ex As Exception
+        End Try
     End Sub
     Private Sub BindGrid()
         Dim dt As New DataTable("dtX")
@@ -275,6 +293,7 @@ Partial Class SetiSelectForm
         DV = Nothing
         Dim sd As BaseDataProvider
         sd = DbSelector.GetDbClass
+        Try
         dro = sd.GetDataReader(fstr)
         For j As Integer = 0 To dro.FieldCount - 1
             Dim fdn As String = dro.GetName(j)
@@ -299,9 +318,11 @@ Partial Class SetiSelectForm
                 dt.Rows.Add(dr)
             End If
         Next
-        dro.Close()
-        sd.Disconnect()
-        sd.Dispose()
+        Finally
+            If dro IsNot Nothing Then dro.Close()
+            sd.Disconnect()
+            sd.Dispose()
+        End Try
         DV = dt.DefaultView
         DV.Sort = "porder"
         ContentGrid.DataSource = DV
