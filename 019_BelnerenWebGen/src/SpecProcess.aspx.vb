@@ -55,11 +55,11 @@ Public Class SpecProcess
             Case iButtonID.iDelete
                 Try
                     iXmlProcess.db_Delete(panel1, btn.DataSchema)
+                    scp += "parent.frames.right.document.location.href='SpecProcess.aspx?npg=newload';" & vbCrLf
                 Catch ex As Exception
                     btn.MsgBox(ex.Message, Web.PageMode.Edit)
                 End Try
                 scp += "parent.frames.left.document.location.href='SpecGrid.aspx';" & vbCrLf
-                scp += "parent.frames.right.document.location.href='SpecProcess.aspx?npg=newload';" & vbCrLf
         End Select
         Page.ClientScript.RegisterStartupScript(GetType(String), "reloadrole", scp, True)
     End Sub
