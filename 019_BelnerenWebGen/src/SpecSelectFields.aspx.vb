@@ -118,7 +118,7 @@ Partial Class SpecSelectFields
       script = ""
       ' An error is shown as an alert. On success the dialog closes with an empty return value.
       If ErrMessage <> "" Then
-        script = script & "<script language=javascript>alert('" & ErrMessage & "')</script>"
+        script = script & "<script language=javascript>alert('" & Replace(Replace(Replace(Replace(ErrMessage, "\", "\\"), "'", "\'"), vbCr, "\r"), vbLf, "\n") & "')</script>"
       Else
         script = script & "<script language=javascript>" & vbCrLf
         script = script & "  window.returnValue='';" & vbCrLf
