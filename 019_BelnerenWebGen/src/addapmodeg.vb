@@ -46,8 +46,8 @@ Public Class addapmodeg
         Record(1) = _pid
         Try
 
-            ' Any exception from AddRecord, the column assignments or apfieldSaveKey is discarded.
-            ' The caller cannot tell whether the screen or its fields were added.
+            ' Any exception from AddRecord, the column assignments or apfieldSaveKey is passed on
+            ' to the caller.
             task = iXdb.AddRecord("apmodelg", Record)
             task.Item(4) = _tbnamem
             task.Item(7) = "1"
@@ -65,7 +65,7 @@ Public Class addapmodeg
             _formtype = "f"
             apfieldSaveKey(_tbnamem)
         Catch ex As Exception
-
+            Throw
         End Try
         Record = Nothing
     End Sub
@@ -98,7 +98,7 @@ Public Class addapmodeg
             _formtype = "g"
             apfieldSaveKey(_tbnamem)
         Catch ex As Exception
-
+            Throw
         End Try
         Record = Nothing
     End Sub
@@ -127,7 +127,7 @@ Public Class addapmodeg
             _formtype = "bf"
             apfieldSaveKey(_tbnames)
         Catch ex As Exception
-
+            Throw
         End Try
         Record = Nothing
     End Sub
@@ -158,7 +158,7 @@ Public Class addapmodeg
             _formtype = "bg"
             apfieldSaveKey(_tbnames)
         Catch ex As Exception
-
+            Throw
         End Try
         Record = Nothing
     End Sub
@@ -177,8 +177,8 @@ Public Class addapmodeg
         Record(13) = "1"
         Record(10) = "1"
         Record(12) = "1"
-        ' Unlike the list and form adders, report, cube and batch rows have no Try, so a failed
-        ' insert reaches the caller. No apfield rows are made for them.
+        ' Report, cube and batch rows have no Try, so a failed insert reaches the caller, as in
+        ' the list and form adders. No apfield rows are made for them.
         iXdb.AddRecord("apmodelg", Record)
         Record = Nothing
     End Sub
@@ -346,6 +346,9 @@ Public Class addapmodeg
         Next
         task1.Dispose()
         Record = Nothing
+        If OK = False Then
+            Throw New Exception(er & "出现错误，没有保存成功。请确认后，再试一次。")
+        End If
     End Sub
     ''' <summary>
     ''' Adds apfield rows for the comma-separated column names in selectedValue to the existing
