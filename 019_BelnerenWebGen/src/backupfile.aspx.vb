@@ -61,6 +61,7 @@ Public Class backupfile
             Dim di As DirectoryInfo = New DirectoryInfo(bpath)
             '獲取所有數據庫信息
             For Each subdi As DirectoryInfo In di.GetDirectories()
+                If pid.SelectedValue <> "" AndAlso subdi.Name <> pid.SelectedValue Then Continue For
                 ' Only .bak files sitting directly in a subfolder are listed. Files in the backup
                 ' root or in deeper folders are ignored.
                 Dim fis As FileInfo() = subdi.GetFiles("*.bak")
