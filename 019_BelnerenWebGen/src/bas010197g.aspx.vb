@@ -193,6 +193,7 @@ Partial Public Class bas010197g
                 pname = iMessage.GetTitle(mrow("titlekey"), CType(mrow("name"), String))
                 mrow = Nothing
             Catch ex As Exception
+                pname = ""
 
             End Try
             ' tbkey is always empty in this printout.
@@ -202,7 +203,7 @@ Partial Public Class bas010197g
             ' Collects the distinct pgid values of models using this table, each followed by a
             ' comma, with a line break after every third, e.g. "a,b,c,<br />d,".
             For Each lr As DataRow In iXmlProvider.SelectRecords("apmodelg", "tbname='" & tableId & "'")
-                If Not pgids.IndexOf(lr("pgid") + ",") > -1 Then
+                If Not ("," & Replace(pgids, "<br />", "")).IndexOf("," & lr("pgid") & ",") > -1 Then
                     pgids += lr("pgid") + ","
                     If n Mod 3 = 0 Then
                         pgids += "<br />"
