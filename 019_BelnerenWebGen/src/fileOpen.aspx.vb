@@ -5,7 +5,10 @@ Partial Class fileopen
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim _path As String
-        _path = Request("filepath")
+        _path = Path.GetFullPath(Request("filepath"))
+        If Not _path.StartsWith(Request.PhysicalApplicationPath, StringComparison.OrdinalIgnoreCase) Then
+            Throw New System.Web.HttpException(403, "Forbidden")
+        End If
         Dim _txt As New StreamReader(_path)
         Dim text As String = ""
         Do While _txt.Peek >= 0
