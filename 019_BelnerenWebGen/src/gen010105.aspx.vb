@@ -161,6 +161,10 @@ Public Class gen010105
 
             'The Main levle
             iRow = DataAccess.iXmlProvider.SelectSingleRecord("apmodel", New Object() {OldProgId.iValue})
+            If iRow Is Nothing Then
+                msg2.Text = Belneren.Web.Utility.iMessage.GetString("GEN010105_COPYFAILURE")
+                Exit Sub
+            End If
 
             apModelTable.ImportRow(iRow)
 
