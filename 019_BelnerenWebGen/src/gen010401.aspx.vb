@@ -136,8 +136,10 @@ Public Class AboutWork
             '修改
             Dim drv As DataRow()
             drv = iXmlProvider.SelectRecords("aphelp", where)
-            drv(0)("memo") = memo.iValue
-            drv(0)("pgidbefore") = pgid.iValue
+            If drv.Length > 0 Then
+                drv(0)("memo") = memo.iValue
+                drv(0)("pgidbefore") = pgid.iValue
+            End If
 
         End If
 
@@ -159,7 +161,7 @@ Public Class AboutWork
         pid.iValue = selpid
         pgid.DataBind(iXmlProvider.GetDataView("apmodel", "pid='" & FilterLiteral(pid.iValue) & "'", "porder"), True, iItemType.Value, Me.pgidedit.iValue)
         Dim drv As DataRow()
-        drv = iXmlProvider.SelectRecords("aphelp", "pgid2='" & FilterLiteral(Request.QueryString("pgid")) & "' and pgidbefore='" & FilterLiteral(pgidedit.iValue) & "'")
+        drv = iXmlProvider.SelectRecords("aphelp", "pgid2='" & FilterLiteral(Request.QueryString("pgid")) & "' and codetype='03' and pgidbefore='" & FilterLiteral(pgidedit.iValue) & "'")
         If drv.Length > 0 Then
             memo.iValue = CType(drv(0)("memo"), String)
             imagepath.iValue = CType(drv(0)("imagepath"), String)
