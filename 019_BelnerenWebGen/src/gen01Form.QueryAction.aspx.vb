@@ -18,17 +18,17 @@ Partial Public Class gen01Form
     Private Sub QueryAction()
         Select Case codept.iValue
             Case "01", "14", "21" '新发票格式对应、自动分区、邮件地址对应控制
-                ' Each lookup has its own Try, so a failed lookup leaves that gid at its previous
-                ' value and the remaining lookups still run. The error is discarded.
+                ' Each lookup has its own Try. A failed lookup is passed on to the caller, so no
+                ' view is loaded with a stale gid.
                 Try
                     g_gid.iValue = DataAccess.ModularService.GetGid(pgid.iValue, "g")
                 Catch ex As Exception
-
+                    Throw
                 End Try
                 Try
                     f_gid.iValue = DataAccess.ModularService.GetGid(pgid.iValue, "f")
                 Catch ex As Exception
-
+                    Throw
                 End Try
             Case "19" '固定列分类
                 Try
@@ -41,18 +41,22 @@ Partial Public Class gen01Form
                 Try
                     g_gid.iValue = DataAccess.ModularService.GetGid(pgid.iValue, "g")
                 Catch ex As Exception
+                    Throw
                 End Try
                 Try
                     f_gid.iValue = DataAccess.ModularService.GetGid(pgid.iValue, "f")
                 Catch ex As Exception
+                    Throw
                 End Try
                 Try
                     bg_gid.iValue = DataAccess.ModularService.GetGid(pgid.iValue, "bg")
                 Catch ex As Exception
+                    Throw
                 End Try
                 Try
                     bf_gid.iValue = DataAccess.ModularService.GetGid(pgid.iValue, "bf")
                 Catch ex As Exception
+                    Throw
                 End Try
 
             Case "17", "20" '集团上传，员工账号开通
@@ -88,18 +92,20 @@ Partial Public Class gen01Form
             Case "03"
                 Try
                     ' Type "03" reads the gid straight from the apmodelg record keyed by pgid
-                    ' instead of going through GetGid. A missing record leaves batch_gid
-                    ' unchanged.
+                    ' instead of going through GetGid. A missing record makes the lookup throw,
+                    ' and the error is passed on.
                     batch_gid.iValue = DataAccess.iXmlProvider.SelectSingleRecord("apmodelg", pgid.iValue)("gid")
                 Catch ex As Exception
+                    Throw
                 End Try
             Case Else
                 Try
                     ' Every type not listed above takes the same record lookup, but stores the
-                    ' result in report_gid.
+                    ' result in report_gid. Types 02, 06, 07, 10, 13, 16 and 18 have no group keyed
+                    ' by pgid, so a missing record clears the gid instead of keeping an old one.
                     report_gid.iValue = DataAccess.iXmlProvider.SelectSingleRecord("apmodelg", pgid.iValue)("gid")
                 Catch ex As Exception
-
+                    report_gid.iValue = ""
                 End Try
 
         End Select
