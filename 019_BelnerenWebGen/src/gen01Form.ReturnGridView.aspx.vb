@@ -64,7 +64,7 @@ Partial Public Class gen01Form
                         tbApfieldWhere = "gid='" & FilterLiteral(pgid.iValue) & "'"
                         ' Type 04 reads from apfield (see the table choice below), so it sorts
                         ' like the default case rather than by porderg.
-                        tbApfieldOrder = "isquery asc,porder asc"
+                        tbApfieldOrder = "isquery desc,porder asc"
                     Case Else
                         tbApfieldWhere = "gid='" & FilterLiteral(pgid.iValue) & "'"
                         tbApfieldOrder = "porderg asc"
