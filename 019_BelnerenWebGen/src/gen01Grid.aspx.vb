@@ -29,7 +29,7 @@ Partial Public Class gen01Grid
             str1 += "<img src='images/s_menu.gif' style='cursor:pointer' alt='" + Web.Utility.iMessage.GetString("gen01g_doubleclick") + "' ondblclick=UpdateNodes('" + "apmenu" + "','" + dr("pid") + "')> "
             str1 += dr("porder")
             str1 += "<a href='gen01Process.aspx?pid=" + dr("pid") + "&mode=gen' target=right title='" + dr("pid") + "'>" + _
-            dr("name") + "(" + dr("pid") + ")" + _
+            Server.HtmlEncode(dr("name").ToString()) + "(" + dr("pid") + ")" + _
             "</a>"
             str1 &= "</td></tr>"
             If Request.QueryString("npg") = "apmodelg" And Session("gen01_pid") = dr("pid") Then
@@ -37,7 +37,7 @@ Partial Public Class gen01Grid
             End If
         Next
         str1 &= "</table>"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "", "var str1=""" & Replace(str1, vbCrLf, "") & """;" & vbCrLf, True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "", "var str1=""" & Replace(Replace(Replace(str1, vbCrLf, ""), "\", "\\"), """", "\""") & """;" & vbCrLf, True)
     End Sub
     Private Sub insert_apmenu(ByVal inpid As String)
         Dim crirec As String = "pid='" & inpid & "'"
@@ -87,7 +87,7 @@ Partial Public Class gen01Grid
                 classvalue = "one_close"
             End If
             str1 += "<img src='images/" + classvalue + ".gif' id=img_apmenu_" + inpid + "_" + dr("code") + " style='cursor:pointer' onclick=showhide('" + "apmodel" + "','" + inpid + "'," + "'" & dr("code") & "')>"
-            str1 += "<font color='#372aa3'><b>" + dr("name") + "</b></font>"
+            str1 += "<font color='#372aa3'><b>" + Server.HtmlEncode(dr("name").ToString()) + "</b></font>"
             str1 &= "</td></tr>"
             If (Request.QueryString("npg") = "apmodel" Or Request.QueryString("npg") = "apmodelg") And apmenucode = dr("code") Then
                 insert_apmodel(inpid, dr("code"))
@@ -121,9 +121,9 @@ Partial Public Class gen01Grid
                 str1 += "<a href='gen01Form.aspx?pgid=" + dr1("pgid") + "&pid=" + dr1("pid") + "' target=right title=" + dr1("pgid") + ">"
             End If
             If dr1("isdisplay") = "0" Then
-                str1 += "<font color='green'>" + dr1("name") + "(" + dr1("pgid") + ")</font>"
+                str1 += "<font color='green'>" + Server.HtmlEncode(dr1("name").ToString()) + "(" + dr1("pgid") + ")</font>"
             Else
-                str1 += dr1("name") + "(" + dr1("pgid") + ")"
+                str1 += Server.HtmlEncode(dr1("name").ToString()) + "(" + dr1("pgid") + ")"
             End If
             str1 &= "</a>"
             str1 &= "</td></tr>"
