@@ -58,7 +58,7 @@ Partial Public Class gen01fieldf
                 ' The display choices depend on the loaded field type, and the stored displaytype
                 ' is passed in as the selection.
                 dt = GetDisplayTypeData(codeft.iValue)
-                Me.displaytype.DataBind(dt.DefaultView, False, , dr("displaytype"))
+                Me.displaytype.DataBind(dt.DefaultView, False, , If(dr Is Nothing, Nothing, dr("displaytype")))
                 dt.Dispose()
 
                 ' Remembered so a later new entry starts from the same process, model and group.
@@ -85,6 +85,7 @@ Partial Public Class gen01fieldf
 
     Private Sub pid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
         Me.pgid.DataBind(iXmlProvider.GetDataView("apmodel", "pid='" & FilterValue(Me.pid.iValue) & "'", "porder asc"), True)
+        pgid_SelectedIndexChanged(sender, e)
     End Sub
 
 
