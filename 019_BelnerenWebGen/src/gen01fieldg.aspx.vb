@@ -67,7 +67,7 @@ Partial Public Class gen01fieldg
                     displaytype.iValue = CType(drQuery.Item("displaytype"), String)
 
                 Catch ex As Exception
-
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
 
                 ' These session values let the newload branch reselect the same module, page and
@@ -105,6 +105,7 @@ Partial Public Class gen01fieldg
 
         '/* apmodel */
         pgid.DataBind(iXmlProvider.GetDataView("apmodel", "pid='" & FilterLiteral(pid.iValue) & "'", "porder asc"), True)
+        gid.DataBind(iXmlProvider.GetDataView("apmodelg", "pgid='" & FilterLiteral(pgid.iValue) & "'", "gid desc"), True)
 
     End Sub
 
