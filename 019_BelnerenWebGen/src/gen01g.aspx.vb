@@ -44,7 +44,7 @@ Public Class gen01g
         ' Line breaks are stripped because the tree is emitted as one double-quoted JavaScript
         ' string literal, which cannot span lines. The markup built here quotes its attributes
         ' with single quotes so that it can sit inside that literal.
-        Page.ClientScript.RegisterStartupScript(Me.GetType(), "treetable", "<script language='javascript'>" & vbCrLf & "var str1=""" & Replace(str1, vbCrLf, "") & """;" & vbCrLf & "</script>" & vbCrLf)
+        Page.ClientScript.RegisterStartupScript(Me.GetType(), "treetable", "<script language='javascript'>" & vbCrLf & "var str1=""" & Replace(Replace(Replace(Replace(Replace(str1, vbCrLf, ""), vbLf, ""), vbCr, ""), "\", "\\"), """", "\""") & """;" & vbCrLf & "</script>" & vbCrLf)
     End Sub
     Private Sub insert_apmenu(ByVal inpid As String)
         Dim strwhere As String
@@ -101,7 +101,7 @@ Public Class gen01g
 
         For Each datarow1 In datarows1
             str1 += "<tr><td style='width:8px;'></td><td id='apmenu_" + datarow1("pid") + "_" + datarow1("code") + "'>"
-            If (Request.QueryString("npg") = "apmodelg" Or Request.QueryString("npg") = "apfield") And MenuCode = datarow1("code") Then
+            If (Request.QueryString("npg") = "apmodel" Or Request.QueryString("npg") = "apmodelg" Or Request.QueryString("npg") = "apfield") And MenuCode = datarow1("code") Then
                 headmenustr = "one_open"
             Else
                 headmenustr = "one_close"
@@ -177,10 +177,11 @@ Public Class gen01g
             End If
             str1 += "<img src='images/" + heditmenustr + ".gif' id=img_apmodelg_" + datarow("gid") + " style='cursor:pointer' onclick=showhide(" + "'"c + "apfield" + "'"c + "," + "'"c + datarow("gid") + "'"c + ")>"
             str1 += "<img src='images/s_submenu2.gif' style='cursor:pointer' alt='" + iMessage.GetString("gen01g_doubleclick") + "'  ondblclick=UpdateNodes(" + "'" + "apfield" + "'" + "," + "'" + datarow("gid") + "'"c + ")> "
-            ' Chooses the editing page from the group's formtype. The match is case-sensitive
-            ' here, so only "QU" is matched, not "qu".
+            ' Chooses the editing page from the group's formtype. Both "QU" and "qu" are
+            ' matched.
+            gformtype = ""
             Select Case datarow("formtype").ToString
-                Case "g", "bg", "f", "bf", "QU"
+                Case "g", "bg", "f", "bf", "QU", "qu"
                     gformtype = "gen01modelg"
                 Case "tj"
                     gformtype = "gen02modelg"
@@ -323,7 +324,7 @@ Public Class gen01g
                     str1 += datarow2("fid") + "(" + Replace(datarow2("fnameg"), vbCrLf, "") + "-" + datarow2("isdisplay") + ")"
                 End If
             Else
-                str1 += datarow2("fid") + "(" + Replace(datarow2("fname"), vbCrLf, "") + "-" + datarow2("isdisplay") + ")"
+                str1 += datarow2("fid") + "(" + Replace(datarow2("fname"), vbCrLf, "") + "-" + datarow2(If(FieldCode = "Q", "IsDisplayqr", "isdisplay")) + ")"
             End If
             str1 = str1 & "</a></td></tr>"
 
