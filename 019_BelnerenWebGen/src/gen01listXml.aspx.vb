@@ -35,7 +35,7 @@ Partial Class gen01SelectFields
                 sqlText = "Select f.fid,isnull(f.fname,f.fid)+'('+f.fid+')' as fname from fn_apcol('" & Replace(tbname.iValue, "'", "''") & "') f "
             Case DbSelector.DBType.MySQL
                 sqlText = "select column_name as fid,concat(case when column_comment='' then column_name else column_comment end,'(',column_name,')') as fname "
-                sqlText = sqlText & " from information_schema.COLUMNS where table_name='" & Replace(tbname.iValue, "'", "''") & "'"
+                sqlText = sqlText & " from information_schema.COLUMNS where table_name='" & Replace(Replace(tbname.iValue, "\", "\\"), "'", "''") & "'"
             Case DbSelector.DBType.PgSql
                 sqlText = "select fid,coalesce(fname,fid) || '(' || fid || ')' as fname"
                 sqlText = sqlText & " from fn_apcol('" & Replace(tbname.iValue, "'", "''") & "') "
@@ -46,8 +46,12 @@ Partial Class gen01SelectFields
 
         Try
             dtText = Main.GetDataTable(sqlText)
+            SaveBtn.Enabled = True
         Catch ex As Exception
-            ' If the column query fails, both lists stay empty after the clears above.
+            ' If the column query fails, both lists stay empty after the clears above, so saving is
+            ' disabled until the columns load.
+            SaveBtn.Enabled = False
+            Page.ClientScript.RegisterStartupScript(Me.GetType, "bindscript", "alert('" & System.Web.HttpUtility.JavaScriptStringEncode(ex.Message) & "');", True)
             Return
         End Try
 
