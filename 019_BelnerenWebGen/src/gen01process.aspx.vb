@@ -87,12 +87,13 @@ Public Class gen01process
                     DataAccess.iXmlProcess.db_Delete(panel1, btn.DataSchema)
                 Catch ex As Exception
                     btn.MsgBox(ex.Message, PageMode.Update)
+                    Exit Sub
                 End Try
                 If Request.Item("mode") = "gen" Then
                     sScript += "parent.frames['left'].document.location.href='gen01Grid.aspx';" & vbNewLine
                     ' After a delete the right frame reloads an empty form, because the current
                     ' entry no longer exists.
-                    sScript += "parent.frames['right'].document.location.href='gen01process.aspx?npg=newload&mode=spec';" & vbNewLine
+                    sScript += "parent.frames['right'].document.location.href='gen01process.aspx?npg=newload&mode=gen';" & vbNewLine
                 Else
                     sScript += "parent.frames['left'].document.location.href='gen01Grid.aspx';" & vbNewLine
                     sScript += "parent.frames['right'].document.location.href='gen01process.aspx?npg=newload';" & vbNewLine
