@@ -137,7 +137,6 @@ Public Class gen02model
                     '删除主记录、包括子记录
                     Try
                         controller.db_Delete(panel1, btn.DataSchema) '删除记录
-                        Server.Transfer(btn.DataSchema & ".aspx?npg=newload") '转移到新增页面
                         functionAfterName = "apmodel"
                     Catch ex As Exception
                         btn.MsgBox(ex.Message, PageMode.Update, "")
