@@ -41,6 +41,7 @@ Partial Public Class gen02modelg
                     lst = iXmlProcess.db_Query(Panel1, btn.DataSchema, Request.QueryString)
                 Catch ex As Exception
                     btn.MsgBox(ex.Message, PageMode.Grid)
+                    Exit Sub
                 End Try
 
                 ' This must run after db_Query, since pid only holds the model's process once the
@@ -107,8 +108,8 @@ Partial Public Class gen02modelg
             ' was.
             dtSch = objDb.GetDataTableSchemaOnly(tbname.iValue)
         Catch exDb As Exception
-            Dim sqlExp As SqlException = DirectCast(exDb.InnerException, SqlException)
-            If sqlExp.Number = 208 Then
+            Dim sqlExp As SqlException = TryCast(exDb.InnerException, SqlException)
+            If sqlExp IsNot Nothing AndAlso sqlExp.Number = 208 Then
             End If
             Exit Sub
         End Try
@@ -175,8 +176,8 @@ Partial Public Class gen02modelg
         Try
             dtSch = objDb.GetDataTableSchemaOnly(tbname.iValue)
         Catch exDb As Exception
-            Dim sqlExp As SqlException = DirectCast(exDb.InnerException, SqlException)
-            If sqlExp.Number = 208 Then
+            Dim sqlExp As SqlException = TryCast(exDb.InnerException, SqlException)
+            If sqlExp IsNot Nothing AndAlso sqlExp.Number = 208 Then
             End If
             Exit Sub
         End Try
@@ -269,6 +270,7 @@ Partial Public Class gen02modelg
         End If
 
         If selectedValue2.Value.Trim <> "" Then
+            scriptStr = ""
             Dim mszNoms As String = pid.iValue
             Dim mszOwner As String = pgid.iValue
             Dim mszID3 As String = gid.iValue
@@ -283,7 +285,7 @@ Partial Public Class gen02modelg
                 scriptStr &= "  window.close();" & vbCrLf
                 scriptStr &= "</script>" & vbCrLf
             End If
-            Me.Page.ClientScript.RegisterClientScriptBlock(Me.GetType, "errscript", scriptStr)
+            Me.Page.ClientScript.RegisterClientScriptBlock(Me.GetType, "errscript2", scriptStr)
         End If
         ' Rebinding moves saved and removed columns between the lists.
         BindDropDownField1()
@@ -307,6 +309,7 @@ Partial Public Class gen02modelg
                         btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
                     Catch ex As Exception
                         btn.MsgBox(ex.Message, PageMode.Add)
+                        Exit Sub
                     End Try
                     ' After an add, the session takes the new model's keys so a later newload
                     ' restores them.
