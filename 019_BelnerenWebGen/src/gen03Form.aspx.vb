@@ -926,21 +926,21 @@ Partial Class gen03Form
                         Dim ht As HyperLink = New HyperLink
                         ht.Text = "..."
                         If (codept.iValue = "17") Or (codept.iValue = "12") Then '无单头多单身
-                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid="
+                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
                             valject = "javascript:OpenWindow('dataStyles','"
                         Else
-                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid="
-                            valject = "javascript:OpenWindow('titleStyles','"
+                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
+                            valject = "javascript:OpenWindow('dataStyles','"
                         End If
                         ht.Attributes.Add("onclick", valject + DataViewRowOrRows + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
                         If (codept.iValue = "17") Or (codept.iValue = "12") Then '无单头多单身
-                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid="
-                            valject = "javascript:OpenWindow('dataStyles','"
+                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
+                            valject = "javascript:OpenWindow('titleStyles','"
                         Else
-                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid="
+                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
                             valject = "javascript:OpenWindow('titleStyles','"
                         End If
                         tblcell = gridrows.Cells(gridrows.Cells.Count - 2)
