@@ -28,7 +28,7 @@ Partial Public Class gen03Grid
         str1 &= "</table>"
         ' The markup is put inside a double-quoted script literal, so line breaks are removed and
         ' all attributes in str1 use single quotes.
-        Dim str11 As String = "var str1=" & Chr(34) & Replace(str1, vbCrLf, "") & Chr(34) & ";" & vbCrLf
+        Dim str11 As String = "var str1=" & Chr(34) & Replace(Replace(Replace(Replace(Replace(str1, vbCrLf, ""), "\", "\\"), Chr(34), "\" & Chr(34)), vbLf, "\n"), vbCr, "\r") & Chr(34) & ";" & vbCrLf
         ' The final True wraps the code in script tags, so the page script reads the menu from the
         ' global variable str1.
         ScriptManager.RegisterStartupScript(Me, Me.GetType(), "", str11, True)
