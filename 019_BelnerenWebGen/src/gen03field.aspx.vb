@@ -58,7 +58,7 @@ Public Class gen03field
             SqlQuery = "pid='" & FilterLiteral(pid.iValue) & "'"
             ' The session values are passed as the initial selection for the rebound lists.
             pgid.DataBind(iXmlProvider.GetDataView("apmodel", SqlQuery, "porder asc"), True, , Session.Item("gen01_pgid"))
-            SqlQuery = "pgid='" & FilterLiteral(pgid.iValue) & "'"
+            SqlQuery = "pid='" & FilterLiteral(pid.iValue) & "' and pgid='" & FilterLiteral(pgid.iValue) & "'"
             gid.DataBind(iXmlProvider.GetDataView("apmodelg", SqlQuery, "gid asc"), True, , Session.Item("gen01_gid"))
         End If
     End Sub
@@ -66,10 +66,12 @@ Public Class gen03field
     Private Sub pid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
         Dim SqlQuery As String = "pid='" & FilterLiteral(pid.iValue) & "'"
         pgid.DataBind(iXmlProvider.GetDataView("apmodel", SqlQuery, "porder asc"), True)
+        SqlQuery = "pid='" & FilterLiteral(pid.iValue) & "' and pgid='" & FilterLiteral(pgid.iValue) & "'"
+        gid.DataBind(iXmlProvider.GetDataView("apmodelg", SqlQuery, "gid desc"), True)
     End Sub
 
     Private Sub pgid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pgid.SelectedIndexChanged
-        Dim SqlQuery As String = "pgid='" & FilterLiteral(pgid.iValue) & "'"
+        Dim SqlQuery As String = "pid='" & FilterLiteral(pid.iValue) & "' and pgid='" & FilterLiteral(pgid.iValue) & "'"
         gid.DataBind(iXmlProvider.GetDataView("apmodelg", SqlQuery, "gid desc"), True)
     End Sub
 
