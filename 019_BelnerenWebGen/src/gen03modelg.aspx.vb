@@ -57,7 +57,9 @@ Public Class gen03modelg
                 sFilter = "pid='" & pid.iValue & "'"
                 ' Only the groups of the current process are listed, with the record's pgid
                 ' preselected. For example, pid P1 gives the filter pid='P1'.
-                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None, CStr(drw("pgid")))
+                Dim sPgid As String = ""
+                If drw IsNot Nothing Then sPgid = CStr(drw("pgid"))
+                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None, sPgid)
                 ' Process and group cannot be changed on an existing record.
                 pid.ReadOnly = True
                 pgid.ReadOnly = True
