@@ -48,7 +48,7 @@ Public Class gen05modelg
                 sFilter = "pid='" & pid.iValue & "'"
                 ' Only the groups of the current process are listed, with the record's pgid
                 ' preselected. For example, pid P1 gives the filter pid='P1'.
-                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None, CStr(drw("pgid")))
+                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None, If(drw Is Nothing, "", CStr(drw("pgid"))))
                 ' Process and group cannot be changed on an existing record.
                 pid.ReadOnly = True
                 pgid.ReadOnly = True
