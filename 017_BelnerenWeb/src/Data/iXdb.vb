@@ -343,6 +343,7 @@ Public Class iXdb
                             ' is named after its table.
                             newds.DataSetName = dbaTab.TableName
                             i = 0
+                            ret = False
                             Do
                                 Try
 
