@@ -72,7 +72,7 @@ namespace EIPFREE
             else
                 try
                 {
-                    docNo_date = day.Date.ToString("yyyy/MM/dd").Replace("-", "/");
+                    docNo_date = day.Date.ToString("yyyy'/'MM'/'dd").Replace("-", "/");
                     pDate = "";
                     pToolTip = "";
                     if (dtCalendar != null)
