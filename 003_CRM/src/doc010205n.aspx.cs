@@ -18,7 +18,7 @@ namespace CRM
             //这里记录访问文档信息
             BaseDataProvider conn = DbSelector.GetDbClass();
             string sqlstr = "insert into doc_track(fileid,userid,ddate,dtime,compid) values('" + SqlText.Quote(fid) + "','" + SqlText.Quote(Business.Userid) + "','" +
-                            System.DateTime.Now.ToString("yyyy/MM/dd") + "','" + System.DateTime.Now.ToString("HH:mm:ss") +
+                            System.DateTime.Now.ToString("yyyy'/'MM'/'dd") + "','" + System.DateTime.Now.ToString("HH:mm:ss") +
                             "','" + SqlText.Quote(Business.Compid) + "')";
             conn.ExecuteSQL(sqlstr);
             Response.Redirect("../imagePreview/doc010203/"+fpath);
