@@ -32,7 +32,7 @@ Namespace CrReport008
         Public Sub ExportToExcelWritesTheReportFileThatTheExportWindowOffers()
             Dim page As New SitePage(Report & "&userid=admin&enduserid=admin", ProgramContainerTests.LoggedIn())
             Dim html As String = page.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Excel")
-            Dim m As Match = Regex.Match(html, "exportwindow\.aspx\?name=(pop0301_\d{14}\.xls)")
+            Dim m As Match = Regex.Match(html, "exportwindow\.aspx\?name=(pop0301_\d{14}_[0-9a-f]{32}\.xls)")
             Assert.True(m.Success, html)
             Using client As New WebClient
                 Dim file As String = client.DownloadString(SitePage.Site & "/CrReport/tmp/" & m.Groups(1).Value)
