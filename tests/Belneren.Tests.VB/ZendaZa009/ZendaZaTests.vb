@@ -15,6 +15,32 @@ Namespace ZendaZa009
             Assert.Equal(1, dt.Rows.Count)
         End Sub
 
+        ' Statements that ExecuteSQL runs between BeginTransaction and CommitTransaction are committed.
+        <Fact>
+        Public Sub PgSqlProviderCommitsTheStatementsOfATransaction()
+            Dim run As String = "Z9" & Guid.NewGuid().ToString("N").Substring(0, 6).ToUpperInvariant()
+            Dim db As New PgSqlProvider(ConfigurationManager.AppSettings("ConnectString"))
+            Try
+                db.BeginTransaction()
+                db.ExecuteSQL("insert into r1demo (code, name, qty) values ('" & run & "A', 'north', 1)")
+                db.ExecuteSQL("insert into r1demo (code, name, qty) values ('" & run & "B', 'north', 2)")
+                db.CommitTransaction()
+                Dim dt As DataTable = db.GetDataTable("select code from r1demo where code like '" & run & "%'")
+                Assert.Equal(2, dt.Rows.Count)
+            Finally
+                Dim clean As New PgSqlProvider(ConfigurationManager.AppSettings("ConnectString"))
+                clean.ExecuteSQL("delete from r1demo where code like '" & run & "%'")
+            End Try
+        End Sub
+
+        ' A password stored with the default key still decodes after a value was encoded with a key of its own.
+        <Fact>
+        Public Sub StoredPasswordDecodesAfterAnEncodingWithAnotherKey()
+            Dim stored As String = EnOrDecCode.StringEnCode("secret")
+            EnOrDecCode.StringEnCode("other", "k9k9k9k9")
+            Assert.Equal("secret", EnOrDecCode.StringDecCode(stored))
+        End Sub
+
         ' The FTP client downloads a folder with its sub-folder from the FTP server that scripts/start.sh
         ' starts on 127.0.0.1:2121 (pure-ftpd, user belneren, root /tmp/belneren-ftp/root).
         <Fact>
