@@ -76,7 +76,7 @@ Public Class iDb2Access
             RightTemp = "11111"
         Else
             Dim sqlstr As String = ""
-            Dim DBAccess As BaseDataProvider
+            Dim DBAccess As BaseDataProvider = Nothing
             Try
                 'check user Group 
                 DBAccess = DbSelector.GetDbClass(LoginUser.RightConnectString)
@@ -102,9 +102,10 @@ Public Class iDb2Access
                     RightTemp = do_Or(RightTemp, str2)
                 Next
                 dt.Dispose()
-                DBAccess.Dispose()
             Catch ex As Exception
 
+            Finally
+                If DBAccess IsNot Nothing Then DBAccess.Dispose()
             End Try
         End If
 
@@ -119,7 +120,7 @@ Public Class iDb2Access
             RightTemp = "1111111111"
         Else
             Dim sqlstr As String = ""
-            Dim DBAccess As BaseDataProvider
+            Dim DBAccess As BaseDataProvider = Nothing
             '检查用户权限
             Try
                 DBAccess = DbSelector.GetDbClass(LoginUser.RightConnectString)
@@ -151,9 +152,10 @@ Public Class iDb2Access
                     RightTemp = do_Or(RightTemp, str2)
                 Next
                 dt.Dispose()
-                DBAccess.Dispose()
             Catch ex As Exception
 
+            Finally
+                If DBAccess IsNot Nothing Then DBAccess.Dispose()
             End Try
         End If
 
