@@ -79,8 +79,9 @@ Public Class iMySqlAccess
             RightStr = "11111"
         Else
             strCmd = ""
+            Dim dbProvider As BaseDataProvider = Nothing
             Try
-                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                dbProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
                 Dim rtab As DataTable
                 '個別使用者有作用權限
                 If Not OnlyInRole Then
@@ -102,8 +103,9 @@ Public Class iMySqlAccess
                     RightStr = iStringFunctions.do_Or(RightStr, onerow)
                 Next
                 rtab.Dispose()
-                dbProvider.Dispose()
             Catch ex As Exception
+            Finally
+                If dbProvider IsNot Nothing Then dbProvider.Dispose()
             End Try
 
         End If
@@ -120,8 +122,9 @@ Public Class iMySqlAccess
             RightStr = "1111111111"
         Else
             strCmd = ""
+            Dim dbProvider As BaseDataProvider = Nothing
             Try
-                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                dbProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
                 Dim rtab As DataTable
                 '個別使用者有作用權限
                 If Not OnlyInRole Then
@@ -148,8 +151,9 @@ Public Class iMySqlAccess
                     RightStr = iStringFunctions.do_Or(RightStr, onerow)
                 Next
                 rtab.Dispose()
-                dbProvider.Dispose()
             Catch ex As Exception
+            Finally
+                If dbProvider IsNot Nothing Then dbProvider.Dispose()
             End Try
 
         End If
