@@ -31,8 +31,9 @@ Public Class iOracleAccess
             strCmd = ""
             ' Any exception is swallowed, so the caller gets the defaults, or the rows merged
             ' before the failure.
+            Dim dbProvider As BaseDataProvider = Nothing
             Try
-                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                dbProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
                 Dim rtab As DataTable
                 Dim Rights As String = ""
                 '個別使用者有作用權限
@@ -58,8 +59,9 @@ Public Class iOracleAccess
                     ' any role row is kept.
                     RightStr = iStringFunctions.do_Or(RightStr, onerow)
                 Next
-                dbProvider.Dispose()
             Catch ex As Exception
+            Finally
+                If dbProvider IsNot Nothing Then dbProvider.Dispose()
             End Try
 
         End If
@@ -76,8 +78,9 @@ Public Class iOracleAccess
             RightStr = "11111"
         Else
             strCmd = ""
+            Dim dbProvider As BaseDataProvider = Nothing
             Try
-                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                dbProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
                 Dim rtab As DataTable
                 '個別使用者有作用權限
                 If Not OnlyInRole Then
@@ -98,8 +101,9 @@ Public Class iOracleAccess
                     RightStr = iStringFunctions.do_Or(RightStr, onerow)
                 Next
                 rtab.Dispose()
-                dbProvider.Dispose()
             Catch ex As Exception
+            Finally
+                If dbProvider IsNot Nothing Then dbProvider.Dispose()
             End Try
 
         End If
@@ -116,8 +120,9 @@ Public Class iOracleAccess
             RightStr = "1111111111"
         Else
             strCmd = ""
+            Dim dbProvider As BaseDataProvider = Nothing
             Try
-                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                dbProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
                 Dim rtab As DataTable
                 '個別使用者有作用權限
                 If Not OnlyInRole Then
@@ -144,8 +149,9 @@ Public Class iOracleAccess
                     RightStr = iStringFunctions.do_Or(RightStr, onerow)
                 Next
                 rtab.Dispose()
-                dbProvider.Dispose()
             Catch ex As Exception
+            Finally
+                If dbProvider IsNot Nothing Then dbProvider.Dispose()
             End Try
 
         End If
