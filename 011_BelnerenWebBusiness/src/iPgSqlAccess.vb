@@ -32,8 +32,9 @@ Public Class iPgSqlAccess
             strCmd = ""
             ' Any exception is swallowed, so the caller gets the defaults, or the rows merged
             ' before the failure.
+            Dim dbProvider As BaseDataProvider = Nothing
             Try
-                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                dbProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
                 Dim rtab As DataTable
                 Dim Rights As String = ""
                 '個別使用者有作用權限
@@ -59,8 +60,9 @@ Public Class iPgSqlAccess
                     ' any role row is kept.
                     RightStr = iStringFunctions.do_Or(RightStr, onerow)
                 Next
-                dbProvider.Dispose()
             Catch ex As Exception
+            Finally
+                If dbProvider IsNot Nothing Then dbProvider.Dispose()
             End Try
         End If
         Return New AccessBatch(RightStr)
@@ -75,8 +77,9 @@ Public Class iPgSqlAccess
             RightStr = "11111"
         Else
             strCmd = ""
+            Dim dbProvider As BaseDataProvider = Nothing
             Try
-                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                dbProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
                 Dim rtab As DataTable
                 '個別使用者有作用權限
                 If Not OnlyInRole Then
@@ -98,9 +101,10 @@ Public Class iPgSqlAccess
                 Next
 
                 rtab.Dispose()
-                dbProvider.Dispose()
             Catch ex As Exception
                 iMessage.ErrMsgLog(ex.Message)
+            Finally
+                If dbProvider IsNot Nothing Then dbProvider.Dispose()
             End Try
         End If
         Return New AccessReport(RightStr)
@@ -116,8 +120,9 @@ Public Class iPgSqlAccess
             RightStr = "1111111111"
         Else
             strCmd = ""
+            Dim dbProvider As BaseDataProvider = Nothing
             Try
-                Dim dbProvider As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
+                dbProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
                 Dim rtab As DataTable
                 '個別使用者有作用權限
                 If Not OnlyInRole Then
@@ -144,11 +149,12 @@ Public Class iPgSqlAccess
                     RightStr = iStringFunctions.do_Or(RightStr, onerow)
                 Next
                 rtab.Dispose()
-                dbProvider.Dispose()
             Catch ex As Exception
                 ' This method logs the failure. The caller still receives the defaults, or
                 ' the rows merged before the error.
                 iMessage.ErrMsgLog(ex.Message)
+            Finally
+                If dbProvider IsNot Nothing Then dbProvider.Dispose()
             End Try
         End If
         Return New AccessWork(RightStr)
