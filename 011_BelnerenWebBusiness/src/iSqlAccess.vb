@@ -94,8 +94,9 @@ Public Class iSqlAccess
                     strResult = iStringFunctions.do_Or(strResult, strRight)
                 Next
                 Roleright.Dispose()
-                DB.Dispose()
             Catch ex
+            Finally
+                If Not DB Is Nothing Then DB.Dispose()
             End Try
         End If
         Return New Belneren.Web.Access.AccessReport(strResult)
@@ -139,8 +140,9 @@ Public Class iSqlAccess
                     strResult = iStringFunctions.do_Or(strResult, strRight)
                 Next
                 Roleright.Dispose()
-                DB.Dispose()
             Catch ex
+            Finally
+                If Not DB Is Nothing Then DB.Dispose()
             End Try
         End If
         Return New Belneren.Web.Access.AccessWork(strResult)
