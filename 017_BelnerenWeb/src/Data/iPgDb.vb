@@ -99,8 +99,14 @@ Public Class iPgdb
     Public Overrides Sub RunSqlTransaction(ByVal SqlStr As String)
         Dim sc As New NpgsqlCommand
         sc.Connection = ConnStr
-        sc.Connection.Open()
-        Dim trans As NpgsqlTransaction = CType(ConnStr, NpgsqlConnection).BeginTransaction
+        If ConnStr.State = ConnectionState.Closed Then sc.Connection.Open()
+        Dim trans As NpgsqlTransaction
+        Try
+            trans = CType(ConnStr, NpgsqlConnection).BeginTransaction
+        Catch ex As Exception
+            MyBase.Disconnect()
+            Throw
+        End Try
         sc.Transaction = trans
         Try
             sc.CommandText = SqlStr
