@@ -596,9 +596,9 @@ Public Class LoginUser
                         For Each vdr As DataRow In arRDR2
                             _ApuserStatus.Rows.Remove(vdr)
                         Next
+                        _ApuserStatus.AcceptChanges()
                     End SyncLock
                     arRDR2 = Nothing
-                    _ApuserStatus.AcceptChanges()
                 Catch ex As Exception
                     Utility.iMessage.ErrMsgLog("apuserstatus:" + ex.ToString)
                 End Try
@@ -614,8 +614,8 @@ Public Class LoginUser
                                 For Each vdr As DataRow In arRDR
                                     _Apuser.Rows.Remove(vdr)
                                 Next
+                                _Apuser.AcceptChanges()
                             End SyncLock
-                            _Apuser.AcceptChanges()
                         End If
                     End If
                 Catch ex As Exception
