@@ -36,6 +36,21 @@ namespace Belneren.Tests.POR
             Assert.Equal("broken " + run, Value(html, "reason"));
         }
 
+        // POR0205 set to number by the hid itself (apsetidh codegd '1'): a new repair opens with PA.
+        [Fact]
+        public void RepairNumberedByItsHidOpensWithTheHid()
+        {
+            ApprovalTests.Sql("insert into apsetidh (prg_name, codegd, hidsno) values ('por0205', '1', 4)");
+            try
+            {
+                Assert.Equal("PA", Value(Get("/POR/por0205f.aspx?npg=newload"), "hid"));
+            }
+            finally
+            {
+                ApprovalTests.Sql("delete from apsetidh where prg_name = 'por0205'");
+            }
+        }
+
         // POR0101: a product saved with two unit prices comes back with its price lines, and the grid
         // finds it by its number range.
         [Fact]
