@@ -230,7 +230,7 @@ Namespace UI.WebControls
                 PgMode = mode
             End If
             If Page IsNot Nothing AndAlso msg <> "" Then
-                Dim script As String = "alert('" & Replace(Replace(Replace(msg, "\", "\\"), "'", "\'"), vbCrLf, "\n") & "');"
+                Dim script As String = "alert('" & Replace(Replace(Replace(Replace(Replace(msg, "\", "\\"), "'", "\'"), vbCrLf, "\n"), vbLf, "\n"), vbCr, "\n") & "');"
                 Page.ClientScript.RegisterStartupScript(GetType(iToolBar), Me.ClientID & "_MsgBox", script, True)
             End If
         End Sub
