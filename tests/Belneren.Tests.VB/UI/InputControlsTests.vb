@@ -70,6 +70,49 @@ Namespace UI
         End Sub
     End Class
 
+    ''' <summary>
+    ''' A date-period list (iDatePeriod) on a form; after the form it writes the server range of the
+    ''' chosen period.
+    ''' </summary>
+    Public Class DatePeriodPage
+        Inherits Page
+        Protected form1 As New HtmlForm
+        Protected period As New iDatePeriod
+
+        Protected Overrides Sub OnInit(ByVal e As EventArgs)
+            form1.ID = "form1"
+            Controls.Add(form1)
+            period.ID = "period"
+            form1.Controls.Add(period)
+            MyBase.OnInit(e)
+        End Sub
+
+        Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            MyBase.Render(writer)
+            writer.Write("<pre id=""range"">" & period.iValueStart & "-" & period.iValueEnd & "</pre>")
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' A form that shows a message (iMessage.MsgBox) whose text holds a bare line feed, as text read
+    ''' from the database can.
+    ''' </summary>
+    Public Class MessagePage
+        Inherits Page
+        Protected form1 As New HtmlForm
+
+        Protected Overrides Sub OnInit(ByVal e As EventArgs)
+            form1.ID = "form1"
+            Controls.Add(form1)
+            MyBase.OnInit(e)
+        End Sub
+
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            Belneren.Web.Utility.iMessage.MsgBox(Me, "first line" & vbLf & "second line")
+            MyBase.OnLoad(e)
+        End Sub
+    End Class
+
     <Collection("GridSite")>
     Public Class InputControlsTests
         Private Const FormPage As String = "Belneren.Tests.UI.InputFormPage, Belneren.Tests.VB"
@@ -164,6 +207,27 @@ Namespace UI
                 Assert.Contains(fn, js)
             Next
             Assert.Contains(asm.GetCustomAttributes(GetType(WebResourceAttribute), False), Function(a) CType(a, WebResourceAttribute).WebResource = "Belneren.Web.Verify.js")
+        End Sub
+
+        ' Choosing "this week" gives the server range Monday to Sunday of the current week.
+        <Fact>
+        Public Sub ThisWeekRunsFromMondayToSundayOfTheCurrentWeek()
+            Const PeriodPage As String = "Belneren.Tests.UI.DatePeriodPage, Belneren.Tests.VB"
+            Dim html As String = GridSite.Host.Request(PeriodPage, "UI/DatePeriod.aspx", Nothing)
+            html = GridSite.Host.Request(PeriodPage, "UI/DatePeriod.aspx", GridSite.PostBack(html, "period=03"))
+            Dim monday As Date = Date.Today
+            Do While monday.DayOfWeek <> DayOfWeek.Monday
+                monday = monday.AddDays(-1)
+            Loop
+            Assert.Contains("<pre id=""range"">" & monday.ToString("yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture) & "-" & monday.AddDays(6).ToString("yyyy/MM/dd", System.Globalization.CultureInfo.InvariantCulture) & "</pre>", html)
+        End Sub
+
+        ' A message holding a bare line feed reaches the alert escaped, so its script still parses.
+        <Fact>
+        Public Sub MessageWithALineFeedKeepsItsScriptOnOneLine()
+            Dim html As String = GridSite.Host.Request("Belneren.Tests.UI.MessagePage, Belneren.Tests.VB", "UI/Message.aspx", Nothing)
+            Assert.DoesNotContain("EXCEPTION", html)
+            Assert.Contains("=""first line\nsecond line""", html)
         End Sub
 
     End Class
