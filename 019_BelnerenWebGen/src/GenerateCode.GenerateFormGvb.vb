@@ -104,7 +104,7 @@ Partial Public Class GenerateCode
                                 hpstr += "+'&" & ParamTable("Fid") & "='+ cast(" & stbName & "." & ParamTable("Fid") & " as varchar)"
                             End If
                         Next
-                        hpstr = ",'" & hpstr.Substring(3, hpstr.Length - 3) & " as hpstr "
+                        If hpstr <> "" Then hpstr = ",'" & hpstr.Substring(3, hpstr.Length - 3) & " as hpstr "
                         Dim QueryPageInit As String = "" ' grid02中定义的查询的代码
                         Dim QueryEvent As String = ""
                         Dim pageinit_sql1 As String = ""
@@ -345,7 +345,7 @@ Partial Public Class GenerateCode
                             End If
                         Next
 
-                        hpstr = ",'" & hpstr.Substring(3, hpstr.Length - 3) & " as hpstr "
+                        If hpstr <> "" Then hpstr = ",'" & hpstr.Substring(3, hpstr.Length - 3) & " as hpstr "
                         Dim QueryPageInit As String = ""
                         Dim QueryEvent As String = ""
                         Dim pageinit_sql1 As String = ""
