@@ -115,7 +115,7 @@ Partial Public Class GenerateCodeCSharp
                         histr += joinstr1 & "'&" & row("Fid") & "='" & joinstr1 & " cast(" & tbname & "." & row("Fid") & " as varchar)"
                     End If
                 Next
-                histr = ",'" + histr.Substring(3, histr.Length - 3) + " as hpstr "
+                If histr <> "" Then histr = ",'" + histr.Substring(3, histr.Length - 3) + " as hpstr "
 
                 Dim wheresql As String = ""
                 Dim wheresql2 As String = ""
