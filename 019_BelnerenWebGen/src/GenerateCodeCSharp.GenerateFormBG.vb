@@ -51,7 +51,7 @@ Partial Public Class GenerateCodeCSharp
             End If
             If InStr(mystr, "{btn_isDisplay}") Then
                 Select Case _codept
-                    Case "02", "07", "01", "09"
+                    Case "02", "07", "01"
                         mystr = Replace(mystr, "{btn_isDisplay}", "true") & vbNewLine
                     Case "09", "10", "14", "19", "11", "17"
                         mystr = Replace(mystr, "{btn_isDisplay}", "false") & vbNewLine
