@@ -42,6 +42,26 @@ Namespace Gen019
     End Class
 
     ''' <summary>
+    ''' GeneratorPage on a program whose head grid also has a query box: othername, a text box
+    ''' queried with like (codeft 01, codeqr 08), added as gen01modelg adds a picked field.
+    ''' </summary>
+    Public Class GeneratorQueryPage
+        Inherits GeneratorPage
+
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            Dim pgid As String = Request("pgid")
+            If iXmlProvider.SelectSingleRecord("apmodel", pgid) Is Nothing Then
+                iXmlProvider.AddRecord("apmodel", New Object() {pgid, "GT", "generated " & pgid, "", Request("codept"), "01", "", "1", "1"})
+                Business.AddApmodeg.AddPgid("GT", pgid, Request("table"), "", "01", Request("codept"))
+                Business.AddApmodeg.apfieldSaveSel("GT", pgid, pgid & "g", Request("table"), New String() {"othername"}, "0")
+                Dim field As System.Data.DataRow = iXmlProvider.SelectSingleRecord("apfield", New Object() {"othername", pgid & "g"})
+                field("isquery") = "1" : field("isdisplayqr") = "1" : field("codeft") = "01" : field("codeqr") = "08"
+            End If
+            MyBase.OnLoad(e)
+        End Sub
+    End Class
+
+    ''' <summary>
     ''' The page generator (019 GenerateCode, GenerateCodeCSharp) on a codept 01 program of table
     ''' apcodeb: the form and grid pages of its groups &lt;pgid&gt;f and &lt;pgid&gt;g, written into
     ''' the test's own copy of the site (GT/), whose gen/VBM and gen/CSM hold the templates.
@@ -75,6 +95,18 @@ Namespace Gen019
             ' The grid page reads its rows from the program's table, in PostgreSQL's syntax.
             Assert.Contains("from apcodeb", Generated(pgid & "g" & code))
             Assert.Contains("'&otherid='||apcodeb.otherid", Generated(pgid & "g" & code))
+        End Sub
+
+        ' The VB grid page's query on PostgreSQL with its query box left empty: the condition
+        ' becomes 1=1, so the SQL does not end in a bare Where.
+        <Fact>
+        Public Sub GeneratedVbGridPageQueriesWithAnEmptyQueryBox()
+            Dim pgid As String = "GTq"
+            Dim message As String = GridSite.Host.Request(GetType(GeneratorQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=vb&pgid=" & pgid & "&codept=01&table=apcodeb", Nothing)
+            Assert.Contains("產生(" & pgid & "g.aspx", message)
+            Dim code As String = Generated(pgid & "g.aspx.vb")
+            Assert.Contains("apcodeb.othername like '%", code)
+            Assert.Matches("(?s)Else\s+Wherecondition=""1=1""\s+End if\s+SqlStr =""[^\r\n]* Where "" \+Wherecondition", code)
         End Sub
 
         ' GenSource is gated on the site: unlicensed, its query and execute buttons and its process
