@@ -83,7 +83,7 @@ Public Class gen01g
         ' "_" because the menu code is empty.
         If datsa.Length > 0 Then
             str1 = str1 & "<tr><td style='width:8px;'></td><td id='apmenu_" & inpid & "_'>"
-            If (Request.QueryString("npg") = "apmodelg" Or Request.QueryString("npg") = "apfield") And MenuCode = "" Then
+            If (Request.QueryString("npg") = "apmodel" Or Request.QueryString("npg") = "apmodelg" Or Request.QueryString("npg") = "apfield") And MenuCode = "" Then
                 headmenustr = "one_open"
             Else
                 headmenustr = "one_close"
@@ -91,8 +91,6 @@ Public Class gen01g
             str1 = str1 & "<img src='images/" & headmenustr & ".gif' id='img_apmenu_" & (inpid & "_") & "' style='cursor:pointer' onclick=showhide('apmodel','" & inpid & "','')>"
             str1 &= "<font color='#372aa3'><b>" & iMessage.GetString("none_code") & "</b></font>"
             str1 = str1 & "</td></tr>"
-            ' This test also accepts npg=apmodel, which the icon test above does not. For that
-            ' value the children are rendered while the icon shows closed.
             If (Request.QueryString("npg") = "apmodel" Or Request.QueryString("npg") = "apmodelg" Or Request.QueryString("npg") = "apfield") And MenuCode = "" Then
                 insert_apmodel(inpid, "")
             End If
