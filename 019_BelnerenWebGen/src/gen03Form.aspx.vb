@@ -437,7 +437,7 @@ Partial Class gen03Form
                 Select Case codept.iValue
                     Case "04"
                         filtercol = "gid='" + FilterValue(pgid.iValue) + "'"
-                        sortcol = "isquery asc,porder asc"
+                        sortcol = "isquery desc,porder asc"
                     Case Else
                         filtercol = "gid='" + FilterValue(pgid.iValue) + "'"
                         sortcol = "porderg asc"
