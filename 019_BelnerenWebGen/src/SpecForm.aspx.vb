@@ -288,7 +288,7 @@ Partial Public Class SpecForm
                     ' Other codes list only query fields, in porderg order.
                     Case "04"
                         strwhere = "gid='" & FilterValue(pgid.iValue) & "'"
-                        strsort = "isquery asc,porder asc"
+                        strsort = "isquery desc,porder asc"
                     Case Else
                         strwhere = "gid='" & FilterValue(pgid.iValue) & "' and isquery='1'"
                         strsort = "porderg asc"
