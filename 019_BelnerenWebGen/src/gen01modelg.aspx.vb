@@ -48,6 +48,7 @@ Partial Class gen01modelg
                     Btn1.Enabled = True
                 Catch ex As Exception
                     btn.MsgBox(ex.Message, PageMode.Query)
+                    Exit Sub
                 End Try
                 '######################################################################################
                 ' Convert Code Begin
