@@ -27,6 +27,7 @@ Partial Public Class gen08modelg
                     drSelect = iXmlProcess.db_Query(Panel1, btn.DataSchema, Request.QueryString)
                 Catch ex As Exception
                     btn.MsgBox(ex.Message)
+                    Exit Sub
                 End Try
                 sql = "pid='" & FilterValue(pid.iValue) & "'"
                 pgid.DataBind(iXmlProvider.GetDataView("apmodel", sql, "porder asc"), True, , drSelect("pgid"))
