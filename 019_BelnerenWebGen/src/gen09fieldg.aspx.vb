@@ -48,11 +48,11 @@ Public Class gen09fieldg
                 dtexp = GetDisplayTypeData(codeft.iValue)
                 ' The stored displaytype is preselected from the loaded row. The choices depend on
                 ' the codeft value.
-                displaytype.DataBind(dtexp.DefaultView, False, iItemType.Drop, row.Item("displaytype"))
+                displaytype.DataBind(dtexp.DefaultView, False, iItemType.Drop, If(row Is Nothing, Nothing, row.Item("displaytype")))
                 dtexp.Dispose()
 
                 dtexp = GetDisplayTypeData(codeftg.iValue)
-                displaytypeg.DataBind(dtexp.DefaultView, False, iItemType.Drop, row.Item("displaytypeg"))
+                displaytypeg.DataBind(dtexp.DefaultView, False, iItemType.Drop, If(row Is Nothing, Nothing, row.Item("displaytypeg")))
                 dtexp.Dispose()
 
                 ' These keys let the newload branch and a later request restore the same process,
