@@ -60,7 +60,7 @@ Public Class gen09fieldgf
                 ' Runs after db_Query so the display type list and its selection follow the loaded
                 ' record's codeft.
                 Dim dtDisplay As DataTable = GetDisplayTypeData(codeft.iValue)
-                displaytype.DataBind(dtDisplay.DefaultView, False, , CStr(dr("displaytype")))
+                displaytype.DataBind(dtDisplay.DefaultView, False, , If(dr Is Nothing, "", CStr(dr("displaytype"))))
                 dtDisplay.Dispose()
 
                 ' These Session values are read back by the newload branch to preselect the same
