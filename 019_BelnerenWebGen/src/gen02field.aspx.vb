@@ -51,7 +51,7 @@ Public Class gen02field
     Private Sub pid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
         Dim condition As String = "pid=" & QuoteLiteral(pid.iValue)
         pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", condition, "porder asc"), True)
-
+        gid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodelg", "pgid=" & QuoteLiteral(pgid.iValue), "gid desc"), True)
     End Sub
 
     Private Sub pgid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pgid.SelectedIndexChanged
