@@ -75,6 +75,7 @@ Partial Public Class gen08fieldg
     End Sub
     Private Sub pid_SelectedIndexChanged(sender As Object, e As EventArgs) Handles pid.SelectedIndexChanged
         pgid.DataBind(iXmlProvider.GetDataView("apmodel", "pid='" & pid.iValue & "'", "porder asc"), True)
+        gid.DataBind(iXmlProvider.GetDataView("apmodelg", "pgid='" & pgid.iValue & "'", "gid desc"), True)
     End Sub
     Private Sub pgid_SelectedIndexChanged(sender As Object, e As EventArgs) Handles pgid.SelectedIndexChanged
         gid.DataBind(iXmlProvider.GetDataView("apmodelg", "pgid='" & pgid.iValue & "'", "gid desc"), True)
