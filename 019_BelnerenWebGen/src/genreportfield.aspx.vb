@@ -77,8 +77,8 @@ Public Class genReportField
 
     Private Sub pid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
 
-        ' Only pgid is rebound here; gid keeps its previous list until the model changes.
         pgid.DataBind(iXmlProvider.GetDataView("apmodel", "pid='" & pid.iValue & "'", "porder asc"), True)
+        gid.DataBind(iXmlProvider.GetDataView("apmodelg", "pgid='" & pgid.iValue & "'", "gid desc"), True)
 
     End Sub
 
