@@ -113,6 +113,19 @@ Namespace Gen019
             End Try
         End Sub
 
+        ' Another process picked in a field page: its programs are offered and the group list no
+        ' longer holds the groups of the program before.
+        <Theory>
+        <InlineData("gen01fieldf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name")>
+        <InlineData("gen01fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOg&fid=name")>
+        Public Sub AnotherProcessEmptiesTheGroupList(ByVal url As String)
+            Dim page As New SitePage("/gen/" & url, LoggedIn())
+            Assert.Contains("R1DEMOf;", Options(page.Html, "gid"))
+            page.PostBack("pid", "ACT", "__EVENTTARGET", "pid")
+            Assert.Contains("ACT010101;", Options(page.Html, "pgid"))
+            Assert.Equal("", Options(page.Html, "gid").Replace(";", ""))
+        End Sub
+
         ' The "..." of a field's title opens setALLHandle?pt=lan1, which frames setLanguage: the texts of
         ' the key in each language (aplanguageb) are stored and the key goes to the field (titlekey1).
         <Fact>

@@ -120,6 +120,25 @@ Namespace Gen019
             Next
         End Sub
 
+        ' A key that finds no record: the page shows the query's error and still answers.
+        <Theory>
+        <InlineData("gen01fieldf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=nosuch")>
+        <InlineData("gen02modelg.aspx?gid=NOSUCH")>
+        <InlineData("gen03modelg.aspx?gid=NOSUCHf")>
+        <InlineData("gen05modelg.aspx?gid=NOSUCHf")>
+        Public Sub PageOfAMissingRecordShowsTheQueryError(ByVal url As String)
+            Assert.Contains("find the record", Designer.Alert(d.Open("/gen/" & url).Html))
+        End Sub
+
+        ' A process deleted in gen mode (the gen01Grid tree) opens the new entry in gen mode again.
+        <Fact>
+        Public Sub ProcessDeletedInGenModeStaysInGenMode()
+            d.NewProcess(d.Run, "Process " & d.Run)
+            Dim page As SitePage = d.Open("/gen/gen01process.aspx?pid=" & d.Run & "&mode=gen")
+            page.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Del")
+            Assert.Contains("gen01process.aspx?npg=newload&mode=gen'", page.Html)
+        End Sub
+
         ' A statistics program (04): its group takes group fields.
         <Fact>
         Public Sub StatisticsGroupSavesItsGroupFields()
