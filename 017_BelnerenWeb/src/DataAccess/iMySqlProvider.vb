@@ -81,10 +81,9 @@ Namespace DataAccess
             If objDataAdapter Is Nothing Then
                 objDataAdapter = New MySqlDataAdapter(objCommand)
             Else
-                ' A new adapter is built only when the passed command's text differs, ignoring
-                ' case, from the shared command's text. Otherwise the adapter from an earlier call
-                ' is reused.
-                If objCommand.CommandText.ToLower <> objDbCommand.CommandText.ToLower Then
+                ' A new adapter is built only when the cached one is bound to another command.
+                ' Otherwise the adapter from an earlier call is reused.
+                If objDataAdapter.SelectCommand IsNot objCommand Then
                     objDataAdapter = New MySqlDataAdapter(objCommand)
                 End If
             End If

@@ -78,14 +78,13 @@ Namespace DataAccess
         End Function
 
         ''' <summary>
-        ''' Reuses the cached adapter unless none exists yet or its command text differs from the
-        ''' shared command's text, ignoring case.
+        ''' Reuses the cached adapter unless none exists yet or it is bound to another command.
         ''' </summary>
         Public Overrides Function GetDataAdapter(ByVal objCommand As System.Data.IDbCommand) As System.Data.IDbDataAdapter
             If objDataAdapter Is Nothing Then
                 objDataAdapter = New OleDbDataAdapter(objCommand)
             Else
-                If Not objCommand.CommandText.ToLower() = objDbCommand.CommandText.ToLower() Then
+                If objDataAdapter.SelectCommand IsNot objCommand Then
                     objDataAdapter = New OleDbDataAdapter(objCommand)
                 End If
             End If

@@ -74,9 +74,8 @@ Public Class iPgSqlProvider
         If objDataAdapter Is Nothing Then
             objDataAdapter = New NpgsqlDataAdapter(objCommand)
         Else
-            ' The cached adapter is kept when the command text matches the shared command's text,
-            ' ignoring case, and is rebuilt only when it differs.
-            If objCommand.CommandText.ToLower <> objDbCommand.CommandText.ToLower Then
+            ' The cached adapter is kept for the command it is bound to, and is rebuilt for another.
+            If objDataAdapter.SelectCommand IsNot objCommand Then
                 objDataAdapter = New NpgsqlDataAdapter(objCommand)
             End If
         End If
