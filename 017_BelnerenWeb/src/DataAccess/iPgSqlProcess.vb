@@ -140,7 +140,6 @@ Namespace DataAccess
 
                     If isHidden And ctlValue Is Nothing Then
                         dtSchema.Dispose()
-                        dp.Dispose()
                         Throw New Exception(fieldName & " is primary key ,but can't be found in page.Please check  whether " & fieldName & " is added at page.")
                     End If
                     If ctlValue Is Nothing = False Then
@@ -205,14 +204,14 @@ Namespace DataAccess
                                         Case "System.Byte", "System.Int16", "System.Int32", "System.Int64", "System.Boolean", "System.Decimal", "System.Double", "System.Single"
                                             KeyInfo = fieldName & "=" & fieldValue.ToString
                                         Case Else
-                                            KeyInfo = fieldName & "='" & fieldValue.ToString & "'"
+                                            KeyInfo = fieldName & "='" & fieldValue.ToString.Replace("'", "''") & "'"
                                     End Select
                                 Else
                                     Select Case colSchema.DataType.ToString
                                         Case "System.Byte", "System.Int16", "System.Int32", "System.Int64", "System.Boolean", "System.Decimal", "System.Double", "System.Single"
                                             KeyInfo &= " and " & fieldName & "=" & fieldValue.ToString
                                         Case Else
-                                            KeyInfo &= " and " & fieldName & "='" & fieldValue.ToString & "'"
+                                            KeyInfo &= " and " & fieldName & "='" & fieldValue.ToString.Replace("'", "''") & "'"
                                     End Select
                                 End If
 
@@ -333,7 +332,6 @@ Namespace DataAccess
                     Dim ctlValue As iWebControl = FindField(FieldValues, fieldName)
                     If isHidden And ctlValue Is Nothing Then
                         dtSchema.Dispose()
-                        dp.Disconnect()
                         Throw New Exception(fieldName & " is primary key ,but can't be found in page.Please check  whether " & fieldName & " is added at page.")
                     End If
                     If ctlValue Is Nothing = False Then
@@ -542,7 +540,6 @@ Namespace DataAccess
                     ctlValue = FindField(FieldValues, fieldName)
                     If isHidden And ctlValue Is Nothing Then
                         dtSchema.Dispose()
-                        dp.Disconnect()
                         Throw New Exception(fieldName & " is primary key ,but can't be found in page.Please check  whether " & fieldName & " is added at page.")
                     End If
 
@@ -599,6 +596,9 @@ Namespace DataAccess
                 Next
 
                 dtSchema.Dispose()
+                If TableName.ToLower = "order" Then
+                    TableName = """order"""
+                End If
 
                 Dim sqlStr As String = "insert into " & TableName & "(" & WhereInfo & ") values (" & WhereInfo_Values & ")"
                 If AutoKey <> "" Then
@@ -681,7 +681,6 @@ Namespace DataAccess
                     Dim ctlValue As iWebControl = FindField(FieldValues, fieldName)
                     If isHidden And ctlValue Is Nothing Then
                         dtSchema.Dispose()
-                        dp.Disconnect()
                         Throw New Exception(fieldName & " is primary key ,but can't be found in page.Please check  whether " & fieldName & " is added at page.")
                     End If
                     If ctlValue Is Nothing = False Then
@@ -747,6 +746,9 @@ Namespace DataAccess
                 Next
 
                 dtSchema.Dispose()
+                If TableName.ToLower = "order" Then
+                    TableName = """order"""
+                End If
 
                 Dim sqlStr As String = "update " & TableName & " set " & WhereInfo & " where " & Updates_WhereInfo
 
@@ -984,8 +986,9 @@ Namespace DataAccess
         , ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
 
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "bi")
-            NV_Insert(FieldsAndValues, TableName, dbCommand)
+            Dim result As Boolean = NV_Insert(FieldsAndValues, TableName, dbCommand)
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "ai")
+            Return result
 
         End Function
 
@@ -1006,9 +1009,6 @@ Namespace DataAccess
             If dbCommand Is Nothing Then
                 dbCommand = dp.GetCommand
                 dbCommand.Connection = dp.GetConnection
-            End If
-            If dbCommand.Connection.State = ConnectionState.Closed Then
-                dbCommand.Connection.Open()
             End If
 
             Dim isfieldIn, isPrimarykey As Boolean
@@ -1095,6 +1095,9 @@ Namespace DataAccess
                 TableName = """order"""
             End If
             sqlstr = "insert into " & TableName & "(" & fieldsString & ") values (" & valuesString & ")"
+            If dbCommand.Connection.State = ConnectionState.Closed Then
+                dbCommand.Connection.Open()
+            End If
 
             Try
                 dbCommand.CommandText = sqlstr
@@ -1127,8 +1130,9 @@ Namespace DataAccess
         ByVal FieldsAndValues As System.Collections.Specialized.NameValueCollection _
         , ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "bu")
-            NV_Update(FieldsAndValues, TableName, dbCommand)
+            Dim result As Boolean = NV_Update(FieldsAndValues, TableName, dbCommand)
             DB_Behavior(dbCommand, FieldsAndValues, _GID, "au")
+            Return result
         End Function
 
         Public Overrides Function NV_Update( _
@@ -1141,9 +1145,6 @@ Namespace DataAccess
             If dbCommand Is Nothing Then
                 dbCommand = dp.GetCommand
                 dbCommand.Connection = dp.GetConnection
-            End If
-            If dbCommand.Connection.State = ConnectionState.Closed Then
-                dbCommand.Connection.Open()
             End If
 
             Dim isfieldIn, isPrimarykey As Boolean
@@ -1240,6 +1241,9 @@ Namespace DataAccess
                 TableName = """order"""
             End If
             sqlstr = "update " & TableName & " set " & fieldsString & " where " & whereInfo
+            If dbCommand.Connection.State = ConnectionState.Closed Then
+                dbCommand.Connection.Open()
+            End If
 
             Try
                 ' When no settable column is present, no statement runs and the method still
@@ -1285,9 +1289,6 @@ Namespace DataAccess
                 dbCommand = dp.GetCommand
                 dbCommand.Connection = dp.GetConnection
             End If
-            If dbCommand.Connection.State = ConnectionState.Closed Then
-                dbCommand.Connection.Open()
-            End If
 
             Dim isfieldIn, isPrimarykey As Boolean
             isfieldIn = False
@@ -1308,9 +1309,9 @@ Namespace DataAccess
                     End If
 
                     Dim whValue As Object
-                    whereInfo &= whKey & "=@" & whKey
+                    whereInfo &= whKey & "=@wh_" & whKey
                     whValue = WhereKeysAndValues.Item(whKey)
-                    Dim whparameter As NpgsqlParameter = GetParameter("@" & whKey, whValue, dtSchema.Columns(whKey).DataType)
+                    Dim whparameter As NpgsqlParameter = GetParameter("@wh_" & whKey, whValue, dtSchema.Columns(whKey).DataType)
                     dbCommand.Parameters.Add(whparameter)
 
                 End If
@@ -1387,6 +1388,9 @@ Namespace DataAccess
                 TableName = """order"""
             End If
             sqlstr = "update " & TableName & " set " & fieldsString & " where " & whereInfo
+            If dbCommand.Connection.State = ConnectionState.Closed Then
+                dbCommand.Connection.Open()
+            End If
 
             Try
                 If Not Trim(fieldsString) = "" Then
@@ -1418,8 +1422,9 @@ Namespace DataAccess
         Public Overrides Function NV_Delete(ByVal WhereKeysAndValues As System.Collections.Specialized.NameValueCollection _
             , ByVal TableName As String, ByVal _GID As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
             DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "bd")
-            NV_Delete(WhereKeysAndValues, TableName, dbCommand)
+            Dim result As Boolean = NV_Delete(WhereKeysAndValues, TableName, dbCommand)
             DB_Behavior(dbCommand, WhereKeysAndValues, _GID, "ad")
+            Return result
         End Function
 
         ''' <summary>
@@ -1440,9 +1445,6 @@ Namespace DataAccess
                 dbCommand = dp.GetCommand
                 dbCommand.Connection = dp.GetConnection
 
-            End If
-            If dbCommand.Connection.State = ConnectionState.Closed Then
-                dbCommand.Connection.Open()
             End If
 
             Dim whereInfo, sqlstr As String
@@ -1500,6 +1502,9 @@ Namespace DataAccess
                     TableName = """order"""
                 End If
                 sqlstr = "delete from " & TableName & " Where " & whereInfo
+                If dbCommand.Connection.State = ConnectionState.Closed Then
+                    dbCommand.Connection.Open()
+                End If
 
                 Try
 
@@ -1620,7 +1625,7 @@ Namespace DataAccess
                         Next
                         If IsFieldReadonly = False And isFieldAutoIncrement = False Then
                             fieldValue = KeyValueRow(fieldName)
-                            If fieldValue <> "" Then
+                            If Not IsDBNull(fieldValue) AndAlso fieldValue.ToString <> "" Then
                                 If insertString = "" Then
                                     insertString = fieldName
                                 Else
@@ -1781,7 +1786,7 @@ Namespace DataAccess
                         Next
                         If IsFieldReadonly = False And isFieldAutoIncrement = False Then
                             fieldValue = KeyValueRow(fieldName)
-                            If fieldValue <> "" Then
+                            If Not IsDBNull(fieldValue) AndAlso fieldValue.ToString <> "" Then
                                 If insertString = "" Then
                                     insertString = fieldName
                                 Else
