@@ -187,13 +187,9 @@ Partial Public Class OracleDB
             SetReadOnly(pkid)
 
         Catch ex As OracleException
-            ' Oracle error 1 is a unique constraint violation and 1401 a value too large for its
-            ' column. Both are shown as the friendly message 0007, and the Oracle error is kept as
-            ' the inner exception.
+            ' Oracle error 1 is a unique constraint violation. It is shown as the friendly message
+            ' 0007, and the Oracle error is kept as the inner exception.
             If ex.Code = 1 Then
-                Throw New Exception(iMessage.GetMessage("0007", ""), ex)
-            End If
-            If ex.Code = 1401 Then
                 Throw New Exception(iMessage.GetMessage("0007", ""), ex)
             End If
             Throw New Exception("Sql:" + sql + "<br>Err:" + ex.Message, ex)
