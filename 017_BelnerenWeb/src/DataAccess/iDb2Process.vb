@@ -744,9 +744,6 @@ Public Class iDb2Process
       cmd = db.GetCommand()
       cmd.Connection = db.GetConnection()
     End If
-    ' A connection that is already open, such as the caller's, is used as is. It is opened only
-    ' when closed.
-    If cmd.Connection.State = ConnectionState.Closed Then cmd.Connection.Open()
     Dim bFind As Boolean = False
     Dim bIsPrimaryKey As Boolean = False
     Dim sqlClause, sqlValue, sql, strField As String
@@ -812,6 +809,9 @@ Public Class iDb2Process
     dt.Dispose()
     sql = "insert into " & TableName & "(" & sqlClause & ") values (" & sqlValue & ")"
     Try
+      ' A connection that is already open, such as the caller's, is used as is. It is opened only
+      ' when closed.
+      If cmd.Connection.State = ConnectionState.Closed Then cmd.Connection.Open()
       cmd.CommandText = sql
       cmd.ExecuteNonQuery()
     Catch ex As SqlClient.SqlException
@@ -846,7 +846,6 @@ Public Class iDb2Process
       dbCommand.Connection = db.GetConnection()
     End If
 
-    If dbCommand.Connection.State = ConnectionState.Closed Then dbCommand.Connection.Open()
     bFind = False
     bIsPrimaryKey = False
     sqlClause = ""
@@ -938,6 +937,7 @@ Public Class iDb2Process
     dt.Dispose()
     sql = "update " & TableName & " set " & sqlClause & " where " & sqlWhere
     Try
+      If dbCommand.Connection.State = ConnectionState.Closed Then dbCommand.Connection.Open()
       ' If only key columns were supplied, the SET part is empty and no statement runs. The
       ' function still returns True.
       If Not Trim(sqlClause) = "" Then
@@ -977,7 +977,6 @@ Public Class iDb2Process
       cmd.Connection = db.GetConnection()
     End If
 
-    If cmd.Connection.State = ConnectionState.Closed Then cmd.Connection.Open()
     bFind = False
     bIsPrimaryKey = False
     sqlClause = ""
@@ -1059,6 +1058,7 @@ Public Class iDb2Process
     dt.Dispose()
     sql = "update " & TableName & " set " & sqlClause & " where " & sqlWhere
     Try
+      If cmd.Connection.State = ConnectionState.Closed Then cmd.Connection.Open()
       If Not Trim(sqlClause) = "" Then
         cmd.CommandText = sql
         cmd.ExecuteNonQuery()
@@ -1202,9 +1202,11 @@ Public Class iDb2Process
             End If
           End If
         Next
-        If Not WHEREFSTR = "" Then
+        If Not WHEREFSTR = " Where " Then
           WHEREFSTR = Left(WHEREFSTR, Len(WHEREFSTR) - 4)
           WHEREFSTR = "Delete From " + sTableName + WHEREFSTR + ";"
+        Else
+          WHEREFSTR = ""
         End If
 
         ' The delete and the insert are sent as one command text separated by ";".
@@ -1345,9 +1347,11 @@ Public Class iDb2Process
             End If
           End If
         Next
-        If Not WHEREFSTR = "" Then
+        If Not WHEREFSTR = " Where " Then
           WHEREFSTR = Left(WHEREFSTR, Len(WHEREFSTR) - 4)
           WHEREFSTR = "Delete From " + sTableName + WHEREFSTR + ";"
+        Else
+          WHEREFSTR = ""
         End If
 
         SQL = WHEREFSTR & "insert into " & sTableName & "(" & SQL & ") values (" & SQLSTR & ")"
@@ -1396,8 +1400,6 @@ Public Class iDb2Process
       cmd.Connection = db.GetConnection()
     End If
 
-    If cmd.Connection.State = ConnectionState.Closed Then cmd.Connection.Open()
-
     sWhere = ""
     For Each s As String In WhereKeysAndValues.AllKeys
       bFind = False
@@ -1438,6 +1440,7 @@ Public Class iDb2Process
     If Not sWhere = "" Then
       sql = "delete from " & TableName & " Where " & sWhere
       Try
+        If cmd.Connection.State = ConnectionState.Closed Then cmd.Connection.Open()
         cmd.CommandText = sql
         cmd.ExecuteNonQuery()
       Catch ex As SqlClient.SqlException
