@@ -199,7 +199,7 @@ Public Class iOledbProcess
                     End If
 
                     '组写Parameters
-                    If Not ColumnType = "idy" Then
+                    If Not ColumnType = "idy" And Not ColIsReadOnly Then
                         Dim _dbPa As New OleDbParameter(DbSelector.ParameterHead & ColName, RealValue)
                         _dbComm.Parameters.Add(_dbPa)
                     End If
@@ -296,6 +296,7 @@ Public Class iOledbProcess
 
         Dim dt As System.Data.DataTable = db.GetDataTableSchemaOnly(TableName)
         Dim _dbComm As OleDbCommand = db.GetCommand()
+        Dim _keyParams As New ArrayList
 
         Dim parameterHash As New Hashtable   '用来保存主键控件的hash表.
 
@@ -362,7 +363,7 @@ Public Class iOledbProcess
                 '形成写update语句方式
                 If is_primary_key = False Then
                     ' Key columns go to the WHERE clause. Autoincrement and read-only columns go
-                    ' to neither list, but a parameter is still added below for each of them.
+                    ' to neither list and get no parameter.
                     If ColIsAutoIncrem = False And ColIsReadOnly = False Then
                         If _sqlUpdate = "" Then
                             _sqlUpdate = ColName & "=" & DbSelector.ParameterHead & ColName
@@ -384,9 +385,16 @@ Public Class iOledbProcess
                 End If
 
                 Dim _dbPa As New OleDbParameter(DbSelector.ParameterHead & ColName, ColumnVal)
-                _dbComm.Parameters.Add(_dbPa)
+                If is_primary_key Then
+                    _keyParams.Add(_dbPa)
+                ElseIf ColIsAutoIncrem = False And ColIsReadOnly = False Then
+                    _dbComm.Parameters.Add(_dbPa)
+                End If
 
             End If
+        Next
+        For Each _kp As OleDbParameter In _keyParams
+            _dbComm.Parameters.Add(_kp)
         Next
         dt.Dispose()
 
@@ -588,7 +596,7 @@ Public Class iOledbProcess
                     End If
 
                     '组写Parameters
-                    If Not ColumnType = "idy" Then
+                    If Not ColumnType = "idy" And Not ColIsReadOnly Then
                         Dim _dbPa As New OleDbParameter(DbSelector.ParameterHead & ColName, RealValue)
                         _dbComm.Parameters.Add(_dbPa)
                     End If
@@ -658,6 +666,7 @@ Public Class iOledbProcess
 
         Dim dt As System.Data.DataTable = db.GetDataTableSchemaOnly(TableName)
         Dim _dbComm As OleDbCommand = db.GetCommand()
+        Dim _keyParams As New ArrayList
 
         Dim Col As DataColumn
         For Each Col In dt.Columns
@@ -737,8 +746,15 @@ Public Class iOledbProcess
                 End If
 
                 Dim _dbPa As New OleDbParameter(DbSelector.ParameterHead & ColName, ColumnVal)
-                _dbComm.Parameters.Add(_dbPa)
+                If is_primary_key Then
+                    _keyParams.Add(_dbPa)
+                ElseIf ColIsAutoIncrem = False And ColIsReadOnly = False Then
+                    _dbComm.Parameters.Add(_dbPa)
+                End If
             End If
+        Next
+        For Each _kp As OleDbParameter In _keyParams
+            _dbComm.Parameters.Add(_kp)
         Next
 
         dt.Dispose()
@@ -1090,7 +1106,7 @@ Public Class iOledbProcess
 
     ''' <summary>
     ''' Key columns in the collection go to WHERE, even when read-only or autoincrement. Other
-    ''' writable columns go to SET. Parameters are added in schema column order.
+    ''' writable columns go to SET. Parameters follow the statement: SET ones first, then keys.
     ''' </summary>
     Public Overrides Function NV_Update(ByVal FieldsAndValues As System.Collections.Specialized.NameValueCollection, ByVal TableName As String, Optional ByVal dbCommand As System.Data.IDbCommand = Nothing) As Boolean
         Dim ColVal As Object
@@ -1098,15 +1114,12 @@ Public Class iOledbProcess
         Dim dt As System.Data.DataTable = db.GetDataTableSchemaOnly(TableName)
 
         Dim _ownsCmd As Boolean = dbCommand Is Nothing
+        Dim _keyParams As New ArrayList
         If dbCommand Is Nothing Then
             dbCommand = db.GetCommand()
             dbCommand.Connection = db.GetConnection()
         End If
 
-
-        If dbCommand.Connection.State = ConnectionState.Closed Then
-            dbCommand.Connection.Open()
-        End If
 
 
         Dim incColumn, incTbCol As Boolean
@@ -1206,11 +1219,18 @@ Public Class iOledbProcess
                     End Select
 
                     Dim _dbPa As New OleDbParameter(DbSelector.ParameterHead & Col.ColumnName, ColVal)
-                    dbCommand.Parameters.Add(_dbPa)
+                    If incColumn Then
+                        _keyParams.Add(_dbPa)
+                    Else
+                        dbCommand.Parameters.Add(_dbPa)
+                    End If
 
                 End If
             End If
 
+        Next
+        For Each _kp As OleDbParameter In _keyParams
+            dbCommand.Parameters.Add(_kp)
         Next
         dt.Dispose()
 
@@ -1218,6 +1238,9 @@ Public Class iOledbProcess
 
 
         Try
+            If dbCommand.Connection.State = ConnectionState.Closed Then
+                dbCommand.Connection.Open()
+            End If
             ' When the collection holds only key or skipped columns, the SET list is empty.
             ' Nothing runs and True is still returned.
             If Trim(_sqlUpdate) <> "" Then
@@ -1258,10 +1281,6 @@ Public Class iOledbProcess
         End If
 
 
-        If _cmd.Connection.State = ConnectionState.Closed Then
-            _cmd.Connection.Open()
-        End If
-
 
         Dim incColumn, incTbCol As Boolean
 
@@ -1273,6 +1292,7 @@ Public Class iOledbProcess
 
 
         Dim key As String
+        Dim _whereParams As New ArrayList
         For Each key In WhereKeysAndValues.AllKeys
             ' Entries naming no table column are ignored. If none match, the WHERE clause is
             ' empty.
@@ -1282,7 +1302,7 @@ Public Class iOledbProcess
                 End If
                 _WhereClauseFromTable = _WhereClauseFromTable & key & "=" & DbSelector.ParameterHead & key
                 Dim _dbPa1 As New OleDbParameter(DbSelector.ParameterHead & key, WhereKeysAndValues(key))
-                _cmd.Parameters.Add(_dbPa1)
+                _whereParams.Add(_dbPa1)
             End If
 
         Next
@@ -1352,12 +1372,18 @@ Public Class iOledbProcess
             End If
 
         Next
+        For Each _wp As OleDbParameter In _whereParams
+            _cmd.Parameters.Add(_wp)
+        Next
         dt.Dispose()
 
         Dim SqlStr1 As String = "update " & TableName & " set " & _sqlUpdate & " where " & _WhereClauseFromTable
 
 
         Try
+            If _cmd.Connection.State = ConnectionState.Closed Then
+                _cmd.Connection.Open()
+            End If
             If Trim(_sqlUpdate) <> "" Then
                 _cmd.CommandText = SqlStr1
                 _cmd.ExecuteNonQuery()
@@ -1433,6 +1459,7 @@ Public Class iOledbProcess
                 InsertColName = ""
                 ' The command is reused for every row, so the previous row's parameters go first.
                 _dbComm.Parameters.Clear()
+                Dim _keyCount As Integer = 0
 
 
                 Dim _sqlDot As String = ""
@@ -1466,7 +1493,8 @@ Public Class iOledbProcess
                     Next
 
                     ' Key columns that are read-only or autoincrement are not inserted. They still
-                    ' get a parameter in the ElseIf below, so the delete can match on them.
+                    ' get a parameter in the ElseIf below, so the delete can match on them. Key
+                    ' parameters go to the front, in the order of the delete's placeholders.
                     If Not ColIsReadOnly And Not ColIsAutoIncrem Then
                         If _sqlDot = "" Then
                             _sqlDot = ColName
@@ -1513,11 +1541,16 @@ Public Class iOledbProcess
 
                         Dim _dbPa As New OleDbParameter(DbSelector.ParameterHead & ColName, values)
                         _dbComm.Parameters.Add(_dbPa)
+                        If incColumn Then
+                            _dbComm.Parameters.Insert(_keyCount, New OleDbParameter(DbSelector.ParameterHead & ColName, values))
+                            _keyCount += 1
+                        End If
 
                     ElseIf incColumn Then
                         values = row.Item(ColName)
                         Dim _dbPa As New OleDbParameter(DbSelector.ParameterHead & ColName, values)
-                        _dbComm.Parameters.Add(_dbPa)
+                        _dbComm.Parameters.Insert(_keyCount, _dbPa)
+                        _keyCount += 1
                     End If
                 Next
                 If Not skey = " Where " Then
@@ -1628,6 +1661,7 @@ Public Class iOledbProcess
                 Dim _InsertColName As String = ""
                 ' Also clears a borrowed command's parameters before each row.
                 _dbComm.Parameters.Clear()
+                Dim _keyCount As Integer = 0
 
                 Dim _sqlDot As String = ""
                 Dim _sqlVal_III As String = ""
@@ -1706,16 +1740,23 @@ Public Class iOledbProcess
                         Dim _dbPa As New OleDbParameter(DbSelector.ParameterHead & ColName, Values)
 
                         _dbComm.Parameters.Add(_dbPa)
+                        If incColumn Then
+                            _dbComm.Parameters.Insert(_keyCount, New OleDbParameter(DbSelector.ParameterHead & ColName, Values))
+                            _keyCount += 1
+                        End If
 
                     ElseIf incColumn Then
                         Values = row.Item(ColName)
                         Dim _dbPa As New OleDbParameter(DbSelector.ParameterHead & ColName, Values)
-                        _dbComm.Parameters.Add(_dbPa)
+                        _dbComm.Parameters.Insert(_keyCount, _dbPa)
+                        _keyCount += 1
                     End If
                 Next
-                If Not skey = "" Then
+                If Not skey = " Where " Then
                     skey = Left(skey, Len(skey) - 4)
                     skey = "Delete From " & TableName & skey & ";"
+                Else
+                    skey = ""
                 End If
 
                 NewSql = skey & "insert into " & TableName & "(" & _sqlDot & ") values (" & _sqlVal_III & ")"
@@ -1725,8 +1766,8 @@ Public Class iOledbProcess
                     _dbComm.CommandText = NewSql
                     _dbComm.ExecuteNonQuery()
 
-                Catch SqlEx As SqlClient.SqlException
-                    If SqlEx.Number = 2627 Then
+                Catch SqlEx As OleDbException
+                    If SqlEx.Errors.Count > 0 AndAlso SqlEx.Errors(0).NativeError = 2627 Then
                         Throw New Exception("TableName:" & TableName & "      Record has already Existed")
                     Else
                         Throw New Exception("Sql:" & NewSql & "<br />Err:" & SqlEx.Message)
@@ -1765,10 +1806,6 @@ Public Class iOledbProcess
         If _cmd Is Nothing Then
             _cmd = db.GetCommand()
             _cmd.Connection = db.GetConnection
-        End If
-
-        If _cmd.Connection.State = ConnectionState.Closed Then
-            _cmd.Connection.Open()
         End If
 
         Dim _WhereClauseFromTable As String
@@ -1838,6 +1875,9 @@ Public Class iOledbProcess
             SqlStr1 = "delete from " & TableName & " Where " & _WhereClauseFromTable
 
             Try
+                If _cmd.Connection.State = ConnectionState.Closed Then
+                    _cmd.Connection.Open()
+                End If
                 _cmd.CommandText = SqlStr1
                 _cmd.ExecuteNonQuery()
 
@@ -1905,8 +1945,9 @@ Public Class iOledbProcess
         DB_Behavior(dbCommand, FieldsAndValues, _GID, "bu")
         ' Binds to the NV_Update overload taking (collection, table name, command), whose Finally
         ' only clears a passed dbCommand's parameters. The "au" call then receives that same reference.
-        NV_Update(FieldsAndValues, TableName, dbCommand)
+        Dim _ret As Boolean = NV_Update(FieldsAndValues, TableName, dbCommand)
         DB_Behavior(dbCommand, FieldsAndValues, _GID, "au")
+        Return _ret
     End Function
 
 End Class
