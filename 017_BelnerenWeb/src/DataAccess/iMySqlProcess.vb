@@ -352,8 +352,8 @@ Namespace DataAccess
                     mk.ExecuteSQL(sqlstr)
                 End If
                 SetReadOnly(htb)
-            Catch ex As SqlException
-                If ex.Number = 2627 Then Throw New Exception(iMessage.GetString("RecordExists")) Else Throw ex
+            Catch ex As MySqlException
+                If ex.Number = 1062 Then Throw New Exception(iMessage.GetString("RecordExists")) Else Throw ex
             Finally
                 mCmd.Dispose()
                 mk.Dispose()
@@ -649,8 +649,8 @@ Namespace DataAccess
                 If mCmd.Connection.State = ConnectionState.Closed Then mCmd.Connection.Open()
                 mCmd.CommandText = sqlstr
                 mCmd.ExecuteNonQuery()
-            Catch ex As SqlException
-                If ex.Number = 2627 Then Throw New Exception(iMessage.GetString("RecordExists")) Else Throw ex
+            Catch ex As MySqlException
+                If ex.Number = 1062 Then Throw New Exception(iMessage.GetString("RecordExists")) Else Throw ex
             Finally
                 ' A caller's command is only cleared of parameters so it can carry the caller's
                 ' next statement.
@@ -1025,8 +1025,8 @@ Namespace DataAccess
                     Try
                         mCmd.CommandText = sqlstr
                         mCmd.ExecuteNonQuery()
-                    Catch ex As SqlException
-                        If ex.Number = 2627 Then Throw New Exception("TableName:" & TBNAME & "      Record has already Existed") Else Throw New Exception("Sql:" & sqlstr & "<br />Err:" & ex.Message)
+                    Catch ex As MySqlException
+                        If ex.Number = 1062 Then Throw New Exception("TableName:" & TBNAME & "      Record has already Existed") Else Throw New Exception("Sql:" & sqlstr & "<br />Err:" & ex.Message)
                     End Try
 
                 Next
@@ -1149,8 +1149,8 @@ Namespace DataAccess
                     Try
                         mCmd.CommandText = sqlstr
                         mCmd.ExecuteNonQuery()
-                    Catch ex As SqlException
-                        If ex.Number = 2627 Then Throw New Exception("TableName:" & TBNAME & "      Record has already Existed") Else Throw New Exception("Sql:" & sqlstr & "<br />Err:" & ex.Message)
+                    Catch ex As MySqlException
+                        If ex.Number = 1062 Then Throw New Exception("TableName:" & TBNAME & "      Record has already Existed") Else Throw New Exception("Sql:" & sqlstr & "<br />Err:" & ex.Message)
                     End Try
 
                 Next
