@@ -1662,15 +1662,23 @@ Namespace DataAccess
                             fieldValue = KeyValueRow(fieldName)
                             parameter = GetParameter("@" & fieldName, fieldValue, dataColumn2.DataType)
                             dbCommand.Parameters.Add(parameter)
+                            ' A row with a serial key is inserted again under that key; a new row
+                            ' without one takes the sequence's next value.
+                            If isFieldAutoIncrement And Convert.ToString(fieldValue) <> "" Then
+                                If insertString = "" Then insertString = fieldName Else insertString = insertString & "," & fieldName
+                                If notKeyString = "" Then notKeyString = "@" & fieldName Else notKeyString = notKeyString & ",@" & fieldName
+                            End If
                         End If
                     Next
 
-                    If KeyString <> "" Then
+                    If KeyString <> " Where " Then
                         ' Cuts the trailing "and " left by the key loop. For example, " Where A=@A
                         ' and B=@B and " becomes " Where A=@A and B=@B ", which gives "Delete From
                         ' T Where A=@A and B=@B ;".
                         KeyString = Left(KeyString, Len(KeyString) - 4)
                         KeyString = "Delete From " & TableName & KeyString & ";"
+                    Else
+                        KeyString = ""
                     End If
 
                     whereInfo = "insert into " & TableName & "(" & insertString & ") values (" & notKeyString & ")"
@@ -1820,12 +1828,20 @@ Namespace DataAccess
                             fieldValue = KeyValueRow(fieldName)
                             parameter = GetParameter("@" & fieldName, fieldValue, dataColumn2.DataType)
                             dbCommand.Parameters.Add(parameter)
+                            ' A row with a serial key is inserted again under that key; a new row
+                            ' without one takes the sequence's next value.
+                            If isFieldAutoIncrement And Convert.ToString(fieldValue) <> "" Then
+                                If insertString = "" Then insertString = fieldName Else insertString = insertString & "," & fieldName
+                                If notKeyString = "" Then notKeyString = "@" & fieldName Else notKeyString = notKeyString & ",@" & fieldName
+                            End If
                         End If
                     Next
 
-                    If KeyString <> "" Then
+                    If KeyString <> " Where " Then
                         KeyString = Left(KeyString, Len(KeyString) - 4)
                         KeyString = "Delete From " & TableName & KeyString & ";"
+                    Else
+                        KeyString = ""
                     End If
 
                     whereInfo = "insert into " & TableName & "(" & insertString & ") values (" & notKeyString & ")"
