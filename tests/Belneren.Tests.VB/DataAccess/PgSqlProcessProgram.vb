@@ -31,7 +31,8 @@ Namespace DataAccess
     ''' of the site. ?op=insert|query|update|delete&amp;gid=: a panel of iTextBox controls TabID,
     ''' TabTitle, TabOrder and UserID (mixed-case IDs, PostgreSQL's columns are lower case), filled
     ''' from the posted fields, answers "TabID|TabTitle|TabID read-only". ?nv=insert|update|delete&amp;table=:
-    ''' NV_* with the posted fields, answers its result. An oException answers "error|SQLSTATE|message".
+    ''' NV_* with the posted fields, answers its result. ?save=table: DB_SaveDataTable of one row of the
+    ''' posted fields (text columns), answers "saved". An oException answers "error|SQLSTATE|message".
     ''' </summary>
     Public Class ProcessPage
         Inherits System.Web.UI.Page
@@ -73,6 +74,18 @@ Namespace DataAccess
                     Case "delete"
                         _Answer = db.NV_Delete(values, Request.QueryString("table")).ToString
                 End Select
+                If Request.QueryString("save") <> "" Then
+                    Dim dt As New DataTable(Request.QueryString("save"))
+                    For Each name As String In Request.Form.AllKeys
+                        dt.Columns.Add(name)
+                    Next
+                    Dim row As DataRow = dt.NewRow()
+                    For Each name As String In Request.Form.AllKeys
+                        row(name) = Request.Form(name)
+                    Next
+                    dt.Rows.Add(row)
+                    _Answer = "saved" & db.DB_SaveDataTable(dt)
+                End If
             Catch ex As Belneren.Web.oException
                 Dim pg As Npgsql.PostgresException = TryCast(ex.InnerException, Npgsql.PostgresException)
                 _Answer = "error|" & If(pg Is Nothing, "", pg.SqlState) & "|" & ex.Message

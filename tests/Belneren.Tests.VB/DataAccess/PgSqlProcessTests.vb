@@ -46,6 +46,43 @@ Namespace DataAccess
             End Try
         End Sub
 
+        Private Shared Function Save(ByVal table As String, ByVal fields As String) As String
+            Return PgSqlProcessProgram.Host().Request(PgSqlProcessProgram.PageType, "EIS/PGP01f.aspx?save=" & table, fields)
+        End Function
+
+        <Fact>
+        Public Sub DataTableSaveIntoTableWithoutKey()
+            Dim host As GridHost = PgSqlProcessProgram.Host()
+            Dim user As String = "t" & Guid.NewGuid().ToString("N").Substring(0, 12)
+            Dim other As String = "t" & Guid.NewGuid().ToString("N").Substring(0, 12)
+            Dim row As String = " from aptabprogram where userid='" & user & "'"
+            Try
+                ' aptabprogram (a tab's programs) has no primary key: the row is only inserted, and
+                ' the rows already in the table stay
+                host.Execute("insert into aptabprogram(pgid,userid,tabid) values ('PGP01','" & other & "',2)")
+                Assert.Equal("saved", Save("aptabprogram", "pgid=PGP01&userid=" & user & "&tabid=1"))
+                Assert.Equal("PGP01|1", host.Scalar("select pgid||'|'||tabid" & row))
+                Assert.Equal("1", host.Scalar("select count(*) from aptabprogram where userid='" & other & "'"))
+            Finally
+                host.Execute("delete from aptabprogram where userid in ('" & user & "','" & other & "')")
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub DataTableSaveKeepsTheSerialKeyOfItsRow()
+            Dim host As GridHost = PgSqlProcessProgram.Host()
+            Dim user As String = "t" & Guid.NewGuid().ToString("N").Substring(0, 12)
+            Dim row As String = " from aptab where userid='" & user & "'"
+            Try
+                host.Execute("insert into aptab(tabtitle,taborder,userid) values ('Old','1','" & user & "')")
+                Dim tabid As String = host.Scalar("select tabid" & row)
+                Assert.Equal("saved", Save("aptab", "tabid=" & tabid & "&tabtitle=New&taborder=1&userid=" & user))
+                Assert.Equal(tabid & "|New", host.Scalar("select string_agg(tabid||'|'||tabtitle,',')" & row))
+            Finally
+                host.Execute("delete" & row)
+            End Try
+        End Sub
+
     End Class
 
     ''' <summary>
