@@ -92,6 +92,18 @@ Namespace Gen019
             Assert.Contains("headform.aspx?gid=" & newid & "f", container.Html)
         End Sub
 
+        ' Settings of two programs of two processes (ACT, POP), exported together with no process chosen,
+        ' carry the menus of both processes.
+        <Fact>
+        Public Sub SettingsOfTwoProcessesCarryTheMenusOfBoth()
+            Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
+            Dim export As SitePage = DesignerSite.Program(cookies, "02", "gen010104", "gen010104.aspx")
+            export.PostBack("Code", "settings", "pgid", "ACT010101,R1DEMO", "exportprog", "Export")
+            Dim xml As String = DesignerSite.Exported(export.Html, cookies)
+            Assert.Matches("<apmenu>\s*<pid>POP</pid>", xml)
+            Assert.Matches("<apmenu>\s*<pid>ACT</pid>", xml)
+        End Sub
+
         ' The copy's required new id, left empty, gives the page's own message and copies nothing.
         <Fact>
         Public Sub CopyWithAnEmptyNewIdShowsThePagesMessage()
