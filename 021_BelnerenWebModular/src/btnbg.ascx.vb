@@ -208,8 +208,8 @@ Public MustInherit Class btnbg
                 Try
                     odb.ExecuteSQL(oSqlString)
                 Catch ex As Exception
-                    Dim strError As SqlClient.SqlException = ex.InnerException
-                    msg.Text = "Sql:" & ex.Message & "<br>Err:" & strError.Message & "<br>删除被终止！"
+                    Dim strError As Exception = ex.InnerException
+                    msg.Text = "Sql:" & ex.Message & "<br>Err:" & If(strError Is Nothing, "", strError.Message) & "<br>删除被终止！"
                     Exit For
                 End Try
             Next
