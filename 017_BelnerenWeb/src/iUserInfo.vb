@@ -344,9 +344,9 @@ Public Class iUserInfo
             If Not _row Is Nothing Then
                 SyncLock _ApuserStatus
                     _ApuserStatus.Rows.Remove(_row)
+                    _ApuserStatus.AcceptChanges()
                 End SyncLock
             End If
-            _ApuserStatus.AcceptChanges()
 
             ' Single quotes are doubled so a session id containing one cannot break the Select
             ' filter.
@@ -356,8 +356,8 @@ Public Class iUserInfo
                     For Each _row_u As DataRow In _foundrows
                         _Apuser.Rows.Remove(_row_u)
                     Next
+                    _Apuser.AcceptChanges()
                 End SyncLock
-                _Apuser.AcceptChanges()
             End If
 
             Dim _sql As String
