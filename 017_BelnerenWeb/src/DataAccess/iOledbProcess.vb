@@ -258,12 +258,10 @@ Public Class iOledbProcess
             Return _sqlWhere
 
         Catch oleEx As OleDbException
-            ' Native errors 1 and 1401 both become the RecordExists message, with the original as
-            ' inner exception. An exception thrown inside this Catch is not caught by the Catch ex
+            ' Native error 1 becomes the RecordExists message, with the original as inner
+            ' exception. An exception thrown inside this Catch is not caught by the Catch ex
             ' below, so it is not logged.
             If oleEx.Errors.Count > 0 AndAlso oleEx.Errors(0).NativeError = 1 Then
-                Throw New Exception(Utility.iMessage.GetString("RecordExists"), oleEx)
-            ElseIf oleEx.Errors.Count > 0 AndAlso oleEx.Errors(0).NativeError = 1401 Then
                 Throw New Exception(Utility.iMessage.GetString("RecordExists"), oleEx)
             Else
                 Throw oleEx
@@ -630,7 +628,7 @@ Public Class iOledbProcess
 
         Catch sqlEx As OleDbException
 
-            ' Here native error 2627 becomes RecordExists; the Table overload checks 1 and 1401.
+            ' Here native error 2627 becomes RecordExists; the Table overload checks 1.
             If sqlEx.Errors.Count > 0 AndAlso sqlEx.Errors(0).NativeError = 2627 Then
                 Throw New Exception(Utility.iMessage.GetString("RecordExists"))
             Else
