@@ -1501,12 +1501,14 @@ Namespace DataAccess
                         End If
                     Next
 
-                    If strDeleteSql <> "" Then
+                    If strDeleteSql <> " Where " Then
                         ' Trims the trailing "and " left by the key loop but keeps the space
                         ' before it. For example, " Where ID=:pID and " becomes " Where ID=:pID ".
                         strDeleteSql = Left(strDeleteSql, Len(strDeleteSql) - 4)
                         strDeleteSql = "Delete From " & BaseTable & strDeleteSql & ";"
 
+                    Else
+                        strDeleteSql = ""
                     End If
 
                     ' The command text holds a delete by the row's key, then the insert of the
@@ -1682,12 +1684,14 @@ Namespace DataAccess
                         End If
                     Next
 
-                    If strDeleteSql <> "" Then
+                    If strDeleteSql <> " Where " Then
                         ' Trims the trailing "and " the same way: " Where ID=:pID and " becomes "
                         ' Where ID=:pID ".
                         strDeleteSql = Left(strDeleteSql, Len(strDeleteSql) - 4)
                         strDeleteSql = "Delete From " & BaseTable & strDeleteSql & ";"
 
+                    Else
+                        strDeleteSql = ""
                     End If
 
                     ' The delete by the row's key and the insert go out as one command text, as in

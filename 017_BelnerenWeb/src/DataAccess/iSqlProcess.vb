@@ -1605,12 +1605,14 @@ Namespace DataAccess
                         End If
                     Next
 
-                    If KeyString <> "" Then
+                    If KeyString <> " Where " Then
                         ' Cuts the trailing "and " left by the key loop. For example, " Where A=@A
                         ' and B=@B and " becomes " Where A=@A and B=@B ", which gives "Delete From
                         ' T Where A=@A and B=@B ;".
                         KeyString = Left(KeyString, Len(KeyString) - 4)
                         KeyString = "Delete From " & TableName & KeyString & ";"
+                    Else
+                        KeyString = ""
                     End If
 
                     whereInfo = "insert into " & TableName & "(" & insertString & ") values (" & notKeyString & ")"
@@ -1763,9 +1765,11 @@ Namespace DataAccess
                         End If
                     Next
 
-                    If KeyString <> "" Then
+                    If KeyString <> " Where " Then
                         KeyString = Left(KeyString, Len(KeyString) - 4)
                         KeyString = "Delete From " & TableName & KeyString & ";"
+                    Else
+                        KeyString = ""
                     End If
 
                     whereInfo = "insert into " & TableName & "(" & insertString & ") values (" & notKeyString & ")"
