@@ -33,7 +33,7 @@ Public Class gen01g
             str1 += "<img src='images/" + headmenustr + ".gif' id=img_approcess_" + datarow("pid") + " style='cursor:pointer' onclick=showhide(" + "'"c + "apmenu" + "'"c + "," + "'"c + datarow("pid") + "'"c + ")>"
             str1 += "<img src='images/s_menu.gif' style='cursor:pointer' alt='" + iMessage.GetString("gen01g_doubleclick") + "' ondblclick=UpdateNodes('apmenu','" + datarow("pid") + "'"c + ")> "
             str1 += datarow("porder")
-            str1 += "<a href='gen01process.aspx?pid=" + datarow("pid") + "' target=right title=" + "'"c + datarow("pid") + "'"c + ">" + datarow("name") + "(" + datarow("pid") + ")" + "</a>"
+            str1 += "<a href='gen01process.aspx?pid=" + datarow("pid") + "' target=right title=" + "'"c + datarow("pid") + "'"c + ">" + Server.HtmlEncode(datarow("name").ToString()) + "(" + datarow("pid") + ")" + "</a>"
             str1 = str1 & "</td></tr>"
             If (Request.QueryString("npg") = "apmodel" Or Request.QueryString("npg") = "apmodelg" Or Request.QueryString("npg") = "apfield") And Session("gen01_pid") = datarow("pid") Then
                 insert_apmenu(datarow("pid"))
@@ -105,7 +105,7 @@ Public Class gen01g
                 headmenustr = "one_close"
             End If
             str1 += "<img src='images/" + headmenustr + ".gif' id=img_apmenu_" + inpid + "_" + datarow1("code") + " style='cursor:pointer' onclick=showhide(" + "'"c + "apmodel" + "'"c + "," + "'"c + inpid + "'"c + ",'" & datarow1("code") & "')>"
-            str1 += "<font color='#372aa3'><b>" + datarow1("name") + "</b></font>"
+            str1 += "<font color='#372aa3'><b>" + Server.HtmlEncode(datarow1("name").ToString()) + "</b></font>"
             str1 = str1 & "</td></tr>"
             If (Request.QueryString("npg") = "apmodel" Or Request.QueryString("npg") = "apmodelg" Or Request.QueryString("npg") = "apfield") And MenuCode = datarow1("code") Then
                 insert_apmodel(inpid, datarow1("code"))
@@ -147,7 +147,7 @@ Public Class gen01g
             End If
             str1 += "<img src='images/" + headmenustr + ".gif' id=img_apmodel_" + datarow1("pgid") + " style='cursor:pointer' onclick=showhide(" + "'"c + "apmodelg" + "'"c + "," + "'"c + datarow1("pgid") + "'"c + ")>"
             str1 += "<img src='images/s_submenu.gif' style='cursor:pointer' alt='" + iMessage.GetString("gen01g_doubleclick") + "' ondblclick=UpdateNodes(" + "'" + "apmodelg" + "'" + "," + "'" + datarow1("pgid") + "'"c + ")>&nbsp;<u>" + datarow1("porder") + "</u>&nbsp"
-            str1 += "<a href='gen01model.aspx?pgid=" + datarow1("pgid") + "&pig=" + datarow1("pid") + "' target=right title=" + datarow1("pgid") + ">" + datarow1("name") + "(" + datarow1("pgid") + ")" + "</a>"
+            str1 += "<a href='gen01model.aspx?pgid=" + datarow1("pgid") + "&pig=" + datarow1("pid") + "' target=right title=" + datarow1("pgid") + ">" + Server.HtmlEncode(datarow1("name").ToString()) + "(" + datarow1("pgid") + ")" + "</a>"
             str1 = str1 & "</td></tr>"
             If (Request.QueryString("npg") = "apmodelg" Or Request.QueryString("npg") = "apfield") And Session("gen01_pgid") = datarow1("pgid") Then
                 insert_apmodelg(datarow1("pgid"))

@@ -18,7 +18,7 @@ Partial Public Class gen03Grid
             str1 += "<img src='images/" + strimg + ".gif' id=img_approcess_" + mr("pid") + " style='cursor:pointer' onclick=showhide(" + "'" + "apmenu" + "'" + "," + "'" + mr("pid") + "'" + ")>"
             str1 += "<img src='images/s_menu.gif' style='cursor:pointer' alt='" + iMessage.GetString("gen01g_doubleclick") + "' ondblclick=UpdateNodes(" + "'" + "apmenu" + "'" + "," + "'" + mr("pid") + "'" + ")> "
             str1 += "<font color='#372aa3'><b>" + mr("porder")
-            str1 += mr("name") + "(" + mr("pid") + ")</b></font>"
+            str1 += Server.HtmlEncode(mr("name").ToString()) + "(" + mr("pid") + ")</b></font>"
             str1 &= "</td></tr>"
             '程式區塊選單內容是否展開
             If Request.QueryString("npg") = "apmodelg" And Session("gen01_pid") = mr("pid") Then
@@ -85,7 +85,7 @@ Partial Public Class gen03Grid
             '按下選單項目亮出作業選項
             If (Request.QueryString("npg") = "apmodelg" Or Request.QueryString("npg") = "apfield") And ac1 = dr1("code") Then strimg = "one_open" Else strimg = "one_close"
             str1 += "<img src='images/" + strimg + ".gif' id=img_apmenu_" + inpid + "_" + dr1("code") + " style='cursor:pointer' onclick=showhide(" + "'" + "apmodel" + "'" + "," + "'" + inpid + "'" + ",'" & dr1("code") & "')>"
-            str1 += "<font color='#372aa3'><b>" + dr1("name") + "</b></font>"
+            str1 += "<font color='#372aa3'><b>" + Server.HtmlEncode(dr1("name").ToString()) + "</b></font>"
             str1 &= "</td></tr>"
             '按下選單項目亮出作業選項
             If (Request.QueryString("npg") = "apmodel" Or Request.QueryString("npg") = "apmodelg") And ac1 = dr1("code") Then
@@ -125,9 +125,9 @@ Partial Public Class gen03Grid
             ' The green style shows isdisplay '0'. This value can only appear in the no-code
             ' branch, because the other filter requires isdisplay='1'.
             If pr("isdisplay") = "0" Then
-                str1 += "<font color='green'>" + pr("name") + "(" + pr("pgid") + ")</font>"
+                str1 += "<font color='green'>" + Server.HtmlEncode(pr("name").ToString()) + "(" + pr("pgid") + ")</font>"
             Else
-                str1 += pr("name") + "(" + pr("pgid") + ")"
+                str1 += Server.HtmlEncode(pr("name").ToString()) + "(" + pr("pgid") + ")"
             End If
             str1 &= "</a>"
             str1 &= "</td></tr>"
