@@ -8,7 +8,6 @@ Namespace Access
 ''' the flag string the matching class expects.
 ''' </summary>
 Public Class AccessProgram
-    Private Shared _RightString As String = "0000000000"
     Public Shared Function GetRightBatch(ByVal ProgamID As String) As AccessBatch
         Dim drModel As DataRow = ModularService.GetApModel(ProgamID)
         ' Column order sets which right each column grants: updcheck becomes execute, qrycheck
