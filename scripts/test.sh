@@ -41,8 +41,9 @@ for p in $PROJECTS; do
   # its process, Mono's System.Web takes over the configuration and AppSettings read empty for the rest
   for ns in $(cd "$(dirname "$p")" && ls -d */ | tr -d / | grep -vxE 'bin|obj'); do
     # Mono may hang for good when it unloads the tests' AppDomain after the last test (its timer thread
-    # aborted in mid-sort), before xunit writes the results: such a run is stopped and run once more
-    for try in 1 2; do
+    # aborted in mid-sort), or crash there, before xunit writes the results: such a run is stopped and
+    # run again, three tries in all
+    for try in 1 2 3; do
       (cd "$root/bin" && timeout 300 mono "$RUNNER" "$root/bin/$name.dll" -noshadow -nologo -parallel none -namespace "Belneren.Tests.$ns" -xml "$RES/$name.$ns.xml" "$@")
       [ -f "$RES/$name.$ns.xml" ] && break
     done
