@@ -52,7 +52,7 @@ Partial Public Class gen08modelg
                 pgid.DataBind(iXmlProvider.GetDataView("apmodel", sql, "porder asc"), True, , Session("gen01_pgid"))
                 sql = "pgid='" & FilterValue(Session("gen01_pgid")) & "' and gid<>'" & FilterValue(gid.iValue) & "'"
                 Try
-                    parentpage.DataBind(iXmlProvider.GetDataView("apmodelg", sql, "gid asc"), True, , drSelect("gid"))
+                    parentpage.DataBind(iXmlProvider.GetDataView("apmodelg", sql, "gid asc"), True)
                 Catch ex As Exception
                 End Try
             End If
@@ -171,12 +171,13 @@ Partial Public Class gen08modelg
                     Try
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
                         btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
+                        Session("gen01_pid") = pid.iValue
+                        Session("gen01_pgid") = pgid.iValue
+                        Session("gen01_gid") = gid.iValue
                     Catch ex As Exception
                         btn.MsgBox(ex.Message, PageMode.Create)
+                        Exit Select
                     End Try
-                    Session("gen01_pid") = pid.iValue
-                    Session("gen01_pgid") = pgid.iValue
-                    Session("gen01_gid") = gid.iValue
                 ElseIf btn.PgMode = PageMode.Edit Then
                     Try
                         iXmlProcess.db_Update(Panel1, btn.DataSchema)
