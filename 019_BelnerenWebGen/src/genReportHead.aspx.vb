@@ -49,6 +49,7 @@ Partial Public Class genReportHead
 
                 Catch ex As Exception
                     btn.MsgBox(ex.Message, PageMode.PreQuery)
+                    Return
                 End Try
                 sFilter = "pid='" & FilterLiteral(pid.iValue) & "'"
                 pgid.DataBind(iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None, row("pgid"))
@@ -131,7 +132,8 @@ Partial Public Class genReportHead
 
         Catch ex As Exception
             Dim Sql As SqlClient.SqlException = TryCast(ex.InnerException, SqlClient.SqlException)
-            If Sql IsNot Nothing AndAlso Sql.Number <> 208 Then
+            If Sql Is Nothing OrElse Sql.Number <> 208 Then
+                btn.MsgBox(ex.Message, btn.PgMode)
             End If
         End Try
     End Sub
@@ -160,7 +162,7 @@ Partial Public Class genReportHead
             errmsg = Business.AddApmodeg.apfieldSaveReport(pid.iValue, pgid.iValue, gid.iValue, tbname.iValue, selectedValue1.Value.Split(","), QueryFields.iValue.Split(","), nvc)
             nvc = Nothing
             If errmsg <> "" Then
-                Page.ClientScript.RegisterClientScriptBlock(Me.GetType(), "errscript", "<script>alert('" & errmsg & "')</script>")
+                Page.ClientScript.RegisterClientScriptBlock(Me.GetType(), "errscript", "<script>alert('" & System.Web.HttpUtility.JavaScriptStringEncode(errmsg) & "')</script>")
             End If
         End If
     End Sub
@@ -236,6 +238,7 @@ Partial Public Class genReportHead
                         btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.AfterQuery)
                     Catch ex As Exception
                         btn.MsgBox(ex.Message, PageMode.PreAdd)
+                        Return
                     End Try
 
                     Session("gen01_pid") = pid.iValue
