@@ -56,8 +56,8 @@ Public Class genw03
         ElseIf pid.iValue <> "" Then
             If name.iValue <> "" Then
                 Try
-                    ' Any failure of this insert goes to the Catch, which always reports the code
-                    ' as already existing.
+                    ' Any failure of this insert goes to the Catch, which reports the error that
+                    ' occurred.
                     iXmlProcess.db_Insert(panel1, "gen01process")
                     Label1.Text = "存档成功！"
                     ' Rebinds without the GEN filter, so the new code is an item before it is
@@ -66,7 +66,7 @@ Public Class genw03
                     opid.iValue = pid.iValue
                     Response.Redirect("genw_model3.aspx?pid=" + opid.iValue)
                 Catch oEx As Exception
-                    Label1.Text = "存档失败！系统代号 :" + System.Web.HttpUtility.HtmlEncode(pid.iValue) + "已存在！"
+                    Label1.Text = "存档失败！系统代号 :" + System.Web.HttpUtility.HtmlEncode(pid.iValue) + " " + System.Web.HttpUtility.HtmlEncode(oEx.Message)
                 End Try
             Else
                 Label1.Text = "请输入系统名称!"
