@@ -54,8 +54,8 @@ Public Class genw_modelg1g
             itc.VerticalAlign = VerticalAlign.Middle
             itc.Text += "<img src='images/s_menu.gif' style='cursor:hand'> "
 
-            itc.Text += "<a href='gen01modelg.aspx?pid=" + row("pid") + "&pgid=" + row("pgid") + "&gid=" + row("gid") + "&parentg=genw_modelg1g' target=rightw title=" + row("gid") + ">" _
-             + row("gid") + "</a>"
+            itc.Text += "<a href='gen01modelg.aspx?pid=" + UrlParam(Convert.ToString(row("pid"))) + "&pgid=" + UrlParam(Convert.ToString(row("pgid"))) + "&gid=" + UrlParam(Convert.ToString(row("gid"))) + "&parentg=genw_modelg1g' target=rightw title=""" + HttpUtility.HtmlEncode(Convert.ToString(row("gid"))) + """>" _
+             + HttpUtility.HtmlEncode(Convert.ToString(row("gid"))) + "</a>"
 
         Next
 
