@@ -18,6 +18,7 @@ Partial Class rpspublish
     Private project As String
     Private reportpath As String
     Private constr As String
+    Private rsurl As String
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
         Dim asr As New System.Configuration.AppSettingsReader
@@ -28,6 +29,7 @@ Partial Class rpspublish
         Else
             rs.Url = "http://" & Request.UserHostName & "/reportserver/reportservice.asmx"
         End If
+        rsurl = rs.Url
         Me.ViewState("Project") = asr.GetValue("project", System.Type.GetType("System.String"))
         Label1.Text = ""
 
@@ -87,6 +89,7 @@ Partial Class rpspublish
     End Function
     Private Sub DeployBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeployBtn.Click
         Dim rs As New ReportingService()
+        rs.Url = rsurl
         rs.Credentials = CredentialCache.DefaultCredentials
         Dim cis() As CatalogItem = Nothing
         Dim sc As ReportService.SearchCondition() = New ReportService.SearchCondition() {New ReportService.SearchCondition}
@@ -106,6 +109,7 @@ Partial Class rpspublish
             cis = rs.FindItems("/" & project, ReportService.BooleanOperatorEnum.And, sc)
         Catch exp As Exception
             Response.Write(exp.ToString)
+            Return
         End Try
         If cis.Length = 0 Then
             createfolder(pname, "/" & project)
@@ -131,6 +135,7 @@ Partial Class rpspublish
         pp.Value = "Finance"
         p = New ReportService.Property() {pp}
         Dim rs As New ReportingService()
+        rs.Url = rsurl
         rs.Credentials = CredentialCache.DefaultCredentials
         rs.CreateFolder(foldname, parent, p)
     End Sub
@@ -139,6 +144,7 @@ Partial Class rpspublish
         Dim RS_Parent As String = "/" + reportpath
         ' Create the ReportingService object.
         Dim rs As New ReportingService
+        rs.Url = rsurl
         ' Pass the NT credentials of the currently logged-on user to the Web service.
         rs.Credentials = System.Net.CredentialCache.DefaultCredentials
         ' Create the DataSourceDefinition object.
@@ -164,6 +170,7 @@ Partial Class rpspublish
     Sub PublishReport(ByVal reportName As String, ByVal rppath As String)
         ' Create a new report server object.
         Dim rs As New ReportingService()
+        rs.Url = rsurl
         ' Use default credentials.
         rs.Credentials = System.Net.CredentialCache.DefaultCredentials
         ' Set up the report server parameters.
@@ -171,7 +178,7 @@ Partial Class rpspublish
         ' Import the report to the report server.
         ' Open the file and translate the contents to a byte() that can be passed to CreateReport.
         Dim fs As FileStream = File.OpenRead(Request.PhysicalApplicationPath & rppath)
-        Dim b(CInt(fs.Length)) As Byte
+        Dim b(CInt(fs.Length) - 1) As Byte
         fs.Read(b, 0, CInt(fs.Length))
         fs.Close()
         rs.CreateReport(reportName, par, True, b, Nothing)
