@@ -14,13 +14,15 @@ Public Class imagePreviewSelect
             ViewState("pgid") = Request("gid")
             ViewState("modelpgid") = Request("modelpgid")
             Dim gfile() As String = Split(imagefile, ",")
+            Dim srcname As String = ""
             For Each GensourceFile As String In gfile
                 If GensourceFile <> "" Then
+                    srcname = GensourceFile
                     GensourceFile = "../GenSpecImage/" + ViewState("pgid") + "/" + GensourceFile
                     srcf = GensourceFile
                 End If
             Next
-            If File.Exists(Request.PhysicalApplicationPath + "GenSpecImage" + "/" + ViewState("pgid") + "/" + imagefile) = False Then
+            If srcname = "" OrElse File.Exists(Request.PhysicalApplicationPath + "GenSpecImage" + "/" + ViewState("pgid") + "/" + srcname) = False Then
                 srcf = ""
             End If
             If srcf = "" Then
@@ -28,9 +30,9 @@ Public Class imagePreviewSelect
             Else
                 style = ""
             End If
-            Dim p As String = "../GenSpecImage/" + ViewState("pgid") + "/" + imagefile
+            Dim p As String = "../GenSpecImage/" + ViewState("pgid") + "/" + srcname
             If style = "" Then
-                downloadfile = "<a href=# onclick=""javascript:window.open('" & p & "')"">上传:" & imagefile & "</a>"
+                downloadfile = "<a href=# onclick=""javascript:window.open('" & System.Web.HttpUtility.HtmlAttributeEncode(System.Web.HttpUtility.JavaScriptStringEncode(p)) & "')"">上传:" & System.Web.HttpUtility.HtmlEncode(imagefile) & "</a>"
             End If
         End If
 
@@ -51,6 +53,10 @@ Public Class imagePreviewSelect
                     Dim tmp() As String = Split(File1.PostedFile.FileName, ".")
                     ext = tmp(tmp.Length - 1)
                 End If
+                If Array.IndexOf(New String() {"jpg", "jpeg", "gif", "png", "bmp"}, ext.ToLower()) < 0 Then
+                    Msgbox("Invalid file type")
+                    Exit Sub
+                End If
                 filename = ViewState("modelpgid") + "_" + Now.ToString("yyyyMMddHHmmss") + "." + ext
                 Dim baseDir As String = Path.GetFullPath(Request.PhysicalApplicationPath + "GenSpecImage" + Path.DirectorySeparatorChar)
                 Dim folder As String = Path.GetFullPath(Request.PhysicalApplicationPath + "GenSpecImage" + Path.DirectorySeparatorChar + ViewState("pgid") + Path.DirectorySeparatorChar)
@@ -62,7 +68,7 @@ Public Class imagePreviewSelect
                 If Directory.Exists(folder) = False Then
                     System.IO.Directory.CreateDirectory(folder)
                 End If
-                If File.Exists(myfile) = False Then
+                If File.Exists(myfile) Then
                     File.Delete(myfile)
                 End If
                 File1.PostedFile.SaveAs(myfile)
@@ -83,7 +89,7 @@ Public Class imagePreviewSelect
     Private Sub Msgbox(ByVal inMsg As String)
         Dim rs As String
         rs = "<script language=javascript> " & vbCrLf
-        rs = rs & "  var errmsg=""" & inMsg & """;" & vbCrLf
+        rs = rs & "  var errmsg=""" & System.Web.HttpUtility.JavaScriptStringEncode(inMsg) & """;" & vbCrLf
         rs = rs & "  alert(errmsg);" & vbCrLf
         rs = rs & "</script>" & vbCrLf
         Page.ClientScript.RegisterStartupScript(Me.GetType(), "ShowMessage", rs)
