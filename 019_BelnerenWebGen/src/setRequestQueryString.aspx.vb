@@ -128,9 +128,9 @@ Partial Public Class SetRequestQueryString
             Dim n As Integer = 0
             If Request.QueryString("gid") = "gen01model" Then
                 For Each dgc As TableCell In dgi.Cells
-                    If n = 1 Then
+                    If n = 3 Then
                         dgc.Attributes.Add("iValue", dgi.DataItem("ParentKey"))
-                    ElseIf n = 2 Then
+                    ElseIf n = 4 Then
                         dgc.Attributes.Add("iValue", dgi.DataItem("BodyKey"))
                     End If
                     n += 1
