@@ -19,6 +19,7 @@ Public Class ConSave
         _DataPage = "01,02,06,07,09,10,11,12,13,14,16,17,18,"
         If _DataPage.IndexOf(_PageType & ",") > -1 Then
             Obj = DbSelector.GetDbClass()
+            Try
             _TableName = ModularService.GetTableName(_Gid)
             Dr = iXmlProvider.SelectSingleRecordRunTime("apmodelg", _Pgid, _Gid)
             If IsDBNull(Dr("addcondition")) = False Then
@@ -73,6 +74,9 @@ Public Class ConSave
                                 _RetValue = Obj.ExecuteScalar(_RealSQL)
                                 If Trim(_RetValue) = "1" Or Trim(_RetValue) = "" Then
                                     _TrueFalse = True
+                                ElseIf Trim(_RetValue) = "0" Then
+                                    _TrueFalse = False
+                                    Throw New Exception(_DataPage)
                                 Else
                                     _TrueFalse = False
                                     Throw New Exception(_RetValue)
@@ -82,8 +86,10 @@ Public Class ConSave
                 End Select
             End If
 
-            Obj.Disconnect()
-            Obj.Dispose()
+            Finally
+                Obj.Disconnect()
+                Obj.Dispose()
+            End Try
         End If
         Return _TrueFalse
     End Function
@@ -97,12 +103,12 @@ Public Class ConSave
             For Each str As String In Value
                 If str.ToLower.EndsWith("#r") Then
                     If _FormType = "f" Or _FormType = "bf" Then
-                        RealStr = RealStr & Replace(HttpContext.Current.Request.Form(Split(str, "#")(0)), "'", "''")
+                        RealStr = RealStr & ToFormLiteral(RealStr, HttpContext.Current.Request.Form(Split(str, "#")(0)))
                     ElseIf _ConMode = ConMode.Del Then
                         If _FormType = "g" Then
                             RealStr = RealStr & GetTableValue(_Gid, Split(str, "#")(0))
                         ElseIf _FormType = "bg" Then
-                            RealStr = RealStr & Replace(HttpContext.Current.Request.Form(Split(str, "#")(0)), "'", "''")
+                            RealStr = RealStr & ToFormLiteral(RealStr, HttpContext.Current.Request.Form(Split(str, "#")(0)))
                         End If
                     End If
                 ElseIf str.ToLower.EndsWith("#s") Then
@@ -130,6 +136,7 @@ Public Class ConSave
         _DataStr = ModularService.GetTableName(_Gid)
         _CondStr = ""
         Obj = DbSelector.GetDbClass()
+        Try
         DT = Obj.GetDataTableSchemaOnly(_DataStr)
         Dim dc As System.Data.DataColumn
         For Each dc In DT.PrimaryKey
@@ -155,7 +162,10 @@ Public Class ConSave
                 _TableValue = ""
         End Select
         _Result = Obj.ExecuteScalar(_TableValue)
-        Obj.Disconnect()
+        Finally
+            Obj.Disconnect()
+            Obj.Dispose()
+        End Try
         Return IIf(IsDBNull(_Result), "", _Result)
     End Function
 
@@ -169,6 +179,14 @@ Public Class ConSave
                 End If
         End Select
         Return "'" & value.Replace("'", "''") & "'"
+    End Function
+
+    'a posted value inside a quoted literal of the template has its quotes doubled; elsewhere it goes in
+    'as a number only when it is one, else as a quoted literal
+    Private Shared Function ToFormLiteral(ByVal preceding As String, ByVal value As String) As String
+        If value Is Nothing Then Return ""
+        If (Len(preceding) - Len(Replace(preceding, "'", ""))) Mod 2 = 1 Then Return value.Replace("'", "''")
+        Return ToSqlLiteral(value, GetType(Decimal))
     End Function
 
 End Class
