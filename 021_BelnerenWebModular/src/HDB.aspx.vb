@@ -196,7 +196,7 @@ Partial Public Class Hdb : Implements IDisposable
                 If varr(2) = "str" Then
                     sql = sql & varr(1) & "." & Trim(varr(0)) & " like '%@@" & Trim(varr(0)) & "#r@@%' "
                 Else
-                    sql = sql & varr(1) & "." & Trim(varr(0)) & " like %@@" & Trim(varr(0)) & "#r@@% "
+                    sql = sql & IIf(DbSelector.DataBaseType = DbSelector.DBType.PgSql, "cast(" & varr(1) & "." & Trim(varr(0)) & " as varchar)", varr(1) & "." & Trim(varr(0))) & " like '%@@" & Trim(varr(0)) & "#r@@%' "
                 End If
             ElseIf vitem.EndsWith("#more") Then '找到#more 结尾的。        
                 varr = Strings.Split(vitem, "#")
