@@ -122,7 +122,7 @@ Partial Public Class Hdb
                     End If
                 Case "Belneren.Web.UI.WebControls.iRadioButtonList"
                     Dim MyRBL As iRadioButtonList = objSenderControl
-                    MyRBL.DataBind(GetRealSQL(filterValue, True, FormTable, Nothing), filterValue)
+                    MyRBL.DataBind(GetRealSQL(ComboSQL, True, FormTable, Nothing), filterValue)
                 Case "Belneren.Web.UI.WebControls.iDropDownInput"
                     Dim MyDDI As iDropDownInput = objSenderControl
                     Dim parameterstring As String = ControlID & "&" & objSender.ID & "=" & CType(objSender, iWebControl).iValue
@@ -233,16 +233,19 @@ Partial Public Class Hdb
                     Dim TableName As String = ModularService.GetTableName(Gid)
                     Dim QueryString As String = ""
                     Dim objSchemaDb As BaseDataProvider = DbSelector.GetDbClass()
-                    Dim dtSchema As DataTable = objSchemaDb.GetDataTableSchemaOnly(TableName)
-                    Dim KeyName As String = ""
-                    For Each KeyColumn As DataColumn In dtSchema.PrimaryKey
-                        KeyName = KeyColumn.ColumnName
-                        QueryString = QueryString & KeyName & "='" & HttpUtility.UrlEncode(CType(FormTable.FindControl(KeyName), iWebControl).iValue) & "'&"
-                    Next
-                    QueryString = QueryString & "gid=" & HttpUtility.UrlEncode(Gid)
-                    dtSchema.Dispose()
-                    objSchemaDb.Disconnect()
-                    objSchemaDb.Dispose()
+                    Try
+                        Dim dtSchema As DataTable = objSchemaDb.GetDataTableSchemaOnly(TableName)
+                        Dim KeyName As String = ""
+                        For Each KeyColumn As DataColumn In dtSchema.PrimaryKey
+                            KeyName = KeyColumn.ColumnName
+                            QueryString = QueryString & KeyName & "='" & HttpUtility.UrlEncode(CType(FormTable.FindControl(KeyName), iWebControl).iValue) & "'&"
+                        Next
+                        QueryString = QueryString & "gid=" & HttpUtility.UrlEncode(Gid)
+                        dtSchema.Dispose()
+                    Finally
+                        objSchemaDb.Disconnect()
+                        objSchemaDb.Dispose()
+                    End Try
                     Dim strScript As String = "<script language='javascript'>" & vbCrLf
                     strScript &= "try{" & vbCrLf
                     strScript = strScript & "  document.location.href=document.location.pathname+'?'+""" & QueryString & """;" & vbCrLf
