@@ -106,14 +106,20 @@ Partial Public Class Hdb
                         Exit For
                     End If
                 Next
-                If ExistKey Then
-                    StrFilterDg += tableName & "." & col.ColumnName & "=" & RequestValue(col.ColumnName) & " and "
+                If ExistKey And Left(RequestValue(col.ColumnName), 1) = "'" And Right(RequestValue(col.ColumnName), 1) = "'" Then
+                    StrFilterDg += tableName & "." & col.ColumnName & "=" & QuotedSqlText(RequestValue(col.ColumnName)) & " and "
+                ElseIf ExistKey Then
+                    StrFilterDg += tableName & "." & col.ColumnName & "=" & SqlNumberOrText(RequestValue(col.ColumnName)) & " and "
                 End If
             Next
             dt.Dispose()
             db.Dispose()
 
-            StrFilterDg = Left(StrFilterDg, Len(StrFilterDg) - 4)
+            If StrFilterDg = "" Then
+                StrFilterDg = "1=0"
+            Else
+                StrFilterDg = Left(StrFilterDg, Len(StrFilterDg) - 4)
+            End If
             If InStr(StrFilterXml, "order by") <> 0 Then
                 If InStr(StrFilterXml, " where ") <> 0 Then
                     UserFilter = Mid(StrFilterXml, 1, InStr(StrFilterXml, "order by") - 1) & " and " & StrFilterDg & " " & Mid(StrFilterXml, InStr(StrFilterXml, "order by"), Len(StrFilterXml))
@@ -162,7 +168,7 @@ Partial Public Class Hdb
                                 If RequestValue.Item(Code) = "" Then
                                     sFilterCondition = "0"
                                 Else
-                                    sFilterCondition = RequestValue.Item(Code)
+                                    sFilterCondition = "'" & Replace(RequestValue.Item(Code), "'", "''") & "'"
                                 End If
                                 UserFilter = UserFilter & items(1) & "." & Code & filterType & sFilterCondition
                             End If
@@ -193,14 +199,14 @@ Partial Public Class Hdb
                             sFilterCondition = RequestValue.Item(Code)
                         End If
                         If Trim(RequestValue.Item(Code)) = "" And Trim(RequestValue.Item("end" & Code)) <> "" Then
-                            UserFilter = UserFilter & items(1) & "." & Code & "<=" & _
-                                      RequestValue.Item("end" & Code) & " "
+                            UserFilter = UserFilter & items(1) & "." & Code & "<='" & _
+                                      Replace(RequestValue.Item("end" & Code), "'", "''") & "' "
                         ElseIf Trim(RequestValue.Item(Code)) <> "" And Trim(RequestValue.Item("end" & Code)) = "" Then
-                            UserFilter = UserFilter & items(1) & "." & Code & ">=" & _
-                                      RequestValue.Item(Code) & " "
+                            UserFilter = UserFilter & items(1) & "." & Code & ">='" & _
+                                      Replace(RequestValue.Item(Code), "'", "''") & "' "
                         ElseIf Trim(RequestValue.Item(Code)) <> "" And Trim(RequestValue.Item("end" & Code)) <> "" Then
-                            UserFilter = UserFilter & items(1) & "." & Code & " between  " & _
-                                            Trim(RequestValue.Item(Code)) & " and " & Trim(RequestValue.Item("end" & Code)) & " "
+                            UserFilter = UserFilter & items(1) & "." & Code & " between  '" & _
+                                            Trim(Replace(RequestValue.Item(Code), "'", "''")) & "' and '" & Trim(Replace(RequestValue.Item("end" & Code), "'", "''")) & "' "
                         Else
                             UserFilter = UserFilter & " '1'='1' "
                         End If
@@ -213,8 +219,8 @@ Partial Public Class Hdb
                         UserFilter = UserFilter & items(1) & "." & Code & " like '%" & _
                                    Replace(RequestValue.Item(Code), "'", "''") & "%'"
                     Else
-                        UserFilter = UserFilter & items(1) & "." & Code & " like %" & _
-                                    RequestValue.Item(Code) & "%"
+                        UserFilter = UserFilter & IIf(DbSelector.DataBaseType = DbSelector.DBType.PgSql, "cast(" & items(1) & "." & Code & " as varchar)", items(1) & "." & Code) & " like '%" & _
+                                    Replace(RequestValue.Item(Code), "'", "''") & "%'"
                     End If
                 ElseIf Trim(condStr).EndsWith("#more") Then
                     'code#table#type#more
@@ -222,11 +228,11 @@ Partial Public Class Hdb
                     Dim Code As String = Trim(items(0))
                     If RequestValue.Item(Code) <> "" Then
                         If items(2) = "str" Then
-                            UserFilter = UserFilter & items(1) & "." & Code & " >= '%" & _
-                                       Replace(RequestValue.Item(Code), "'", "''") & "%'"
+                            UserFilter = UserFilter & items(1) & "." & Code & " >= '" & _
+                                       Replace(RequestValue.Item(Code), "'", "''") & "'"
                         Else
-                            UserFilter = UserFilter & items(1) & "." & Code & " >= %" & _
-                                    RequestValue.Item(Code) & "%"
+                            UserFilter = UserFilter & items(1) & "." & Code & " >= '" & _
+                                    Replace(RequestValue.Item(Code), "'", "''") & "'"
                         End If
                     End If
                 ElseIf Trim(condStr).EndsWith("#little") Then
@@ -235,11 +241,11 @@ Partial Public Class Hdb
                     Dim Code As String = Trim(items(0))
                     If RequestValue.Item(Code) <> "" Then
                         If items(2) = "str" Then
-                            UserFilter = UserFilter & items(1) & "." & Code & " <= '%" & _
-                                       Replace(RequestValue.Item(Code), "'", "''") & "%'"
+                            UserFilter = UserFilter & items(1) & "." & Code & " <= '" & _
+                                       Replace(RequestValue.Item(Code), "'", "''") & "'"
                         Else
-                            UserFilter = UserFilter & items(1) & "." & Code & " <= %" & _
-                                    RequestValue.Item(Code) & "%"
+                            UserFilter = UserFilter & items(1) & "." & Code & " <= '" & _
+                                    Replace(RequestValue.Item(Code), "'", "''") & "'"
                         End If
                     End If
                 ElseIf Trim(condStr).EndsWith("#r") Then
@@ -267,6 +273,7 @@ Partial Public Class Hdb
 
         db = Belneren.Web.DataAccess.DbSelector.GetDbClass
         Dim dv As DataView = db.GetDataView(UserFilter)
+        db.Dispose()
         If dv.Count > 0 Then
             Grid.DataSource = dv
             Grid.DataBind()
