@@ -327,7 +327,7 @@ Partial Public Class Hdb
                     Else
                         Select Case DbSelector.DataBaseType
                             Case DbSelector.DBType.Oracle
-                                qujian = qujian & "TO_CHAR(" & tableName & "." & dc.ColumnName & ")='' and "
+                                qujian = qujian & "TO_CHAR(" & tableName & "." & dc.ColumnName & ") IS NULL and "
                             Case DbSelector.DBType.PgSql
                                 qujian = qujian & "cast(" & tableName & "." & dc.ColumnName & " as varchar)='' and "
                             Case Else
@@ -338,12 +338,16 @@ Partial Public Class Hdb
             Next
             datTable.Dispose()
             conn.Dispose()
-            qujian = Microsoft.VisualBasic.Left(qujian, Len(qujian) - 4)
+            If Len(qujian) >= 4 Then
+                qujian = Microsoft.VisualBasic.Left(qujian, Len(qujian) - 4)
+            Else
+                qujian = "1=0"
+            End If
 
             '改写销售SQL
             Dim fromcolumn As String = Mid(strsql, LCase(strsql).LastIndexOf("from") + 1, Len(strsql))
 
-            fromcolumn = fromcolumn
+            fromcolumn = LCase(fromcolumn)
             If InStr(fromcolumn, "order by", CompareMethod.Binary) <> 0 Then
                 If InStr(fromcolumn, " where ", CompareMethod.Binary) = 0 Then
                     strbg = Mid(strsql, 1, LCase(strsql).LastIndexOf("order by")) & " where " & _
@@ -441,7 +445,7 @@ Partial Public Class Hdb
                         If (f(2) = "str") Then
                             strbg = strbg & f(1) & "." & name & " like '%" & Replace(RequestValue(name), "'", "''") & "%'"
                         Else
-                            strbg = strbg & f(1) & "." & name & " like %" & SqlNumberOrText(RequestValue(name)) & "%"
+                            strbg = strbg & IIf(DbSelector.DataBaseType = DbSelector.DBType.PgSql, "cast(" & f(1) & "." & name & " as varchar)", f(1) & "." & name) & " like '%" & Replace(RequestValue(name), "'", "''") & "%'"
                         End If
                     Else
                         strbg = strbg & ("1=1")
