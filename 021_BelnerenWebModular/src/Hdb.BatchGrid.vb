@@ -158,7 +158,7 @@ Partial Public Class Hdb
                     End If
                     If tmpClassName <> "" Then Newbf.CssClass = tmpClassName
                     If tmpStyles <> "" Then Newbf.Style = tmpStyles
-                    If tmpTitleClassName <> "" Then Newbf.CssClass = tmpTitleClassName
+                    If tmpTitleClassName <> "" Then Newbf.TitleCssClass = tmpTitleClassName
                     If tmpTitleStyles <> "" Then Newbf.TitleStyle = tmpTitleStyles
                     ' Identity columns are read-only, have no editor and no bound value, and are
                     ' centered.
@@ -423,7 +423,7 @@ Partial Public Class Hdb
                 ' field renders.
                 If Trim(fldValue) <> "" Then
                     Dim myPostBackTrigger As New AsyncPostBackTrigger
-                    myPostBackTrigger.ControlID = fldValue & ExtendName
+                    myPostBackTrigger.ControlID = Trim(fldValue) & ExtendName
                     myUpdatePanel.Triggers.Add(myPostBackTrigger)
                 End If
             Next
