@@ -1344,7 +1344,6 @@ Partial Public Class Hdb
                                 iSForm.iValue = "~!@#%$^^(&*)"
                                 AddHandler iSForm.iValueChanged, AddressOf HandlePostBack
 
-                                iSForm.iValue = tempValue
                             Else
                                 iSForm.iValue = tempValue
                             End If
@@ -1517,7 +1516,7 @@ Partial Public Class Hdb
 
                         hForm.Value = iMessage.GetString("imageSelect")
                         hForm.Attributes("style") = "Width:100px"
-                        If Not dataClassName = "" Then hForm.Attributes("class") = dataStyles
+                        If Not dataClassName = "" Then hForm.Attributes("class") = dataClassName
                         If Not dataStyles = "" Then hForm.Attributes("style") = dataStyles
                         If Me.PgMode = PageMode.Add Then
                             hForm.ReadOnly = isdisable = "1"
@@ -1600,7 +1599,7 @@ Partial Public Class Hdb
 
                         icb.Value = titlekey1
                         icb.Attributes("style") = "Width:100px"
-                        If Not dataClassName = "" Then icb.Attributes("class") = dataStyles
+                        If Not dataClassName = "" Then icb.Attributes("class") = dataClassName
                         If Not dataStyles = "" Then icb.Attributes("style") = dataStyles
                         If Me.PgMode = PageMode.Add Then
                             icb.ReadOnly = isdisable = "1"
@@ -1628,7 +1627,7 @@ Partial Public Class Hdb
                         ic.BasePath = "~/common/iHtmlEditor/"
                         ic.Height = Unit.Percentage(100)
                         If Not dataClassName = "" Then
-                            td2.Attributes("class") = dataStyles
+                            td2.Attributes("class") = dataClassName
                         End If
                         If Not dataStyles = "" Then
                             td2.Attributes("style") = dataStyles
