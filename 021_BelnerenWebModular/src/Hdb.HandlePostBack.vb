@@ -44,6 +44,7 @@ Partial Public Class Hdb
         Try
             RVal = bdp.ExecuteScalar(mstr & pstr)
         Catch Err
+            iMessage.ErrMsgLog(mstr & pstr & vbCrLf & Err.Message)
         Finally
             bdp.Disconnect()
             bdp.Dispose()
@@ -64,20 +65,22 @@ Partial Public Class Hdb
             mstr &= " where " & ExTableName & "." & DataValueD & "='" & Replace(DefaultValue, "'", "''") & "'"
         End If
 
+        Dim bdp As BaseDataProvider = DbSelector.GetDbClass
         Try
-            Dim bdp As BaseDataProvider = DbSelector.GetDbClass
             Dim dtMain As DataTable = bdp.GetDataTable(mstr)
             If dtMain.Rows.Count > 0 Then
                 Rtn = IIf(IsDBNull(dtMain.Rows(0).Item(DataTextD)), "", dtMain.Rows(0).Item(DataTextD))
             End If
             dtMain.Dispose()
-            bdp.Disconnect()
             If Rtn = "" Then
                 Rtn = DefaultValue
             End If
 
         Catch ex As Exception
             Throw New Exception("SqlError:" & mstr & vbCrLf & ex.Message)
+        Finally
+            bdp.Disconnect()
+            bdp.Dispose()
         End Try
 
         Return Rtn
