@@ -363,10 +363,10 @@ Partial Public Class Hdb
                         End If
                     End If
 
-                    If extbname = "" Then
+                    If extbname = "" Or IsDisplay <> "1" Or datatextl = "" Then
                         TbName2 = gtbname
                     Else
-                        TbName2 = extbname
+                        TbName2 = tbAlias
                     End If
 
                     '序号查询条件
