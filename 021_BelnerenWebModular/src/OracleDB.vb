@@ -74,7 +74,8 @@ Partial Public Class OracleDB
                     If ProcID <> "idy" Then
                         FieldValue = mcc.iValue
                     End If
-                    Dim dtdname = dc.DataType.ToString
+                    Dim dtdname = If(ProcID = "idy", "", dc.DataType.ToString)
+                    Try
                     Select Case dtdname
                         Case "System.Decimal", "System.Single"
                             If FieldValue = "" Then FieldValue = Convert.ToInt32(0) Else FieldValue = Convert.ToDecimal(FieldValue)
@@ -83,6 +84,12 @@ Partial Public Class OracleDB
                         Case "System.DateTime"
                             If FieldValue <> "" Then FieldValue = Convert.ToDateTime(FieldValue)
                     End Select
+                    Catch
+                        dt.Dispose()
+                        mcmd.Dispose()
+                        mdb.Dispose()
+                        Throw
+                    End Try
                     If Not IsGenID And Not ReadOnly1 Then
                         If fields = "" Then
                             fields = pkcolname
@@ -410,7 +417,8 @@ Partial Public Class OracleDB
                     If ProcID <> "idy" Then
                         FieldValue = mcc.iValue
                     End If
-                    Dim dtdname = dc.DataType.ToString
+                    Dim dtdname = If(ProcID = "idy", "", dc.DataType.ToString)
+                    Try
                     Select Case dtdname
                         Case "System.Decimal", "System.Single"
                             If FieldValue = "" Then FieldValue = Convert.ToInt32(0) Else FieldValue = Convert.ToDecimal(FieldValue)
@@ -419,6 +427,12 @@ Partial Public Class OracleDB
                         Case "System.DateTime"
                             If FieldValue <> "" Then FieldValue = Convert.ToDateTime(FieldValue)
                     End Select
+                    Catch
+                        dt.Dispose()
+                        mcmd.Dispose()
+                        mdb.Dispose()
+                        Throw
+                    End Try
                     If Not IsGenID And Not ReadOnly1 Then
                         If fields = "" Then
                             fields = pkcolname
@@ -697,6 +711,9 @@ Partial Public Class OracleDB
             pkcolname = dc.ColumnName
             mcc = CType(FieldValues, Control).FindControl(pkcolname)
             If mcc Is Nothing Then
+                dt.Dispose()
+                mcmd.Dispose()
+                mdb.Dispose()
                 Throw New Exception(pkcolname + " is primary key ,but can't be found in page.Please check  whether " + pkcolname + " is added at page.")
             End If
 
