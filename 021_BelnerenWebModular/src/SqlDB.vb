@@ -115,23 +115,30 @@ Partial Public Class SqlDB
 					'根据字段的类型对字段值进行转换
 					strOK_DATA_TYPE = OK_dtcolumnSchema.DataType.ToString
 					' Non-numeric text makes these conversions throw FormatException before
-					' any SQL runs. Double columns go through ToInt64, so "12.5" there throws.
-					' "12.50" on a Decimal column becomes 12.50.
+					' any SQL runs, and the command and connection are released first.
+					' "12.50" on a Decimal or Double column becomes 12.50.
+					Try
 					Select Case strOK_DATA_TYPE
-						Case "System.Decimal", "System.Single"
+						Case "System.Decimal", "System.Single", "System.Double"
 							If OK_fldvalue = "" Then
 								OK_fldvalue = Convert.ToInt32(0)
 							Else
 								OK_fldvalue = Convert.ToDecimal(OK_fldvalue)
 							End If
 
-						Case "System.Double", "System.Byte", "System.Int16", "System.Int32", "System.Int64"
+						Case "System.Byte", "System.Int16", "System.Int32", "System.Int64"
 							If OK_fldvalue = "" Then
 								OK_fldvalue = Convert.ToInt32(0)
 							Else
 								OK_fldvalue = Convert.ToInt64(OK_fldvalue)
 							End If
 					End Select
+					Catch
+						DtOK_Table.Dispose()
+						Idb.Dispose()
+						dbClass.Dispose()
+						Throw
+					End Try
 
 					If strOK_FIELD_LIST = "" Then
 						strOK_FIELD_LIST = strOK_FIELD_NAME
@@ -287,8 +294,9 @@ Partial Public Class SqlDB
 				OK_fldvalue = iocField.iValue
 				'根据字段的类型对字段值进行转换
 				strOK_DATA_TYPE = OK_dtcolumnSchema.DataType.ToString
+				Try
 				Select Case strOK_DATA_TYPE
-					Case "System.Decimal", "System.Single"
+					Case "System.Decimal", "System.Single", "System.Double"
 						' An empty numeric value becomes 0 here rather than being skipped as
 						' on insert, so clearing a numeric field stores 0, not NULL.
 						If OK_fldvalue = "" Then
@@ -297,13 +305,19 @@ Partial Public Class SqlDB
 							OK_fldvalue = Convert.ToDecimal(OK_fldvalue)
 						End If
 
-					Case "System.Double", "System.Byte", "System.Int16", "System.Int32", "System.Int64"
+					Case "System.Byte", "System.Int16", "System.Int32", "System.Int64"
 						If OK_fldvalue = "" Then
 							OK_fldvalue = Convert.ToInt32(0)
 						Else
 							OK_fldvalue = Convert.ToInt64(OK_fldvalue)
 						End If
 				End Select
+				Catch
+					DtOK_Table.Dispose()
+					Idb.Dispose()
+					dbClass.Dispose()
+					Throw
+				End Try
 
 
 				If Not blnOK_PRIMARY_KEY = True Then
@@ -495,15 +509,16 @@ Partial Public Class SqlDB
 					strOK_FIELD_VALUE = iocField.iValue
 					'根据字段的类型对字段值进行转换
 					strOK_DATA_TYPE = OK_dtcolumnSchema.DataType.ToString
+					Try
 					Select Case strOK_DATA_TYPE
-						Case "System.Decimal", "System.Single"
+						Case "System.Decimal", "System.Single", "System.Double"
 							If strOK_FIELD_VALUE = "" Then
 								strOK_FIELD_VALUE = Convert.ToInt32(0)
 							Else
 								strOK_FIELD_VALUE = Convert.ToDecimal(strOK_FIELD_VALUE)
 							End If
 
-						Case "System.Double", "System.Byte", "System.Int16", "System.Int32", "System.Int64"
+						Case "System.Byte", "System.Int16", "System.Int32", "System.Int64"
 							If strOK_FIELD_VALUE = "" Then
 								strOK_FIELD_VALUE = Convert.ToInt32(0)
 							Else
@@ -511,6 +526,12 @@ Partial Public Class SqlDB
 							End If
 
 					End Select
+					Catch
+						oleTableSchema.Dispose()
+						oleInsIDbCommand.Dispose()
+						dbClass.Dispose()
+						Throw
+					End Try
 					If strOK_FIELD_LIST = "" Then
 						strOK_FIELD_LIST = strOK_FIELD_NAME
 					Else
@@ -545,7 +566,9 @@ Partial Public Class SqlDB
 				oleInsIDbCommand.CommandText = strSqlStr
 				AutoIncreaseValue = oleInsIDbCommand.ExecuteScalar()
 				iocField = FieldValues.FindControl(strOK_AUTO_INCREMENT_NAME)
-				iocField.iValue = CType(AutoIncreaseValue, String)
+				If Not iocField Is Nothing Then
+					iocField.iValue = CType(AutoIncreaseValue, String)
+				End If
 			Else
 				oleInsIDbCommand.CommandText = strSqlStr
 				oleInsIDbCommand.ExecuteNonQuery()
@@ -629,15 +652,16 @@ Partial Public Class SqlDB
 
 				'根据字段的类型对字段值进行转换
 				strOK_DATA_TYPE = OK_dtcolumnSchema.DataType.ToString
+				Try
 				Select Case strOK_DATA_TYPE
-					Case "System.Decimal", "System.Single"
+					Case "System.Decimal", "System.Single", "System.Double"
 						If OK_fldvalue = "" Then
 							OK_fldvalue = Convert.ToInt32(0)
 						Else
 							OK_fldvalue = Convert.ToDecimal(OK_fldvalue)
 						End If
 
-					Case "System.Double", "System.Byte", "System.Int16", "System.Int32", "System.Int64"
+					Case "System.Byte", "System.Int16", "System.Int32", "System.Int64"
 						If OK_fldvalue = "" Then
 							OK_fldvalue = Convert.ToInt32(0)
 						Else
@@ -645,6 +669,12 @@ Partial Public Class SqlDB
 						End If
 
 				End Select
+				Catch
+					DtOK_Table.Dispose()
+					Idb.Dispose()
+					dbClass.Dispose()
+					Throw
+				End Try
 
 
 				If blnOK_PRIMARY_KEY <> True Then
@@ -867,6 +897,9 @@ Partial Public Class SqlDB
 			' Every key column needs a control. Otherwise the method throws and nothing is
 			' executed.
 			If iocField Is Nothing Then
+				oleTableSchema.Dispose()
+				oleInsDbCommand.Dispose()
+				dbClass.Dispose()
 				Throw New Exception(strFieldName & " is primary key ,but can't be found in page.Please check  whether " & strFieldName & " is added at page.")
 			End If
 			If strWhereList = "" Then
