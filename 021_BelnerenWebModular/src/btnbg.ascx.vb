@@ -202,10 +202,9 @@ Public MustInherit Class btnbg
         If IsPostBack And Request("delrecord") <> "" And btnid = ButtionId.ConfirmDel Then
             Dim strarray() As String = Split(Request("delRecord"), ",")
             For Each strrec In strarray
-                strrec = Replace(Replace(Trim(strrec), "'", "''"), "&", "' and ")
-                oSqlString = "delete from " & ModularService.GETTablename(DataSchema) _
-                    & " where " & Replace(strrec, "=", "='") & "'"
                 Try
+                    oSqlString = "delete from " & ModularService.GETTablename(DataSchema) _
+                        & " where " & BuildDeleteWhere(strrec)
                     odb.ExecuteSQL(oSqlString)
                 Catch ex As Exception
                     Dim strError As Exception = ex.InnerException
@@ -216,6 +215,19 @@ Public MustInherit Class btnbg
             BindGrid(Grid, _GridSql)
         End If
     End Sub
+    'build the where clause from "field=value&field=value"; a field must be a plain column name
+    Private Function BuildDeleteWhere(ByVal strrec As String) As String
+        Dim parts() As String = Split(Trim(strrec), "&")
+        Dim i, pos As Integer
+        For i = 0 To parts.Length - 1
+            pos = InStr(parts(i), "=")
+            If pos = 0 OrElse Not System.Text.RegularExpressions.Regex.IsMatch(Trim(Left(parts(i), pos - 1)), "^\w+$") Then
+                Throw New Exception("delRecord")
+            End If
+            parts(i) = Trim(Left(parts(i), pos - 1)) & "='" & Replace(Mid(parts(i), pos + 1), "'", "''") & "'"
+        Next
+        Return Join(parts, " and ")
+    End Function
     '================================================
     'Name : BindGrid
     'Type : Sub
