@@ -334,14 +334,15 @@ Public MustInherit Class btnhandleb
                 WhereString = WhereString & filedv & "=" & Request.QueryString(filedv) & " and "
             End If
         Next
+        If WhereString = "" Then Return Nothing
         WhereString = Left(WhereString, Len(WhereString) - 5)
-        WhereString = System.Web.HttpUtility.UrlDecode(WhereString)
 
         WhereString = WhereString
         tbname = ModularService.GetTableName(gid)
         Dim odb As BaseDataProvider = DBSelector.GetDbClass()
         fquery = New Specialized.NameValueCollection
         Dim strrec As String = "select * from " & tbname & " Where " & WhereString
+        Try
         drw = odb.GetDataReader(strrec)
         If drw.Read Then
             rowcnt = drw.FieldCount  ' record field count
@@ -379,8 +380,10 @@ Public MustInherit Class btnhandleb
 
             Next
         End If
-        drw.Close()
-        odb.Dispose()
+        Finally
+            If drw IsNot Nothing Then drw.Close()
+            odb.Dispose()
+        End Try
         PGmode = PageMode.Edit
 
         Return fquery
