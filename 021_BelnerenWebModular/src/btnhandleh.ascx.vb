@@ -237,6 +237,7 @@ Public MustInherit Class btnhandleh
                 sqlwhere += key & "=" & Request.QueryString(key) & " and "
             End If
         Next
+        If Len(sqlwhere) = 0 Then Return Nothing
         sqlwhere = Left(sqlwhere, Len(sqlwhere) - 5)
         head2body = sqlwhere
         Dim tablename As String
@@ -247,6 +248,7 @@ Public MustInherit Class btnhandleh
         Dim dr As IDataReader
         mdb = DbSelector.GetDbClass
         dr = mdb.GetDataReader(sqlstr)
+        Try
 
         Dim i As Integer
         Dim col As Integer
@@ -282,11 +284,13 @@ Public MustInherit Class btnhandleh
                     End Try
                 End If
             Next
-            dr.Close()
-            mdb.Dispose()
             PGmode = PageMode.Edit
             Return arg_value
         End If
+        Finally
+            dr.Close()
+            mdb.Dispose()
+        End Try
     End Function
 
     Protected Sub fupdate()
