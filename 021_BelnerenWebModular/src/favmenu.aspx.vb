@@ -86,7 +86,7 @@ Public Class favmenu
                 pgname = ModularService.GetPageType(row("pgid"))
                 ' Produces javascript:loadpg('handle','pgid','name') for the whole entry table.
                 pg = "javascript:loadpg('" + ModularService.GetPgHandle(pgname)
-                pg = pg + ("','" + row("pgid") + "','" + pname + "')")
+                pg = pg + ("','" + row("pgid") + "','" + Replace(Replace(pname, "\", "\\"), "'", "\'") + "')")
                 dt2.Attributes("onclick") = pg
                 ' Hover switches all three cells to entersubMenu. The mouse-out handler must
                 ' restore exactly the classes set above, so change both places together.
