@@ -13,10 +13,10 @@ Public Class iFunctions
                 Dim ss() As String = Split(s, "=")
                 Dim Obj As Object
                 If ss(1).EndsWith("@Q") Then
-                    GetNextLevelLink &= ss(0) & "=" & FieldAndValues(Left(ss(1), Len(ss(1)) - 2)) & "&"
+                    GetNextLevelLink &= ss(0) & "=" & System.Web.HttpUtility.UrlEncode(FieldAndValues(Left(ss(1), Len(ss(1)) - 2))) & "&"
                 ElseIf ss(1).EndsWith("@T") Then
                     Obj = item.DataItem(Left(ss(1), Len(ss(1)) - 2))
-                    GetNextLevelLink &= ss(0) & "=" & IIf(IsDBNull(Obj), "", Obj) & "&"
+                    GetNextLevelLink &= ss(0) & "=" & System.Web.HttpUtility.UrlEncode(CStr(IIf(IsDBNull(Obj), "", Obj))) & "&"
                 ElseIf ss(1).EndsWith("@C") Then
                     GetNextLevelLink &= ss(0) & "=" & Left(ss(1), Len(ss(1)) - 2) & "&"
                 ElseIf ss(1).EndsWith("@S") Then
@@ -92,9 +92,9 @@ Public Class iFunctions
             iTC.HorizontalAlign = HorizontalAlign.Left
             Select Case dr("codeft").ToString
                 Case "12", "03", "04"
-                    iTC.Text = getControlText(dr("DDLconditions"), dr("EXTbName"), dr("datavalued"), dr("datatextd"), NV.Item(dr("fid")), NV)
+                    iTC.Text = System.Web.HttpUtility.HtmlEncode(getControlText(dr("DDLconditions"), dr("EXTbName"), dr("datavalued"), dr("datatextd"), NV.Item(dr("fid")), NV))
                 Case Else
-                    iTC.Text = NV.Item(dr("fid"))
+                    iTC.Text = System.Web.HttpUtility.HtmlEncode(NV.Item(dr("fid")))
             End Select
             If dr("isdisable") = "1" Then
                 cCount += 3
@@ -120,7 +120,7 @@ Public Class iFunctions
         Dim bp As BaseDataProvider = DbSelector.GetDbClass
         Dim dt As DataTable = bp.GetDataTable(Sql)
         If dt.Rows.Count > 0 Then
-            s = dt.Rows(0).Item(DataTextD)
+            s = dt.Rows(0).Item(DataTextD).ToString()
         End If
         dt.Dispose()
         bp.Disconnect()
