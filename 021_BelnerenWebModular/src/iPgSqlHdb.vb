@@ -128,7 +128,7 @@ Public Class iPgSqlHdb
             isprint = row.Item("isprint") '是否列印
             isorder = row.Item("isorder") '是否排序
             JoinConditions = row.Item("JoinConditions") '串连表
-            If TDt.Columns.Contains(fid) Then
+            If TDt.Columns.Contains(fid.Trim(""""c)) Then
                 ClassSQL = ClassSQL & TableName & "." & fid & ","
             End If
             If extbname <> "" And (isdisplay = "1" Or isprint = "1") And datatextl <> "" Then
@@ -138,15 +138,15 @@ Public Class iPgSqlHdb
             End If
 
             '如何判斷是c.fid=a.a OR a.fid=c.fid 這兩種情況其實都包括了a.fid=@@的情況,所以要do次數table.columns.contains(fid)的判斷
-            If strWhere.IndexOf("'" & fid.ToLower + "'") > -1 Then
+            If strWhere.IndexOf("'" & fid.Trim(""""c).ToLower + "'") > -1 Then
                 If fieldtype = "string" Or fieldtype = "date" Or fieldtype = "month" Then
-                    If TDt.Columns(fid).DataType.ToString = "System.DateTime" Then
-                        Strhpstr = Strhpstr & " || '&" & key(fid) & "=' || chr(39) || to_char(" & TableName & "." & fid & ",'YYYY/MM/DD') || chr(39)"
+                    If TDt.Columns(fid.Trim(""""c)).DataType.ToString = "System.DateTime" Then
+                        Strhpstr = Strhpstr & " || '&" & key(fid.Trim(""""c)) & "=' || chr(39) || to_char(" & TableName & "." & fid & ",'YYYY/MM/DD') || chr(39)"
                     Else
-                        Strhpstr = Strhpstr & " || '&" & key(fid) & "=' || chr(39) || " & TableName & "." & fid & " || chr(39)"
+                        Strhpstr = Strhpstr & " || '&" & key(fid.Trim(""""c)) & "=' || chr(39) || " & TableName & "." & fid & " || chr(39)"
                     End If
                 Else
-                    Strhpstr = Strhpstr & " || '&" & key(fid) & "='||cast(" & TableName & "." & fid & " as varchar)"
+                    Strhpstr = Strhpstr & " || '&" & key(fid.Trim(""""c)) & "='||cast(" & TableName & "." & fid & " as varchar)"
                 End If
             End If
 
@@ -352,6 +352,7 @@ Public Class iPgSqlHdb
         primarys = Nothing
 
         If strWhere = "" Then
+            db.Dispose()
             Throw New Exception(TableName & "沒有設定主鍵列。")
         End If
 
@@ -454,7 +455,7 @@ Public Class iPgSqlHdb
                     If fieldtype = "string" Or fieldtype = "date" Or fieldtype = "month" Then
                         whereStr = whereStr & TableName & "." & fid & " like '%" & Replace(RequestValue(fid), "'", "''") & "%' and "
                     Else
-                        whereStr = whereStr & TableName & "." & fid & " like %" & Str(Val(RequestValue(fid).ToString)) & "% and "
+                        whereStr = whereStr & "cast(" & TableName & "." & fid & " as varchar) like '%" & Trim(Str(Val(RequestValue(fid).ToString))) & "%' and "
                     End If
                 ElseIf codeqr = "03" Then '大于
                     If fieldtype = "string" Or fieldtype = "date" Or fieldtype = "month" Then
@@ -587,7 +588,7 @@ Public Class iPgSqlHdb
         If Trim(ExecSqlstring) <> String.Empty Then
             Dim reStr As String = String.Empty
             Dim cmd As NpgsqlCommand
-            Dim db As BaseDataProvider
+            Dim db As BaseDataProvider = Nothing
             Dim reObj As Object
             Dim sql As String
             Try
@@ -600,11 +601,14 @@ Public Class iPgSqlHdb
                     cmd.Parameters.AddWithValue("@batchid", CInt(reStr))
                     cmd.Parameters.AddWithValue("@sqlstr", ExecSqlstring)
                     reObj = db.ExecuteSQL(sql)
-                    db.Disconnect()
-                    db.Dispose()
                 End SyncLock
             Catch ex As Exception
                 Throw ex
+            Finally
+                If db IsNot Nothing Then
+                    db.Disconnect()
+                    db.Dispose()
+                End If
             End Try
             Return reStr
         Else
