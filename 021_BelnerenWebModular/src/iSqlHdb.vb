@@ -115,7 +115,7 @@ Public Class iSqlHdb
             Dim JoinConditions As String = CType(MyDr.Item("JoinConditions"), String)
 
             '判斷Select欄位是否存在table
-            If MyDtTable.Columns.Contains(fid) Then
+            If MyDtTable.Columns.Contains(Replace(fid, """", "")) Then
                 istrb = istrb & TableName & "." & fid & ","
             End If
 
@@ -305,6 +305,8 @@ Public Class iSqlHdb
 
         '沒有設定pkstring擺放到列表欄位，將無法取出完整資料內容，只有Columns.Add的欄位，欄位的值才能傳值到編輯器
         If pkstring = "" Then
+            myuserprofileDt.Dispose()
+            dataProvider.Dispose()
             Throw New Exception(tablename & "沒有設定主鍵列。")
         End If
 
@@ -416,7 +418,7 @@ Public Class iSqlHdb
                         fstring = fstring & tablename & "." & fid & " like '%" & Replace(RequestValue(fid), "'", "''") & "%' and "
                     Else
                         If IsNumeric(RequestValue(fid)) Then
-                            fstring = fstring & tablename & "." & fid & " like %" & RequestValue(fid).ToString & "% and "
+                            fstring = fstring & tablename & "." & fid & " like '%" & RequestValue(fid).ToString & "%' and "
                         End If
                     End If
                 ElseIf codeqr = "03" Then
@@ -531,8 +533,8 @@ Public Class iSqlHdb
         Else
             CategorySql = istrb
             CategorySql = CategorySql + ",'' As FieldListName,"
-            CategorySql = CategorySql & Hpstr & ", '' as SqlKey,"
-            CategorySql = CategorySql + SqlCheckHpstr & " as HpStrKey"
+            CategorySql = CategorySql & IIf(Hpstr <> "", Hpstr, "'' as hpstr") & ", '' as SqlKey,"
+            CategorySql = CategorySql & IIf(SqlCheckHpstr <> "", SqlCheckHpstr, "''") & " as HpStrKey"
             CategorySql = CategorySql & " From " & tablename & MyJoinFid & " "
 
             If Trim(WhereString) <> "" Then fstring = ""
@@ -559,22 +561,25 @@ Public Class iSqlHdb
         If Trim(ExecSqlstring) <> String.Empty Then
             '回傳id到class input moduleinfo
             Dim returnstring As String = String.Empty
+            Dim dataProvider As BaseDataProvider = Nothing
             Try
                 Dim executesql As String = "insert into BatchService(sqlstr)values(@sqlstr);select @@identity"
-                Dim dataProvider As BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass
+                dataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass
                 Dim sqlcommand As SqlClient.SqlCommand = dataProvider.GetCommand(executesql)
                 sqlcommand.Parameters.AddWithValue("@sqlstr", ExecSqlstring)
 
                 Dim obj = dataProvider.ExecuteScalar(executesql)
-
-                dataProvider.Disconnect()
-                dataProvider.Dispose()
 
                 If IsDBNull(obj) = False Then
                     returnstring = obj.ToString
                 End If
             Catch ex As Exception
                 Throw ex
+            Finally
+                If dataProvider IsNot Nothing Then
+                    dataProvider.Disconnect()
+                    dataProvider.Dispose()
+                End If
             End Try
             Return returnstring
         Else
