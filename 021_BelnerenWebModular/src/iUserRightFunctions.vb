@@ -43,7 +43,7 @@ Public Class iUserRightFunctions
                             dr.Close()
                             _MdbClass.Dispose()
                         Catch ex As Exception
-                            _rightstr = "11"
+                            _rightstr = "00"
                         End Try
                     End If
 
@@ -91,7 +91,7 @@ Public Class iUserRightFunctions
                             dr.Close()
                             _MdbClass.Dispose()
                         Catch ex As Exception
-                            _rightstr = "11111"
+                            _rightstr = "00100"
                         End Try
                     End If
 
@@ -140,7 +140,7 @@ Public Class iUserRightFunctions
                             dr.Close()
                             _MdbClass.Disconnect()
                         Catch ex As Exception
-                            _rightstr = "11111"
+                            _rightstr = "00100"
                         End Try
                     End If
 
@@ -184,7 +184,7 @@ Public Class iUserRightFunctions
                             dr.Close()
                             _MdbClass.Dispose()
                         Catch ex As Exception
-                            _rightstr = "111111"
+                            _rightstr = "000011"
                         End Try
                     End If
 
@@ -231,7 +231,7 @@ Public Class iUserRightFunctions
                             dr.Close()
                             _MdbClass.Dispose()
                         Catch ex As Exception
-                            _rightstr = "1111111"
+                            _rightstr = "0000101"
                         End Try
                     End If
 
@@ -279,7 +279,7 @@ Public Class iUserRightFunctions
                             dr.Close()
                             _MdbClass.Disconnect()
                         Catch ex As Exception
-                            _rightstr = "11111"
+                            _rightstr = "00001"
                         End Try
                     End If
 
@@ -324,7 +324,7 @@ Public Class iUserRightFunctions
                             dr.Close()
                             _MdbClass.Dispose()
                         Catch ex As Exception
-                            _rightstr = "111111"
+                            _rightstr = "000011"
                         End Try
                     End If
 
@@ -367,7 +367,7 @@ Public Class iUserRightFunctions
                             dr.Close()
                             _MdbClass.Dispose()
                         Catch ex As Exception
-                            _rightstr = "1111"
+                            _rightstr = "0001"
                         End Try
                     End If
 
@@ -406,7 +406,7 @@ Public Class iUserRightFunctions
                             dr.Close()
                             _MdbClass.Dispose()
                         Catch ex As Exception
-                            _rightstr = "1111"
+                            _rightstr = "0000"
                         End Try
                     End If
 
@@ -444,7 +444,7 @@ Public Class iUserRightFunctions
                             dr.Close()
                             _MdbClass.Disconnect()
                         Catch ex As Exception
-                            _rightstr = "11111"
+                            _rightstr = "00000"
                         End Try
                     End If
 
