@@ -73,8 +73,11 @@ Public Class a
                     End If
                 Catch ex As Exception
                     Pids = ""
+                    Throw
                 Finally
-                    mydatareader.Close()
+                    If Not (mydatareader Is Nothing) Then
+                        mydatareader.Close()
+                    End If
                     mydb.Dispose()
                 End Try
                 ' With no granted pages, Pids stays empty and mainPids stays Nothing, so only the
