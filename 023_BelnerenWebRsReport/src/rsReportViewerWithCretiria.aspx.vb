@@ -50,7 +50,7 @@ Partial Public Class rsReportViewerWithCretiria
         ' Query values other than gid and fid that name a control in InputTable prefill it and
         ' lock it; gid and fid are skipped in any case, and unmatched keys are ignored.
         For Each key In Request.QueryString.AllKeys
-            If key.ToLower <> "gid" And
+            If key IsNot Nothing AndAlso key.ToLower <> "gid" AndAlso
                 key.ToLower <> "fid" Then
                 ' A found control that is not an iWebControl makes CType throw
                 ' InvalidCastException.
