@@ -205,7 +205,7 @@ Public Class PgSqlAnlayzer
                             strLine = iFunctions.GetRealSql(strLine, _FieldString)
                             joinCondition = joinCondition & strLine & "= datatable1.V "
                             strLine = sr.ReadLine
-                            While strLine <> Nothing
+                            While strLine IsNot Nothing
                                 If Not strLine = "" Then
                                     joinCondition = joinCondition & iFunctions.GetRealSql(strLine, _FieldString)
                                 End If
@@ -228,7 +228,7 @@ Public Class PgSqlAnlayzer
                             strLine = iFunctions.GetRealSql(strLine, _FieldString)
                             joinConditionH = joinConditionH & strLine & "=datatable1.H "
                             strLine = sr.ReadLine
-                            While strLine <> Nothing
+                            While strLine IsNot Nothing
                                 If Not strLine = "" Then
                                     joinConditionH = joinConditionH & iFunctions.GetRealSql(strLine, _FieldString)
                                 End If
@@ -252,9 +252,9 @@ Public Class PgSqlAnlayzer
                         Next
                         If IsQuery = "0" And IsAddRow Then
                             If ftype = "int" Then
-                                FieldV = FieldV & ", cast(coalesce(" & GrouType & "(" & tableName & "." & log(currentColIndex) & "),0) as int) as D" & currentColIndex.ToString
+                                FieldV = FieldV & ", cast(coalesce(" & GrouType & "(" & tableName & "." & log(i) & "),0) as int) as D" & i.ToString
                             Else
-                                FieldV = FieldV & ",coalesce(" & GrouType & "(" & tableName & "." & log(currentColIndex) & "),0) as D" & currentColIndex.ToString
+                                FieldV = FieldV & ",coalesce(" & GrouType & "(" & tableName & "." & log(i) & "),0) as D" & i.ToString
                             End If
                             currentColIndex = currentColIndex + 1
                         Else
@@ -369,6 +369,7 @@ Public Class PgSqlAnlayzer
                                         tb.AllowNull = True
                                     End If
                                     tb.Title = strTitle
+                                    tb.iValue = PBValue
                                     tb.Width = Unit.Pixel(100)
                                     td.Controls.Add(tb)
                                     tr.Cells.Add(td)
@@ -980,6 +981,7 @@ Public Class PgSqlAnlayzer
         Try
             dt = db.GetDataTable(SqlString).Copy()
         Catch ex As Exception
+            db.Dispose()
             Throw New Exception(SqlString)
         End Try
         dt.CaseSensitive = True
@@ -1016,7 +1018,7 @@ Public Class PgSqlAnlayzer
                             queryIndex = queryIndex + 1
                         End If
                     ElseIf QR = "02" Then
-                        If RequestParams(fid) <> "" Or RequestParams(fid & "_endValue") <> "" Then
+                        If RequestParams(fid & "_Value") <> "" Or RequestParams(fid & "_endValue") <> "" Then
                             If queryText <> "" Then queryText = queryText & "&nbsp;&nbsp;&nbsp;&nbsp;"
                             queryText = queryText & iMessage.GetString("Titile_Between") & RequestParams(fid & "_Title") & ":" & HttpUtility.HtmlEncode(RequestParams(fid & "_Value")) & "~" & HttpUtility.HtmlEncode(RequestParams(fid & "_endValue"))
                             If queryIndex Mod 2 = 0 Then queryText = queryText & vbCrLf
@@ -1064,7 +1066,7 @@ Public Class PgSqlAnlayzer
                 td = New TableCell
                 td.CssClass = "reportheadercell"
                 td.ColumnSpan = SumCount
-                td.Text = HList(hKey)
+                td.Text = HttpUtility.HtmlEncode(HList(hKey)).Replace("&lt;br /&gt;", "<br />")
                 td.Wrap = False
                 td.HorizontalAlign = HorizontalAlign.Center
                 tr.Cells.Add(td)
@@ -1096,7 +1098,7 @@ Public Class PgSqlAnlayzer
                 tr = New TableRow
                 td = New TableCell
                 td.CssClass = "reportheadercell"
-                td.Text = VList(vKey)
+                td.Text = HttpUtility.HtmlEncode(VList(vKey)).Replace("&lt;br /&gt;", "<br />")
                 tr.Cells.Add(td)
                 For Each hKey As String In HList.AllKeys
                     For nIndex = 0 To SumNames.Count() - 1
