@@ -255,10 +255,10 @@ Public Class SqlAnalyzer
                         If IsQuery = "0" And IsNumber_Not = True Then
                             If fieldtype = "int" Then
                                 DN = DN & ", cast(isnull(" + grouptype +
-                                    "(" & MainTable & "." & ssfList(sumnum) & ")" & ",0) as int) as D" & sumnum.ToString
+                                    "(" & MainTable & "." & _fid & ")" & ",0) as int) as D" & k.ToString
                             Else
-                                DN = DN & ",isnull(" + grouptype + "(" & MainTable & "." & ssfList(sumnum) & ")" & ",0) as D" _
-                                    & sumnum.ToString
+                                DN = DN & ",isnull(" + grouptype + "(" & MainTable & "." & _fid & ")" & ",0) as D" _
+                                    & k.ToString
                             End If
                             sumnum += 1
                         Else
@@ -372,6 +372,7 @@ Public Class SqlAnalyzer
                                         strBox.AllowNull = True
                                     End If
                                     strBox.Title = FieldName
+                                    strBox.iValue = VALUE
                                     strBox.Width = System.Web.UI.WebControls.Unit.Pixel(100)
                                     QRTC2.Controls.Add(strBox)
                                     TR.Cells.Add(QRTC2)
@@ -915,7 +916,7 @@ Public Class SqlAnalyzer
         dr = Nothing
         drow = Nothing
         If BR = True Then
-            TR.Cells(1).ColumnSpan = 3
+            If TR.Cells.Count > 1 Then TR.Cells(1).ColumnSpan = 3
             FormTable.Rows.Add(TR)
         End If
 
@@ -960,7 +961,7 @@ Public Class SqlAnalyzer
             If str2 <> "" Then str2 &= " or "
             str2 &= "isnull(" & MainTable & "." & ssfstr & ",'0')<>0 "
         Next
-        RC = RC & " and (" & str2 & ")"
+        If str2 <> "" Then RC = RC & " and (" & str2 & ")"
 
         If PostBack Then
             Dim mingcheng As String = RN + " " + RNH
@@ -1082,16 +1083,16 @@ Public Class SqlAnalyzer
                     If CodeQR = "01" Then
                         If RequestParams.Item(_fid + "_Value") <> "" Then
                             If _teiaj <> "" Then _teiaj &= "&nbsp;&nbsp;&nbsp;&nbsp;"
-                            _teiaj &= RequestParams.Item(_fid + "_Title") + ":" + RequestParams.Item(_fid + "_Value")
+                            _teiaj &= RequestParams.Item(_fid + "_Title") + ":" + HttpUtility.HtmlEncode(RequestParams.Item(_fid + "_Value"))
                             If _sortId Mod 2 = 0 Then
                                 _teiaj &= vbCrLf
                             End If
                             _sortId += 1
                         End If
                     ElseIf CodeQR = "02" Then
-                        If RequestParams.Item(_fid) <> "" Or RequestParams.Item(_fid + "_endValue") <> "" Then
+                        If RequestParams.Item(_fid + "_Value") <> "" Or RequestParams.Item(_fid + "_endValue") <> "" Then
                             If _teiaj <> "" Then _teiaj &= "&nbsp;&nbsp;&nbsp;&nbsp;"
-                            _teiaj &= GetString("Titile_Between") + RequestParams.Item(_fid + "_Title") + ":" + RequestParams.Item(_fid + "_Value") + "~" + RequestParams.Item(_fid + "_endValue")
+                            _teiaj &= GetString("Titile_Between") + RequestParams.Item(_fid + "_Title") + ":" + HttpUtility.HtmlEncode(RequestParams.Item(_fid + "_Value")) + "~" + HttpUtility.HtmlEncode(RequestParams.Item(_fid + "_endValue"))
                             If _sortId Mod 2 = 0 Then
                                 _teiaj &= vbCrLf
                             End If
@@ -1127,7 +1128,7 @@ Public Class SqlAnalyzer
             Dim tc As New TableCell
 
             tc.ColumnSpan = (ht.Count + 1) * i + 1
-            tc.Text = RequestParams("TitleName")
+            tc.Text = HttpUtility.HtmlEncode(RequestParams("TitleName"))
             tc.CssClass = "reportheader"
             tr.Cells.Add(tc)
             ReportTable.Rows.Add(tr)
