@@ -81,11 +81,12 @@ Public MustInherit Class btncuber
             Else
                 db = Data.DbSelector.GetDbClass(ConnectString)
             End If
-            ' If the SQL is the same as last time, the DataSet held in Session("ds") is reused, so
-            ' a reload does not query again.
-            If ViewState("sqlstr") <> Value Then
+            ' If the SQL is the same as last time and the DataSet held in Session("ds") was made from
+            ' it, that DataSet is reused, so a reload does not query again.
+            If ViewState("sqlstr") <> Value OrElse Session("dssql") <> Value Then
                 ds = db.GetDataSet(Value, TableName)
                 Session("ds") = ds
+                Session("dssql") = Value
                 ViewState("sqlstr") = Value
 
             Else
