@@ -97,7 +97,9 @@ Public Class UploadHttpModule
             Dim iReadLength As Integer
             While iCountLeft > BlockSize AndAlso workerRequest.IsClientConnected()
                 iReadLength = workerRequest.ReadEntityBody(bFileData, BlockSize)
-                GetFile(bFileData, ufiFileInfo)
+                Dim bChunk As Byte() = New Byte(iReadLength - 1) {}
+                Array.Copy(bFileData, bChunk, iReadLength)
+                GetFile(bChunk, ufiFileInfo)
                 If ufiFileInfo.Status = UploadStatus.[Error] Then
                     Return
                 ElseIf ufiFileInfo.Status = UploadStatus.CanceledByUser Then
@@ -154,7 +156,7 @@ Public Class UploadHttpModule
                 Dim bdestTag As Byte() = eContentEncode.GetBytes("""; filename=")
                 istartindex = DestTag(bFileByte, bdestTag, 0, bFileByte.Length)
                 If istartindex < 0 Then
-                    temp = New Byte(bendboundary.Length - 1) {}
+                    temp = New Byte(Math.Min(bendboundary.Length, bFileByte.Length) - 1) {}
                     Array.Copy(bFileByte, bFileByte.Length - temp.Length, temp, 0, temp.Length)
                     WriteHttpRequestWithoutFileData(bFileByte, 0, bFileByte.Length - temp.Length, brequest)
                     Return
@@ -204,6 +206,7 @@ Public Class UploadHttpModule
                 End If
 
                 Dim iBoundaryIndex As Integer = 0
+                Try
                 iBoundaryIndex = DestTag(bFileByte, bboundary, ufiFileInfo.IFileStart, bFileByte.Length)
                 If iBoundaryIndex < 0 Then
                     temp = New Byte(bboundary.Length - 1) {}
@@ -221,8 +224,10 @@ Public Class UploadHttpModule
                     End If
                 End If
                 fileStream.Flush()
+                Finally
                 fileStream.Close()
                 fileStream.Dispose()
+                End Try
                 If bRun Then
                     'bFileByte is the remainder of the buffer
                     temp = New Byte(bFileByte.Length - iBoundaryIndex - 1) {}
@@ -234,7 +239,7 @@ Public Class UploadHttpModule
                 Dim iBoundaryIndex As Integer = 0
                 bFileByte = UnionByte(bFileByte, temp)
                 Try
-                    Dim appendStream As New FileStream(HttpContext.Current.Server.MapPath("TempUpload/" + ufiFileInfo.strFileGuid + "/" + iFileIndex.ToString() + "." + ufiFileInfo.strExtensionName), FileMode.Append, FileAccess.Write)
+                    Using appendStream As New FileStream(HttpContext.Current.Server.MapPath("TempUpload/" + ufiFileInfo.strFileGuid + "/" + iFileIndex.ToString() + "." + ufiFileInfo.strExtensionName), FileMode.Append, FileAccess.Write)
 
                     iBoundaryIndex = DestTag(bFileByte, bboundary, ufiFileInfo.ICurrentIndex, bFileByte.Length)
                     If iBoundaryIndex < 0 Then
@@ -258,6 +263,7 @@ Public Class UploadHttpModule
                     appendStream.Flush()
                     appendStream.Close()
                     appendStream.Dispose()
+                    End Using
                 Catch ex As Exception
                     ufiFileInfo.Status = UploadStatus.Error
                     Throw ex
@@ -282,10 +288,11 @@ Public Class UploadHttpModule
             Return String.Empty
         End If
 
-        iStartIndex = DestTag(array, eEncode.GetBytes(vbCr & vbLf & vbCr & vbLf), iStartIndex, array.Length) + 4
+        iStartIndex = DestTag(array, eEncode.GetBytes(vbCr & vbLf & vbCr & vbLf), iStartIndex, array.Length)
         If iStartIndex < 0 Then
             Return String.Empty
         End If
+        iStartIndex += 4
 
         Dim iEndIndex As Integer = DestTag(array, eEncode.GetBytes(vbCr & vbLf), iStartIndex, array.Length)
         If iEndIndex < 0 Then
@@ -423,8 +430,8 @@ Public Class UploadHttpModule
     Public Function DestTag(ByVal buffer As Byte(), ByVal tag As Byte(), ByVal startIndex As Integer, ByVal maxLength As Integer) As Integer
         Dim bmatch As Boolean = True
 
-        Dim EndIndex As Integer = maxLength - tag.Length
-        While startIndex < maxLength - tag.Length
+        Dim EndIndex As Integer = maxLength - tag.Length + 1
+        While startIndex < EndIndex
             bmatch = True
 
             Dim i As Integer = Array.IndexOf(buffer, tag(0), startIndex, EndIndex - startIndex)
