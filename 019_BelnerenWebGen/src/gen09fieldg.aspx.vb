@@ -12,7 +12,6 @@ Public Class gen09fieldg
         isdisplayqr.Text = iMessage.GetString("gen01fieldg_IsDisplay")
         Isquery.Text = iMessage.GetString("gen01fieldg_Isquery")
         IsDisplay.Text = iMessage.GetString("gen01fieldg_isdisplaygrid")
-        IsPrint.Text = iMessage.GetString("gen01fieldg_isexport")
         If Not IsPostBack Then
             Dim row As DataRow
             btn.DataSchema = "gen09fieldg"
@@ -86,6 +85,7 @@ Public Class gen09fieldg
 
     Private Sub pid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
         pgid.DataBind(iXmlProvider.GetDataView("apmodel", "pid=" & QuoteValue(pid.iValue), "porder asc"), True)
+        gid.DataBind(iXmlProvider.GetDataView("apmodelg", "pgid=" & QuoteValue(pgid.iValue), "gid desc"), True)
         ' The label is re-evaluated whenever the selected page can change.
         If ModularService.GetPageType(pgid.iValue) = "12" Then
             IsPrint.Text = iMessage.GetString("gen01fieldg_isdisplaytreeview")
@@ -95,6 +95,11 @@ Public Class gen09fieldg
     End Sub
     Private Sub pgid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pgid.SelectedIndexChanged
         gid.DataBind(iXmlProvider.GetDataView("apmodelg", "pgid=" & QuoteValue(pgid.iValue), "gid desc"), True)
+        If ModularService.GetPageType(pgid.iValue) = "12" Then
+            IsPrint.Text = iMessage.GetString("gen01fieldg_isdisplaytreeview")
+        Else
+            IsPrint.Text = iMessage.GetString("gen01fieldg_isexport")
+        End If
     End Sub
     Private Sub codeft_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles codeft.SelectedIndexChanged
         Dim dtexp As DataTable
