@@ -152,6 +152,9 @@ Public Class gen09fieldgf
         sqlWhere = "pid='" & pid.iValue & "'"
         pgid.DataBind(iXmlProvider.GetDataView("apmodel", sqlWhere, "porder asc"), True)
 
+        sqlWhere = "pgid='" & pgid.iValue & "'"
+        gid.DataBind(iXmlProvider.GetDataView("apmodelg", sqlWhere, "gid desc"), True)
+
         If ModularService.GetPageType(pgid.iValue) = "12" Then
             isprint.Text = iMessage.GetString("gen01fieldg_isdisplaytreeview")
             isprint.Visible = True
