@@ -88,7 +88,7 @@ Public Class genw_fieldg
                     titleHref = "gen02modelg.aspx"
             End Select
 
-            tc.Text += "<a href='" + titleHref & "?pid=" + drmg("pid") + "&pgid=" + drmg("pgid") + "&gid=" + drmg("gid") + "&parentg=genw_fieldg' target=rightw title=" + drmg("gid") + ">" + drmg("gid") + "</a>"
+            tc.Text += "<a href='" + titleHref & "?pid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(drmg("pid"))) + "&pgid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(drmg("pgid"))) + "&gid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(drmg("gid"))) + "&parentg=genw_fieldg' target=rightw title=""" + System.Web.HttpUtility.HtmlEncode(Convert.ToString(drmg("gid"))) + """>" + System.Web.HttpUtility.HtmlEncode(Convert.ToString(drmg("gid"))) + "</a>"
 
 
             'apfield
@@ -127,7 +127,7 @@ Public Class genw_fieldg
                     Case "tj"
                         titleHref = "gen02field.aspx"
                 End Select
-                tc.Text += "<a href='" + titleHref + "?pid=" + drmf("pid") + "&pgid=" + drmf("pgid") + "&gid=" + drmf("gid") + "&fid=" + drmf("fid") + "' target=rightw title=" + drmf("fid") + ">" + drmf("fid") + "</a>"
+                tc.Text += "<a href='" + titleHref + "?pid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(drmf("pid"))) + "&pgid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(drmf("pgid"))) + "&gid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(drmf("gid"))) + "&fid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(drmf("fid"))) + "' target=rightw title=""" + System.Web.HttpUtility.HtmlEncode(Convert.ToString(drmf("fid"))) + """>" + System.Web.HttpUtility.HtmlEncode(Convert.ToString(drmf("fid"))) + "</a>"
             Next
         Next
 

@@ -66,7 +66,7 @@ Public Class genw_fieldg3
             If formtype = "g" Or formtype = "bg" Or formtype = "f" Or formtype = "bf" Then
                 tframeTarget = "gen01modelg.aspx"
             End If
-            tcell.Text += "<a href='" & tframeTarget & "?pid=" & recg("pid") & "&pgid=" & recg("pgid") & "&gid=" & recg("gid") & "&parentg=genw_fieldg' target=rightw title=" & recg("gid") & ">" & recg("gid") & "</a>"
+            tcell.Text += "<a href='" & tframeTarget & "?pid=" & System.Web.HttpUtility.UrlEncode(Convert.ToString(recg("pid"))) & "&pgid=" & System.Web.HttpUtility.UrlEncode(Convert.ToString(recg("pgid"))) & "&gid=" & System.Web.HttpUtility.UrlEncode(Convert.ToString(recg("gid"))) & "&parentg=genw_fieldg' target=rightw title=""" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(recg("gid"))) & """>" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(recg("gid"))) & "</a>"
             '=============field==========================================
             sql = "gid='" & recg("gid") & "'"
             orecs = iXmlProvider.SelectRecords("apfield", sql, "porder asc")
@@ -94,7 +94,7 @@ Public Class genw_fieldg3
                     tframeTarget = "gen01fieldf.aspx"
                 End If
 
-                tcell.Text += "<a href='" & tframeTarget & "?pid=" & rec("pid") & "&pgid=" & rec("pgid") & "&gid=" & rec("gid") & "&fid=" & rec("fid") & "' target=rightw title=" & rec("fid") & ">" & rec("fid") & "</a>"
+                tcell.Text += "<a href='" & tframeTarget & "?pid=" & System.Web.HttpUtility.UrlEncode(Convert.ToString(rec("pid"))) & "&pgid=" & System.Web.HttpUtility.UrlEncode(Convert.ToString(rec("pgid"))) & "&gid=" & System.Web.HttpUtility.UrlEncode(Convert.ToString(rec("gid"))) & "&fid=" & System.Web.HttpUtility.UrlEncode(Convert.ToString(rec("fid"))) & "' target=rightw title=""" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rec("fid"))) & """>" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rec("fid"))) & "</a>"
             Next
         Next
     End Sub
