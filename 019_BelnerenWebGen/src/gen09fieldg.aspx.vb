@@ -87,7 +87,7 @@ Public Class gen09fieldg
         pgid.DataBind(iXmlProvider.GetDataView("apmodel", "pid=" & QuoteValue(pid.iValue), "porder asc"), True)
         gid.DataBind(iXmlProvider.GetDataView("apmodelg", "pgid=" & QuoteValue(pgid.iValue), "gid desc"), True)
         ' The label is re-evaluated whenever the selected page can change.
-        If ModularService.GetPageType(pgid.iValue) = "12" Then
+        If pgid.iValue <> "" AndAlso ModularService.GetPageType(pgid.iValue) = "12" Then
             IsPrint.Text = iMessage.GetString("gen01fieldg_isdisplaytreeview")
         Else
             IsPrint.Text = iMessage.GetString("gen01fieldg_isexport")
@@ -95,7 +95,7 @@ Public Class gen09fieldg
     End Sub
     Private Sub pgid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pgid.SelectedIndexChanged
         gid.DataBind(iXmlProvider.GetDataView("apmodelg", "pgid=" & QuoteValue(pgid.iValue), "gid desc"), True)
-        If ModularService.GetPageType(pgid.iValue) = "12" Then
+        If pgid.iValue <> "" AndAlso ModularService.GetPageType(pgid.iValue) = "12" Then
             IsPrint.Text = iMessage.GetString("gen01fieldg_isdisplaytreeview")
         Else
             IsPrint.Text = iMessage.GetString("gen01fieldg_isexport")

@@ -132,7 +132,7 @@ Public Class gen09fieldgf
 
         ' Runs on every request, so the isprint caption and visibility follow the currently
         ' selected page; only page type 12 shows it, as the tree view option.
-        If ModularService.GetPageType(pgid.iValue) = "12" Then
+        If pgid.iValue <> "" AndAlso ModularService.GetPageType(pgid.iValue) = "12" Then
             isprint.Text = iMessage.GetString("gen01fieldg_isdisplaytreeview")
             isprint.Visible = True
         Else
@@ -155,7 +155,7 @@ Public Class gen09fieldgf
         sqlWhere = "pgid='" & pgid.iValue & "'"
         gid.DataBind(iXmlProvider.GetDataView("apmodelg", sqlWhere, "gid desc"), True)
 
-        If ModularService.GetPageType(pgid.iValue) = "12" Then
+        If pgid.iValue <> "" AndAlso ModularService.GetPageType(pgid.iValue) = "12" Then
             isprint.Text = iMessage.GetString("gen01fieldg_isdisplaytreeview")
             isprint.Visible = True
         Else
