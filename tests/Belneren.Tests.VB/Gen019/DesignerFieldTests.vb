@@ -118,6 +118,8 @@ Namespace Gen019
         <Theory>
         <InlineData("gen01fieldf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name")>
         <InlineData("gen01fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOg&fid=name")>
+        <InlineData("gen09fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name")>
+        <InlineData("gen09fieldgf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name")>
         Public Sub AnotherProcessEmptiesTheGroupList(ByVal url As String)
             Dim page As New SitePage("/gen/" & url, LoggedIn())
             Assert.Contains("R1DEMOf;", Options(page.Html, "gid"))
