@@ -173,6 +173,22 @@ Namespace Gen019
             Assert.Equal("compid;shortname;", Designer.Options(head.Html, "fid2"))
         End Sub
 
+        ' A batch or report group saved as new under the id of a group that exists: the insert fails
+        ' and the fields picked on the page are not saved into that group.
+        <Theory>
+        <InlineData("gen08modelg", "03", "TimeOut")>
+        <InlineData("ReportHead", "05", "timeout")>
+        Public Sub NewGroupUnderATakenIdLeavesTheFieldsOfThatGroup(ByVal page As String, ByVal codept As String, ByVal timeout As String)
+            Dim pgid As String = d.Program(codept)
+            Dim url As String = "/gen/" & page & ".aspx?pgid=" & pgid & "&pig=" & d.Run & "&gid=" & pgid
+            Dim fields As String = Designer.Options(d.Open(url).Html, "fid2")
+            Dim group As SitePage = d.Open("/gen/" & page & ".aspx?npg=newload")
+            group.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "pid", d.Run, "pgid", pgid, "gid", pgid, "tbname", "comp", "numonpage", "10", timeout, "30",
+                           "allfields", "shortname,longname", "allfieldstype", "System.String,System.String", "selectedValue1", "shortname,longname")
+            Assert.NotEqual("儲存成功!", Designer.Alert(group.Html))
+            Assert.Equal(fields, Designer.Options(d.Open(url).Html, "fid2"))
+        End Sub
+
         ' A step map (gen02) and a step saved in its dialog (gen01Handle frames gen02detail).
         <Fact>
         Public Sub StepMapSavesAStepThroughItsDialog()
