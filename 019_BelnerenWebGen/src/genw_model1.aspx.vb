@@ -66,7 +66,7 @@ Public Class genw_model1
                     Response.Redirect("genw_modelg1.aspx?pid=" & pid.iValue & "&pgid=" & pgid.iValue)
 
                 Catch ee As Exception
-                    Label1.Text = "存档失败！程序代码 :" & pgid.iValue & "已存在！"
+                    Label1.Text = "存档失败！程序代码 :" & pgid.iValue & " " & System.Web.HttpUtility.HtmlEncode(ee.Message)
                 End Try
             Else
                 Label1.Text = "请输入程序名称!"

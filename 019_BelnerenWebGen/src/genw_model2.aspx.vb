@@ -67,7 +67,7 @@ Public Class genw_model2
 
 
                 Catch ex As Exception
-                    label1.Text = "存档失败！程序代码 :" & pgid.iValue & "已存在！"
+                    label1.Text = "存档失败！程序代码 :" & pgid.iValue & " " & System.Web.HttpUtility.HtmlEncode(ex.Message)
 
                 End Try
             Else

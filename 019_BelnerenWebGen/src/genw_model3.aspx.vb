@@ -77,7 +77,7 @@ Public Class genw_model3
                     End Select
 
                 Catch ex As Exception
-                    label1.Text = "存档失败！程序代码 :" & pgid.iValue & "已存在！"
+                    label1.Text = "存档失败！程序代码 :" & pgid.iValue & " " & System.Web.HttpUtility.HtmlEncode(ex.Message)
                 End Try
             Else
                 label1.Text = "请输入程序名称!"
