@@ -435,6 +435,7 @@ Partial Class gen01modelg
                         Session("gen01_gid") = gid.iValue
                     Catch ex As Exception
                         btn.MsgBox(ex.Message, PageMode.Add)
+                        Exit Select
                     End Try
                 ElseIf btn.PgMode = PageMode.Edit Then
 

@@ -115,14 +115,13 @@ Public Class gen05modelg
                         ' A successful insert moves the page to Edit mode, so the next Save
                         ' updates. A failed insert stays in Add mode.
                         btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
+                        ' The session keys change only after a successful insert.
+                        Session("gen01_pid") = pid.iValue
+                        Session("gen01_pgid") = pgid.iValue
+                        Session("gen01_gid") = gid.iValue
                     Catch ex As Exception
                         btn.MsgBox(ex.Message, PageMode.Add)
                     End Try
-                    ' This runs after the Try, so the session keys take the form values whether or
-                    ' not the insert succeeded.
-                    Session("gen01_pid") = pid.iValue
-                    Session("gen01_pgid") = pgid.iValue
-                    Session("gen01_gid") = gid.iValue
                 ElseIf btn.PgMode = PageMode.Edit Then
                     Try
                         DataAccess.iXmlProcess.db_Update(Panel1, btn.DataSchema)
