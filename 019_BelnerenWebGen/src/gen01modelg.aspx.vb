@@ -226,7 +226,7 @@ Partial Class gen01modelg
         If selectedValue.Value.Trim <> "" Then
 
             retstr = Business.AddApmodeg.apfieldSaveSel(pid.iValue, pgid.iValue, gid.iValue, tbname.iValue, selectedValue.Value.Split(CType(",", Char)), "0")
-            If retstr <> "" Then Page.ClientScript.RegisterClientScriptBlock(GetType(String), "errscript", "<script>alert('" & retstr & "')</script>")
+            If retstr <> "" Then Page.ClientScript.RegisterClientScriptBlock(GetType(String), "errscript", "<script>alert('" & System.Web.HttpUtility.JavaScriptStringEncode(retstr) & "')</script>")
         End If
         BindDropDownField()
     End Sub

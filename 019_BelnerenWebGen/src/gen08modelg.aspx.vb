@@ -136,7 +136,7 @@ Partial Public Class gen08modelg
                 i = i + 1
             Next
             msg = Business.AddApmodeg.apfieldBatch(pid.iValue, pgid.iValue, gid.iValue, selectedValue1.Value.Split(","), dic)
-            If msg <> "" Then Page.ClientScript.RegisterClientScriptBlock(Me.GetType, "errscript", "alert(""" & msg & """)", True)
+            If msg <> "" Then Page.ClientScript.RegisterClientScriptBlock(Me.GetType, "errscript", "alert(""" & System.Web.HttpUtility.JavaScriptStringEncode(msg) & """)", True)
         End If
     End Sub
     Private Sub pgid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pgid.SelectedIndexChanged
