@@ -112,6 +112,7 @@ Partial Public Class gen08modelg
                 End If
             Next
         Catch ex As Exception
+            btn.MsgBox(ex.Message)
         End Try
     End Sub
     Private Sub apfieldSave()
