@@ -19,7 +19,7 @@ Public Class imagePreviewSelect
                 If GensourceFile <> "" Then
                     srcname = GensourceFile
                     GensourceFile = "../GenSpecImage/" + ViewState("pgid") + "/" + GensourceFile
-                    srcf = GensourceFile
+                    srcf = System.Web.HttpUtility.HtmlAttributeEncode(GensourceFile)
                 End If
             Next
             If srcname = "" OrElse File.Exists(Request.PhysicalApplicationPath + "GenSpecImage" + "/" + ViewState("pgid") + "/" + srcname) = False Then
