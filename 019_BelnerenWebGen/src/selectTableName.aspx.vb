@@ -17,7 +17,7 @@ Public Class selectTableName
                 Case DbSelector.DBType.SQLServer
                     sql = "select name as tname,name as tid from SysObjects where xtype='u' and name like '%" & qname & "%' order by name"
                 Case DbSelector.DBType.mysql
-                    sql = "select '',TABLE_NAME as tname,TABLE_NAME  as tid from information_schema.tables where TABLE_SCHEMA='" & dbstr & "'"
+                    sql = "select '',TABLE_NAME as tname,TABLE_NAME  as tid from information_schema.tables where TABLE_SCHEMA='" & dbstr & "' and TABLE_NAME like '%" & qname & "%' order by TABLE_NAME"
                 Case DbSelector.DBType.oracle
                     sql = ""
                 Case DbSelector.DBType.pgsql
