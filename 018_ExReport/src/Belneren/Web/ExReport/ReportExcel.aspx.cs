@@ -34,7 +34,7 @@ namespace Belneren.Web.ExReport
             string paramerstr = "";
             foreach (string key in values.AllKeys)
             {
-                if (key.ToLower() != "gid" && key.ToLower() != "rendermode")
+                if (key != null && key.ToLower() != "gid" && key.ToLower() != "rendermode")
                 {
                     paramerstr += "queryParmeter.Add(\"" + HttpUtility.JavaScriptStringEncode(key) + "\",\"" + HttpUtility.JavaScriptStringEncode(values[key]) + "\")\n";
                 }               
