@@ -20,7 +20,7 @@ namespace BelnerenEngineSln
             foreach (string sKey in Request.QueryString.AllKeys)
             {
                 // The comparison ignores case, so ReturnUrl in any spelling is dropped.
-                if (sKey.ToLower() != "returnurl")
+                if (sKey != null && sKey.ToLower() != "returnurl")
                 {
                     // The separator goes only between pairs, giving a=1&b=2.
                     if (QueryString != "")
