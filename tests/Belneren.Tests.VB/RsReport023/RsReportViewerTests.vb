@@ -17,5 +17,13 @@ Namespace RsReport023
             Assert.Equal(New Uri(SitePage.Site).Port, New Uri(url).Port)
             Assert.EndsWith("/POPReport/pop0301&userid=admin&rc:Toolbar=true&rc:LinkTarget=openframe&rc:Parameters=false", url)
         End Sub
+
+        ' The criteria viewer: a value without a name in the address (&print) is passed over, and a named
+        ' one still fills and locks its criterion.
+        <Fact>
+        Public Sub CriteriaViewerOpensWithAValueWithoutAName()
+            Dim page As New SitePage("/RsReport/rsReportViewerWithCretiria.aspx?gid=R2RS&code=A1&print", ProgramContainerTests.LoggedIn())
+            Assert.Contains("<input type=""text"" value=""A1"" readonly=""ReadOnly"" name=""code""", page.Html)
+        End Sub
     End Class
 End Namespace
