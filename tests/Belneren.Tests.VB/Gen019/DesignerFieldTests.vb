@@ -279,6 +279,16 @@ Namespace Gen019
             Assert.Contains("var errmsg=""Please Select a file that you want to upload"";", html)
         End Sub
 
+        ' Only an image is taken as a spec image: a text file is refused and no name goes back.
+        <Fact>
+        Public Sub SpecImageRefusesAFileThatIsNotAnImage()
+            Dim cookies As CookieContainer = LoggedIn()
+            Const Url As String = "/gen/imagePreviewSelect.aspx?gid=R1DEMOf&imagefilename=&modelpgid=R1DEMO"
+            Dim html As String = PostFile(Url, cookies, New SitePage(Url, cookies).Html, "UploadBtn", "File1", "g2.txt", "g2 text")
+            Assert.Contains("var errmsg=""Invalid file type"";", html)
+            Assert.DoesNotContain("ReturnV(", html)
+        End Sub
+
         ' The other field pages and dialogs at the addresses the tree and the group pages open them with,
         ' each showing the metadata it is for (a query field of ACT010105 is one the XML file leaves
         ' columns out of).
