@@ -1208,7 +1208,6 @@ Partial Public Class Hdb
                         If CStr(FieldsAndValue("__EVENTTARGET")) = fid Then
                             SelForm.iValue = "~!@#%$^^(&*)"
                             AddHandler SelForm.iValueChanged, AddressOf Me.HandlePostBack
-                            SelForm.iValue = FieldValue
                         Else
                             SelForm.iValue = FieldValue
                         End If
