@@ -125,15 +125,15 @@ Public Class iSqlHdb
                 MyJoinFid = MyJoinFid & " " & JoinConditions
             End If
 
-            If pkstring.IndexOf("'" & fid.ToLower() & "'") > -1 Then
+            If pkstring.IndexOf("'" & Replace(fid, """", "").ToLower() & "'") > -1 Then
                 If fieldtype = "string" Or fieldtype = "date" Or fieldtype = "month" Then
-                    If MyDtTable.Columns(fid).DataType.ToString = "System.DateTime" Then
-                        hpstr = hpstr + "+'&" & MyNameValueC(fid) & "='+char(39)+convert(nvarchar," & TableName & "." & fid & ",111)+char(39)"
+                    If MyDtTable.Columns(Replace(fid, """", "")).DataType.ToString = "System.DateTime" Then
+                        hpstr = hpstr + "+'&" & MyNameValueC(Replace(fid, """", "")) & "='+char(39)+convert(nvarchar," & TableName & "." & fid & ",111)+char(39)"
                     Else
-                        hpstr = hpstr + "+'&" & MyNameValueC(fid) & "='+char(39)+" & TableName & "." & fid & "+char(39)"
+                        hpstr = hpstr + "+'&" & MyNameValueC(Replace(fid, """", "")) & "='+char(39)+" & TableName & "." & fid & "+char(39)"
                     End If
                 Else
-                    hpstr = hpstr + "+'&" & MyNameValueC(fid) & "='+cast(" & TableName & "." & fid & " as nvarchar(300))"
+                    hpstr = hpstr + "+'&" & MyNameValueC(Replace(fid, """", "")) & "='+cast(" & TableName & "." & fid & " as nvarchar(300))"
                 End If
             End If
 
