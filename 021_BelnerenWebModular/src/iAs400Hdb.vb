@@ -345,7 +345,7 @@ Public Class iAs400Hdb
                     If coltype = "string" Or coltype = "date" Or coltype = "month" Then
                         whereSQL = whereSQL & tablename & "." & fname & " like '%" & SqlText(RequestValue(fname)) & "%' and "
                     Else
-                        whereSQL = whereSQL & tablename & "." & fname & " like %" & SqlNumber(RequestValue(fname).ToString) & "% and "
+                        whereSQL = whereSQL & tablename & "." & fname & " like '%" & SqlNumber(RequestValue(fname).ToString) & "%' and "
                     End If
                 ElseIf qr = "03" Then
                     If coltype = "string" Or coltype = "date" Or coltype = "month" Then
