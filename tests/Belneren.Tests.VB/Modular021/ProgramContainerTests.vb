@@ -115,6 +115,25 @@ Namespace Modular021
             Assert.Equal("", Codes(grid.Html))
         End Sub
 
+        ' A number field of the grid queried with like (gen01fieldg: isquery, codeqr 08): the grid lists the row
+        ' whose qty holds the digits typed.
+        <Fact>
+        Public Sub NumberFieldQueriedWithLikeListsItsRow()
+            Dim cookies As CookieContainer = LoggedIn()
+            Const Field As String = "/gen/gen01fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOg&fid=qty"
+            Gen019.BrowserForm.Submit(New SitePage(Field, cookies), "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "Isquery", "on", "codeqr", "08")
+            Dim form As New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies)
+            form.PostBack("code", "T4", "name", "r1 like row", "qty", "7319", "btnupdate", "save")
+            Try
+                Dim grid As New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
+                grid.PostBack("code", "", "name", "", "qty", "731", "btnquery", "query")
+                Assert.Equal("T4;", Codes(grid.Html))
+            Finally
+                Gen019.BrowserForm.Submit(New SitePage(Field, cookies), "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "Isquery", Nothing, "codeqr", "")
+                Call New SitePage("/common/headform.aspx?gid=R1DEMOf&code='T4'", cookies).PostBack("code", "T4", "name", "r1 like row", "qty", "7319", "btndelete", "delete")
+            End Try
+        End Sub
+
         ' The older detail form (bodyform.aspx with the btnhandleb toolbar) saves through ModularService.GetDbService,
         ' which gives PgSqlDB for DatabaseType=pgsql.
         <Fact>
