@@ -515,7 +515,7 @@ Public Class iSqlHdb
             CategorySql = selectColumns
             CategorySql = CategorySql + ",'' As FieldListName,"
             CategorySql = CategorySql + " '' as SqlKey,"
-            CategorySql = CategorySql + SqlCheckHpstr & " as HpStrKey"
+            CategorySql = CategorySql & IIf(SqlCheckHpstr <> "", SqlCheckHpstr, "''") & " as HpStrKey"
             CategorySql = CategorySql & " from " & fromString
 
             If Trim(WhereString) <> "" Then fstring = ""
