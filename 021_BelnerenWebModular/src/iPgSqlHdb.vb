@@ -547,7 +547,7 @@ Public Class iPgSqlHdb
             commonString = selects
             commonString += ",'' As FieldListName,"
             commonString += " '' as SqlKey,"
-            commonString = commonString & groupstr & " as HpStrKey"
+            commonString = commonString & IIf(groupstr <> "", groupstr, "''") & " as HpStrKey"
             commonString = commonString & " from " & wheres
             If Not (Trim(WhereString) = "") Then
                 whereStr = ""
@@ -564,8 +564,8 @@ Public Class iPgSqlHdb
         Else
             commonString = select_sql
             commonString += ",'' As FieldListName,"
-            commonString = commonString & sqlStr & ", '' as SqlKey,"
-            commonString = commonString & groupstr & " as HpStrKey"
+            commonString = commonString & IIf(sqlStr <> "", sqlStr, "'' as hpstr") & ", '' as SqlKey,"
+            commonString = commonString & IIf(groupstr <> "", groupstr, "''") & " as HpStrKey"
             commonString = commonString & " From " & TableName & XtrSql & " "
             If Not (Trim(WhereString) = "") Then
                 whereStr = ""
