@@ -77,9 +77,9 @@ Partial Public Class OracleDB
                     Dim dtdname = If(ProcID = "idy", "", dc.DataType.ToString)
                     Try
                     Select Case dtdname
-                        Case "System.Decimal", "System.Single"
+                        Case "System.Decimal", "System.Single", "System.Double"
                             If FieldValue = "" Then FieldValue = Convert.ToInt32(0) Else FieldValue = Convert.ToDecimal(FieldValue)
-                        Case "System.Double", "System.Byte", "System.Int16", "System.Int32", "System.Int64"
+                        Case "System.Byte", "System.Int16", "System.Int32", "System.Int64"
                             If FieldValue = "" Then FieldValue = Convert.ToInt32(0) Else FieldValue = Convert.ToInt64(FieldValue)
                         Case "System.DateTime"
                             If FieldValue <> "" Then FieldValue = Convert.ToDateTime(FieldValue)
@@ -420,9 +420,9 @@ Partial Public Class OracleDB
                     Dim dtdname = If(ProcID = "idy", "", dc.DataType.ToString)
                     Try
                     Select Case dtdname
-                        Case "System.Decimal", "System.Single"
+                        Case "System.Decimal", "System.Single", "System.Double"
                             If FieldValue = "" Then FieldValue = Convert.ToInt32(0) Else FieldValue = Convert.ToDecimal(FieldValue)
-                        Case "System.Double", "System.Byte", "System.Int16", "System.Int32", "System.Int64"
+                        Case "System.Byte", "System.Int16", "System.Int32", "System.Int64"
                             If FieldValue = "" Then FieldValue = Convert.ToInt32(0) Else FieldValue = Convert.ToInt64(FieldValue)
                         Case "System.DateTime"
                             If FieldValue <> "" Then FieldValue = Convert.ToDateTime(FieldValue)
