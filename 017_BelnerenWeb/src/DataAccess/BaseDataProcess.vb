@@ -47,10 +47,11 @@ Namespace DataAccess
         ''' <summary>
         ''' The before hooks check the condition that apmodelg holds for the gid, as ConSave does:
         ''' "bi" addcondition, "bu" editcondition, "bd" delcondition. The condition is SQL whose
-        ''' @@fid#r@@ takes the record's value of fid and @@key#s@@ the signed-in user's value. It runs
-        ''' on the caller's command, inside its transaction. For insert and update, a result "0" stops
-        ''' the save with the standard message and any other result but "1" or empty stops it with that
-        ''' text; for delete, any result but "1" or empty stops it with that text. A gid without a
+        ''' @@fid#r@@ takes the record's value of fid (outside a quoted literal, quoted unless it is a
+        ''' number) and @@key#s@@ the signed-in user's value. It runs on the caller's command, inside its
+        ''' transaction. For insert and update, a result "0" stops the save with the standard message
+        ''' and any other result but "1" or empty stops it with that text; for delete, any result but "1"
+        ''' or empty stops it with that text. A gid without a
         ''' condition runs nothing. The after hooks ("ai", "au", "ad") run nothing here: the after
         ''' Behaviors of apmodelg (insertsql, deletesql) are database triggers that gen01modelg makes.
         ''' </summary>
@@ -80,7 +81,12 @@ Namespace DataAccess
             RealSQL = ""
             For Each str As String In Split(Condition, "@@")
                 If str.ToLower.EndsWith("#r") Then
-                    RealSQL &= Replace(GetFieldValue(Container, Values, Split(str, "#")(0)), "'", "''")
+                    Dim FieldValue As String = Replace(GetFieldValue(Container, Values, Split(str, "#")(0)), "'", "''")
+                    ' Outside a quoted literal of the condition the value goes in bare only as a number.
+                    If (Len(RealSQL) - Len(Replace(RealSQL, "'", ""))) Mod 2 = 0 AndAlso Not Decimal.TryParse(FieldValue, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing) Then
+                        FieldValue = "'" & FieldValue & "'"
+                    End If
+                    RealSQL &= FieldValue
                 ElseIf str.ToLower.EndsWith("#s") Then
                     RealSQL &= GetUserValue(Split(str, "#")(0))
                 ElseIf str <> "" Then
