@@ -49,9 +49,8 @@ Namespace DataAccess
         ''' "bi" addcondition, "bu" editcondition, "bd" delcondition. The condition is SQL whose
         ''' @@fid#r@@ takes the record's value of fid (outside a quoted literal, quoted unless it is a
         ''' number) and @@key#s@@ the signed-in user's value. It runs on the caller's command, inside its
-        ''' transaction. For insert and update, a result "0" stops the save with the standard message
-        ''' and any other result but "1" or empty stops it with that text; for delete, any result but "1"
-        ''' or empty stops it with that text. A gid without a
+        ''' transaction. A result "0" stops the save with the standard message and any other result but
+        ''' "1" or empty stops it with that text. A gid without a
         ''' condition runs nothing. The after hooks ("ai", "au", "ad") run nothing here: the after
         ''' Behaviors of apmodelg (insertsql, deletesql) are database triggers that gen01modelg makes.
         ''' </summary>
@@ -66,7 +65,7 @@ Namespace DataAccess
                     FailMessage = "不符合修改條件,不能修改!"
                 Case "bd"
                     ConditionColumn = "delcondition"
-                    FailMessage = ""
+                    FailMessage = "不符合刪除條件,不能刪除!"
                 Case Else
                     Exit Sub
             End Select
@@ -111,16 +110,10 @@ Namespace DataAccess
             End If
             RetValue = Trim(RetValue)
 
-            If OperationType = "bd" Then
-                If RetValue <> "1" And RetValue <> "" Then
-                    Throw New Exception(RetValue)
-                End If
-            Else
-                If RetValue = "0" Then
-                    Throw New Exception(FailMessage)
-                ElseIf RetValue <> "" And RetValue <> "1" Then
-                    Throw New Exception(RetValue)
-                End If
+            If RetValue = "0" Then
+                Throw New Exception(FailMessage)
+            ElseIf RetValue <> "" And RetValue <> "1" Then
+                Throw New Exception(RetValue)
             End If
         End Sub
 
