@@ -114,7 +114,7 @@ Public Class submenu
                     ' Clicking loads the page's handler under ../common/, passing its pgid and
                     ' name.
                     operator1 = "javascript:loadpg('../common/" & ModularService.GetPgHandle(PidRow("codept"))
-                    operator1 += "','" + PidRow("pgid") + "','" + PidRow("name") + "')"
+                    operator1 += "','" + PidRow("pgid") + "','" + Replace(Replace(PidRow("name"), "\", "\\"), "'", "\'") + "')"
                     MainLeft.Attributes.Add("onclick", operator1)
                     ' Both handlers restyle cells by index 0 to 2, so the cell order left, name,
                     ' right must stay.
