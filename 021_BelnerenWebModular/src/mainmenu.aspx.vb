@@ -87,7 +87,7 @@ Public Class mainmenu
         ' The onclick calls the client-side loadpg with the handler page for the page type, the
         ' page ID and the full name.
         Dim pghandle As String = "javascript:loadpg('" & ModularService.GetPgHandle(codept)
-        pghandle += "','" & pgid & "','" & pgname & "')"
+        pghandle += "','" & pgid & "','" & Replace(Replace(pgname, "\", "\\"), "'", "\'") & "')"
         fav.Attributes("onclick") = pghandle
     End Sub
 
