@@ -73,7 +73,7 @@ namespace EIPFREE
                     DataRow dtrow = Belneren.Web.DataAccess.iXmlProvider.SelectDataRowProgramm(data["pgid"].ToString());
                     string programName = iMessage.GetTitle(dtrow["titlekey"].ToString(), dtrow["name"].ToString());
                     string image = "";
-                    String Url = "javascript:loadpg('../common/" + Belneren.Web.DataAccess.ModularService.GetPgHandle(dtrow["codept"].ToString()) + "','" + dtrow["pgid"] + "','" + programName + "',";
+                    String Url = "javascript:loadpg('../common/" + Belneren.Web.DataAccess.ModularService.GetPgHandle(dtrow["codept"].ToString()) + "','" + dtrow["pgid"] + "','" + programName.Replace("\\", "\\\\").Replace("'", "\\'") + "',";
                     Url = Url + "'" + image + "',true)";
                     DataRow dataRow = programsTableList.NewRow();
                     dataRow["pgid"] = dtrow["pgid"];
@@ -338,8 +338,8 @@ namespace EIPFREE
                     string image = "images/program/" + ProgramImgs[imgIndex];
                     string Url2 = Belneren.Web.Utility.iMessage.GetString("wizard_pid");
                     Url2 += ">>";
-                    string Url = "javascript:loadpg('../common/" + Belneren.Web.DataAccess.ModularService.GetPgHandle("st") + "','" + dr["pgid"] + "','" + (Belneren.Web.Utility.iMessage.GetTitle(dr["titlekey"].ToString(), dr["name"].ToString())) + "',";
-                    Url = Url + "'" + Url2 + (Belneren.Web.Utility.iMessage.GetTitle(dr["titlekey"].ToString(), dr["name"].ToString())) + "')";
+                    string Url = "javascript:loadpg('../common/" + Belneren.Web.DataAccess.ModularService.GetPgHandle("st") + "','" + dr["pgid"] + "','" + JsAttr(Belneren.Web.Utility.iMessage.GetTitle(dr["titlekey"].ToString(), dr["name"].ToString())) + "',";
+                    Url = Url + "'" + JsAttr(Url2 + (Belneren.Web.Utility.iMessage.GetTitle(dr["titlekey"].ToString(), dr["name"].ToString()))) + "')";
                     if ((RowIndex == 0))
                     {
                         apMenuTable.Append("<tr >");
@@ -425,8 +425,8 @@ namespace EIPFREE
                     {
                         menuCurTextStr += ">>";
                     }
-                    string Url = "javascript:loadpg('../common/" + Belneren.Web.DataAccess.ModularService.GetPgHandle(dataRow["codept"].ToString()) + "','" + dataRow["pgid"] + "','" + (Belneren.Web.Utility.iMessage.GetTitle(dataRow["titlekey"].ToString(), dataRow["name"].ToString())) + "',";
-                    Url = Url + "'" + Url2 + menuCurTextStr + (Belneren.Web.Utility.iMessage.GetTitle(dataRow["titlekey"].ToString(), dataRow["name"].ToString())) + "')";
+                    string Url = "javascript:loadpg('../common/" + Belneren.Web.DataAccess.ModularService.GetPgHandle(dataRow["codept"].ToString()) + "','" + dataRow["pgid"] + "','" + JsAttr(Belneren.Web.Utility.iMessage.GetTitle(dataRow["titlekey"].ToString(), dataRow["name"].ToString())) + "',";
+                    Url = Url + "'" + JsAttr(Url2 + menuCurTextStr + (Belneren.Web.Utility.iMessage.GetTitle(dataRow["titlekey"].ToString(), dataRow["name"].ToString()))) + "')";
                     if ((RowIndex == 0))
                     {
                         apMenuTable.Append("<tr >");
@@ -499,8 +499,8 @@ namespace EIPFREE
                     {
                         menuCurTextStr += ">>";
                     }
-                    string Url = "javascript:loadpg('../common/" + Belneren.Web.DataAccess.ModularService.GetPgHandle(dataRow["codept"].ToString()) + "','" + dataRow["pgid"] + "','" + (Belneren.Web.Utility.iMessage.GetTitle(dataRow["titlekey"].ToString(), dataRow["name"].ToString())) + "',";
-                    Url = Url + "'" + Url2 + menuCurTextStr + (Belneren.Web.Utility.iMessage.GetTitle(dataRow["titlekey"].ToString(), dataRow["name"].ToString())) + "')";
+                    string Url = "javascript:loadpg('../common/" + Belneren.Web.DataAccess.ModularService.GetPgHandle(dataRow["codept"].ToString()) + "','" + dataRow["pgid"] + "','" + JsAttr(Belneren.Web.Utility.iMessage.GetTitle(dataRow["titlekey"].ToString(), dataRow["name"].ToString())) + "',";
+                    Url = Url + "'" + JsAttr(Url2 + menuCurTextStr + (Belneren.Web.Utility.iMessage.GetTitle(dataRow["titlekey"].ToString(), dataRow["name"].ToString()))) + "')";
                     if ((RowIndex == 0))
                     {
                         apMenuTable.Append("<tr >");
