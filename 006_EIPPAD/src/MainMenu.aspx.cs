@@ -115,7 +115,7 @@ namespace EIPPAD
 
                     string scLink = "";
                     // scLink is still empty here, so the fourth loadpg argument is always ''.
-                    scLink = "javascript:loadpg('../common/" + ModularService.GetPgHandle(drmp["codept"].ToString()) + "','" + drmp["pgid"] + "','" + title + "'," + "'" + scLink + "',true)";
+                    scLink = "javascript:loadpg('../common/" + ModularService.GetPgHandle(drmp["codept"].ToString()) + "','" + drmp["pgid"] + "','" + title.Replace("\\", "\\\\").Replace("'", "\\'") + "'," + "'" + scLink + "',true)";
 
                     DataRow dr = dt.NewRow();
 
@@ -350,8 +350,8 @@ namespace EIPPAD
                     // Breadcrumb for loadpg: wizard title, ">>", then the program title.
                     string scLink = iMessage.GetString("wizard_pid");
                     scLink += ">>";
-                    string scLink2 = "javascript:loadpg('../common/" + ModularService.GetPgHandle("st") + "','" + drQry["pgid"] + "','" + iMessage.GetTitle(drQry["titlekey"].ToString(), drQry["name"].ToString()) + "',";
-                    scLink2 += "'" + scLink + iMessage.GetTitle(drQry["titlekey"].ToString(), drQry["name"].ToString()) + "')";
+                    string scLink2 = "javascript:loadpg('../common/" + ModularService.GetPgHandle("st") + "','" + drQry["pgid"] + "','" + iMessage.GetTitle(drQry["titlekey"].ToString(), drQry["name"].ToString()).Replace("\\", "\\\\").Replace("'", "\\'") + "',";
+                    scLink2 += "'" + (scLink + iMessage.GetTitle(drQry["titlekey"].ToString(), drQry["name"].ToString())).Replace("\\", "\\\\").Replace("'", "\\'") + "')";
 
                     if (num == 0)//第一列
                     {
@@ -420,8 +420,8 @@ namespace EIPPAD
                             scLink += scMenuNameCode + ">>";
                         }
 
-                        string scLink2 = "javascript:loadpg('../common/" + ModularService.GetPgHandle(row["codept"].ToString()) + "','" + row["pgid"] + "','" + iMessage.GetTitle(row["titlekey"].ToString(), row["name"].ToString()) + "',";
-                        scLink2 += "'" + scLink + iMessage.GetTitle(row["titlekey"].ToString(), row["name"].ToString()) + "')";
+                        string scLink2 = "javascript:loadpg('../common/" + ModularService.GetPgHandle(row["codept"].ToString()) + "','" + row["pgid"] + "','" + iMessage.GetTitle(row["titlekey"].ToString(), row["name"].ToString()).Replace("\\", "\\\\").Replace("'", "\\'") + "',";
+                        scLink2 += "'" + (scLink + iMessage.GetTitle(row["titlekey"].ToString(), row["name"].ToString())).Replace("\\", "\\\\").Replace("'", "\\'") + "')";
 
                         if (num == 0)
                         {
