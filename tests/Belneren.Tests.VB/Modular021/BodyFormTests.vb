@@ -26,6 +26,23 @@ Namespace Modular021
             End Try
         End Sub
 
+        ' Opened with only its gid, the detail form shows the empty form to add a row; opened with a key
+        ' whose value holds a plus sign (sent encoded, %2B), it shows that row.
+        <Fact>
+        Public Sub FormOpensEmptyWithoutAKeyAndARowByAKeyWithAPlusSign()
+            Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
+            Assert.Contains("name=""code""", New SitePage("/common/bodyform.aspx?gid=R1DEMOf", cookies).Html)
+            Dim run As String = MenuProgram.Rows(New String() {"+1", "plus row", "1"})
+            Try
+                Dim form As New SitePage("/common/bodyform.aspx?gid=R1DEMOf&code=" & WebUtility.UrlEncode("'" & run & "+1'"), cookies)
+                Assert.Matches("value=""plus row""[^>]*name=""name""|name=""name""[^>]*value=""plus row""", form.Html)
+            Finally
+                Dim db As Belneren.Web.DataAccess.BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass()
+                db.ExecuteSQL("delete from r1demo where code like '" & run & "%'")
+                db.Dispose()
+            End Try
+        End Sub
+
         Private Shared Function Message(ByVal html As String) As String
             Return WebUtility.HtmlDecode(Regex.Match(html, "id=""btnhandle1_msg1""[^>]*>([^<]*)<").Groups(1).Value)
         End Function
