@@ -104,5 +104,30 @@ Namespace Modular021
             Assert.Equal("01" & vbTab & "Taipei" & vbLf, rows.Html)
         End Sub
 
+        ' A program whose name holds an apostrophe opens from the portal's menu (005 getMenus) and from
+        ' the user's shortcuts (favmenu): the name is escaped in the loadpg script of both.
+        <Fact>
+        Public Sub ProgramNameWithAnApostropheOpensFromTheMenus()
+            Dim d As New Gen019.Designer
+            Dim pgid As String = d.Run & "P01"
+            d.NewProcess(d.Run, "Process " & d.Run)
+            d.MenuCodes(d.Run, "01", "Setup")
+            Dim model As SitePage = d.Open("/gen/gen01model.aspx?npg=newload")
+            model.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "pgid", pgid, "name", "Tom's list", "pid", d.Run, "apmenucode", "01",
+                           "porder", "1", "codept", "01", "codeap", "01", "isdisplay", "on", "tbnamem", "comp", "qrycheck", "on")
+            Assert.Equal("儲存成功!", Gen019.Designer.Alert(model.Html))
+            Assert.Contains("loadpg('../common/pghandle1.aspx','" & pgid & "','Tom\'s list'", WebUtility.HtmlDecode(d.Menu(d.Run)))
+
+            Dim db As Belneren.Web.DataAccess.BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass()
+            Try
+                db.ExecuteSQL("insert into apfavorates (pgid, userid, isshortcut) values ('" & pgid & "', 'admin', '1')")
+                Dim favourites As New SitePage("/common/favmenu.aspx", d.Cookies)
+                Assert.Contains("','" & pgid & "','Tom\'s list')", WebUtility.HtmlDecode(favourites.Html))
+            Finally
+                db.ExecuteSQL("delete from apfavorates where pgid='" & pgid & "'")
+                db.Dispose()
+            End Try
+        End Sub
+
     End Class
 End Namespace
