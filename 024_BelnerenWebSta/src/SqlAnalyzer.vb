@@ -211,7 +211,7 @@ Public Class SqlAnalyzer
                             strWhere = iFunctions.GetRealSql(strWhere, Params)
                             RN = RN + strWhere + "= datatable1.V "
                             strWhere = sr.ReadLine
-                            Do While Not strWhere = Nothing
+                            Do While strWhere IsNot Nothing
                                 If Not strWhere = "" Then RN &= iFunctions.GetRealSql(strWhere, Params)
                                 strWhere = sr.ReadLine()
                                 RN = RN + " "
@@ -232,7 +232,7 @@ Public Class SqlAnalyzer
                             strWhere = iFunctions.GetRealSql(strWhere, Params)
                             RNH = RNH + strWhere + "=datatable1.H "
                             strWhere = sr.ReadLine
-                            Do While Not strWhere = Nothing
+                            Do While strWhere IsNot Nothing
                                 If Not strWhere = "" Then RNH &= iFunctions.GetRealSql(strWhere, Params)
                                 strWhere = sr.ReadLine()
                                 RNH = RNH + " "
