@@ -1159,7 +1159,7 @@ Public Class SqlAnalyzer
                 tc = New TableCell
 
                 tc.ColumnSpan = i
-                tc.Text = ht(key)
+                tc.Text = HttpUtility.HtmlEncode(ht(key)).Replace("&lt;br /&gt;", "<br />")
                 tc.Wrap = False
                 tc.CssClass = "reportheadercell"
                 tr.Cells.Add(tc)
@@ -1194,7 +1194,7 @@ Public Class SqlAnalyzer
                 tc = New TableCell
 
                 tc.CssClass = "reportheadercell"
-                tc.Text = hashtableVH.Item(key2)
+                tc.Text = HttpUtility.HtmlEncode(hashtableVH.Item(key2)).Replace("&lt;br /&gt;", "<br />")
 
                 tc.HorizontalAlign = HorizontalAlign.Center
                 tr.Cells.Add(tc)
