@@ -1035,7 +1035,12 @@ Public Class SqlAnalyzer
         sqlstr = RequestParams("SqlString")
 
         dt = New DataTable
-        dt = dbclass.GetDataTable(sqlstr).Copy
+        Try
+            dt = dbclass.GetDataTable(sqlstr).Copy
+        Catch ex As Exception
+            dbclass.Dispose()
+            Throw
+        End Try
         With dt
             '按照行列设置主键
             .PrimaryKey = New DataColumn() {dt.Columns("V"), dt.Columns("H")}
