@@ -866,7 +866,7 @@ Public Class PgSqlAnlayzer
         _row = Nothing
 
         If IsAddTr Then
-            tr.Cells(1).ColumnSpan = 3
+            If tr.Cells.Count > 1 Then tr.Cells(1).ColumnSpan = 3
             FormTable.Rows.Add(tr)
         End If
 
