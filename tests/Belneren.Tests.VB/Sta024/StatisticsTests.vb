@@ -39,5 +39,19 @@ Namespace Sta024
             Assert.Contains("小計|2.00|3.00|5.00|10.00|" & vbLf, report)
         End Sub
 
+        ' A stored value with a "<" in it stands as text in its row header, and a range criterion given
+        ' only its start shows in the report's query line.
+        <Fact>
+        Public Sub StoredValuesShowAsTextAndAStartOnlyRangeShowsInTheQueryLine()
+            Dim run As String = MenuProgram.Rows({"A", "qty<5", "2"})
+            Dim page As SitePage = MenuProgram.Open("R2STA", ProgramContainerTests.LoggedIn())
+            page.PostBack("code", run, "endcode", "", "name", "qty<5", "AllQueryField", "code", "AllQueryField", "name", "SumField", "qty",
+                          "fieldV", "name", "fieldH", "code", "SumField_Value", "qty", "titletxtbox", "R2 text",
+                          "btnhandle1$buttonclick", "qry", "btnhandle1$btnquery.x", "1", "btnhandle1$btnquery.y", "1")
+            Dim report As String = Cells(page.Html)
+            Assert.Contains("qty<5|", report)
+            Assert.Contains("至Code:" & run & "~", report)
+        End Sub
+
     End Class
 End Namespace
