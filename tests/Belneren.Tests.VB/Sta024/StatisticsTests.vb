@@ -53,5 +53,13 @@ Namespace Sta024
             Assert.Contains("至Code:" & run & "~", report)
         End Sub
 
+        ' A criterion passed in the address (as a next-level link of another report passes it) shows in
+        ' its box, so that the query posts it back.
+        <Fact>
+        Public Sub ACriterionPassedInTheAddressShowsInItsBox()
+            Dim page As New SitePage("/sta/ReportForm.aspx?gid=R2STA&name=north", ProgramContainerTests.LoggedIn())
+            Assert.Equal("north", Gen019.BrowserForm.Value(page.Html, "name"))
+        End Sub
+
     End Class
 End Namespace
