@@ -97,7 +97,7 @@ Public Class CrReportViewer
                     RealSSql = GetRealSql(S)
                 Else
                     '如果係Table name
-                    TableName = CType(S, String)
+                    TableName = S
                     DbProvider.GetCommand.CommandTimeout = CType(TimeOut, Integer)
                     dt = DbProvider.GetDataTable(RealSSql)
                     dt.TableName = TableName

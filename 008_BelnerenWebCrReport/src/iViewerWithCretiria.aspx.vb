@@ -30,7 +30,7 @@ Public Class CrReportViewerWithCretiria
             With oHdb
                 .Gid = btn.DataSchema
                 .FormType = "g"
-                .FormTable = CType(InputTable, System.Web.UI.WebControls.Table)
+                .FormTable = InputTable
                 btn.RequestValue = .GenerateSingleInputTable
             End With
         End If
@@ -109,7 +109,7 @@ Public Class CrReportViewerWithCretiria
                     RealSSql = GetRealSql(S)
                 Else
                     '如果係Table name
-                    TableName = CType(S, String)
+                    TableName = S
                     DbProvider.GetCommand.CommandTimeout = CType(TimeOut, Integer)
                     dt = DbProvider.GetDataTable(RealSSql)
                     dt.TableName = TableName
