@@ -5,26 +5,26 @@ Imports System.Data.OleDb
 ''' methods close the connection when they finish.
 ''' </summary>
 Public Class OledbProvider
-    Private ConnStr As OleDbConnection
+    Private dbConnection As OleDbConnection
 
     Private Index As Integer
     Private dbCommand As OleDbCommand
 
     Sub New(ByVal ConnString As String)
-        ConnStr = New OleDbConnection()
-        ConnStr.ConnectionString = ConnString
-        ConnStr.Open()
+        dbConnection = New OleDbConnection()
+        dbConnection.ConnectionString = ConnString
+        dbConnection.Open()
     End Sub
 
     Public Sub OpenConnection()
-        If ConnStr.State = ConnectionState.Closed Then
-            ConnStr.Open()
+        If dbConnection.State = ConnectionState.Closed Then
+            dbConnection.Open()
         End If
     End Sub
 
     Public Sub CloseConnection()
-        If ConnStr.State = ConnectionState.Open Then
-            ConnStr.Close()
+        If dbConnection.State = ConnectionState.Open Then
+            dbConnection.Close()
         End If
     End Sub
 
@@ -33,7 +33,7 @@ Public Class OledbProvider
         Dim DataAdapter As OleDbDataAdapter
         Dim DataSet As DataSet
         Try
-            DataAdapter = New OleDbDataAdapter(SqlStr, ConnStr)
+            DataAdapter = New OleDbDataAdapter(SqlStr, dbConnection)
             DataAdapter.SelectCommand.CommandText = SqlStr
             DataSet = New DataSet
             DataAdapter.Fill(DataSet, TableName)
@@ -65,7 +65,7 @@ Public Class OledbProvider
     ''' Leaves the connection open; the caller must close it.
     ''' </summary>
     Public Function GetDataAdapter(ByVal SqlStr As String) As OleDbDataAdapter
-        Dim DataAdapter As New OleDbDataAdapter(SqlStr, ConnStr)
+        Dim DataAdapter As New OleDbDataAdapter(SqlStr, dbConnection)
         OpenConnection()
         Return DataAdapter
     End Function
@@ -77,7 +77,7 @@ Public Class OledbProvider
             Dim DataTable As DataTable
             ' 1=0 returns no rows, only column metadata. FillSchema with Source also copies key
             ' and unique constraints.
-            DataAdapter = New OleDbDataAdapter("select * from  " & TableName & " where 1=0", ConnStr)
+            DataAdapter = New OleDbDataAdapter("select * from  " & TableName & " where 1=0", dbConnection)
             DataTable = New DataTable
             DataAdapter.FillSchema(DataTable, SchemaType.Source)
             Return DataTable
@@ -90,7 +90,7 @@ Public Class OledbProvider
 
 
     Public Function GetConnection() As OleDbConnection
-        Return ConnStr
+        Return dbConnection
     End Function
 
     ''' <summary>
@@ -127,8 +127,8 @@ Public Class OledbProvider
     Public Sub RunSqlTransaction(ByVal SqlStrArrayList As ArrayList)
         Dim sqlcomm As OleDbCommand = New OleDbCommand()
         OpenConnection()
-        Dim sTrans As OleDbTransaction = ConnStr.BeginTransaction
-        sqlcomm.Connection = ConnStr
+        Dim sTrans As OleDbTransaction = dbConnection.BeginTransaction
+        sqlcomm.Connection = dbConnection
         sqlcomm.Transaction = sTrans
         Try
             Dim strSql As String
@@ -149,8 +149,8 @@ Public Class OledbProvider
     Public Sub RunSqlTransaction(ByVal SqlStrCollection As Collections.Specialized.NameValueCollection)
         Dim sqlcomm As OleDbCommand = New OleDbCommand()
         OpenConnection()
-        Dim sTrans As OleDbTransaction = ConnStr.BeginTransaction
-        sqlcomm.Connection = ConnStr
+        Dim sTrans As OleDbTransaction = dbConnection.BeginTransaction
+        sqlcomm.Connection = dbConnection
         sqlcomm.Transaction = sTrans
         Try
             Dim i As Integer
@@ -179,7 +179,7 @@ Public Class OledbProvider
         Dim sTableName As String
 
         Try
-            DataAdapter = New OleDbDataAdapter(SqlStr, ConnStr)
+            DataAdapter = New OleDbDataAdapter(SqlStr, dbConnection)
             ' Index gives each fill a fresh name: Table1, Table2 and so on.
             Index += 1
             sTableName = "Table" & Index
@@ -205,7 +205,7 @@ Public Class OledbProvider
         End If
 
         Try
-            Dim DataAdapter As New OleDbDataAdapter(SqlStr, ConnStr)
+            Dim DataAdapter As New OleDbDataAdapter(SqlStr, dbConnection)
             ' Fill opens and closes the connection itself when it starts out closed.
             DataAdapter.Fill(DataSet, TableName)
             Return DataSet.Tables(TableName)
@@ -239,7 +239,7 @@ Public Class OledbProvider
         OpenConnection()
         ' The transaction is held on the shared command, so only commands run through GetCommand
         ' take part in it.
-        dbCommand.Transaction = ConnStr.BeginTransaction
+        dbCommand.Transaction = dbConnection.BeginTransaction
     End Sub
 
     Sub CommitTransaction()

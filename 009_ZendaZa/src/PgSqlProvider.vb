@@ -9,7 +9,7 @@ Imports System.Collections.Specialized
 ''' </summary>
 Public Class PgSqlProvider
 
-    Dim ConnStr As NpgsqlConnection
+    Dim dbConnection As NpgsqlConnection
     Dim Index As Integer
 
     ''' <summary>  
@@ -18,9 +18,9 @@ Public Class PgSqlProvider
     ''' <param name="ConnString">連線字串</param>  
     ''' <remarks></remarks>  
     Public Sub New(ByVal ConnString As String)
-        ConnStr = New NpgsqlConnection
-        ConnStr.ConnectionString = ConnString
-        ConnStr.Open() '建立連接  
+        dbConnection = New NpgsqlConnection
+        dbConnection.ConnectionString = ConnString
+        dbConnection.Open() '建立連接  
     End Sub
 
     ''' <summary>  
@@ -29,8 +29,8 @@ Public Class PgSqlProvider
     ''' <remarks></remarks>  
     Public Sub OpenConnection()
         ' Only a Closed connection is opened; other states are left as they are.
-        If (ConnStr.State = ConnectionState.Closed) Then
-            ConnStr.Open()
+        If (dbConnection.State = ConnectionState.Closed) Then
+            dbConnection.Open()
         End If
     End Sub
 
@@ -39,8 +39,8 @@ Public Class PgSqlProvider
     ''' </summary>  
     ''' <remarks></remarks>  
     Public Sub CloseConnection()
-        If (ConnStr.State = ConnectionState.Open) Then
-            ConnStr.Close()
+        If (dbConnection.State = ConnectionState.Open) Then
+            dbConnection.Close()
         End If
     End Sub
 
@@ -54,7 +54,7 @@ Public Class PgSqlProvider
     Public Function GetDataSet(ByVal SqlStr As String, ByVal TableName As String) As DataSet
         Try
 
-            Dim DataAdap As New NpgsqlDataAdapter(SqlStr, ConnStr)
+            Dim DataAdap As New NpgsqlDataAdapter(SqlStr, dbConnection)
             DataAdap.SelectCommand.CommandText = SqlStr
             Dim DataSet As New DataSet
             ' Fill opens a closed connection itself and closes it again afterwards.
@@ -99,7 +99,7 @@ Public Class PgSqlProvider
     ''' <returns></returns>  
     ''' <remarks></remarks>  
     Public Function GetDataAdapter(ByVal SqlStr As String) As NpgsqlDataAdapter
-        Dim DataAdap As New NpgsqlDataAdapter(SqlStr, ConnStr)
+        Dim DataAdap As New NpgsqlDataAdapter(SqlStr, dbConnection)
         ' Leaves the connection open; the caller must close it.
         OpenConnection()
         Return DataAdap
@@ -115,7 +115,7 @@ Public Class PgSqlProvider
         Try
             ' where 1=0 returns no rows, only the column layout. TableName goes into the SQL text
             ' as is, so it must be a valid table name, quoted if needed.
-            Dim DataAdap As New NpgsqlDataAdapter("select * from  " & TableName & " where 1=0", ConnStr)
+            Dim DataAdap As New NpgsqlDataAdapter("select * from  " & TableName & " where 1=0", dbConnection)
             Dim Dtb As New DataTable
             DataAdap.FillSchema(Dtb, SchemaType.Source)
             Return Dtb
@@ -127,7 +127,7 @@ Public Class PgSqlProvider
     End Function
 
     Public Function GetConnection() As NpgsqlConnection
-        Return ConnStr
+        Return dbConnection
     End Function
 
     ''' <summary>  
@@ -182,9 +182,9 @@ Public Class PgSqlProvider
         Dim Str As String
 
         OpenConnection()
-        Dim Tra As NpgsqlTransaction = ConnStr.BeginTransaction()
+        Dim Tra As NpgsqlTransaction = dbConnection.BeginTransaction()
 
-        cmd.Connection = ConnStr
+        cmd.Connection = dbConnection
         cmd.Transaction = Tra
 
         Try
@@ -215,9 +215,9 @@ Public Class PgSqlProvider
         Dim i As Integer
 
         OpenConnection()
-        Dim Tra As NpgsqlTransaction = ConnStr.BeginTransaction()
+        Dim Tra As NpgsqlTransaction = dbConnection.BeginTransaction()
 
-        cmd.Connection = ConnStr
+        cmd.Connection = dbConnection
         cmd.Transaction = Tra
 
         Try
@@ -245,7 +245,7 @@ Public Class PgSqlProvider
     ''' <remarks></remarks>  
     Public Function GetDataView(ByVal SqlStr As String) As System.Data.DataView
         Try
-            Dim tmp As NpgsqlDataAdapter = New NpgsqlDataAdapter(SqlStr, ConnStr)
+            Dim tmp As NpgsqlDataAdapter = New NpgsqlDataAdapter(SqlStr, dbConnection)
             ' The per-instance counter gives each table a fresh name (Table1, Table2, and so on);
             ' GetDataTable shares it.
             Index = Index + 1
@@ -277,7 +277,7 @@ Public Class PgSqlProvider
         End If
 
         Try
-            Dim tmp As NpgsqlDataAdapter = New NpgsqlDataAdapter(SqlStr, ConnStr)
+            Dim tmp As NpgsqlDataAdapter = New NpgsqlDataAdapter(SqlStr, dbConnection)
             tmp.Fill(DS, TableName)
             Return DS.Tables(TableName)
         Catch e As NpgsqlException
@@ -318,7 +318,7 @@ Public Class PgSqlProvider
         OpenConnection()
         ' The transaction is attached only to the shared command. RunSqlTransaction and the
         ' adapter-based methods use their own commands and are not part of it.
-        dbCommand.Transaction = ConnStr.BeginTransaction()
+        dbCommand.Transaction = dbConnection.BeginTransaction()
     End Sub
 
     ''' <summary>  

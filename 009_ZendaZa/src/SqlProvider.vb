@@ -9,7 +9,7 @@ Imports System.Collections.Specialized
 ''' </summary>
 Public Class SqlProvider
 
-    Dim ConnStr As SqlConnection
+    Dim dbConnection As SqlConnection
     Dim Index As Integer
 
     ''' <summary>  
@@ -18,9 +18,9 @@ Public Class SqlProvider
     ''' <param name="ConnString">連線字串</param>  
     ''' <remarks></remarks>  
     Public Sub New(ByVal ConnString As String)
-        ConnStr = New SqlConnection
-        ConnStr.ConnectionString = ConnString
-        ConnStr.Open() '建立連接  
+        dbConnection = New SqlConnection
+        dbConnection.ConnectionString = ConnString
+        dbConnection.Open() '建立連接  
     End Sub
 
     ''' <summary>  
@@ -29,8 +29,8 @@ Public Class SqlProvider
     ''' <remarks></remarks>  
     Public Sub OpenConnection()
         ' Only a Closed connection is opened; any other state is left alone.
-        If (ConnStr.State = ConnectionState.Closed) Then
-            ConnStr.Open()
+        If (dbConnection.State = ConnectionState.Closed) Then
+            dbConnection.Open()
         End If
     End Sub
 
@@ -39,8 +39,8 @@ Public Class SqlProvider
     ''' </summary>  
     ''' <remarks></remarks>  
     Public Sub CloseConnection()
-        If (ConnStr.State = ConnectionState.Open) Then
-            ConnStr.Close()
+        If (dbConnection.State = ConnectionState.Open) Then
+            dbConnection.Close()
         End If
     End Sub
 
@@ -54,7 +54,7 @@ Public Class SqlProvider
     Public Function GetDataSet(ByVal SqlStr As String, ByVal TableName As String) As DataSet
         Try
 
-            Dim DataAdap As New SqlDataAdapter(SqlStr, ConnStr)
+            Dim DataAdap As New SqlDataAdapter(SqlStr, dbConnection)
             DataAdap.SelectCommand.CommandText = SqlStr
             Dim DataSet As New DataSet
             ' Fill opens a closed connection itself and closes it after reading.
@@ -98,7 +98,7 @@ Public Class SqlProvider
     ''' <returns></returns>  
     ''' <remarks></remarks>  
     Public Function GetDataAdapter(ByVal SqlStr As String) As SqlDataAdapter
-        Dim DataAdap As New SqlDataAdapter(SqlStr, ConnStr)
+        Dim DataAdap As New SqlDataAdapter(SqlStr, dbConnection)
         ' The connection is left open, and the caller is responsible for closing it.
         OpenConnection()
         Return DataAdap
@@ -114,7 +114,7 @@ Public Class SqlProvider
         Try
             ' where 1=0 fetches the column layout without rows. TableName is pasted into the SQL
             ' as is and must be a valid, bracketed-if-needed name.
-            Dim DataAdap As New SqlDataAdapter("select * from  " & TableName & " where 1=0", ConnStr)
+            Dim DataAdap As New SqlDataAdapter("select * from  " & TableName & " where 1=0", dbConnection)
             Dim Dtb As New DataTable
             DataAdap.FillSchema(Dtb, SchemaType.Source)
             Return Dtb
@@ -126,7 +126,7 @@ Public Class SqlProvider
     End Function
 
     Public Function GetConnection() As SqlConnection
-        Return ConnStr
+        Return dbConnection
     End Function
 
     ''' <summary>  
@@ -179,9 +179,9 @@ Public Class SqlProvider
         Dim Str As String
 
         OpenConnection()
-        Dim Tra As SqlTransaction = ConnStr.BeginTransaction()
+        Dim Tra As SqlTransaction = dbConnection.BeginTransaction()
 
-        cmd.Connection = ConnStr
+        cmd.Connection = dbConnection
         cmd.Transaction = Tra
 
         Try
@@ -212,9 +212,9 @@ Public Class SqlProvider
         Dim i As Integer
 
         OpenConnection()
-        Dim Tra As SqlTransaction = ConnStr.BeginTransaction()
+        Dim Tra As SqlTransaction = dbConnection.BeginTransaction()
 
-        cmd.Connection = ConnStr
+        cmd.Connection = dbConnection
         cmd.Transaction = Tra
 
         Try
@@ -242,7 +242,7 @@ Public Class SqlProvider
     ''' <remarks></remarks>  
     Public Function GetDataView(ByVal SqlStr As String) As System.Data.DataView
         Try
-            Dim tmp As SqlDataAdapter = New SqlDataAdapter(SqlStr, ConnStr)
+            Dim tmp As SqlDataAdapter = New SqlDataAdapter(SqlStr, dbConnection)
             ' The counter is per instance and shared with GetDataTable, producing Table1, Table2,
             ' and so on.
             Index = Index + 1
@@ -274,7 +274,7 @@ Public Class SqlProvider
         End If
 
         Try
-            Dim tmp As SqlDataAdapter = New SqlDataAdapter(SqlStr, ConnStr)
+            Dim tmp As SqlDataAdapter = New SqlDataAdapter(SqlStr, dbConnection)
             tmp.Fill(DS, TableName)
             Return DS.Tables(TableName)
         Catch e As SqlException
@@ -316,7 +316,7 @@ Public Class SqlProvider
         OpenConnection()
         ' Only the shared command carries this transaction. RunSqlTransaction and the adapter
         ' methods use separate commands outside it.
-        dbCommand.Transaction = ConnStr.BeginTransaction()
+        dbCommand.Transaction = dbConnection.BeginTransaction()
     End Sub
 
     ''' <summary>  
