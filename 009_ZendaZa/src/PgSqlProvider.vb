@@ -136,14 +136,12 @@ Public Class PgSqlProvider
     ''' <param name="SqlStr">Sql命令</param>  
     ''' <remarks></remarks>  
     Public Function ExecuteScalar(ByVal SqlStr As String) As Object
-        Dim execobj As Object
         Try
             Dim oeCmd As NpgsqlCommand = GetCommand(SqlStr)
             OpenConnection()
             ' Returns Nothing when the query yields no rows, and DBNull.Value when the first value
             ' is null.
-            execobj = oeCmd.ExecuteScalar
-            Return execobj
+            Return oeCmd.ExecuteScalar
         Catch e As NpgsqlException
             Throw New Exception(SqlStr, e)
         Finally
@@ -158,14 +156,12 @@ Public Class PgSqlProvider
     ''' <returns></returns>  
     ''' <remarks></remarks>  
     Public Function GetDataReader(ByVal SqlStr As String) As NpgsqlDataReader
-        Dim ODbr As NpgsqlDataReader
         Try
             Dim oeCmd As NpgsqlCommand = GetCommand(SqlStr)
             OpenConnection()
             ' The connection stays open while the reader is used, and closing the reader closes
             ' it.
-            ODbr = oeCmd.ExecuteReader(CommandBehavior.CloseConnection)
-            Return ODbr
+            Return oeCmd.ExecuteReader(CommandBehavior.CloseConnection)
         Catch e As NpgsqlException
             CloseConnection()
             Throw New Exception(SqlStr, e)
@@ -293,13 +289,11 @@ Public Class PgSqlProvider
     ''' <remarks></remarks>  
     Public Function ExecuteSQL(ByVal SqlStr As String) As Integer
         GetCommand(SqlStr)
-        Dim Effects As Integer = 0
         dbCommand.CommandType = CommandType.Text
         Try
             OpenConnection()
             ' Returns the number of rows the statement affected.
-            Effects = dbCommand.ExecuteNonQuery
-            Return Effects
+            Return dbCommand.ExecuteNonQuery
         Catch e As NpgsqlException
             Throw New Exception(SqlStr, e)
         Finally

@@ -135,13 +135,11 @@ Public Class SqlProvider
     ''' <param name="SqlStr">Sql命令</param>  
     ''' <remarks></remarks>  
     Public Function ExecuteScalar(ByVal SqlStr As String) As Object
-        Dim execobj As Object
         Try
             Dim oeCmd As SqlCommand = GetCommand(SqlStr)
             OpenConnection()
             ' Returns Nothing for an empty result, and DBNull.Value for a null first value.
-            execobj = oeCmd.ExecuteScalar
-            Return execobj
+            Return oeCmd.ExecuteScalar
         Catch e As SqlException
             Throw New Exception(SqlStr, e)
         Finally
@@ -156,13 +154,11 @@ Public Class SqlProvider
     ''' <returns></returns>  
     ''' <remarks></remarks>  
     Public Function GetDataReader(ByVal SqlStr As String) As SqlDataReader
-        Dim ODbr As SqlDataReader
         Try
             Dim oeCmd As SqlCommand = GetCommand(SqlStr)
             OpenConnection()
             ' Closing the returned reader also closes the connection, which stays open until then.
-            ODbr = oeCmd.ExecuteReader(CommandBehavior.CloseConnection)
-            Return ODbr
+            Return oeCmd.ExecuteReader(CommandBehavior.CloseConnection)
         Catch e As SqlException
             CloseConnection()
             Throw New Exception(SqlStr, e)
@@ -290,13 +286,11 @@ Public Class SqlProvider
     ''' <remarks></remarks>  
     Public Function ExecuteSQL(ByVal SqlStr As String) As Integer
         GetCommand(SqlStr)
-        Dim Effects As Integer = 0
         dbCommand.CommandType = CommandType.Text
         Try
             OpenConnection()
             ' Returns the rows affected, or -1 for statements such as DDL that report none.
-            Effects = dbCommand.ExecuteNonQuery
-            Return Effects
+            Return dbCommand.ExecuteNonQuery
         Catch e As SqlException
             Throw New Exception(SqlStr, e)
         Finally
