@@ -26,7 +26,7 @@ Public Class FTPClient
     Private _isLogin As Boolean
     Private _replyBuffer As String = ""
 
-    Private ASCII As Encoding = Encoding.Default
+    Private textEncoding As Encoding = Encoding.Default
     Private ftpTcpClient As TcpClient
     Private myStream As NetworkStream
 
@@ -140,7 +140,7 @@ Public Class FTPClient
 
         Do  '此循环可以检测文件传输是否完成，若没有结完，就一直接收数据
             bytes = s.Read(buffer, 0, buffer.Length) '接收数据
-            _msg += ASCII.GetString(buffer, 0, bytes) '转换数据类型，并追加到字符串上
+            _msg += textEncoding.GetString(buffer, 0, bytes) '转换数据类型，并追加到字符串上
 
         Loop While (bytes >= buffer.Length) '此循环可以检测文件传输是否完成，若没有结完，就一直接收数据
 
@@ -270,7 +270,7 @@ Public Class FTPClient
     '发送命令
     Private Sub sendCommand(ByVal P_command As String)
         '将输入的字符串命令转换成ASCII的格式
-        Dim cmdBytes() As Byte = ASCII.GetBytes(P_command + Chr(13) + Chr(10))
+        Dim cmdBytes() As Byte = textEncoding.GetBytes(P_command + Chr(13) + Chr(10))
         myStream.Write(cmdBytes, 0, cmdBytes.Length)
         readReply()
     End Sub
@@ -286,7 +286,7 @@ Public Class FTPClient
         Do While _replyBuffer.IndexOf(ControlChars.Lf) < 0
             bytes = myStream.Read(buffer, 0, buffer.Length)
             If bytes <= 0 Then Exit Do
-            _replyBuffer &= ASCII.GetString(buffer, 0, bytes)
+            _replyBuffer &= textEncoding.GetString(buffer, 0, bytes)
         Loop
 
         Dim pos As Integer = _replyBuffer.IndexOf(ControlChars.Lf)
