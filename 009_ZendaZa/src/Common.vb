@@ -56,18 +56,18 @@ Public Class Common
         Dim lRegKeyBnr As Microsoft.Win32.RegistryKey
         Dim _Path As String = "SYSTEM\\ControlSet001\\Services"
         lRegKeyBnr = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(_Path, True)
-        Dim isTrue As Boolean = False
+        Dim serviceFound As Boolean = False
 
         ' The name lookup is case-insensitive. When no key matches, the result stays "".
         For Each childName As String In lRegKeyBnr.GetSubKeyNames()
             If childName.ToLower = ServiceName.ToLower Then
-                isTrue = True
+                serviceFound = True
                 Exit For
             End If
         Next
 
         GetServiceExePath = ""
-        If isTrue Then
+        If serviceFound Then
             lRegKey = lRegKeyBnr.OpenSubKey(ServiceName, False)
             GetServiceExePath = CStr(lRegKey.GetValue("ImagePath"))
             lRegKey.Close()
@@ -184,7 +184,7 @@ Public Class Common
                 Dim _sitebind As Object = ChildDir.Properties("ServerBindings").Value
                 Dim _sitebindheader As String = ""
                 Dim _siteport As String = ""
-                Dim successfile As String = ""
+                Dim _singlebind As String = ""
                 ' Each binding reads "IP:port:host". Bindings ":80:a.com" and ":8080:b.com" give
                 ' siteheader "a.com,b.com," and siteport "8080", the port of the last binding.
                 If TypeOf (_sitebind) Is Array Then
@@ -194,11 +194,11 @@ Public Class Common
                     Next
                 Else
                     ' A single binding gives its header with no trailing comma.
-                    successfile = _sitebind.ToString()
-                    _siteport = successfile.Split(":"c)(1)
-                    _sitebindheader = successfile.Split(":"c)(2)
+                    _singlebind = _sitebind.ToString()
+                    _siteport = _singlebind.Split(":"c)(1)
+                    _sitebindheader = _singlebind.Split(":"c)(2)
                 End If
-                Dim _portstr As Object = ChildDir.Properties("ServerComment").Value
+                Dim _sitename As Object = ChildDir.Properties("ServerComment").Value
                 Dim RootDir As String = apppath.Properties("Path").Value.ToString
 
                 For Each ChildAPDir As DirectoryServices.DirectoryEntry In apppath.Children     '取得站台下全部AP
@@ -213,7 +213,7 @@ Public Class Common
                         End If
                         Dim nr As DataRow = DT.NewRow
                         nr("site") = ChildDir.Name
-                        nr("sitename") = _portstr
+                        nr("sitename") = _sitename
                         nr("sitepath") = RootDir
                         nr("siteport") = _siteport
                         nr("ap") = ChildAPDir.Name                   'AP目錄名稱
