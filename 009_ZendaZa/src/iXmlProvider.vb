@@ -63,15 +63,15 @@ Public Class iXmlProvider
         '判断是否是DataSet的Schema里有相应的DataTable，如果有就添加到DataSet的相应的DataTable
         If (_ModularDataSet.Tables.Contains(TableName)) Then
             Dim newrow As DataRow
-            Dim _Table As New DataSet
+            Dim _FileDataSet As New DataSet
             Try
                 ' A read or merge failure is logged, not thrown, and no map entry is added. The
                 ' load is then tried again on the next LoadDataTable call, and the table is still
                 ' returned, possibly empty.
-                _Table.ReadXml(FilePath)
+                _FileDataSet.ReadXml(FilePath)
 
                 'DataSet中有datatable，从Dataset中取出datatable，并把它merge到datatable中
-                _ModularDataSet.Merge(_Table.Tables(TableName))
+                _ModularDataSet.Merge(_FileDataSet.Tables(TableName))
 
                 '如果datatable已经加载，并已更新，但没有保存将导致冲突，统一将所有的datatable都在更新后接收更新
                 _ModularDataSet.Tables(TableName).AcceptChanges()
@@ -89,7 +89,7 @@ Public Class iXmlProvider
                 LogErr("An error occurred when adding " & TableName & " DataTable." & vbCrLf & ex.Message)
             Finally
                 newrow = Nothing
-                _Table.Dispose()
+                _FileDataSet.Dispose()
             End Try
             Return _ModularDataSet.Tables(TableName)
         Else
