@@ -16,39 +16,33 @@ Public Class AccessRightOnlyInRole
         Dim RightOrgstring As String
         Dim RightRolestring As String
         Dim FinallyString As String
-        Dim ret1 As AccessWork
         RightOrgstring = AccessProgram.GetRightWork(ProgramID).RightString
         Dim cur As iAccess = AccessDbSelector.GetAccessDB()
         RightRolestring = cur.GetRightWork(ProgramID, Userid, True).RightString
         FinallyString = do_And(RightRolestring, RightOrgstring)
-        ret1 = New AccessWork(FinallyString)
-        Return ret1
+        Return New AccessWork(FinallyString)
     End Function
 
     Public Shared Function GetRightReport(ByVal ProgramID As String, ByVal Userid As String) As AccessReport
         Dim RightOrgstring As String
         Dim RightRolestring As String
         Dim FinallyString As String
-        Dim ret1 As AccessReport
         RightOrgstring = AccessProgram.GetRightReport(ProgramID).RightString
         Dim cur As iAccess = AccessDbSelector.GetAccessDB()
         RightRolestring = cur.GetRightReport(ProgramID, Userid, True).RightString
         FinallyString = do_And(RightRolestring, RightOrgstring)
-        ret1 = New AccessReport(FinallyString)
-        Return ret1
+        Return New AccessReport(FinallyString)
     End Function
 
     Public Shared Function GetRightBatch(ByVal ProgramID As String, ByVal Userid As String) As AccessBatch
         Dim RightOrgstring As String
         Dim RightRolestring As String
         Dim FinallyString As String
-        Dim ret1 As AccessBatch
         RightOrgstring = AccessProgram.GetRightWork(ProgramID).RightString
         Dim cur As iAccess = AccessDbSelector.GetAccessDB()
         RightRolestring = cur.GetRightBatch(ProgramID, Userid, True).RightString
         FinallyString = do_And(RightRolestring, RightOrgstring)
-        ret1 = New AccessBatch(FinallyString)
-        Return ret1
+        Return New AccessBatch(FinallyString)
     End Function
 
 #End Region
@@ -63,7 +57,6 @@ Public Class AccessRight
         Dim RightOrgstring As String
         Dim RightRolestring As String
         Dim FinallyString As String
-        Dim ret1 As AccessWork
         RightOrgstring = AccessProgram.GetRightWork(ProgramID).RightString
         ' A program string ending in "0", StoreType "6" or OnlyQuery returns the program's own
         ' string, with no user or role lookup. Or evaluates all three operands.
@@ -76,21 +69,18 @@ Public Class AccessRight
                 ' available.
                 RightOrgstring = Microsoft.VisualBasic.Left(RightOrgstring, 1) + Right("00000000000000000000", RightOrgstring.Length - 1)
             End If
-            ret1 = New AccessWork(RightOrgstring)
-            Return ret1
+            Return New AccessWork(RightOrgstring)
         End If
         Dim cur As iAccess = AccessDbSelector.GetAccessDB()
         RightRolestring = cur.GetRightWork(ProgramID, Userid).RightString
         FinallyString = do_And(RightRolestring, RightOrgstring)
-        ret1 = New AccessWork(FinallyString)
-        Return ret1
+        Return New AccessWork(FinallyString)
     End Function
 
     Public Shared Function GetRightReport(ByVal ProgramID As String, ByVal Userid As String) As AccessReport
         Dim RightOrgstring As String
         Dim RightRolestring As String
         Dim FinallyString As String
-        Dim ret1 As AccessReport
         RightOrgstring = AccessProgram.GetRightReport(ProgramID).RightString
         ' Same shortcut and query-only masking as in GetRightWork.
         If Microsoft.VisualBasic.Right(RightOrgstring, 1) = "0" Or _
@@ -98,21 +88,18 @@ Public Class AccessRight
             If iUserInfo.OnlyQuery Then
                 RightOrgstring = Microsoft.VisualBasic.Left(RightOrgstring, 1) + Right("00000000000000000000", RightOrgstring.Length - 1)
             End If
-            ret1 = New AccessReport(RightOrgstring)
-            Return ret1
+            Return New AccessReport(RightOrgstring)
         End If
         Dim cur As iAccess = AccessDbSelector.GetAccessDB()
         RightRolestring = cur.GetRightReport(ProgramID, Userid).RightString
         FinallyString = do_And(RightRolestring, RightOrgstring)
-        ret1 = New AccessReport(FinallyString)
-        Return ret1
+        Return New AccessReport(FinallyString)
     End Function
 
     Public Shared Function GetRightBatch(ByVal ProgramID As String, ByVal Userid As String) As AccessBatch
         Dim RightOrgstring As String
         Dim RightRolestring As String
         Dim FinallyString As String
-        Dim ret1 As AccessBatch
         RightOrgstring = AccessProgram.GetRightWork(ProgramID).RightString
         ' Same shortcut and query-only masking as in GetRightWork.
         If Microsoft.VisualBasic.Right(RightOrgstring, 1) = "0" Or _
@@ -120,14 +107,12 @@ Public Class AccessRight
             If iUserInfo.OnlyQuery Then
                 RightOrgstring = Microsoft.VisualBasic.Left(RightOrgstring, 1) + Right("00000000000000000000", RightOrgstring.Length - 1)
             End If
-            ret1 = New AccessBatch(RightOrgstring)
-            Return ret1
+            Return New AccessBatch(RightOrgstring)
         End If
         Dim cur As iAccess = AccessDbSelector.GetAccessDB()
         RightRolestring = cur.GetRightBatch(ProgramID, Userid).RightString
         FinallyString = do_And(RightRolestring, RightOrgstring)
-        ret1 = New AccessBatch(FinallyString)
-        Return ret1
+        Return New AccessBatch(FinallyString)
     End Function
 
     ''' <summary>

@@ -10,10 +10,8 @@ Public Class AccessUser
     ''' NullReferenceException.
     ''' </summary>
     Public Shared Function GetRightWork(ByVal ProgramID As String, ByVal Userid As String, Optional ByVal OnlyInRole As Boolean = False) As AccessWork
-        Dim ret As Belneren.Web.Access.AccessWork
         Dim cur As iAccess = AccessDbSelector.GetAccessDB()
-        ret = cur.GetRightWork(ProgramID, Userid, OnlyInRole)
-        Return ret
+        Return cur.GetRightWork(ProgramID, Userid, OnlyInRole)
     End Function
 
     Public Shared Function GetRightBatch(ByVal ProgramID As String, ByVal Userid As String, Optional ByVal OnlyInRole As Boolean = False) As AccessBatch
