@@ -10,40 +10,40 @@ Public Class ExportData
 
 #Region "  Export Data "
     Public Shared Sub ExportToData(ByVal RepeaterSource As System.Web.UI.Control, ByVal FileName As String, Optional ByVal _ExportFormat As ExportFormat = ExportFormat.Excel)
-        Dim DataServerPath, DataClientPath, FileWriteName As String
-        Dim DataSysType As String
-        Dim youropen As String
+        Dim DataServerPath, openScript, FileWriteName As String
+        Dim fileExtension As String
+        Dim contentType As String
         Select Case _ExportFormat
             Case ExportFormat.Excel
-                DataSysType = ".xls"
-                youropen = "application/ms-excel"
+                fileExtension = ".xls"
+                contentType = "application/ms-excel"
             Case ExportFormat.Word
-                DataSysType = ".doc"
-                youropen = "application/ms-word"
+                fileExtension = ".doc"
+                contentType = "application/ms-word"
             Case ExportFormat.Text
-                DataSysType = ".txt"
-                youropen = "application/ms-txt"
+                fileExtension = ".txt"
+                contentType = "application/ms-txt"
             Case ExportFormat.Html
-                DataSysType = ".htm"
-                youropen = "application/ms-html"
+                fileExtension = ".htm"
+                contentType = "application/ms-html"
             Case Else
-                DataSysType = ".xls"
-                youropen = "application/ms-excel"
+                fileExtension = ".xls"
+                contentType = "application/ms-excel"
         End Select
         Dim tw As New StringWriter()
         Dim hw As New HtmlTextWriter(tw)
         RepeaterSource.RenderControl(hw)
-        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & "_" & System.Guid.NewGuid().ToString("N") & DataSysType
+        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & "_" & System.Guid.NewGuid().ToString("N") & fileExtension
         DataServerPath = Current.Server.MapPath("../") & "/common/tmp/" & FileWriteName
         Dim myFileStream As New FileStream(DataServerPath, FileMode.CreateNew, FileAccess.ReadWrite, FileShare.ReadWrite)
         Dim sw As New StreamWriter(myFileStream, System.Text.Encoding.UTF8)
         sw.Write("<html><head><meta http-equiv=Content-Type content=""application/ms-excel; charset=utf-8""></head><body>" & tw.ToString() & "</body></html>")
         sw.Close()
         myFileStream.Close()
-        DataClientPath = "<script language='javascript'>" & vbCr
-        DataClientPath = DataClientPath & "window.open('../common/exportwindow.aspx?name=" & FileWriteName & "','','height=200,width=500,resizable=yes,scrollbars=yes,status=no,toolbar=no,menubar=no,location=no');" & vbCr
-        DataClientPath = DataClientPath & "</script>"
-        RepeaterSource.Page.ClientScript.RegisterClientScriptBlock(GetType(String), "SaveReport", DataClientPath)
+        openScript = "<script language='javascript'>" & vbCr
+        openScript = openScript & "window.open('../common/exportwindow.aspx?name=" & FileWriteName & "','','height=200,width=500,resizable=yes,scrollbars=yes,status=no,toolbar=no,menubar=no,location=no');" & vbCr
+        openScript = openScript & "</script>"
+        RepeaterSource.Page.ClientScript.RegisterClientScriptBlock(GetType(String), "SaveReport", openScript)
 
     End Sub
     Public Shared Sub ExportGridToData(ByVal Dv As DataView, ByVal DataGridSource As Belneren.Web.UI.WebControls.iDataGrid, ByVal FileName As String, Optional ByVal _ExportFormat As ExportFormat = ExportFormat.Excel)
@@ -67,40 +67,40 @@ Public Class ExportData
         _NewDataGrid.DataSource = Dv
         _NewDataGrid.DataBind()
 
-        Dim DataServerPath, DataClientPath, FileWriteName As String
-        Dim DataSysType As String
-        Dim youropen As String
+        Dim DataServerPath, openScript, FileWriteName As String
+        Dim fileExtension As String
+        Dim contentType As String
         Select Case _ExportFormat
             Case ExportFormat.Excel
-                DataSysType = ".xls"
-                youropen = "application/ms-excel"
+                fileExtension = ".xls"
+                contentType = "application/ms-excel"
             Case ExportFormat.Word
-                DataSysType = ".doc"
-                youropen = "application/ms-word"
+                fileExtension = ".doc"
+                contentType = "application/ms-word"
             Case ExportFormat.Text
-                DataSysType = ".txt"
-                youropen = "application/ms-txt"
+                fileExtension = ".txt"
+                contentType = "application/ms-txt"
             Case ExportFormat.Html
-                DataSysType = ".htm"
-                youropen = "application/ms-html"
+                fileExtension = ".htm"
+                contentType = "application/ms-html"
             Case Else
-                DataSysType = ".xls"
-                youropen = "application/ms-excel"
+                fileExtension = ".xls"
+                contentType = "application/ms-excel"
         End Select
         Dim tw As New StringWriter()
         Dim hw As New HtmlTextWriter(tw)
         _NewDataGrid.RenderControl(hw)
-        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & "_" & System.Guid.NewGuid().ToString("N") & DataSysType
+        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & "_" & System.Guid.NewGuid().ToString("N") & fileExtension
         DataServerPath = Current.Server.MapPath("../") & "/common/tmp/" & FileWriteName
         Dim myFileStream As New FileStream(DataServerPath, FileMode.CreateNew, FileAccess.ReadWrite, FileShare.ReadWrite)
         Dim sw As New StreamWriter(myFileStream, System.Text.Encoding.UTF8)
         sw.Write("<html><head><meta http-equiv=Content-Type content=""application/ms-excel; charset=utf-8""></head><body>" & tw.ToString() & "</body></html>")
         sw.Close()
         myFileStream.Close()
-        DataClientPath = "<script language='javascript'>" & vbCr
-        DataClientPath = DataClientPath & "window.open('../common/exportwindow.aspx?name=" & FileWriteName & "','','height=200,width=500,resizable=yes,scrollbars=yes,status=no,toolbar=no,menubar=no,location=no');" & vbCr
-        DataClientPath = DataClientPath & "</script>"
-        DataGridSource.Page.ClientScript.RegisterClientScriptBlock(GetType(String), "SaveReport", DataClientPath)
+        openScript = "<script language='javascript'>" & vbCr
+        openScript = openScript & "window.open('../common/exportwindow.aspx?name=" & FileWriteName & "','','height=200,width=500,resizable=yes,scrollbars=yes,status=no,toolbar=no,menubar=no,location=no');" & vbCr
+        openScript = openScript & "</script>"
+        DataGridSource.Page.ClientScript.RegisterClientScriptBlock(GetType(String), "SaveReport", openScript)
         _NewDataGrid.Dispose()
 
     End Sub
@@ -113,40 +113,40 @@ Public Class ExportData
         DataGridSource.DataSource = Dv
         DataGridSource.DataBind()
         Dv.Dispose()
-        Dim DataServerPath, DataClientPath, FileWriteName As String
-        Dim DataSysType As String
-        Dim youropen As String
+        Dim DataServerPath, openScript, FileWriteName As String
+        Dim fileExtension As String
+        Dim contentType As String
         Select Case _ExportFormat
             Case ExportFormat.Excel
-                DataSysType = ".xls"
-                youropen = "application/ms-excel"
+                fileExtension = ".xls"
+                contentType = "application/ms-excel"
             Case ExportFormat.Word
-                DataSysType = ".doc"
-                youropen = "application/ms-word"
+                fileExtension = ".doc"
+                contentType = "application/ms-word"
             Case ExportFormat.Text
-                DataSysType = ".txt"
-                youropen = "application/ms-txt"
+                fileExtension = ".txt"
+                contentType = "application/ms-txt"
             Case ExportFormat.Html
-                DataSysType = ".htm"
-                youropen = "application/ms-html"
+                fileExtension = ".htm"
+                contentType = "application/ms-html"
             Case Else
-                DataSysType = ".xls"
-                youropen = "application/ms-excel"
+                fileExtension = ".xls"
+                contentType = "application/ms-excel"
         End Select
         Dim tw As New StringWriter()
         Dim hw As New HtmlTextWriter(tw)
         DataGridSource.RenderControl(hw)
-        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & "_" & System.Guid.NewGuid().ToString("N") & DataSysType
+        FileWriteName = FileName & "_" & Now.ToString("yyyyMMddHHmmss") & "_" & System.Guid.NewGuid().ToString("N") & fileExtension
         DataServerPath = Current.Server.MapPath("../") & "/common/tmp/" & FileWriteName
         Dim myFileStream As New FileStream(DataServerPath, FileMode.CreateNew, FileAccess.ReadWrite, FileShare.ReadWrite)
         Dim sw As New StreamWriter(myFileStream, System.Text.Encoding.UTF8)
         sw.Write("<html><head><meta http-equiv=Content-Type content=""application/ms-excel; charset=utf-8""></head><body>" & tw.ToString() & "</body></html>")
         sw.Close()
         myFileStream.Close()
-        DataClientPath = "<script language='javascript'>" & vbCr
-        DataClientPath = DataClientPath & "window.open('../common/exportwindow.aspx?name=" & FileWriteName & "','','height=200,width=500,resizable=yes,scrollbars=yes,status=no,toolbar=no,menubar=no,location=no');" & vbCr
-        DataClientPath = DataClientPath & "</script>"
-        OwnerPage.ClientScript.RegisterClientScriptBlock(GetType(String), "SaveReport", DataClientPath)
+        openScript = "<script language='javascript'>" & vbCr
+        openScript = openScript & "window.open('../common/exportwindow.aspx?name=" & FileWriteName & "','','height=200,width=500,resizable=yes,scrollbars=yes,status=no,toolbar=no,menubar=no,location=no');" & vbCr
+        openScript = openScript & "</script>"
+        OwnerPage.ClientScript.RegisterClientScriptBlock(GetType(String), "SaveReport", openScript)
         DataGridSource.Dispose()
     End Sub
     Private Shared Sub DG_ItemDataBound(ByVal sender As System.Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
