@@ -804,10 +804,10 @@ Namespace DataAccess
                                         ' date separator. Setting it here makes the output use
                                         ' slashes whatever the current culture is. The time of day
                                         ' is dropped.
-                                        Dim ppp As New Globalization.DateTimeFormatInfo
-                                        ppp.DateSeparator = "/"
+                                        Dim slashFormat As New Globalization.DateTimeFormatInfo
+                                        slashFormat.DateSeparator = "/"
                                         Dim mydate As DateTime = dr.GetDateTime(i)
-                                        columnValue = mydate.ToString("yyyy/MM/dd", ppp)
+                                        columnValue = mydate.ToString("yyyy/MM/dd", slashFormat)
                                     Case "System.Guid"
                                         Dim gui As System.Guid
                                         gui = dr.GetGuid(i)
