@@ -1403,13 +1403,13 @@ Namespace DataAccess
             Dim strOraSQL As String
             Dim strSql As String
             Dim strField As String
-            Dim strFieldqing1 As String
+            Dim strAutoIncrementField As String
             Dim strValue1 As String
             Dim strDeleteSql As String = ""
             Try
 
                 For Each dr As DataRow In dtSource.Rows
-                    strFieldqing1 = ""
+                    strAutoIncrementField = ""
                     Dim strValue As String = ""
                     ' Parameters are rebuilt for each row, reusing the same ":p" names every time.
                     cmd.Parameters.Clear()
@@ -1432,7 +1432,7 @@ Namespace DataAccess
                         Dim ColName As String = colTarget.ColumnName
                         bIsReadyOnly = colTarget.ReadOnly
                         bIsAutoIncrement = colTarget.AutoIncrement
-                        If bIsAutoIncrement Then strFieldqing1 = ColName
+                        If bIsAutoIncrement Then strAutoIncrementField = ColName
                         For Each PTK As DataColumn In dtTarget.PrimaryKey
                             If ColName.ToLower = PTK.ColumnName.ToLower Then
                                 bIsPK = True
@@ -1588,7 +1588,7 @@ Namespace DataAccess
             Dim strOraSQL As String
             Dim strSql As String
             Dim strField As String
-            Dim strFieldqing1 As String
+            Dim strAutoIncrementField As String
             Dim strValue1 As String
             Dim strDeleteSql As String = ""
             Try
@@ -1596,7 +1596,7 @@ Namespace DataAccess
                 For Each dr As DataRow In dtSource.Rows
 
                     cmd.Parameters.Clear()
-                    strFieldqing1 = ""
+                    strAutoIncrementField = ""
                     Dim strValue As String = ""
 
                     strField = ""
@@ -1616,7 +1616,7 @@ Namespace DataAccess
                         Dim ColName As String = colTarget.ColumnName
                         bIsReadyOnly = colTarget.ReadOnly
                         bIsAutoIncrement = colTarget.AutoIncrement
-                        If bIsAutoIncrement Then strFieldqing1 = ColName
+                        If bIsAutoIncrement Then strAutoIncrementField = ColName
                         For Each PTK As DataColumn In dtTarget.PrimaryKey
                             If ColName.ToLower = PTK.ColumnName.ToLower Then
                                 bIsPK = True
