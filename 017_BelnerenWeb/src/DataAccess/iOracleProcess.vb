@@ -340,7 +340,7 @@ Namespace DataAccess
                                     If bln_DBNUll Then
                                         ControlVal = DBNull.Value
                                     Else
-                                        ControlVal = CType(0, Integer)
+                                        ControlVal = 0
                                     End If
 
                                 Case "System.DateTime"
@@ -717,7 +717,7 @@ Namespace DataAccess
                                     If bln_DBNUll Then
                                         ControlVal = DBNull.Value
                                     Else
-                                        ControlVal = CType(0, Integer)
+                                        ControlVal = 0
                                     End If
 
                                 Case "System.DateTime"
@@ -1031,7 +1031,7 @@ Namespace DataAccess
                                 If Col.AllowDBNull Then
                                     ColValue = DBNull.Value
                                 Else
-                                    ColValue = CType(0, Integer)
+                                    ColValue = 0
                                 End If
                             Else
                                 ColValue = CType(ColValue, Decimal)
@@ -1042,7 +1042,7 @@ Namespace DataAccess
                                 If Col.AllowDBNull Then
                                     ColValue = DBNull.Value
                                 Else
-                                    ColValue = CType(0, Integer)
+                                    ColValue = 0
                                 End If
                             Else
                                 ColValue = CType(ColValue, Int64)
@@ -1165,7 +1165,7 @@ Namespace DataAccess
                                     If Col.AllowDBNull Then
                                         ColValue = DBNull.Value
                                     Else
-                                        ColValue = CType(0, Integer)
+                                        ColValue = 0
                                     End If
                                 Else
                                     ColValue = CType(ColValue, Decimal)
@@ -1176,7 +1176,7 @@ Namespace DataAccess
                                     If Col.AllowDBNull Then
                                         ColValue = DBNull.Value
                                     Else
-                                        ColValue = CType(0, Integer)
+                                        ColValue = 0
                                     End If
                                 Else
                                     ColValue = CType(ColValue, Int64)
@@ -1298,7 +1298,7 @@ Namespace DataAccess
                                 If Col.AllowDBNull Then
                                     ColValue = DBNull.Value
                                 Else
-                                    ColValue = CType(0, Integer)
+                                    ColValue = 0
                                 End If
                             Else
                                 ColValue = CType(ColValue, Decimal)
@@ -1309,7 +1309,7 @@ Namespace DataAccess
                                 If Col.AllowDBNull Then
                                     ColValue = DBNull.Value
                                 Else
-                                    ColValue = CType(0, Integer)
+                                    ColValue = 0
                                 End If
                             Else
                                 ColValue = CType(ColValue, Int64)
@@ -1469,7 +1469,7 @@ Namespace DataAccess
                                         If colTarget.AllowDBNull Then
                                             odbColValue = DBNull.Value
                                         Else
-                                            odbColValue = CType(0, Integer)
+                                            odbColValue = 0
                                         End If
                                     Else
                                         odbColValue = CType(odbColValue, Decimal)
@@ -1482,7 +1482,7 @@ Namespace DataAccess
                                         If colTarget.AllowDBNull Then
                                             odbColValue = DBNull.Value
                                         Else
-                                            odbColValue = CType(0, Integer)
+                                            odbColValue = 0
                                         End If
 
                                     Else
@@ -1652,7 +1652,7 @@ Namespace DataAccess
                                         If colTarget.AllowDBNull Then
                                             odbColValue = DBNull.Value
                                         Else
-                                            odbColValue = CType(0, Integer)
+                                            odbColValue = 0
                                         End If
                                     Else
                                         odbColValue = CType(odbColValue, Decimal)
@@ -1665,7 +1665,7 @@ Namespace DataAccess
                                         If colTarget.AllowDBNull Then
                                             odbColValue = DBNull.Value
                                         Else
-                                            odbColValue = CType(0, Integer)
+                                            odbColValue = 0
                                         End If
 
                                     Else
@@ -1766,14 +1766,14 @@ Namespace DataAccess
                                 ' Unlike insert and update, an empty key becomes 0 here even on a
                                 ' nullable column.
                                 If ColValue = "" Then
-                                    ColValue = CType(0, Integer)
+                                    ColValue = 0
                                 Else
                                     ColValue = CType(ColValue, Decimal)
                                 End If
 
                             Case "System.Byte", "System.Int16", "System.Int32", "System.Int64"
                                 If ColValue = "" Then
-                                    ColValue = CType(0, Integer)
+                                    ColValue = 0
                                 Else
                                     ColValue = CType(ColValue, Int64)
                                 End If
