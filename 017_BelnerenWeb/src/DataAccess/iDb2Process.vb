@@ -993,7 +993,7 @@ Public Class iDb2Process
         sqlWhere = sqlWhere + s + "=" + DbSelector.ParameterHead
         ' WHERE values are bound as the raw strings from the collection, with none of the numeric
         ' conversion applied to SET values.
-        Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & s, CType(WhereKeysAndValues(s), String))
+        Dim p As OleDbParameter = New OleDbParameter(DbSelector.ParameterHead & s, WhereKeysAndValues(s))
         alWhereParams.Add(p)
       End If
     Next
