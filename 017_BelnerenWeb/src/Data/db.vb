@@ -100,14 +100,12 @@ Public Class iOrdb
 
     Public Overrides Function GetDataReader(ByVal SqlStr As String) As IDataReader
         Dim CmdObj As OracleCommand
-        Dim DR As IDataReader
         Try
             CmdObj = New OracleCommand(SqlStr, ConnStr)
             Open()
             ' Closing the reader closes the connection, so there is no Finally here and the caller
             ' must close the reader. Here the connection is only closed when execution fails.
-            DR = CmdObj.ExecuteReader(CommandBehavior.CloseConnection)
-            Return DR
+            Return CmdObj.ExecuteReader(CommandBehavior.CloseConnection)
         Catch ex As OracleException
             Disconnect()
             Throw New Exception(SqlStr, ex)
@@ -159,7 +157,6 @@ Public Class iOrdb
     Public Overrides Function GetDataTable(ByVal SqlStr As String, Optional ByVal TableName As String = "") As DataTable
         Dim CmdObj As OracleDataAdapter
         Dim DS As New DataSet
-        Dim DT As DataTable
 
         ' An empty name draws from the same counter as GetDataView, so generated names do not
         ' repeat between calls.
@@ -171,8 +168,7 @@ Public Class iOrdb
             CmdObj = New OracleDataAdapter(SqlStr, CType(ConnStr, OracleConnection))
             _DA = CmdObj
             CmdObj.Fill(DS, TableName)
-            DT = DS.Tables(TableName)
-            Return DT
+            Return DS.Tables(TableName)
         Catch e As OracleException
             Throw New Exception(SqlStr, e)
         Finally

@@ -90,13 +90,11 @@ Public Class iSqldb
 
     Public Overrides Function ExecuteScalar(ByVal SqlStr As String) As Object
 
-        Dim i As Object
         Dim sc As SqlCommand
         Try
             sc = New SqlCommand(SqlStr, ConnStr)
             MyBase.Open()
-            i = sc.ExecuteScalar
-            Return i
+            Return sc.ExecuteScalar
         Catch ex As SqlException
             Throw New Exception(SqlStr, ex)
         Finally

@@ -99,12 +99,10 @@ Public Class iPgSqlProvider
     End Function
 
     Public Overrides Function ExecuteScalar(ByVal SqlStr As String) As Object
-        Dim Result As Object
         Try
             Dim objCommand As NpgsqlCommand = GetCommand(SqlStr)
             Open()
-            Result = objCommand.ExecuteScalar()
-            Return Result
+            Return objCommand.ExecuteScalar()
         Catch exp As NpgsqlException
             Throw exp
         Finally
