@@ -47,8 +47,8 @@ Public Class iOledbProcess
         Dim RealValue As Object
         Dim ColumnType As String
         Dim ApplyIDI As Boolean
-        Dim _sqlDot As String
-        Dim _sqlVal_III As String
+        Dim _sqlColumns As String
+        Dim _sqlValues As String
         Dim _sqlWhere As String
 
         Dim parameterHash As New Hashtable    '用来保存主键控件的hash表.
@@ -138,36 +138,36 @@ Public Class iOledbProcess
                     If Not ApplyIDI And Not ColIsReadOnly Then
                         ' Column list, VALUES list and parameters are built in one pass, so
                         ' placeholders and parameters follow the same column order.
-                        If _sqlDot = "" Then
-                            _sqlDot = ColName
+                        If _sqlColumns = "" Then
+                            _sqlColumns = ColName
                         Else
-                            _sqlDot = _sqlDot & "," & ColName
+                            _sqlColumns = _sqlColumns & "," & ColName
                         End If
 
-                        If _sqlVal_III = "" Then
+                        If _sqlValues = "" Then
                             If ColumnType = "idy" Then
-                                _sqlVal_III = RealValue
+                                _sqlValues = RealValue
                             Else
-                                _sqlVal_III = DbSelector.ParameterHead & ColName
+                                _sqlValues = DbSelector.ParameterHead & ColName
                             End If
                         Else
                             If ColumnType = "idy" Then
-                                _sqlVal_III = _sqlVal_III & "," & RealValue
+                                _sqlValues = _sqlValues & "," & RealValue
                             Else
-                                _sqlVal_III = _sqlVal_III & "," & DbSelector.ParameterHead & ColName
+                                _sqlValues = _sqlValues & "," & DbSelector.ParameterHead & ColName
                             End If
                         End If
                     ElseIf ApplyIDI And Not ColIsReadOnly Then
-                        If _sqlDot = "" Then
-                            _sqlDot = ColName
+                        If _sqlColumns = "" Then
+                            _sqlColumns = ColName
                         Else
-                            _sqlDot = _sqlDot & "," & ColName
+                            _sqlColumns = _sqlColumns & "," & ColName
                         End If
 
-                        If _sqlVal_III = "" Then
-                            _sqlVal_III = RealValue
+                        If _sqlValues = "" Then
+                            _sqlValues = RealValue
                         Else
-                            _sqlVal_III = _sqlVal_III & "," & RealValue
+                            _sqlValues = _sqlValues & "," & RealValue
                         End If
                     End If
 
@@ -205,16 +205,16 @@ Public Class iOledbProcess
                     End If
                 Else
                     If ApplyIDI And Not ColIsReadOnly Then
-                        If _sqlDot = "" Then
-                            _sqlDot = ColName
+                        If _sqlColumns = "" Then
+                            _sqlColumns = ColName
                         Else
-                            _sqlDot = _sqlDot & "," & ColName
+                            _sqlColumns = _sqlColumns & "," & ColName
                         End If
 
-                        If _sqlVal_III = "" Then
-                            _sqlVal_III = RealValue
+                        If _sqlValues = "" Then
+                            _sqlValues = RealValue
                         Else
-                            _sqlVal_III = _sqlVal_III & "," & RealValue
+                            _sqlValues = _sqlValues & "," & RealValue
                         End If
                     End If
                 End If
@@ -225,7 +225,7 @@ Public Class iOledbProcess
 
         ' When no column qualifies, both lists are empty and the text reads "insert into T()
         ' values ()".
-        Dim SqlStr1 As String = "insert into " & TableName & "(" & _sqlDot & ") values (" & _sqlVal_III & ")"
+        Dim SqlStr1 As String = "insert into " & TableName & "(" & _sqlColumns & ") values (" & _sqlValues & ")"
 
         Try
             _dbComm.CommandText = SqlStr1
@@ -490,8 +490,8 @@ Public Class iOledbProcess
         Dim RealValue As Object
         Dim ColumnType As String
         Dim ApplyIDI As Boolean
-        Dim _sqlDot As String
-        Dim _sqlVal_III As String
+        Dim _sqlColumns As String
+        Dim _sqlValues As String
 
         Dim parameterHash As New Hashtable    '用来保存主键控件的hash表.
 
@@ -558,29 +558,29 @@ Public Class iOledbProcess
 
                     '组写insert语句
                     If Not ApplyIDI And Not ColIsReadOnly Then
-                        If _sqlDot = "" Then
-                            _sqlDot = ColName
+                        If _sqlColumns = "" Then
+                            _sqlColumns = ColName
                         Else
-                            _sqlDot = _sqlDot & "," & ColName
+                            _sqlColumns = _sqlColumns & "," & ColName
                         End If
 
-                        If _sqlVal_III = "" Then
-                            _sqlVal_III = DbSelector.ParameterHead & ColName
+                        If _sqlValues = "" Then
+                            _sqlValues = DbSelector.ParameterHead & ColName
                         Else
-                            _sqlVal_III = _sqlVal_III & "," & DbSelector.ParameterHead & ColName
+                            _sqlValues = _sqlValues & "," & DbSelector.ParameterHead & ColName
                         End If
                     ElseIf ApplyIDI And Not ColIsReadOnly Then
 
-                        If _sqlDot = "" Then
-                            _sqlDot = ColName
+                        If _sqlColumns = "" Then
+                            _sqlColumns = ColName
                         Else
-                            _sqlDot = _sqlDot & "," & ColName
+                            _sqlColumns = _sqlColumns & "," & ColName
                         End If
 
-                        If _sqlVal_III = "" Then
-                            _sqlVal_III = RealValue
+                        If _sqlValues = "" Then
+                            _sqlValues = RealValue
                         Else
-                            _sqlVal_III = _sqlVal_III & "," & RealValue
+                            _sqlValues = _sqlValues & "," & RealValue
                         End If
                     End If
 
@@ -600,16 +600,16 @@ Public Class iOledbProcess
                     End If
                 Else
                     If ApplyIDI And Not ColIsReadOnly Then
-                        If _sqlDot = "" Then
-                            _sqlDot = ColName
+                        If _sqlColumns = "" Then
+                            _sqlColumns = ColName
                         Else
-                            _sqlDot = _sqlDot & "," & ColName
+                            _sqlColumns = _sqlColumns & "," & ColName
                         End If
 
-                        If _sqlVal_III = "" Then
-                            _sqlVal_III = RealValue
+                        If _sqlValues = "" Then
+                            _sqlValues = RealValue
                         Else
-                            _sqlVal_III = _sqlVal_III & "," & RealValue
+                            _sqlValues = _sqlValues & "," & RealValue
                         End If
                     End If
                 End If
@@ -618,7 +618,7 @@ Public Class iOledbProcess
 
         dt.Dispose()
 
-        Dim SqlStr1 As String = "insert into " & TableName & "(" & _sqlDot & ") values (" & _sqlVal_III & ")"
+        Dim SqlStr1 As String = "insert into " & TableName & "(" & _sqlColumns & ") values (" & _sqlValues & ")"
 
         Try
             _dbComm.CommandText = SqlStr1
@@ -976,12 +976,12 @@ Public Class iOledbProcess
         End If
 
         Dim incColumn, incTbCol As Boolean
-        Dim _sqlDot, _sqlVal_III As String
+        Dim _sqlColumns, _sqlValues As String
 
         incTbCol = False '判断是否包含在数据库字段中.
         incColumn = False
-        _sqlDot = ""
-        _sqlVal_III = ""
+        _sqlColumns = ""
+        _sqlValues = ""
 
         Dim ColName As String
         Dim pkCol As String = ""
@@ -1021,16 +1021,16 @@ Public Class iOledbProcess
                     End If
                 Next
 
-                If _sqlDot = "" Then
-                    _sqlDot = _sqlDot & Col.ColumnName
+                If _sqlColumns = "" Then
+                    _sqlColumns = _sqlColumns & Col.ColumnName
                 Else
-                    _sqlDot = _sqlDot & "," & Col.ColumnName
+                    _sqlColumns = _sqlColumns & "," & Col.ColumnName
                 End If
 
-                If _sqlVal_III = "" Then
-                    _sqlVal_III = _sqlVal_III & DbSelector.ParameterHead & Col.ColumnName
+                If _sqlValues = "" Then
+                    _sqlValues = _sqlValues & DbSelector.ParameterHead & Col.ColumnName
                 Else
-                    _sqlVal_III = _sqlVal_III & "," & DbSelector.ParameterHead & Col.ColumnName
+                    _sqlValues = _sqlValues & "," & DbSelector.ParameterHead & Col.ColumnName
                 End If
 
                 ColVal = FieldsAndValues.Item(Col.ColumnName)
@@ -1075,7 +1075,7 @@ Public Class iOledbProcess
 
         dt.Dispose()
 
-        Dim SqlStr1 As String = "insert into " & TableName & "(" & _sqlDot & ") values (" & _sqlVal_III & ")"
+        Dim SqlStr1 As String = "insert into " & TableName & "(" & _sqlColumns & ") values (" & _sqlValues & ")"
 
         Try
             _cmd.CommandText = SqlStr1
@@ -1460,8 +1460,8 @@ Public Class iOledbProcess
                 Dim _keyCount As Integer = 0
 
 
-                Dim _sqlDot As String = ""
-                Dim _sqlVal_III As String = ""
+                Dim _sqlColumns As String = ""
+                Dim _sqlValues As String = ""
                 Dim NewSql As String
 
                 skey = " Where "
@@ -1494,15 +1494,15 @@ Public Class iOledbProcess
                     ' get a parameter in the ElseIf below, so the delete can match on them. Key
                     ' parameters go to the front, in the order of the delete's placeholders.
                     If Not ColIsReadOnly And Not ColIsAutoIncrem Then
-                        If _sqlDot = "" Then
-                            _sqlDot = ColName
+                        If _sqlColumns = "" Then
+                            _sqlColumns = ColName
                         Else
-                            _sqlDot = _sqlDot & "," & ColName
+                            _sqlColumns = _sqlColumns & "," & ColName
                         End If
-                        If _sqlVal_III = "" Then
-                            _sqlVal_III = DbSelector.ParameterHead & ColName
+                        If _sqlValues = "" Then
+                            _sqlValues = DbSelector.ParameterHead & ColName
                         Else
-                            _sqlVal_III = _sqlVal_III & "," & DbSelector.ParameterHead & ColName
+                            _sqlValues = _sqlValues & "," & DbSelector.ParameterHead & ColName
                         End If
                         values = row.Item(ColName)
                         datatype = col.DataType.ToString()
@@ -1562,7 +1562,7 @@ Public Class iOledbProcess
 
                 ' Each row replaces any stored row with the same key. The delete and the insert go
                 ' in one command text, joined by ";".
-                NewSql = skey & "insert into " & TableName & "(" & _sqlDot & ") values (" & _sqlVal_III & ")"
+                NewSql = skey & "insert into " & TableName & "(" & _sqlColumns & ") values (" & _sqlValues & ")"
 
 
                 Try
@@ -1661,8 +1661,8 @@ Public Class iOledbProcess
                 _dbComm.Parameters.Clear()
                 Dim _keyCount As Integer = 0
 
-                Dim _sqlDot As String = ""
-                Dim _sqlVal_III As String = ""
+                Dim _sqlColumns As String = ""
+                Dim _sqlValues As String = ""
                 Dim NewSql As String
 
                 skey = " Where "
@@ -1694,15 +1694,15 @@ Public Class iOledbProcess
                     Next
 
                     If Not ColIsReadOnly And Not ColIsAutoIncrem Then
-                        If _sqlDot = "" Then
-                            _sqlDot = ColName
+                        If _sqlColumns = "" Then
+                            _sqlColumns = ColName
                         Else
-                            _sqlDot = _sqlDot & "," & ColName
+                            _sqlColumns = _sqlColumns & "," & ColName
                         End If
-                        If _sqlVal_III = "" Then
-                            _sqlVal_III = DbSelector.ParameterHead & ColName
+                        If _sqlValues = "" Then
+                            _sqlValues = DbSelector.ParameterHead & ColName
                         Else
-                            _sqlVal_III = _sqlVal_III & "," & DbSelector.ParameterHead & ColName
+                            _sqlValues = _sqlValues & "," & DbSelector.ParameterHead & ColName
                         End If
                         Values = row.Item(ColName)
                         datatype = col.DataType.ToString()
@@ -1757,7 +1757,7 @@ Public Class iOledbProcess
                     skey = ""
                 End If
 
-                NewSql = skey & "insert into " & TableName & "(" & _sqlDot & ") values (" & _sqlVal_III & ")"
+                NewSql = skey & "insert into " & TableName & "(" & _sqlColumns & ") values (" & _sqlValues & ")"
 
                 Try
 
