@@ -55,32 +55,32 @@ Namespace DataAccess
                 ' Every primary key column must have a control on the page, even an identity key.
                 ' A missing one raises an error, and the Catch turns that into a rollback.
                 For Each colSchema As DataColumn In dtSchema.Columns
-                    Dim isHidden As Boolean = False
+                    Dim isPrimaryKey As Boolean = False
 
                     fieldName = colSchema.ColumnName
-                    '判断是否是隐藏域
-                    isHidden = False
+                    '判断是否是主键
+                    isPrimaryKey = False
                     isReadOnly = colSchema.ReadOnly
 
                     ' A column counts as a key when its name is in the schema's PrimaryKey list. A
                     ' composite key gives several such columns.
                     For Each keySchema As DataColumn In dtSchema.PrimaryKey
                         If fieldName = keySchema.ColumnName Then
-                            isHidden = True
+                            isPrimaryKey = True
                             Exit For
                         End If
                     Next
 
                     Dim ctlValue As iWebControl = FieldValues.FindControl(fieldName)
 
-                    If isHidden And ctlValue Is Nothing Then
+                    If isPrimaryKey And ctlValue Is Nothing Then
                         dtSchema.Dispose()
                         dp.Dispose()
                         Throw New Exception(fieldName & " is primary key ,but can't be found in page.Please check  whether " & fieldName & " is added at page.")
                     End If
                     If ctlValue Is Nothing = False Then
 
-                        If isHidden = True Then
+                        If isPrimaryKey = True Then
                             readonlys(fieldName) = ctlValue
                         End If
 
@@ -133,7 +133,7 @@ Namespace DataAccess
                             ' Numeric and Boolean keys are written bare and other types in single
                             ' quotes, e.g. "Code='A1' and Qty=3". The identity key is appended
                             ' after the insert.
-                            If isHidden = True Then
+                            If isPrimaryKey = True Then
 
                                 If KeyInfo = "" Then
                                     Select Case colSchema.DataType.ToString
@@ -252,22 +252,22 @@ Namespace DataAccess
                 DB_Behavior(dbCommand, FieldValues, _GID, OperationType, dtSchema)
 
                 For Each colSchema As DataColumn In dtSchema.Columns
-                    Dim isHidden As Boolean = False
+                    Dim isPrimaryKey As Boolean = False
 
                     fieldName = colSchema.ColumnName
-                    '判断是否是隐藏域
-                    isHidden = False
+                    '判断是否是主键
+                    isPrimaryKey = False
                     isReadOnly = colSchema.ReadOnly
 
                     For Each keySchema As DataColumn In dtSchema.PrimaryKey
                         If fieldName = keySchema.ColumnName Then
-                            isHidden = True
+                            isPrimaryKey = True
                             Exit For
                         End If
                     Next
 
                     Dim ctlValue As iWebControl = FieldValues.FindControl(fieldName)
-                    If isHidden And ctlValue Is Nothing Then
+                    If isPrimaryKey And ctlValue Is Nothing Then
                         dtSchema.Dispose()
                         dp.Disconnect()
                         Throw New Exception(fieldName & " is primary key ,but can't be found in page.Please check  whether " & fieldName & " is added at page.")
@@ -310,7 +310,7 @@ Namespace DataAccess
                                 End If
                         End Select
 
-                        If isHidden = False Then
+                        If isPrimaryKey = False Then
 
                             If isAutoIncrement = False And isReadOnly = False Then
 
@@ -439,7 +439,7 @@ Namespace DataAccess
             ' is turned back into text before it is bound. The conversion still rejects
             ' non-numeric input and normalizes the text, e.g. "007" becomes "7".
             Dim fieldName, fieldValue, WhereInfo, WhereInfo_Values, AutoKey As String
-            Dim isAutoIncrement, isReadOnly, isHidden As Boolean
+            Dim isAutoIncrement, isReadOnly, isPrimaryKey As Boolean
             Dim TableName As String
             Dim KeyValues As New NameValueCollection
             Dim dp As BaseDataProvider
@@ -464,19 +464,19 @@ Namespace DataAccess
                 For Each colSchema As DataColumn In dtSchema.Columns
 
                     fieldName = colSchema.ColumnName
-                    '判断是否是隐藏域
-                    isHidden = False
+                    '判断是否是主键
+                    isPrimaryKey = False
                     isReadOnly = colSchema.ReadOnly
 
                     For Each keySchema As DataColumn In dtSchema.PrimaryKey
                         If fieldName = keySchema.ColumnName Then
-                            isHidden = True
+                            isPrimaryKey = True
                             Exit For
                         End If
                     Next
 
                     ctlValue = FieldValues.FindControl(fieldName)
-                    If isHidden And ctlValue Is Nothing Then
+                    If isPrimaryKey And ctlValue Is Nothing Then
                         dtSchema.Dispose()
                         dp.Disconnect()
                         Throw New Exception(fieldName & " is primary key ,but can't be found in page.Please check  whether " & fieldName & " is added at page.")
@@ -522,7 +522,7 @@ Namespace DataAccess
 
                             ' Only keys that were written are returned and later made read-only. A
                             ' key control left empty is neither returned nor locked.
-                            If isHidden = True And isAutoIncrement = False Then
+                            If isPrimaryKey = True And isAutoIncrement = False Then
                                 KeyValues.Add(fieldName, fieldValue)
                                 readonlys(fieldName) = ctlValue
                             End If
@@ -584,7 +584,7 @@ Namespace DataAccess
 
             Dim fieldName As String
             Dim keyValue As Object
-            Dim isAutoIncrement, isReadOnly, isHidden As Boolean
+            Dim isAutoIncrement, isReadOnly, isPrimaryKey As Boolean
             Dim TableName As String
             Dim WhereInfo, Updates_WhereInfo As String
             Dim KeyValues As New NameValueCollection
@@ -606,19 +606,19 @@ Namespace DataAccess
                 For Each colSchema As DataColumn In dtSchema.Columns
 
                     fieldName = colSchema.ColumnName
-                    '判断是否是隐藏域
-                    isHidden = False
+                    '判断是否是主键
+                    isPrimaryKey = False
                     isReadOnly = colSchema.ReadOnly
 
                     For Each keySchema As DataColumn In dtSchema.PrimaryKey
                         If fieldName = keySchema.ColumnName Then
-                            isHidden = True
+                            isPrimaryKey = True
                             Exit For
                         End If
                     Next
 
                     Dim ctlValue As iWebControl = FieldValues.FindControl(fieldName)
-                    If isHidden And ctlValue Is Nothing Then
+                    If isPrimaryKey And ctlValue Is Nothing Then
                         dtSchema.Dispose()
                         dp.Disconnect()
                         Throw New Exception(fieldName & " is primary key ,but can't be found in page.Please check  whether " & fieldName & " is added at page.")
@@ -655,7 +655,7 @@ Namespace DataAccess
                                 End If
                         End Select
 
-                        If isHidden = False Then
+                        If isPrimaryKey = False Then
 
                             If isAutoIncrement = False And isReadOnly = False Then
 
@@ -735,19 +735,19 @@ Namespace DataAccess
             Dim dbCommand As IDbCommand = dp.GetCommand
             Dim readonlys As New ArrayList
             For Each colSchema As DataColumn In dtSchema.Columns
-                Dim isHidden As Boolean
+                Dim isPrimaryKey As Boolean
 
                 columnName = colSchema.ColumnName
-                isHidden = False
+                isPrimaryKey = False
 
                 For Each keySchema As DataColumn In dtSchema.PrimaryKey
                     If columnName = keySchema.ColumnName Then
-                        isHidden = True
+                        isPrimaryKey = True
                         Exit For
                     End If
                 Next
 
-                If isHidden = True Then
+                If isPrimaryKey = True Then
                     ' Key values arrive URL-encoded and are decoded before use, e.g. "A%2B1"
                     ' becomes "A+1".
                     columnValue = UrlDecode(_KeyValues(columnName))
