@@ -7,7 +7,7 @@ Imports System.Reflection
 Imports System.Xml
 <RunInstaller(True)> Public Class CreateData
     Inherits System.Configuration.Install.Installer
-    Private FSG As FileStream
+    Private logStream As FileStream
 #Region "  创建数据库  "
     Public Sub New()
         '创建默认实例
@@ -236,14 +236,14 @@ Imports System.Xml
     ''' </summary>
     Private Sub LogErr(ByVal ErrMsg As String, Optional ByVal isNewLog As Boolean = False)
         If isNewLog Then
-            FSG = New FileStream("c:\BelnerenEngineinstall.log", FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
+            logStream = New FileStream("c:\BelnerenEngineinstall.log", FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
         Else
-            FSG = New FileStream("c:\BelnerenEngineinstall.log", FileMode.Append, FileAccess.Write, FileShare.ReadWrite)
+            logStream = New FileStream("c:\BelnerenEngineinstall.log", FileMode.Append, FileAccess.Write, FileShare.ReadWrite)
         End If
-        Dim sw As New StreamWriter(FSG, System.Text.Encoding.Default)
+        Dim sw As New StreamWriter(logStream, System.Text.Encoding.Default)
         sw.Write("**********************" & Now() & "**********************" + Chr(13) + Chr(10) + ErrMsg + Chr(13) + Chr(10))
         sw.Close()
-        FSG.Close()
+        logStream.Close()
     End Sub
 #End Region
 #Region "旧代码"
@@ -283,9 +283,9 @@ Imports System.Xml
 
     Private Sub DelFile(ByVal FileName As String)
         ' If the file is missing, this does nothing.
-        Dim FileDir As New System.IO.FileInfo(GetPath() + FileName)
-        If FileDir.Exists Then
-            FileDir.Delete()
+        Dim targetFile As New System.IO.FileInfo(GetPath() + FileName)
+        If targetFile.Exists Then
+            targetFile.Delete()
         End If
     End Sub
 #End Region
