@@ -28,15 +28,15 @@ Imports System.Xml
         dbtype = Context.Parameters("DBTYPE")
         isCreateTimerTable = "1"
         If servername = "" Then
-            LogErr("没有输入数据库所在服务器名称，无法连接服务器，请重新启动安装程序！")
+            WriteLog("没有输入数据库所在服务器名称，无法连接服务器，请重新启动安装程序！")
             Throw New InstallException("您没有输入数据库所在服务器名称，无法连接服务器，请重新启动安装程序！")
         End If
         If uid = "" Then
-            LogErr("没有输入数据库登录用户名，无法连接数据库，请重新启动安装程序！")
+            WriteLog("没有输入数据库登录用户名，无法连接数据库，请重新启动安装程序！")
             Throw New InstallException("没有输入数据库登录用户名，无法连接数据库，请重新启动安装程序！")
         End If
         If dbname = "" Then
-            LogErr("没有输入数据库名称，无法连接数据库，请重新启动安装程序！")
+            WriteLog("没有输入数据库名称，无法连接数据库，请重新启动安装程序！")
             Throw New InstallException("没有输入数据库名称，无法连接数据库，请重新启动安装程序！")
         End If
         Dim myConn As SqlConnection
@@ -56,15 +56,15 @@ Imports System.Xml
                     ' identifier.
                     ExecuteSQL(myConn, "master", "Create Database [" + Replace(dbname, "]", "]]") + "]")
                 Catch ex As SqlException
-                    LogErr("创建数据库失败，安装将被终止。请重新安装。" + Chr(13) + Chr(10) + "数据库讯息:" + ex.Message)
+                    WriteLog("创建数据库失败，安装将被终止。请重新安装。" + Chr(13) + Chr(10) + "数据库讯息:" + ex.Message)
                     Throw New InstallException("创建数据库失败，安装将被终止。请重新安装。" + Chr(13) + Chr(10) + "数据库讯息:" + ex.Message)
                 Catch ex As Exception
-                    LogErr("安装过程出现错误，安装将被终止。请重新安装。" + Chr(13) + Chr(10) + "错误讯息:" + ex.Message)
+                    WriteLog("安装过程出现错误，安装将被终止。请重新安装。" + Chr(13) + Chr(10) + "错误讯息:" + ex.Message)
                     Throw New InstallException("安装过程出现错误，安装将被终止。请重新安装。" + Chr(13) + Chr(10) + "错误讯息:" + ex.Message)
                 End Try
-                LogErr("创建数据库成功")
+                WriteLog("创建数据库成功")
             Else
-                LogErr(dbname + "数据库已存在，没有创建新的数据库。")
+                WriteLog(dbname + "数据库已存在，没有创建新的数据库。")
             End If
             ''创建数据库档案
             myCmd = New SqlCommand()
@@ -89,12 +89,12 @@ Imports System.Xml
                             tSQLstr = ""
                         Catch ex As SqlException
                             If ex.Number = 911 Then  '判断：数据库不存在
-                                LogErr("数据库" + dbname + "不存在，安装程式被终止。请重新安装。如果要创建新的" + dbname + "数据库，请在安装的过程中勾选'创建新数据库'")
+                                WriteLog("数据库" + dbname + "不存在，安装程式被终止。请重新安装。如果要创建新的" + dbname + "数据库，请在安装的过程中勾选'创建新数据库'")
                                 Throw New InstallException("数据库" + dbname + "不存在，安装程式被终止。请重新安装。如果要创建新的" + dbname + "数据库，请在安装的过程中勾选'创建新数据库'")
                             ElseIf ex.Number = 15180 Or ex.Number = 3716 Or ex.Number = 2714 Or ex.Number = 15029 Then '判断：表、视图、存储过程存在 
                                 tSQLstr = ""
                             Else
-                                LogErr("生成数据库档案失败，安装程式被终止。请重新安装。" + Chr(13) + Chr(10) + "数据库讯息:" + ex.Message & ex.Number.ToString)
+                                WriteLog("生成数据库档案失败，安装程式被终止。请重新安装。" + Chr(13) + Chr(10) + "数据库讯息:" + ex.Message & ex.Number.ToString)
                                 Throw New InstallException("生成数据库档案失败，安装程式被终止。请重新安装。" + Chr(13) + Chr(10) + "数据库讯息:" + ex.Message)
                             End If
                         End Try
@@ -102,14 +102,14 @@ Imports System.Xml
                 End While
                 fileObj.Close()
             Catch ex As Exception
-                LogErr("创建数据库失败，安装程式被终止。请重新安装。" + Chr(13) + Chr(10) + "错误讯息:" + ex.Message)
+                WriteLog("创建数据库失败，安装程式被终止。请重新安装。" + Chr(13) + Chr(10) + "错误讯息:" + ex.Message)
                 Throw New InstallException("创建数据库失败，安装程式被终止。请重新安装。" + Chr(13) + Chr(10) + "错误讯息:" + ex.Message)
             Finally
                 If Not fileObj Is Nothing Then fileObj.Close()
                 myCmd.Connection.Close()
             End Try
 
-            LogErr("创建数据库档案成功!")
+            WriteLog("创建数据库档案成功!")
             '删除Publish目录下创建数据库文件夹
             Directory.Delete(GetPath() + "datastructure", True)
         Else
@@ -139,19 +139,19 @@ Imports System.Xml
                         Catch ex As OracleException
                             ' An Oracle batch that fails is logged and skipped, and the install
                             ' carries on.
-                            LogErr(ex.Message + "**" + tSQLstr)
+                            WriteLog(ex.Message + "**" + tSQLstr)
                             tSQLstr = ""
                         End Try
                     End If
                 End While
                 fileObj.Close()
             Catch ex As Exception
-                LogErr("创建数据库失败，安装程式被终止。请重新安装。" + Chr(13) + Chr(10) + "错误讯息:" + ex.Message)
+                WriteLog("创建数据库失败，安装程式被终止。请重新安装。" + Chr(13) + Chr(10) + "错误讯息:" + ex.Message)
                 Throw New InstallException("创建数据库失败，安装程式被终止。请重新安装。" + Chr(13) + Chr(10) + "错误讯息:" + ex.Message)
             Finally
                 myOraCmd.Connection.Close()
             End Try
-            LogErr("创建数据库档案成功!")
+            WriteLog("创建数据库档案成功!")
             '删除Publish目录下创建数据库文件夹
             Directory.Delete(GetPath() + "datastructure", True)
         End If
@@ -164,7 +164,7 @@ Imports System.Xml
             myCommand.Connection.ChangeDatabase(DatabaseName)
             myCommand.ExecuteNonQuery()
         Catch ex As SqlException
-            LogErr("创建数据库失败，安装将被终止。请重新安装。" + Chr(13) + Chr(10) + "数据库讯息:" + ex.Message)
+            WriteLog("创建数据库失败，安装将被终止。请重新安装。" + Chr(13) + Chr(10) + "数据库讯息:" + ex.Message)
             Throw New InstallException("创建数据库失败，安装将被终止。请重新安装。" + Chr(13) + Chr(10) + "数据库讯息:" + ex.Message)
         Finally
             myCommand.Connection.Close()
@@ -174,7 +174,7 @@ Imports System.Xml
 
     Private Sub CreateDatabase_AfterInstall(ByVal sender As Object, ByVal e As InstallEventArgs) Handles MyBase.AfterInstall
         '日志记录
-        LogErr("开始安装远帆科技ASP.NET开发平台", True)
+        WriteLog("开始安装远帆科技ASP.NET开发平台", True)
         '修改web.config内容
         Dim node As XmlNode
         Dim strPath As String = GetPath()
@@ -208,10 +208,10 @@ Imports System.Xml
             Next
             doc.Save(strPath + "web.config")
         Catch ex As Exception
-            LogErr("修改web.config出现错误，请重新安装!" + Chr(13) + Chr(10) + ex.Message + Chr(13) + Chr(10) + ex.StackTrace)
+            WriteLog("修改web.config出现错误，请重新安装!" + Chr(13) + Chr(10) + ex.Message + Chr(13) + Chr(10) + ex.StackTrace)
             Throw New InstallException("修改web.config出现错误，请重新安装!")
         End Try
-        LogErr("修改web.config成功!")
+        WriteLog("修改web.config成功!")
     End Sub
 
 
@@ -234,7 +234,7 @@ Imports System.Xml
     ''' The file is opened and closed for each message, so every entry is on disk even if the
     ''' install stops. When isNewLog is True, earlier content is discarded.
     ''' </summary>
-    Private Sub LogErr(ByVal ErrMsg As String, Optional ByVal isNewLog As Boolean = False)
+    Private Sub WriteLog(ByVal ErrMsg As String, Optional ByVal isNewLog As Boolean = False)
         If isNewLog Then
             logStream = New FileStream("c:\BelnerenEngineinstall.log", FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
         Else
@@ -275,10 +275,10 @@ Imports System.Xml
             sw.Close()
             fs.Close()
         Catch ex As Exception
-            LogErr(ex.Message)
+            WriteLog(ex.Message)
             Throw New InstallException("修改" + filename + "文档出现错误，请重新安装!")
         End Try
-        LogErr("修改" + filename + "文档成功!")
+        WriteLog("修改" + filename + "文档成功!")
     End Sub
 
     Private Sub DelFile(ByVal FileName As String)
