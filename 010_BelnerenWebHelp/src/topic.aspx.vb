@@ -18,7 +18,7 @@ Public Class topic : Inherits System.Web.UI.Page
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim dt As DataRow()
+        Dim programRows As DataRow()
         Dim dr, drs As DataRow
 
         Dim td As iTableCell
@@ -72,9 +72,9 @@ Public Class topic : Inherits System.Web.UI.Page
             tr.Cells.Add(td)
             td = New iTableCell
             tr.Cells.Add(td)
-            Dim Table1 As New iTable
-            dt = iXdb.SelectRecords("apmodel", "pid='" & Replace(LCase(dr("pid")), "'", "''") & "'", "porder asc")
-            For Each drs In dt
+            Dim programTable As New iTable
+            programRows = iXdb.SelectRecords("apmodel", "pid='" & Replace(LCase(dr("pid")), "'", "''") & "'", "porder asc")
+            For Each drs In programRows
                 Dim tr2 As New iTableRow
                 Dim td2 As New iTableCell
                 td2.Width = Unit.Pixel(5)
@@ -89,11 +89,11 @@ Public Class topic : Inherits System.Web.UI.Page
                 td2.VerticalAlign = VerticalAlign.Middle
                 td2.Text = "<img src='help_img/file.gif' id=img_" & LCase(td2.ID) & " style='cursor:hand' >"
                 td2.Text += "<a href='javascript:'>&nbsp;&nbsp;" + LCase(drs("name")) + "</a>"
-                Table1.Rows.Add(tr2)
+                programTable.Rows.Add(tr2)
             Next
 
-            Table1.ID = "TB_" + LCase(dr("pid"))
-            td.Controls.Add(Table1)
+            programTable.ID = "TB_" + LCase(dr("pid"))
+            td.Controls.Add(programTable)
             tr.ID = "TR_" + LCase(dr("pid"))
             tr.Attributes("style") = "display:none"
             MenuTable.Rows.Add(tr)
