@@ -61,7 +61,7 @@ Public Class iAutoID
     Public Shared Function GetAutoID(ByVal objAutoID As iAutoID) As iAutoID
         Dim DBClass As BaseDataProvider = DbSelector.GetDbClass(LoginUser.RightConnectString)
         Dim inSno As Integer
-        Dim [ctype] As String
+        Dim codeType As String
         Dim chid As Integer
         Dim cserial As String
 
@@ -88,12 +88,12 @@ Public Class iAutoID
         dr = DBClass.GetDataReader(sql)
         If dr.Read() Then
             ' codegd must read back as a string and hidsno as a 32-bit integer.
-            [ctype] = dr.GetString(0)
+            codeType = dr.GetString(0)
             chid = dr.GetInt32(1)
         Else
             ' With no settings row for this program, it uses a four-digit date part and a
             ' four-digit serial.
-            [ctype] = "4"
+            codeType = "4"
             chid = 4
         End If
         ' Closed before the counter query opens a second reader.
@@ -101,7 +101,7 @@ Public Class iAutoID
         If objAutoID.inDate = "" Then objAutoID.inDate = iDateFunctions.Today()
         ' Slashes are removed so the date length is 7 or 8 and Mid offsets line up.
         objAutoID.inDate = Replace(objAutoID.inDate, "/", "")
-        Select Case [ctype]
+        Select Case codeType
             Case "1"
                 objAutoID.AutoID = objAutoID.Hid
             Case "2"
@@ -118,7 +118,7 @@ Public Class iAutoID
                 If Len(objAutoID.inDate) = 7 Then objAutoID.Prefix = Mid(objAutoID.inDate, 2, 6)
                 If Len(objAutoID.inDate) = 8 Then objAutoID.Prefix = Mid(objAutoID.inDate, 3, 6)
         End Select
-        If [ctype] <> "1" Then
+        If codeType <> "1" Then
             sql = "select sno from apseries where compid = '" & SqlQuote(objAutoID.CompID) & "'"
             sql = sql & " and billid = '" & SqlQuote(objAutoID.Hid) & "'"
             sql = sql & " and prefix = '" & SqlQuote(objAutoID.Prefix) & "'"
