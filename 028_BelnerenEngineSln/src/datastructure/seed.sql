@@ -194,8 +194,8 @@ values ('ADMIN', 'SOR0203', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'por0301', '1', '1', '1', '1', '1', '1', '1', '1', '1'),
        ('ADMIN', 'por0302', '1', '1', '1', '1', '1', '1', '1', '1', '1');
--- 021: the metadata-only program R1DEMO sits in the POP menu for ADMIN.
-insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'R1DEMO', '1', '1', '1', '1', '1', '1', '1', '1', '1');
+-- 021: the metadata-only program SAMPLE sits in the POP menu for ADMIN.
+insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'SAMPLE', '1', '1', '1', '1', '1', '1', '1', '1', '1');
 
 -- 014 INC: what a vendor's payables come from (INC010202, sp_inc010201 kind '3'): the purchases of
 -- fixed assets (002 ass0102, number kind AM, document kind nt '02' purchases), the vendor in vendid and
@@ -223,7 +223,7 @@ values ('ADMIN', 'por0303a', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'por0305', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'por0306', '1', '1', '0', '0', '0', '1', '0', '0', '0');
 -- 008, 023, 024: the report programs with criteria (R2CR Crystal Reports, R2RS Reporting Services) and the
--- statistics program R2STA, over the rows of R1DEMO's table r1demo, in the POP menu for ADMIN.
+-- statistics program R2STA, over the rows of SAMPLE's table r1demo, in the POP menu for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'R2CR', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'R2RS', '1', '1', '0', '0', '0', '1', '0', '0', '0'),

@@ -8,13 +8,13 @@ Namespace Gen019
     ''' <summary>
     ''' The designer's field pages and their dialogs (/gen/) on the running site, behind the login, at the
     ''' addresses the tree (gen01g) and the group pages open them with. They change the metadata of the
-    ''' program R1DEMO (pages made from it by 021's headform/headgrid) and of ACT010101, and put it back:
-    ''' a field of R1DEMOf that a test adds (AddedField) is deleted again; a changed field gets its values
+    ''' program SAMPLE (pages made from it by 021's headform/headgrid) and of ACT010101, and put it back:
+    ''' a field of SAMPLEf that a test adds (AddedField) is deleted again; a changed field gets its values
     ''' back (an empty autopb/isdisplaytitle means "on", so these go back checked).
     ''' </summary>
     Public Class DesignerFieldTests
 
-        Private Const FormField As String = "/gen/gen01fieldf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid="
+        Private Const FormField As String = "/gen/gen01fieldf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid="
         Private Const Saved As String = "alert('儲存成功!')"
 
         Private Shared Function Click(ByVal page As SitePage, ByVal tag As String, ByVal ParamArray changes() As String) As String
@@ -22,7 +22,7 @@ Namespace Gen019
         End Function
 
         ''' <summary>
-        ''' A new field g2 of R1DEMOf through the field page opened as new (npg=newload, after a field of
+        ''' A new field g2 of SAMPLEf through the field page opened as new (npg=newload, after a field of
         ''' the group set the selection), deleted from its toolbar at the end.
         ''' </summary>
         Private Class AddedField
@@ -32,7 +32,7 @@ Namespace Gen019
                 _cookies = cookies
                 Dim opened As New SitePage(FormField & "code", cookies)
                 Dim page As New SitePage("/gen/gen01fieldf.aspx?npg=newload", cookies)
-                Assert.Equal("R1DEMOf", Regex.Match(page.Html, "<select name=""gid""[^>]*>.*?<option selected=""selected"" value=""([^""]*)""", RegexOptions.Singleline).Groups(1).Value)
+                Assert.Equal("SAMPLEf", Regex.Match(page.Html, "<select name=""gid""[^>]*>.*?<option selected=""selected"" value=""([^""]*)""", RegexOptions.Singleline).Groups(1).Value)
                 Click(page, "Save", {"fid", "g2", "fname", "G2", "porder", "9", "IsDisplay", "on", "IsDisplayTitle", "on", "AllowNull", "on"}.Concat(settings).ToArray())
                 Assert.Contains(Saved, page.Html)
             End Sub
@@ -41,7 +41,7 @@ Namespace Gen019
             End Function
             Public Sub Dispose() Implements IDisposable.Dispose
                 Click(Page(), "Del")
-                Assert.DoesNotContain("<td>g2</td>", New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=R1DEMOf&fieldtype=f", _cookies).Html)
+                Assert.DoesNotContain("<td>g2</td>", New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=SAMPLEf&fieldtype=f", _cookies).Html)
             End Sub
         End Class
 
@@ -68,7 +68,7 @@ Namespace Gen019
             Assert.Equal("", Options(New SitePage("/gen/gen01SelectFields.aspx?gid=ACT010101f", cookies).Html, "fid2"))
         End Sub
 
-        ' A form field's title, width (its data style) and required flag, seen in R1DEMO's container.
+        ' A form field's title, width (its data style) and required flag, seen in SAMPLE's container.
         <Fact>
         Public Sub FormFieldSettingsShowInTheProgram()
             Dim cookies As CookieContainer = LoggedIn()
@@ -77,7 +77,7 @@ Namespace Gen019
             Try
                 Click(field, "Save", "fname", "Name G2", "dataStyles", "width:222px;", "AllowNull", Nothing, "IsDisplayTitle", "on")
                 Assert.Contains(Saved, field.Html)
-                Dim container As New SitePage("/common/pghandle1.aspx?pgid=R1DEMO", cookies)
+                Dim container As New SitePage("/common/pghandle1.aspx?pgid=SAMPLE", cookies)
                 Dim src As String = Regex.Match(container.Html, "<iframe name=""headform"" id=""headform"" src=""([^""]*)""").Groups(1).Value
                 Dim form As New SitePage("/common/" & WebUtility.HtmlDecode(src), cookies)
                 Assert.Contains(">Name G2</td>", form.Html)
@@ -86,29 +86,29 @@ Namespace Gen019
             Finally
                 Click(New SitePage(FormField & "name", cookies), "Save", "fname", title, "dataStyles", "", "AllowNull", "on", "IsDisplayTitle", "on", "autopb", "on")
             End Try
-            Assert.DoesNotContain("Name G2", New SitePage("/common/headform.aspx?gid=R1DEMOf", cookies).Html)
+            Assert.DoesNotContain("Name G2", New SitePage("/common/headform.aspx?gid=SAMPLEf", cookies).Html)
         End Sub
 
-        ' A grid field's title, width and required flag: the query input of R1DEMO's grid and its column.
+        ' A grid field's title, width and required flag: the query input of SAMPLE's grid and its column.
         <Fact>
         Public Sub GridFieldSettingsShowInTheProgram()
             Dim cookies As CookieContainer = LoggedIn()
-            Const Url As String = "/gen/gen01fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOg&fid=name"
+            Const Url As String = "/gen/gen01fieldg.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEg&fid=name"
             Dim field As New SitePage(Url, cookies)
             Dim title As String = Value(field.Html, "fname")
-            Dim row As New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies)
+            Dim row As New SitePage("/common/headform.aspx?gid=SAMPLEf&npg=newload", cookies)
             row.PostBack("code", "G2", "name", "g2 row", "qty", "1", "btnupdate", "save")
             Try
                 Click(field, "Save", "fname", "Name G2g", "dataStyles", "width:123px;", "AllowNull", Nothing)
                 Assert.Contains(Saved, field.Html)
-                Dim grid As New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
+                Dim grid As New SitePage("/common/headgrid.aspx?gid=SAMPLEg", cookies)
                 grid.PostBack("code", "G2", "name", "", "btnquery", "query")
                 Assert.Contains("AllowEmpty=""0"" TitleName=""Name G2g""", grid.Html)
                 Assert.Contains("DataTextField=""name"">Name G2g</td>", grid.Html)
                 Assert.Contains("<td align=""left"" style=""width:123px;"">g2 row</td>", grid.Html)
             Finally
                 Click(New SitePage(Url, cookies), "Save", "fname", title, "dataStyles", "", "AllowNull", "on", "isdisplayqr", "on", "autopb", "on")
-                row = New SitePage("/common/headform.aspx?gid=R1DEMOf&code='G2'", cookies)
+                row = New SitePage("/common/headform.aspx?gid=SAMPLEf&code='G2'", cookies)
                 row.PostBack("code", "G2", "name", "g2 row", "qty", "1", "btndelete", "delete")
             End Try
         End Sub
@@ -116,13 +116,13 @@ Namespace Gen019
         ' Another process picked in a field page: its programs are offered and the group list no
         ' longer holds the groups of the program before.
         <Theory>
-        <InlineData("gen01fieldf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name")>
-        <InlineData("gen01fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOg&fid=name")>
-        <InlineData("gen09fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name")>
-        <InlineData("gen09fieldgf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name")>
+        <InlineData("gen01fieldf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=name")>
+        <InlineData("gen01fieldg.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEg&fid=name")>
+        <InlineData("gen09fieldg.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=name")>
+        <InlineData("gen09fieldgf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=name")>
         Public Sub AnotherProcessEmptiesTheGroupList(ByVal url As String)
             Dim page As New SitePage("/gen/" & url, LoggedIn())
-            Assert.Contains("R1DEMOf;", Options(page.Html, "gid"))
+            Assert.Contains("SAMPLEf;", Options(page.Html, "gid"))
             page.PostBack("pid", "ACT", "__EVENTTARGET", "pid")
             Assert.Contains("ACT010101;", Options(page.Html, "pgid"))
             Assert.Equal("", Options(page.Html, "gid").Replace(";", ""))
@@ -134,11 +134,11 @@ Namespace Gen019
         Public Sub LanguageTitleIsSetThroughSetLanguage()
             Dim cookies As CookieContainer = LoggedIn()
             Using added As New AddedField(cookies)
-                Dim frame As New SitePage("/gen/setALLHandle.aspx?pt=lan1&tbname=apfield&gid=R1DEMOf&fid=g2&titlekey=&ctlid=ishow", cookies)
+                Dim frame As New SitePage("/gen/setALLHandle.aspx?pt=lan1&tbname=apfield&gid=SAMPLEf&fid=g2&titlekey=&ctlid=ishow", cookies)
                 Dim src As String = WebUtility.HtmlDecode(Regex.Match(frame.Html, "<iframe src=""\.\./gen/([^""]*)""").Groups(1).Value)
                 Assert.StartsWith("setLanguage.aspx?pt=lan1&", src)
                 Dim lang As New SitePage("/gen/" & src, cookies)
-                Assert.Equal("FD1_R1DEMOf_g2", Value(lang.Html, "lgkey"))
+                Assert.Equal("FD1_SAMPLEf_g2", Value(lang.Html, "lgkey"))
                 Dim rows As MatchCollection = Regex.Matches(lang.Html, "<td>([a-z]{2}-[a-z]{2})</td><td>[^<]*</td><td><input[^>]*name=""([^""]*lgvalue)""")
                 Assert.Equal(3, rows.Count)
                 Dim post As New List(Of String)
@@ -147,9 +147,9 @@ Namespace Gen019
                 Next
                 post.AddRange({"btnSave", "x"})
                 Submit(lang, post.ToArray())
-                Assert.Contains("imd.returnValue('FD1_R1DEMOf_g2')", lang.Html)
-                Assert.Equal("FD1_R1DEMOf_g2", Value(added.Page().Html, "titlekey1"))
-                Dim again As New SitePage("/gen/setLanguage.aspx?pt=lan1&tbname=apfield&gid=R1DEMOf&fid=g2&titlekey=FD1_R1DEMOf_g2", cookies)
+                Assert.Contains("imd.returnValue('FD1_SAMPLEf_g2')", lang.Html)
+                Assert.Equal("FD1_SAMPLEf_g2", Value(added.Page().Html, "titlekey1"))
+                Dim again As New SitePage("/gen/setLanguage.aspx?pt=lan1&tbname=apfield&gid=SAMPLEf&fid=g2&titlekey=FD1_SAMPLEf_g2", cookies)
                 For Each r As Match In rows
                     Assert.Contains("value=""G2 " & r.Groups(1).Value & """ name=""" & r.Groups(2).Value & """", again.Html)
                 Next
@@ -167,31 +167,31 @@ Namespace Gen019
                 Dim link As String = Regex.Match(sta.Html, "LinkStr='([^']+)'").Groups(1).Value
                 Assert.Equal("../ACT/ACT010301.aspx?gid=ACT010301&", link)
                 Assert.Contains("window.opener.document.getElementById('NextLevelLink').value=LinkStr;", sta.Html)
-                Dim stat As New SitePage("/gen/gen02field.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=g2", cookies)
+                Dim stat As New SitePage("/gen/gen02field.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=g2", cookies)
                 Click(stat, "Save", "NextLevelLink", link, "NextLevelLink2", link)
                 Assert.Contains(Saved, stat.Html)
-                Assert.Equal(link, Value(New SitePage("/gen/gen02field.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=g2", cookies).Html, "NextLevelLink"))
+                Assert.Equal(link, Value(New SitePage("/gen/gen02field.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=g2", cookies).Html, "NextLevelLink"))
 
-                Dim pick As New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=R1DEMOf&fieldtype=f&ctlid=changeByDia", cookies)
+                Dim pick As New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=SAMPLEf&fieldtype=f&ctlid=changeByDia", cookies)
                 Dim code As String = Regex.Match(pick.Html, "name=""([^""]*selected)""[^>]*/>[^<]*</td><td>code</td>").Groups(1).Value
                 pick.PostBack(code, "on", "btnOK", "OK")
                 Assert.Contains("closeDialog('code,')", pick.Html)
                 Dim field As SitePage = added.Page()
                 Click(field, "Save", "changeby", "code,")
                 Assert.Contains(Saved, field.Html)
-                Dim list As New SitePage("/gen/ChangeByList.aspx?fid=code&gid=R1DEMOf&tbname=apfield&changeby=changeby", cookies)
+                Dim list As New SitePage("/gen/ChangeByList.aspx?fid=code&gid=SAMPLEf&tbname=apfield&changeby=changeby", cookies)
                 Assert.Contains("<td>g2</td><td>G2</td>", list.Html)
             End Using
         End Sub
 
         ' The detail setting of a select-form field (codeft 11) and of an import button (16): built in
         ' SetiSelectForm / SetImportData (XML RVOTHER/RVFIELD/RVQUERY, read back into the dialog), stored
-        ' in the field's msgval and used by R1DEMO's form for its dialog.
+        ' in the field's msgval and used by SAMPLE's form for its dialog.
         <Fact>
         Public Sub ImportButtonAndSelectFormSettingsAreBuiltAndStored()
             Dim cookies As CookieContainer = LoggedIn()
             Const Sql As String = "select code, name from r1demo where code like '@@code#r@@%'"
-            Dim selectForm As New SitePage("/gen/SetiSelectForm.aspx?DataSchema=R1DEMOf", cookies)
+            Dim selectForm As New SitePage("/gen/SetiSelectForm.aspx?DataSchema=SAMPLEf", cookies)
             Submit(selectForm, "DDLConditions", Sql, "ExecuteBtn", "x")
             Assert.Equal("code;name;", Options(selectForm.Html, "datatextd"))
             Assert.Matches("<td>code</td><td><input type=""text"" value=""code"" name=""QueryGrid", selectForm.Html)
@@ -199,28 +199,28 @@ Namespace Gen019
                 "<SettingType>0</SettingType><DataSource>" & WebUtility.HtmlEncode(Sql) & "</DataSource><DataTextD>name</DataTextD><DataValueD>code</DataValueD>" &
                 "<DataTextL></DataTextL><ExtbName>r1demo</ExtbName><JoinConditions></JoinConditions></RVOTHER>" &
                 "<RVFIELD><fid>code</fid><fname>Code</fname><porder>010</porder></RVFIELD></SelectForm>"
-            selectForm = New SitePage("/gen/SetiSelectForm.aspx?DataSchema=R1DEMOf", cookies)
+            selectForm = New SitePage("/gen/SetiSelectForm.aspx?DataSchema=SAMPLEf", cookies)
             Submit(selectForm, "XmlSetting", xml, "XmlBtn", "x")
             Assert.Equal("640", Value(selectForm.Html, "tWidth"))
             Assert.Contains("<option selected=""selected"" value=""name"">", selectForm.Html)
             Assert.Contains("value=""Code"" name=""ContentGrid", selectForm.Html)
 
-            Dim import As String = "<ImportData><RVOTHER><DataSchema>R1DEMOg</DataSchema><tWidth>700</tWidth><tHeight>400</tHeight><IsQuery>1</IsQuery>" &
+            Dim import As String = "<ImportData><RVOTHER><DataSchema>SAMPLEg</DataSchema><tWidth>700</tWidth><tHeight>400</tHeight><IsQuery>1</IsQuery>" &
                 "<TargetDataSchema></TargetDataSchema></RVOTHER><RVQUERY><fid>code</fid><fid2>code</fid2><isdisplay>0</isdisplay></RVQUERY></ImportData>"
-            Dim importData As New SitePage("/gen/SetImportData.aspx?DataSchema=R1DEMOf", cookies)
+            Dim importData As New SitePage("/gen/SetImportData.aspx?DataSchema=SAMPLEf", cookies)
             Submit(importData, "XmlSetting", import, "XmlBtn", "x")
             Assert.Equal("700", Value(importData.Html, "tWidth"))
-            Assert.Contains("<option selected=""selected"" value=""R1DEMOg"">", importData.Html)
+            Assert.Contains("<option selected=""selected"" value=""SAMPLEg"">", importData.Html)
             Assert.Matches(New Regex("<td>code</td><td>[^<]*</td><td><select[^>]*>((?!</select>).)*<option selected=""selected"" value=""code"">", RegexOptions.Singleline), importData.Html)
 
             Using added As New AddedField(cookies, "codeft", "11", "msgval", xml)
-                Assert.Contains("SelectForm(&#39;g2&#39;,&#39;../common/QueryHandle.aspx?gid=R1DEMOf&amp;fid=g2&#39;,640,480,false)", New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies).Html)
+                Assert.Contains("SelectForm(&#39;g2&#39;,&#39;../common/QueryHandle.aspx?gid=SAMPLEf&amp;fid=g2&#39;,640,480,false)", New SitePage("/common/headform.aspx?gid=SAMPLEf&npg=newload", cookies).Html)
                 Dim field As SitePage = added.Page()
                 Assert.Contains(">明細設定<", field.Html)
                 Click(field, "Save", "codeft", "16", "msgval", import)
-                Dim form As New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies)
+                Dim form As New SitePage("/common/headform.aspx?gid=SAMPLEf&npg=newload", cookies)
                 Assert.Contains("Array_Parameters+='code=code,';", form.Html)
-                Assert.Contains("BelnerenScript_WebControls_ImportButton_ShowModelDailogs(""g2"",""g2"",""R1DEMOf"",""700"",""400"", Array_Parameters)", form.Html)
+                Assert.Contains("BelnerenScript_WebControls_ImportButton_ShowModelDailogs(""g2"",""g2"",""SAMPLEf"",""700"",""400"", Array_Parameters)", form.Html)
             End Using
         End Sub
 
@@ -228,7 +228,7 @@ Namespace Gen019
         ' query fields; the target is the program's own page (codeap not 01).
         <Fact>
         Public Sub NextLevelLinkOfAGridFieldOffersItsQueryFields()
-            Dim page As New SitePage("/gen/SetNextLevelLink.aspx?sourcedataschema=R1DEMOg&gid=ACT010306&courseid=code@Q&ctlid=nextlevellink", LoggedIn())
+            Dim page As New SitePage("/gen/SetNextLevelLink.aspx?sourcedataschema=SAMPLEg&gid=ACT010306&courseid=code@Q&ctlid=nextlevellink", LoggedIn())
             Assert.Equal("../ACT/ACT010306.aspx", Value(page.Html, "NextLevelLink"))
             Assert.Equal(";code;name;", Options(page.Html, "QueryDDL"))
             Dim row As Match = Regex.Match(page.Html, "<td>courseid</td><td>[^<]*</td><td iValue=""Q"">.*?</td><td iValue=""code"">(.*?)</td>", RegexOptions.Singleline)
@@ -242,10 +242,10 @@ Namespace Gen019
         Public Sub ChangeByListShowsTheGridDefaults()
             Dim cookies As CookieContainer = LoggedIn()
             Using added As New AddedField(cookies)
-                Dim grid As New SitePage("/gen/gen09fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=g2", cookies)
+                Dim grid As New SitePage("/gen/gen09fieldg.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=g2", cookies)
                 Click(grid, "Save", "codedfg", "dc", "changebyg", "code,", "definedfg", "G2 default", "insertdf", "on")
                 Assert.Contains(Saved, grid.Html)
-                Dim list As New SitePage("/gen/ChangeByList.aspx?fid=code&gid=R1DEMOf&tbname=apfield&changeby=changebyg", cookies)
+                Dim list As New SitePage("/gen/ChangeByList.aspx?fid=code&gid=SAMPLEf&tbname=apfield&changeby=changebyg", cookies)
                 Assert.Contains("<td>g2</td><td>G2</td><td>Constant</td><td>code,</td><td>G2 default</td><td>1</td><td>0</td><td>0</td>", list.Html)
             End Using
         End Sub
@@ -255,8 +255,8 @@ Namespace Gen019
         Public Sub HelpFieldTitleSavesTheTooltipOfAField()
             Dim cookies As CookieContainer = LoggedIn()
             Using added As New AddedField(cookies)
-                Dim help As New SitePage("/gen/HelpFieldTitle.aspx?pgid=R1DEMO", cookies)
-                Dim row As Match = Regex.Match(help.Html, "name=""([^""]*)\$ck""[^>]*/></td><td>G2</td><td>g2</td><td>R1DEMOf</td>")
+                Dim help As New SitePage("/gen/HelpFieldTitle.aspx?pgid=SAMPLE", cookies)
+                Dim row As Match = Regex.Match(help.Html, "name=""([^""]*)\$ck""[^>]*/></td><td>G2</td><td>g2</td><td>SAMPLEf</td>")
                 Assert.True(row.Success, help.Html)
                 Submit(help, row.Groups(1).Value & "$ck", "on", row.Groups(1).Value & "$ft", "g2 tip", "SaveBtn", "存檔")
                 Assert.Equal("g2 tip", Value(added.Page().Html, "fieldtip"))
@@ -268,13 +268,13 @@ Namespace Gen019
         <Fact>
         Public Sub SpecImageIsUploadedAndAnEmptyFileIsRefused()
             Dim cookies As CookieContainer = LoggedIn()
-            Const Url As String = "/gen/imagePreviewSelect.aspx?gid=R1DEMOf&imagefilename=&modelpgid=R1DEMO"
+            Const Url As String = "/gen/imagePreviewSelect.aspx?gid=SAMPLEf&imagefilename=&modelpgid=SAMPLE"
             Dim page As New SitePage(Url, cookies)
             Dim html As String = PostFile(Url, cookies, page.Html, "UploadBtn", "File1", "g2.png", "g2 image")
-            Dim name As String = Regex.Match(html, "ReturnV\(""(R1DEMO_\d{14}\.png)""\)").Groups(1).Value
+            Dim name As String = Regex.Match(html, "ReturnV\(""(SAMPLE_\d{14}\.png)""\)").Groups(1).Value
             Assert.NotEqual("", name)
-            Assert.Equal("g2 image", New SitePage("/GenSpecImage/R1DEMOf/" & name, cookies).Html)
-            Assert.Contains("src=""../GenSpecImage/R1DEMOf/" & name & """", New SitePage("/gen/imagePreviewSelect.aspx?gid=R1DEMOf&imagefilename=" & name & "&modelpgid=R1DEMO", cookies).Html)
+            Assert.Equal("g2 image", New SitePage("/GenSpecImage/SAMPLEf/" & name, cookies).Html)
+            Assert.Contains("src=""../GenSpecImage/SAMPLEf/" & name & """", New SitePage("/gen/imagePreviewSelect.aspx?gid=SAMPLEf&imagefilename=" & name & "&modelpgid=SAMPLE", cookies).Html)
             html = PostFile(Url, cookies, page.Html, "UploadBtn", "File1", "", "")
             Assert.Contains("var errmsg=""Please Select a file that you want to upload"";", html)
         End Sub
@@ -283,7 +283,7 @@ Namespace Gen019
         <Fact>
         Public Sub SpecImageRefusesAFileThatIsNotAnImage()
             Dim cookies As CookieContainer = LoggedIn()
-            Const Url As String = "/gen/imagePreviewSelect.aspx?gid=R1DEMOf&imagefilename=&modelpgid=R1DEMO"
+            Const Url As String = "/gen/imagePreviewSelect.aspx?gid=SAMPLEf&imagefilename=&modelpgid=SAMPLE"
             Dim html As String = PostFile(Url, cookies, New SitePage(Url, cookies).Html, "UploadBtn", "File1", "g2.txt", "g2 text")
             Assert.Contains("var errmsg=""Invalid file type"";", html)
             Assert.DoesNotContain("ReturnV(", html)
@@ -293,19 +293,19 @@ Namespace Gen019
         ' each showing the metadata it is for (a query field of ACT010105 is one the XML file leaves
         ' columns out of).
         <Theory>
-        <InlineData("gen03field.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name", "value=""Name"" name=""fname""")>
+        <InlineData("gen03field.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=name", "value=""Name"" name=""fname""")>
         <InlineData("gen08fieldg.aspx?pid=ACT&pgid=ACT010105&gid=ACT010105&fid=groupid&menucode=q", "value=""groupid"" name=""fname""")>
-        <InlineData("gen09fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name", "value=""Name"" name=""fname""")>
-        <InlineData("gen09fieldgf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name", "value=""Name"" name=""fname""")>
-        <InlineData("ReportField.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=name", "value=""Name"" name=""fname""")>
-        <InlineData("setJavaScript.aspx?pt=js&gid=R1DEMOf&pgid=R1DEMO&fid=name&codeft=01&pagetype=f", "TrFieldShow(&#39;01&#39;,&#39;f&#39;,&#39;&#39;,&#39;qty&#39;)")>
-        <InlineData("setJavascriptAll.aspx?gid=R1DEMOf", "<td>qty</td><td>Qty</td>")>
+        <InlineData("gen09fieldg.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=name", "value=""Name"" name=""fname""")>
+        <InlineData("gen09fieldgf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=name", "value=""Name"" name=""fname""")>
+        <InlineData("ReportField.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=name", "value=""Name"" name=""fname""")>
+        <InlineData("setJavaScript.aspx?pt=js&gid=SAMPLEf&pgid=SAMPLE&fid=name&codeft=01&pagetype=f", "TrFieldShow(&#39;01&#39;,&#39;f&#39;,&#39;&#39;,&#39;qty&#39;)")>
+        <InlineData("setJavascriptAll.aspx?gid=SAMPLEf", "<td>qty</td><td>Qty</td>")>
         <InlineData("setStyle.aspx?styleStr=width:100px;", "value=""width:100px;"" name=""styleText""")>
         <InlineData("selectTableName.aspx?queryName=r1", "<option value=""r1demo"">r1demo</option>")>
-        <InlineData("setRequestQueryString.aspx?pgid=R1DEMO", "new Array('R1DEMOg','R1DEMOf');")>
-        <InlineData("gen01PageSelectFields.aspx?gid=R1DEMOf&tabid=1", "<td>qty</td><td>Qty</td><td>1</td><td>3</td>")>
-        <InlineData("gen01PageDesigner.aspx?gid=R1DEMOf", "tdClick('0',document.getElementById('layoutTable').rows[0].cells[0]);")>
-        <InlineData("gen01PageHtmlForm.aspx?gid=R1DEMOf", "name=""document""")>
+        <InlineData("setRequestQueryString.aspx?pgid=SAMPLE", "new Array('SAMPLEg','SAMPLEf');")>
+        <InlineData("gen01PageSelectFields.aspx?gid=SAMPLEf&tabid=1", "<td>qty</td><td>Qty</td><td>1</td><td>3</td>")>
+        <InlineData("gen01PageDesigner.aspx?gid=SAMPLEf", "tdClick('0',document.getElementById('layoutTable').rows[0].cells[0]);")>
+        <InlineData("gen01PageHtmlForm.aspx?gid=SAMPLEf", "name=""document""")>
         <InlineData("SetExpression.aspx", "name=""gid""")>
         Public Sub PageOpensWithItsMetadata(ByVal url As String, ByVal shown As String)
             Assert.Contains(shown, New SitePage("/gen/" & url, LoggedIn()).Html)
@@ -315,7 +315,7 @@ Namespace Gen019
         ' its own message (NotSettingSql, NotSave) and closes.
         <Fact>
         Public Sub EmptyReportSqlShowsThePagesOwnMessage()
-            Dim page As New SitePage("/gen/ReportExcute.aspx?currentgid=R1DEMOg&fid=report_qryfilter", LoggedIn())
+            Dim page As New SitePage("/gen/ReportExcute.aspx?currentgid=SAMPLEg&fid=report_qryfilter", LoggedIn())
             Assert.Contains("alert('Ex.\n1.未設定報表的查詢語句!\n2.資料尚未儲存，是否離開?');window.close();", page.Html)
         End Sub
 

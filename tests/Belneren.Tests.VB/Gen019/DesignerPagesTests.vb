@@ -96,16 +96,16 @@ Namespace Gen019
         <Fact>
         Public Sub FieldDeleteAnswersWithTheNewFieldPage()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
-            Dim field As New SitePage("/gen/gen01fieldf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=code", cookies)
+            Dim field As New SitePage("/gen/gen01fieldf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=code", cookies)
             Dim page As New SitePage("/gen/gen01fieldf.aspx?npg=newload", cookies)
             page.PostBack("fid", "d2", "fname", "D2", "porder", "9", "IsDisplay", "on", "IsDisplayTitle", "on", "AllowNull", "on", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save")
             Assert.Equal("儲存成功!;", DesignerSite.Alerts(page.Html))
-            Dim added As New SitePage("/gen/gen01fieldf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=d2", cookies)
+            Dim added As New SitePage("/gen/gen01fieldf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=d2", cookies)
             Assert.Equal("D2", DesignerSite.Value(added.Html, "fname"))
             added.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Del")
             Assert.Equal("", DesignerSite.Alerts(added.Html))
             Assert.Equal("", DesignerSite.Value(added.Html, "fid"))
-            Assert.DoesNotContain("<td>d2</td>", New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=R1DEMOf&fieldtype=f", cookies).Html)
+            Assert.DoesNotContain("<td>d2</td>", New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=SAMPLEf&fieldtype=f", cookies).Html)
         End Sub
 
     End Class

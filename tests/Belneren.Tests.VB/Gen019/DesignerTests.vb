@@ -122,7 +122,7 @@ Namespace Gen019
 
         ' A key that finds no record: the page shows the query's error and still answers.
         <Theory>
-        <InlineData("gen01fieldf.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOf&fid=nosuch")>
+        <InlineData("gen01fieldf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=nosuch")>
         <InlineData("gen02modelg.aspx?gid=NOSUCH")>
         <InlineData("gen03modelg.aspx?gid=NOSUCHf")>
         <InlineData("gen05modelg.aspx?gid=NOSUCHf")>

@@ -75,9 +75,9 @@ Namespace Gen019
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
             Dim export As SitePage = DesignerSite.Program(cookies, "02", "gen010104", "gen010104.aspx")
             export.PostBack("pid", "POP", "__EVENTTARGET", "pid")
-            export.PostBack("Code", "settings", "pgid", "R1DEMO", "exportprog", "Export")
+            export.PostBack("Code", "settings", "pgid", "SAMPLE", "exportprog", "Export")
             Dim xml As String = DesignerSite.Exported(export.Html, cookies)
-            Assert.Contains("<gid>R1DEMOf</gid>", xml)
+            Assert.Contains("<gid>SAMPLEf</gid>", xml)
 
             Dim path As String = "/gen/gen010105.aspx"
             Dim import As SitePage = DesignerSite.Program(cookies, "02", "gen010105", "gen010105.aspx")
@@ -86,7 +86,7 @@ Namespace Gen019
 
             Dim newid As String = "G4" & (DateTime.Now.Ticks Mod 100000000).ToString
             import.PostBack("pid", "POP", "__EVENTTARGET", "pid")
-            import.PostBack("pid", "POP", "OldProgId", "R1DEMO", "NewProgId", newid, "ProgName", "g4 copy", "CopyBtn", "Copy")
+            import.PostBack("pid", "POP", "OldProgId", "SAMPLE", "NewProgId", newid, "ProgName", "g4 copy", "CopyBtn", "Copy")
             Assert.Equal("[" & newid & "] 複製完成!", DesignerSite.Text(import.Html, "msg2"))
             Dim container As New SitePage("/common/pghandle1.aspx?pgid=" & newid, cookies)
             Assert.Contains("headform.aspx?gid=" & newid & "f", container.Html)
@@ -98,7 +98,7 @@ Namespace Gen019
         Public Sub SettingsOfTwoProcessesCarryTheMenusOfBoth()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
             Dim export As SitePage = DesignerSite.Program(cookies, "02", "gen010104", "gen010104.aspx")
-            export.PostBack("Code", "settings", "pgid", "ACT010101,R1DEMO", "exportprog", "Export")
+            export.PostBack("Code", "settings", "pgid", "ACT010101,SAMPLE", "exportprog", "Export")
             Dim xml As String = DesignerSite.Exported(export.Html, cookies)
             Assert.Matches("<apmenu>\s*<pid>POP</pid>", xml)
             Assert.Matches("<apmenu>\s*<pid>ACT</pid>", xml)
@@ -110,7 +110,7 @@ Namespace Gen019
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
             Dim page As SitePage = DesignerSite.Program(cookies, "02", "gen010105", "gen010105.aspx")
             page.PostBack("pid", "POP", "__EVENTTARGET", "pid")
-            page.PostBack("pid", "POP", "OldProgId", "R1DEMO", "NewProgId", "", "CopyBtn", "Copy")
+            page.PostBack("pid", "POP", "OldProgId", "SAMPLE", "NewProgId", "", "CopyBtn", "Copy")
             Assert.Equal("New FileName Can't Be Empty!", DesignerSite.Text(page.Html, "msg2"))
         End Sub
 

@@ -6,7 +6,7 @@ Imports Belneren.Tests.LIC
 Namespace Modular021
     ' The detail form bodyform.aspx as a container frames a program's bf group (&npg=newload), with its
     ' toolbar btnhandleb, on the running site: its messages come from the store's message table
-    ' (xmldata/message.xml, Message.iMessage.GetMessage). R1DEMO's form group is the seeded metadata-only
+    ' (xmldata/message.xml, Message.iMessage.GetMessage). SAMPLE's form group is the seeded metadata-only
     ' program the generic pages run on.
     Public Class BodyFormTests
 
@@ -14,14 +14,14 @@ Namespace Modular021
         Public Sub ToolbarShowsTheStoreMessagesOfAnInsertAndAnUpdate()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
             Dim code As String = "C" & Guid.NewGuid().ToString("N").Substring(0, 6)
-            Dim form As New SitePage("/common/bodyform.aspx?gid=R1DEMOf&npg=newload", cookies)
+            Dim form As New SitePage("/common/bodyform.aspx?gid=SAMPLEf&npg=newload", cookies)
             Try
                 form.PostBack("code", code, "name", "c1 body form", "qty", "1", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
                 Assert.Equal("新增完成", Message(form.Html))
                 form.PostBack("code", code, "name", "c1 changed", "qty", "2", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
                 Assert.Equal("修改完成", Message(form.Html))
             Finally
-                Dim edit As New SitePage("/common/headform.aspx?gid=R1DEMOf&code='" & code & "'", cookies)
+                Dim edit As New SitePage("/common/headform.aspx?gid=SAMPLEf&code='" & code & "'", cookies)
                 edit.PostBack("code", code, "name", "c1 changed", "qty", "2", "btndelete", "delete")
             End Try
         End Sub
@@ -31,10 +31,10 @@ Namespace Modular021
         <Fact>
         Public Sub FormOpensEmptyWithoutAKeyAndARowByAKeyWithAPlusSign()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
-            Assert.Contains("name=""code""", New SitePage("/common/bodyform.aspx?gid=R1DEMOf", cookies).Html)
+            Assert.Contains("name=""code""", New SitePage("/common/bodyform.aspx?gid=SAMPLEf", cookies).Html)
             Dim run As String = MenuProgram.Rows(New String() {"+1", "plus row", "1"})
             Try
-                Dim form As New SitePage("/common/bodyform.aspx?gid=R1DEMOf&code=" & WebUtility.UrlEncode("'" & run & "+1'"), cookies)
+                Dim form As New SitePage("/common/bodyform.aspx?gid=SAMPLEf&code=" & WebUtility.UrlEncode("'" & run & "+1'"), cookies)
                 Assert.Matches("value=""plus row""[^>]*name=""name""|name=""name""[^>]*value=""plus row""", form.Html)
             Finally
                 Dim db As Belneren.Web.DataAccess.BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass()

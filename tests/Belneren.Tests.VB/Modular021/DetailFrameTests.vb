@@ -105,7 +105,7 @@ Namespace Modular021
                         Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
                         If i Mod 2 = 1 Then
                             For j As Integer = 1 To 40
-                                Dim other As New SitePage("/common/bodyform.aspx?gid=R1DEMOf&npg=newload", cookies)
+                                Dim other As New SitePage("/common/bodyform.aspx?gid=SAMPLEf&npg=newload", cookies)
                                 If Not other.Html.Contains("name=""code""") Then failures.Add(Message(other.Html, "btnhandle1_msg1"))
                             Next
                             Return

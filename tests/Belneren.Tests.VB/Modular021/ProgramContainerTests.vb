@@ -6,7 +6,7 @@ Imports Belneren.Tests.LIC
 
 Namespace Modular021
     ' The program containers (/common/pghandle*.aspx?pgid=) and the generic runtime pages of 021 on the
-    ' running site, behind the login (LoginInSystem, as the login page's script calls it). R1DEMO is a
+    ' running site, behind the login (LoginInSystem, as the login page's script calls it). SAMPLE is a
     ' program defined only in the metadata (xmldata apmodel/apmodelg/apfield, table r1demo), page type 01.
     Public Class ProgramContainerTests
 
@@ -42,22 +42,22 @@ Namespace Modular021
 
         Private Shared Function Codes(ByVal html As String) As String
             Dim s As String = ""
-            For Each m As Match In Regex.Matches(html, "<a[^>]*href=""headform\.aspx\?gid=R1DEMOf&amp;code=[^""]*""[^>]*>([^<]*)</a>")
+            For Each m As Match In Regex.Matches(html, "<a[^>]*href=""headform\.aspx\?gid=SAMPLEf&amp;code=[^""]*""[^>]*>([^<]*)</a>")
                 s &= m.Groups(1).Value & ";"
             Next
             Return s
         End Function
 
-        ' The POP module's menu (005 getMenus) links R1DEMO to its container, which shows the common pages.
+        ' The POP module's menu (005 getMenus) links SAMPLE to its container, which shows the common pages.
         <Fact>
         Public Sub MetadataOnlyProgramOpensInPghandle1WithTheCommonPages()
             Dim cookies As CookieContainer = LoggedIn()
             Dim links As String = Menu(cookies, "POP", "apmenu", "")
-            Dim link As Match = Regex.Match(links, "loadpg\('\.\./common/([^']*)','R1DEMO'")
+            Dim link As Match = Regex.Match(links, "loadpg\('\.\./common/([^']*)','SAMPLE'")
             Assert.True(link.Success, links)
-            Dim page As New SitePage("/common/" & link.Groups(1).Value & "?pgid=R1DEMO", cookies)
-            Assert.Contains("<iframe name=""headgrid"" id=""headgrid"" src=""headgrid.aspx?gid=R1DEMOg""", page.Html)
-            Assert.Contains("<iframe name=""headform"" id=""headform"" src=""headform.aspx?gid=R1DEMOf&amp;npg=newload""", page.Html)
+            Dim page As New SitePage("/common/" & link.Groups(1).Value & "?pgid=SAMPLE", cookies)
+            Assert.Contains("<iframe name=""headgrid"" id=""headgrid"" src=""headgrid.aspx?gid=SAMPLEg""", page.Html)
+            Assert.Contains("<iframe name=""headform"" id=""headform"" src=""headform.aspx?gid=SAMPLEf&amp;npg=newload""", page.Html)
         End Sub
 
         ' The programs of the repo that ship their own pages (/ACT/<gid>.aspx), one per container kind their
@@ -90,11 +90,11 @@ Namespace Modular021
         <Fact>
         Public Sub MetadataOnlyProgramAddsListsQueriesSavesAndDeletesARow()
             Dim cookies As CookieContainer = LoggedIn()
-            Dim form As New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies)
+            Dim form As New SitePage("/common/headform.aspx?gid=SAMPLEf&npg=newload", cookies)
             form.PostBack("code", "T1", "name", "r1 test row", "qty", "2", "btnupdate", "save")
             Assert.Equal("存檔完成", Message(form.Html))
 
-            Dim grid As New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
+            Dim grid As New SitePage("/common/headgrid.aspx?gid=SAMPLEg", cookies)
             grid.PostBack("code", "T1", "name", "", "btnquery", "query")
             Assert.Equal("T1;", Codes(grid.Html))
             grid.PostBack("code", "", "name", "test r", "btnquery", "query")
@@ -102,15 +102,15 @@ Namespace Modular021
             grid.PostBack("code", "", "name", "no such name", "btnquery", "query")
             Assert.Equal("", Codes(grid.Html))
 
-            Dim edit As New SitePage("/common/headform.aspx?gid=R1DEMOf&code='T1'", cookies)
+            Dim edit As New SitePage("/common/headform.aspx?gid=SAMPLEf&code='T1'", cookies)
             Assert.Matches("value=""r1 test row""[^>]*name=""name""|name=""name""[^>]*value=""r1 test row""", edit.Html)
             edit.PostBack("code", "T1", "name", "r1 changed", "qty", "3", "btnupdate", "save")
             Assert.Equal("存檔完成", Message(edit.Html))
-            edit = New SitePage("/common/headform.aspx?gid=R1DEMOf&code='T1'", cookies)
+            edit = New SitePage("/common/headform.aspx?gid=SAMPLEf&code='T1'", cookies)
             Assert.Matches("value=""r1 changed""[^>]*name=""name""|name=""name""[^>]*value=""r1 changed""", edit.Html)
 
             edit.PostBack("code", "T1", "name", "r1 changed", "qty", "3", "btndelete", "delete")
-            grid = New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
+            grid = New SitePage("/common/headgrid.aspx?gid=SAMPLEg", cookies)
             grid.PostBack("code", "T1", "name", "", "btnquery", "query")
             Assert.Equal("", Codes(grid.Html))
         End Sub
@@ -120,17 +120,17 @@ Namespace Modular021
         <Fact>
         Public Sub NumberFieldQueriedWithLikeListsItsRow()
             Dim cookies As CookieContainer = LoggedIn()
-            Const Field As String = "/gen/gen01fieldg.aspx?pid=POP&pgid=R1DEMO&gid=R1DEMOg&fid=qty"
+            Const Field As String = "/gen/gen01fieldg.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEg&fid=qty"
             Gen019.BrowserForm.Submit(New SitePage(Field, cookies), "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "Isquery", "on", "codeqr", "08")
-            Dim form As New SitePage("/common/headform.aspx?gid=R1DEMOf&npg=newload", cookies)
+            Dim form As New SitePage("/common/headform.aspx?gid=SAMPLEf&npg=newload", cookies)
             form.PostBack("code", "T4", "name", "r1 like row", "qty", "7319", "btnupdate", "save")
             Try
-                Dim grid As New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
+                Dim grid As New SitePage("/common/headgrid.aspx?gid=SAMPLEg", cookies)
                 grid.PostBack("code", "", "name", "", "qty", "731", "btnquery", "query")
                 Assert.Equal("T4;", Codes(grid.Html))
             Finally
                 Gen019.BrowserForm.Submit(New SitePage(Field, cookies), "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "Isquery", Nothing, "codeqr", "")
-                Call New SitePage("/common/headform.aspx?gid=R1DEMOf&code='T4'", cookies).PostBack("code", "T4", "name", "r1 like row", "qty", "7319", "btndelete", "delete")
+                Call New SitePage("/common/headform.aspx?gid=SAMPLEf&code='T4'", cookies).PostBack("code", "T4", "name", "r1 like row", "qty", "7319", "btndelete", "delete")
             End Try
         End Sub
 
@@ -139,13 +139,13 @@ Namespace Modular021
         <Fact>
         Public Sub OldBodyFormSavesARowOnPostgreSql()
             Dim cookies As CookieContainer = LoggedIn()
-            Dim form As New SitePage("/common/bodyform.aspx?gid=R1DEMOf&npg=newload", cookies)
+            Dim form As New SitePage("/common/bodyform.aspx?gid=SAMPLEf&npg=newload", cookies)
             form.PostBack("code", "T2", "name", "r1 body form", "qty", "1", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
             Assert.DoesNotContain("exceptionMessage", form.Html)
-            Dim grid As New SitePage("/common/headgrid.aspx?gid=R1DEMOg", cookies)
+            Dim grid As New SitePage("/common/headgrid.aspx?gid=SAMPLEg", cookies)
             grid.PostBack("code", "T2", "name", "", "btnquery", "query")
             Assert.Equal("T2;", Codes(grid.Html))
-            Dim edit As New SitePage("/common/headform.aspx?gid=R1DEMOf&code='T2'", cookies)
+            Dim edit As New SitePage("/common/headform.aspx?gid=SAMPLEf&code='T2'", cookies)
             edit.PostBack("code", "T2", "name", "r1 body form", "qty", "1", "btndelete", "delete")
         End Sub
 

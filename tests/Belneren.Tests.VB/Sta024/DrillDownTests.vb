@@ -17,7 +17,7 @@ Namespace Sta024
         Public Sub StatisticsCellLinkListsTheRowsOfItsCell()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
             Dim run As String = MenuProgram.Rows({"A", "north", "2"}, {"B", "north", "3"}, {"C", "south", "5"})
-            Gen019.BrowserForm.Submit(New SitePage(Field, cookies), "NextLevelLink", "../common/headgrid.aspx?gid=R1DEMOg&", "NextLevelLink2", "../common/headgrid.aspx?gid=R1DEMOg&", "btnSave", "存檔")
+            Gen019.BrowserForm.Submit(New SitePage(Field, cookies), "NextLevelLink", "../common/headgrid.aspx?gid=SAMPLEg&", "NextLevelLink2", "../common/headgrid.aspx?gid=SAMPLEg&", "btnSave", "存檔")
             Try
                 Dim page As SitePage = MenuProgram.Open("R2STA", cookies)
                 page.PostBack("code", run, "endcode", run & "Z", "AllQueryField", "code", "AllQueryField", "name", "SumField", "qty",
