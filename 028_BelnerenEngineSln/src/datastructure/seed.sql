@@ -223,7 +223,7 @@ values ('ADMIN', 'por0303a', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'por0305', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'por0306', '1', '1', '0', '0', '0', '1', '0', '0', '0');
 -- 008, 023, 024: the report programs with criteria (R2CR Crystal Reports, R2RS Reporting Services) and the
--- statistics program R2STA, over the rows of SAMPLE's table r1demo, in the POP menu for ADMIN.
+-- statistics program R2STA, over the rows of SAMPLE's table sample, in the POP menu for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'R2CR', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'R2RS', '1', '1', '0', '0', '0', '1', '0', '0', '0'),

@@ -190,14 +190,14 @@ Namespace Gen019
         <Fact>
         Public Sub ImportButtonAndSelectFormSettingsAreBuiltAndStored()
             Dim cookies As CookieContainer = LoggedIn()
-            Const Sql As String = "select code, name from r1demo where code like '@@code#r@@%'"
+            Const Sql As String = "select code, name from sample where code like '@@code#r@@%'"
             Dim selectForm As New SitePage("/gen/SetiSelectForm.aspx?DataSchema=SAMPLEf", cookies)
             Submit(selectForm, "DDLConditions", Sql, "ExecuteBtn", "x")
             Assert.Equal("code;name;", Options(selectForm.Html, "datatextd"))
             Assert.Matches("<td>code</td><td><input type=""text"" value=""code"" name=""QueryGrid", selectForm.Html)
             Dim xml As String = "<SelectForm><RVOTHER><DataSchema></DataSchema><tWidth>640</tWidth><tHeight>480</tHeight><IsQuery>1</IsQuery>" &
                 "<SettingType>0</SettingType><DataSource>" & WebUtility.HtmlEncode(Sql) & "</DataSource><DataTextD>name</DataTextD><DataValueD>code</DataValueD>" &
-                "<DataTextL></DataTextL><ExtbName>r1demo</ExtbName><JoinConditions></JoinConditions></RVOTHER>" &
+                "<DataTextL></DataTextL><ExtbName>sample</ExtbName><JoinConditions></JoinConditions></RVOTHER>" &
                 "<RVFIELD><fid>code</fid><fname>Code</fname><porder>010</porder></RVFIELD></SelectForm>"
             selectForm = New SitePage("/gen/SetiSelectForm.aspx?DataSchema=SAMPLEf", cookies)
             Submit(selectForm, "XmlSetting", xml, "XmlBtn", "x")
@@ -301,7 +301,7 @@ Namespace Gen019
         <InlineData("setJavaScript.aspx?pt=js&gid=SAMPLEf&pgid=SAMPLE&fid=name&codeft=01&pagetype=f", "TrFieldShow(&#39;01&#39;,&#39;f&#39;,&#39;&#39;,&#39;qty&#39;)")>
         <InlineData("setJavascriptAll.aspx?gid=SAMPLEf", "<td>qty</td><td>Qty</td>")>
         <InlineData("setStyle.aspx?styleStr=width:100px;", "value=""width:100px;"" name=""styleText""")>
-        <InlineData("selectTableName.aspx?queryName=r1", "<option value=""r1demo"">r1demo</option>")>
+        <InlineData("selectTableName.aspx?queryName=samp", "<option value=""sample"">sample</option>")>
         <InlineData("setRequestQueryString.aspx?pgid=SAMPLE", "new Array('SAMPLEg','SAMPLEf');")>
         <InlineData("gen01PageSelectFields.aspx?gid=SAMPLEf&tabid=1", "<td>qty</td><td>Qty</td><td>1</td><td>3</td>")>
         <InlineData("gen01PageDesigner.aspx?gid=SAMPLEf", "tdClick('0',document.getElementById('layoutTable').rows[0].cells[0]);")>

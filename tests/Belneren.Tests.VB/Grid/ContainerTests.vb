@@ -85,7 +85,7 @@ Namespace Grid
             Dim host As GridHost = GridSite.Host
             Assert.Equal(" and apuser.groupid = '01' and apuser.compid = '01' and apuser.userid = 'admin'", host.Scalar("select getwherestring('apuser','pop010101','groupid','01','compid','01','userid','admin')"))
             Assert.Equal(" and products.compid = '01'", host.Scalar("select getwherestring('products','por0101','groupid','','compid','01','userid','admin')"))
-            Assert.Equal("", host.Scalar("select getwherestring('r1demo','SAMPLE','groupid','01','compid','01','userid','admin')"))
+            Assert.Equal("", host.Scalar("select getwherestring('sample','SAMPLE','groupid','01','compid','01','userid','admin')"))
         End Sub
 
     End Class

@@ -13,7 +13,7 @@ Namespace Modular021
         <Fact>
         Public Sub SentStatementWaitsInTheQueueUntilTheServiceTakesIt()
             Dim queue As iProvider = iSelector.GetDbClass()
-            Dim sql As String = "update r1demo set qty = qty where code = '" & Guid.NewGuid().ToString("N").Substring(0, 12) & "'"
+            Dim sql As String = "update sample set qty = qty where code = '" & Guid.NewGuid().ToString("N").Substring(0, 12) & "'"
             Dim id As String = queue.SendMessage(sql)
             Dim db As BaseDataProvider = DbSelector.GetDbClass()
             Try

@@ -38,7 +38,7 @@ Namespace Modular021
                 Assert.Matches("value=""plus row""[^>]*name=""name""|name=""name""[^>]*value=""plus row""", form.Html)
             Finally
                 Dim db As Belneren.Web.DataAccess.BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass()
-                db.ExecuteSQL("delete from r1demo where code like '" & run & "%'")
+                db.ExecuteSQL("delete from sample where code like '" & run & "%'")
                 db.Dispose()
             End Try
         End Sub

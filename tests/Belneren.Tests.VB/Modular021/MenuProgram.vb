@@ -7,7 +7,7 @@ Imports Xunit
 Namespace Modular021
     ' A program of the POP menu opened as the portal opens it: the menu link (005 getMenus, loadpg) gives
     ' the container (/common/pghandle*.aspx?pgid=), whose frame holds the program's page. The report
-    ' programs R2CR, R2RS and R2STA report on SAMPLE's table r1demo; Rows adds rows of a test's own
+    ' programs R2CR, R2RS and R2STA report on SAMPLE's table sample; Rows adds rows of a test's own
     ' there (codes of one run).
     Friend Class MenuProgram
 
@@ -22,13 +22,13 @@ Namespace Modular021
             Return New SitePage(page.PathAndQuery, cookies)
         End Function
 
-        ' Rows (code, name, qty) in r1demo whose codes start with a key of this run, which is returned.
+        ' Rows (code, name, qty) in sample whose codes start with a key of this run, which is returned.
         Friend Shared Function Rows(ByVal ParamArray values()() As String) As String
             Dim run As String = "R2" & Guid.NewGuid().ToString("N").Substring(0, 6).ToUpperInvariant()
             Dim db As Belneren.Web.DataAccess.BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass()
             Try
                 For Each r() As String In values
-                    db.ExecuteSQL("insert into r1demo (code, name, qty) values ('" & run & r(0) & "', '" & r(1) & "', " & r(2) & ")")
+                    db.ExecuteSQL("insert into sample (code, name, qty) values ('" & run & r(0) & "', '" & r(1) & "', " & r(2) & ")")
                 Next
             Finally
                 db.Dispose()

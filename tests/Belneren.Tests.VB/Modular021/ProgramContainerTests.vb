@@ -7,7 +7,7 @@ Imports Belneren.Tests.LIC
 Namespace Modular021
     ' The program containers (/common/pghandle*.aspx?pgid=) and the generic runtime pages of 021 on the
     ' running site, behind the login (LoginInSystem, as the login page's script calls it). SAMPLE is a
-    ' program defined only in the metadata (xmldata apmodel/apmodelg/apfield, table r1demo), page type 01.
+    ' program defined only in the metadata (xmldata apmodel/apmodelg/apfield, table sample), page type 01.
     Public Class ProgramContainerTests
 
         Friend Shared Function LoggedIn() As CookieContainer

@@ -6,7 +6,7 @@ Imports Xunit
 
 Namespace Sta024
     ' Statistics (024 /sta/ReportForm.aspx): the program R2STA (page type 04, container pghandles) totals
-    ' r1demo's qty in a cross-tab whose rows and columns are two of its query fields, with row, column
+    ' sample's qty in a cross-tab whose rows and columns are two of its query fields, with row, column
     ' and grand totals (PgSqlAnlayzer on DatabaseType=pgsql).
     Public Class StatisticsTests
 

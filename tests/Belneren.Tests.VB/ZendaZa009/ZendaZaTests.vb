@@ -22,14 +22,14 @@ Namespace ZendaZa009
             Dim db As New PgSqlProvider(ConfigurationManager.AppSettings("ConnectString"))
             Try
                 db.BeginTransaction()
-                db.ExecuteSQL("insert into r1demo (code, name, qty) values ('" & run & "A', 'north', 1)")
-                db.ExecuteSQL("insert into r1demo (code, name, qty) values ('" & run & "B', 'north', 2)")
+                db.ExecuteSQL("insert into sample (code, name, qty) values ('" & run & "A', 'north', 1)")
+                db.ExecuteSQL("insert into sample (code, name, qty) values ('" & run & "B', 'north', 2)")
                 db.CommitTransaction()
-                Dim dt As DataTable = db.GetDataTable("select code from r1demo where code like '" & run & "%'")
+                Dim dt As DataTable = db.GetDataTable("select code from sample where code like '" & run & "%'")
                 Assert.Equal(2, dt.Rows.Count)
             Finally
                 Dim clean As New PgSqlProvider(ConfigurationManager.AppSettings("ConnectString"))
-                clean.ExecuteSQL("delete from r1demo where code like '" & run & "%'")
+                clean.ExecuteSQL("delete from sample where code like '" & run & "%'")
             End Try
         End Sub
 
