@@ -6,7 +6,7 @@ Imports Xunit
 
 Namespace CrReport008
     ' Reports with criteria: the criteria form is 021 Hdb's from the program's apfieldquery rows (isquery),
-    ' the report is apmodelg.qryfilter with @code#r@ / @endcode#e@ filled from it. R2CR opens in the
+    ' the report is apmodelg.qryfilter with @code#r@ / @endcode#e@ filled from it. SAMPLECR opens in the
     ' Crystal Reports viewer (008, its stand-in shows the rows), R2RS in the Reporting Services viewer
     ' (023), which loads the report server's address (its stand-in runs the query) into its frame.
     Public Class ReportCriteriaTests
@@ -22,7 +22,7 @@ Namespace CrReport008
         <Fact>
         Public Sub CrystalReportShowsOnlyTheRowsOfTheCriteria()
             Dim run As String = MenuProgram.Rows({"A", "north", "2"}, {"B", "north", "3"}, {"C", "south", "5"})
-            Dim page As SitePage = MenuProgram.Open("R2CR", ProgramContainerTests.LoggedIn())
+            Dim page As SitePage = MenuProgram.Open("SAMPLECR", ProgramContainerTests.LoggedIn())
             Assert.Matches("<input type=""text"" name=""endcode"" id=""endcode""", page.Html)
             page.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Query", "code", run & "B", "endcode", run & "C")
             Assert.Equal(run & "B;" & run & "C;", Codes(page.Html))
@@ -45,7 +45,7 @@ Namespace CrReport008
         <Fact>
         Public Sub CrystalReportInEasyUiModeRunsWithTheCriteriaOfTheAddress()
             Dim run As String = MenuProgram.Rows({"A", "north", "2"}, {"B", "north", "3"})
-            Dim page As New SitePage("/CrReport/CrReportViewerWithCretiria.aspx?gid=R2CR&RenderMode=EasyUI&code=" & run & "B&endcode=" & run & "Z", ProgramContainerTests.LoggedIn())
+            Dim page As New SitePage("/CrReport/CrReportViewerWithCretiria.aspx?gid=SAMPLECR&RenderMode=EasyUI&code=" & run & "B&endcode=" & run & "Z", ProgramContainerTests.LoggedIn())
             Assert.Equal(run & "B;", Codes(page.Html))
             Assert.Matches("<table id=""InputTable"" style=""display:none;""", page.Html)
         End Sub
