@@ -7,7 +7,7 @@ Imports Xunit
 Namespace CrReport008
     ' Reports with criteria: the criteria form is 021 Hdb's from the program's apfieldquery rows (isquery),
     ' the report is apmodelg.qryfilter with @code#r@ / @endcode#e@ filled from it. SAMPLECR opens in the
-    ' Crystal Reports viewer (008, its stand-in shows the rows), R2RS in the Reporting Services viewer
+    ' Crystal Reports viewer (008, its stand-in shows the rows), SAMPLERS in the Reporting Services viewer
     ' (023), which loads the report server's address (its stand-in runs the query) into its frame.
     Public Class ReportCriteriaTests
 
@@ -31,7 +31,7 @@ Namespace CrReport008
         <Fact>
         Public Sub RsReportShowsOnlyTheRowsOfTheCriteria()
             Dim run As String = MenuProgram.Rows({"A", "north", "2"}, {"B", "north", "3"}, {"C", "south", "5"})
-            Dim page As SitePage = MenuProgram.Open("R2RS", ProgramContainerTests.LoggedIn())
+            Dim page As SitePage = MenuProgram.Open("SAMPLERS", ProgramContainerTests.LoggedIn())
             page.PostBack("code", run & "A", "endcode", run & "B", "btnquery.x", "1", "btnquery.y", "1")
             Dim frame As Match = Regex.Match(page.Html, "openframe\.src='([^']*)'")
             Assert.True(frame.Success, page.Html)

@@ -22,7 +22,7 @@ Namespace RsReport023
         ' one still fills and locks its criterion.
         <Fact>
         Public Sub CriteriaViewerOpensWithAValueWithoutAName()
-            Dim page As New SitePage("/RsReport/rsReportViewerWithCretiria.aspx?gid=R2RS&code=A1&print", ProgramContainerTests.LoggedIn())
+            Dim page As New SitePage("/RsReport/rsReportViewerWithCretiria.aspx?gid=SAMPLERS&code=A1&print", ProgramContainerTests.LoggedIn())
             Assert.Contains("<input type=""text"" value=""A1"" readonly=""ReadOnly"" name=""code""", page.Html)
         End Sub
     End Class
