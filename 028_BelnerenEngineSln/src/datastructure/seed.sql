@@ -223,11 +223,11 @@ values ('ADMIN', 'por0303a', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'por0305', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'por0306', '1', '1', '0', '0', '0', '1', '0', '0', '0');
 -- 008, 023, 024: the report programs with criteria (SAMPLECR Crystal Reports, SAMPLERS Reporting Services) and the
--- statistics program R2STA, over the rows of SAMPLE's table sample, in the POP menu for ADMIN.
+-- statistics program SAMPLESTA, over the rows of SAMPLE's table sample, in the POP menu for ADMIN.
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)
 values ('ADMIN', 'SAMPLECR', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
        ('ADMIN', 'SAMPLERS', '1', '1', '0', '0', '0', '1', '0', '0', '0'),
-       ('ADMIN', 'R2STA', '1', '1', '0', '0', '0', '1', '0', '0', '0');
+       ('ADMIN', 'SAMPLESTA', '1', '1', '0', '0', '0', '1', '0', '0', '0');
 -- 019 designer: the role's rights on the programs of the designer process GEN (menu 01: the
 -- designer frameset and the older single pages; the designer's own screens, not in the menu).
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck)

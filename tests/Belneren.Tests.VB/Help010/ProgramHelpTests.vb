@@ -13,7 +13,7 @@ Namespace Help010
         <Fact>
         Public Sub ProgramHelpShowsTheTextsOfTheHelpMaintenance()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
-            Dim page As SitePage = MenuProgram.Open("R2STA", cookies)
+            Dim page As SitePage = MenuProgram.Open("SAMPLESTA", cookies)
             Dim button As Match = Regex.Match(page.Html, "window\.open\('\.\./help/(help\.aspx\?[^']*)'")
             Assert.True(button.Success, page.Html)
             Dim help As New SitePage("/help/" & WebUtility.HtmlDecode(button.Groups(1).Value), cookies)

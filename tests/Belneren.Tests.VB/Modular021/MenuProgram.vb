@@ -7,7 +7,7 @@ Imports Xunit
 Namespace Modular021
     ' A program of the POP menu opened as the portal opens it: the menu link (005 getMenus, loadpg) gives
     ' the container (/common/pghandle*.aspx?pgid=), whose frame holds the program's page. The report
-    ' programs SAMPLECR, SAMPLERS and R2STA report on SAMPLE's table sample; Rows adds rows of a test's own
+    ' programs SAMPLECR, SAMPLERS and SAMPLESTA report on SAMPLE's table sample; Rows adds rows of a test's own
     ' there (codes of one run).
     Friend Class MenuProgram
 

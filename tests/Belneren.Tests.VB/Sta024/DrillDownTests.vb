@@ -5,13 +5,13 @@ Imports Belneren.Tests.Modular021
 Imports Xunit
 
 Namespace Sta024
-    ' A statistics cell's drill-down: the designer gives R2STA's total qty a next-level link (gen02field's
+    ' A statistics cell's drill-down: the designer gives SAMPLESTA's total qty a next-level link (gen02field's
     ' NextLevelLink, the form SetNextLevelLinkSta writes for a grid: ../common/headgrid.aspx?gid=&), each
     ' cell of the cross-tab links it with its row and column values (iAnalyzer.GetTrueUrl), and the grid
     ' that the link opens (021 headgrid) lists the rows of those values. The link is taken off again.
     Public Class DrillDownTests
 
-        Private Const Field As String = "/gen/gen02field.aspx?pid=POP&pgid=R2STA&gid=R2STA&fid=qty"
+        Private Const Field As String = "/gen/gen02field.aspx?pid=POP&pgid=SAMPLESTA&gid=SAMPLESTA&fid=qty"
 
         <Fact>
         Public Sub StatisticsCellLinkListsTheRowsOfItsCell()
@@ -19,7 +19,7 @@ Namespace Sta024
             Dim run As String = MenuProgram.Rows({"A", "north", "2"}, {"B", "north", "3"}, {"C", "south", "5"})
             Gen019.BrowserForm.Submit(New SitePage(Field, cookies), "NextLevelLink", "../common/headgrid.aspx?gid=SAMPLEg&", "NextLevelLink2", "../common/headgrid.aspx?gid=SAMPLEg&", "btnSave", "存檔")
             Try
-                Dim page As SitePage = MenuProgram.Open("R2STA", cookies)
+                Dim page As SitePage = MenuProgram.Open("SAMPLESTA", cookies)
                 page.PostBack("code", run, "endcode", run & "Z", "AllQueryField", "code", "AllQueryField", "name", "SumField", "qty",
                               "fieldV", "name", "fieldH", "code", "SumField_Value", "qty", "titletxtbox", "R3",
                               "btnhandle1$buttonclick", "qry", "btnhandle1$btnquery.x", "1", "btnhandle1$btnquery.y", "1")

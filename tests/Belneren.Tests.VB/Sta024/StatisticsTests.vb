@@ -5,7 +5,7 @@ Imports Belneren.Tests.Modular021
 Imports Xunit
 
 Namespace Sta024
-    ' Statistics (024 /sta/ReportForm.aspx): the program R2STA (page type 04, container pghandles) totals
+    ' Statistics (024 /sta/ReportForm.aspx): the program SAMPLESTA (page type 04, container pghandles) totals
     ' sample's qty in a cross-tab whose rows and columns are two of its query fields, with row, column
     ' and grand totals (PgSqlAnlayzer on DatabaseType=pgsql).
     Public Class StatisticsTests
@@ -26,7 +26,7 @@ Namespace Sta024
         <Fact>
         Public Sub StatisticsProgramShowsTheCrossTabOfTheRowsWithTotals()
             Dim run As String = MenuProgram.Rows({"A", "north", "2"}, {"B", "north", "3"}, {"C", "south", "5"})
-            Dim page As SitePage = MenuProgram.Open("R2STA", ProgramContainerTests.LoggedIn())
+            Dim page As SitePage = MenuProgram.Open("SAMPLESTA", ProgramContainerTests.LoggedIn())
             Assert.Contains("<option value=""name"">Name</option>", page.Html)
             ' what the page's script posts: the first two query fields picked are the row and the column
             page.PostBack("code", run, "endcode", run & "Z", "AllQueryField", "code", "AllQueryField", "name", "SumField", "qty",
@@ -44,7 +44,7 @@ Namespace Sta024
         <Fact>
         Public Sub StoredValuesShowAsTextAndAStartOnlyRangeShowsInTheQueryLine()
             Dim run As String = MenuProgram.Rows({"A", "qty<5", "2"})
-            Dim page As SitePage = MenuProgram.Open("R2STA", ProgramContainerTests.LoggedIn())
+            Dim page As SitePage = MenuProgram.Open("SAMPLESTA", ProgramContainerTests.LoggedIn())
             page.PostBack("code", run, "endcode", "", "name", "qty<5", "AllQueryField", "code", "AllQueryField", "name", "SumField", "qty",
                           "fieldV", "name", "fieldH", "code", "SumField_Value", "qty", "titletxtbox", "R2 text",
                           "btnhandle1$buttonclick", "qry", "btnhandle1$btnquery.x", "1", "btnhandle1$btnquery.y", "1")
@@ -57,7 +57,7 @@ Namespace Sta024
         ' its box, so that the query posts it back.
         <Fact>
         Public Sub ACriterionPassedInTheAddressShowsInItsBox()
-            Dim page As New SitePage("/sta/ReportForm.aspx?gid=R2STA&name=north", ProgramContainerTests.LoggedIn())
+            Dim page As New SitePage("/sta/ReportForm.aspx?gid=SAMPLESTA&name=north", ProgramContainerTests.LoggedIn())
             Assert.Equal("north", Gen019.BrowserForm.Value(page.Html, "name"))
         End Sub
 
