@@ -13,11 +13,11 @@ create table if not exists batchservice (
 );
 
 -- 表頭與表身的示範資料表,設計工具做的表頭表身程式(頁面類型07、09、10、11、12、13、17、20)以表頭主鍵hid連到表身
-create table if not exists d1head (
+create table if not exists samplehead (
     hid varchar(20) not null primary key,
     name varchar(50) default ''
 );
-create table if not exists d1body (
+create table if not exists samplebody (
     hid varchar(20) not null,
     bodyno varchar(10) not null,
     item varchar(50) default '',

@@ -4,8 +4,8 @@ Imports Xunit
 Imports Belneren.Tests.LIC
 
 Namespace Modular021
-    ' Programs with a detail table made in the designer (gen01process, SetMenuCode, gen01model on d1head with
-    ' the detail table d1body, gen01modelg, gen01fieldg) and opened from the EIPFREE menu through their
+    ' Programs with a detail table made in the designer (gen01process, SetMenuCode, gen01model on samplehead with
+    ' the detail table samplebody, gen01modelg, gen01fieldg) and opened from the EIPFREE menu through their
     ' container, as a user does: the master form hands its key to the detail grid and form frames.
     Public Class DetailFrameTests
 
@@ -46,10 +46,10 @@ Namespace Modular021
             Dim pgid As String = d.Run & "P" & codept
             d.NewProcess(d.Run, "Process " & d.Run)
             d.MenuCodes(d.Run, "01", "Setup")
-            d.NewProgram(d.Run, pgid, codept, "d1head", "d1body")
+            d.NewProgram(d.Run, pgid, codept, "samplehead", "samplebody")
             If codept = "17" Or codept = "20" Then
                 Dim group As SitePage = d.Open("/gen/gen01modelg.aspx?npg=newload")
-                Gen019.BrowserForm.Submit(group, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "gid", pgid & "bf", "formtype", "bf", "tbname", "d1body",
+                Gen019.BrowserForm.Submit(group, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "gid", pgid & "bf", "formtype", "bf", "tbname", "samplebody",
                                       "numonpage", "2", "isadd", "on", "isupd", "on", "isdel", "on", "isswitch", "on", "selectedValue", "hid,bodyno")
                 Assert.Equal("儲存成功!", Gen019.Designer.Alert(group.Html))
             End If
@@ -90,7 +90,7 @@ Namespace Modular021
             Dim pgid As String = d.Run & "P20"
             d.NewProcess(d.Run, "Process " & d.Run)
             d.MenuCodes(d.Run, "01", "Setup")
-            d.NewProgram(d.Run, pgid, "20", "d1head", "d1body")
+            d.NewProgram(d.Run, pgid, "20", "samplehead", "samplebody")
             Dim group As SitePage = d.Open("/gen/gen01modelg.aspx?pgid=" & pgid & "&pig=" & d.Run & "&gid=" & pgid & "f")
             Gen019.BrowserForm.Submit(group, "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "numonpage", "2", "selectedValue", "name")
             Assert.Equal("儲存成功!", Gen019.Designer.Alert(group.Html))
