@@ -155,7 +155,7 @@ insert into apcodeb (otherid, code, othername)
 values ('k', '1', '同意'), ('k', '2', '不同意'), ('k', '3', '退回'),
        ('kc', '01', '資料正確'), ('kc', '02', '資料不全'), ('kc', '03', '其他');
 
--- MREP: report viewers (008 Crystal Reports users report pop0301, 018 Excel user form pop0302)
+-- Report viewers (008 Crystal Reports users report pop0301, 018 Excel user form pop0302)
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'pop0301', '1', '1', '0', '0', '0', '1', '0', '0', '0');
 insert into aproleright (roleid, pgid, checking, qrycheck, inscheck, updcheck, delcheck, rptcheck, dinscheck, dupdcheck, ddelcheck) values ('ADMIN', 'pop0302', '1', '1', '0', '0', '0', '1', '0', '0', '0');
 insert into apexcelseth (pgid, name, excelsrc, pid) values ('pop0302', 'User form (Excel)', 'pop0302.xls', 'POP');
