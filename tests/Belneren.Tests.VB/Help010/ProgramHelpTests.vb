@@ -21,8 +21,8 @@ Namespace Help010
             Dim pgid As String = Regex.Match(help.Html, "id=pgid value=""([^""]*)""").Groups(1).Value
             ' the page's script opens the main frame on Conten.aspx?pid=&pgid=
             Dim main As New SitePage("/help/Conten.aspx?pid=" & pid & "&pgid=" & pgid, cookies)
-            Assert.Contains("<h3>R1 demo totals by name and code</h3>", main.Html)
-            Assert.Matches("<p>Totals of the quantities of R1 demo[^<]*</p><div>Pick two fields[^<]*</div><div>Each cell is the total", main.Html)
+            Assert.Contains("<h3>Sample totals by name and code</h3>", main.Html)
+            Assert.Matches("<p>Totals of the quantities of Sample[^<]*</p><div>Pick two fields[^<]*</div><div>Each cell is the total", main.Html)
         End Sub
 
     End Class
