@@ -13,7 +13,7 @@ Namespace CrReport008
 
         Private Shared Function Codes(ByVal html As String) As String
             Dim s As String = ""
-            For Each m As Match In Regex.Matches(html, "<tr><td>(R2\w+)</td>")
+            For Each m As Match In Regex.Matches(html, "<tr><td>(RUN\w+)</td>")
                 s &= m.Groups(1).Value & ";"
             Next
             Return s

@@ -24,7 +24,7 @@ Namespace Modular021
 
         ' Rows (code, name, qty) in sample whose codes start with a key of this run, which is returned.
         Friend Shared Function Rows(ByVal ParamArray values()() As String) As String
-            Dim run As String = "R2" & Guid.NewGuid().ToString("N").Substring(0, 6).ToUpperInvariant()
+            Dim run As String = "RUN" & Guid.NewGuid().ToString("N").Substring(0, 6).ToUpperInvariant()
             Dim db As Belneren.Web.DataAccess.BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass()
             Try
                 For Each r() As String In values
