@@ -91,7 +91,7 @@ Namespace Modular021
         Public Sub MetadataOnlyProgramAddsListsQueriesSavesAndDeletesARow()
             Dim cookies As CookieContainer = LoggedIn()
             Dim form As New SitePage("/common/headform.aspx?gid=SAMPLEf&npg=newload", cookies)
-            form.PostBack("code", "T1", "name", "r1 test row", "qty", "2", "btnupdate", "save")
+            form.PostBack("code", "T1", "name", "test row", "qty", "2", "btnupdate", "save")
             Assert.Equal("存檔完成", Message(form.Html))
 
             Dim grid As New SitePage("/common/headgrid.aspx?gid=SAMPLEg", cookies)
@@ -103,13 +103,13 @@ Namespace Modular021
             Assert.Equal("", Codes(grid.Html))
 
             Dim edit As New SitePage("/common/headform.aspx?gid=SAMPLEf&code='T1'", cookies)
-            Assert.Matches("value=""r1 test row""[^>]*name=""name""|name=""name""[^>]*value=""r1 test row""", edit.Html)
-            edit.PostBack("code", "T1", "name", "r1 changed", "qty", "3", "btnupdate", "save")
+            Assert.Matches("value=""test row""[^>]*name=""name""|name=""name""[^>]*value=""test row""", edit.Html)
+            edit.PostBack("code", "T1", "name", "changed", "qty", "3", "btnupdate", "save")
             Assert.Equal("存檔完成", Message(edit.Html))
             edit = New SitePage("/common/headform.aspx?gid=SAMPLEf&code='T1'", cookies)
-            Assert.Matches("value=""r1 changed""[^>]*name=""name""|name=""name""[^>]*value=""r1 changed""", edit.Html)
+            Assert.Matches("value=""changed""[^>]*name=""name""|name=""name""[^>]*value=""changed""", edit.Html)
 
-            edit.PostBack("code", "T1", "name", "r1 changed", "qty", "3", "btndelete", "delete")
+            edit.PostBack("code", "T1", "name", "changed", "qty", "3", "btndelete", "delete")
             grid = New SitePage("/common/headgrid.aspx?gid=SAMPLEg", cookies)
             grid.PostBack("code", "T1", "name", "", "btnquery", "query")
             Assert.Equal("", Codes(grid.Html))
@@ -123,14 +123,14 @@ Namespace Modular021
             Const Field As String = "/gen/gen01fieldg.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEg&fid=qty"
             Gen019.BrowserForm.Submit(New SitePage(Field, cookies), "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "Isquery", "on", "codeqr", "08")
             Dim form As New SitePage("/common/headform.aspx?gid=SAMPLEf&npg=newload", cookies)
-            form.PostBack("code", "T4", "name", "r1 like row", "qty", "7319", "btnupdate", "save")
+            form.PostBack("code", "T4", "name", "like row", "qty", "7319", "btnupdate", "save")
             Try
                 Dim grid As New SitePage("/common/headgrid.aspx?gid=SAMPLEg", cookies)
                 grid.PostBack("code", "", "name", "", "qty", "731", "btnquery", "query")
                 Assert.Equal("T4;", Codes(grid.Html))
             Finally
                 Gen019.BrowserForm.Submit(New SitePage(Field, cookies), "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "Isquery", Nothing, "codeqr", "")
-                Call New SitePage("/common/headform.aspx?gid=SAMPLEf&code='T4'", cookies).PostBack("code", "T4", "name", "r1 like row", "qty", "7319", "btndelete", "delete")
+                Call New SitePage("/common/headform.aspx?gid=SAMPLEf&code='T4'", cookies).PostBack("code", "T4", "name", "like row", "qty", "7319", "btndelete", "delete")
             End Try
         End Sub
 
@@ -140,13 +140,13 @@ Namespace Modular021
         Public Sub OldBodyFormSavesARowOnPostgreSql()
             Dim cookies As CookieContainer = LoggedIn()
             Dim form As New SitePage("/common/bodyform.aspx?gid=SAMPLEf&npg=newload", cookies)
-            form.PostBack("code", "T2", "name", "r1 body form", "qty", "1", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
+            form.PostBack("code", "T2", "name", "body form", "qty", "1", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
             Assert.DoesNotContain("exceptionMessage", form.Html)
             Dim grid As New SitePage("/common/headgrid.aspx?gid=SAMPLEg", cookies)
             grid.PostBack("code", "T2", "name", "", "btnquery", "query")
             Assert.Equal("T2;", Codes(grid.Html))
             Dim edit As New SitePage("/common/headform.aspx?gid=SAMPLEf&code='T2'", cookies)
-            edit.PostBack("code", "T2", "name", "r1 body form", "qty", "1", "btndelete", "delete")
+            edit.PostBack("code", "T2", "name", "body form", "qty", "1", "btndelete", "delete")
         End Sub
 
     End Class
