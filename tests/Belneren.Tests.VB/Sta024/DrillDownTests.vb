@@ -21,7 +21,7 @@ Namespace Sta024
             Try
                 Dim page As SitePage = MenuProgram.Open("SAMPLESTA", cookies)
                 page.PostBack("code", run, "endcode", run & "Z", "AllQueryField", "code", "AllQueryField", "name", "SumField", "qty",
-                              "fieldV", "name", "fieldH", "code", "SumField_Value", "qty", "titletxtbox", "R3",
+                              "fieldV", "name", "fieldH", "code", "SumField_Value", "qty", "titletxtbox", "Drill-down",
                               "btnhandle1$buttonclick", "qry", "btnhandle1$btnquery.x", "1", "btnhandle1$btnquery.y", "1")
                 Dim cell As Match = Regex.Match(page.Html, "<a href=""([^""]*name=north&(?:amp;)?code=" & run & "B&[^""]*)"">3\.00</a>")
                 Assert.True(cell.Success, page.Html)

@@ -30,7 +30,7 @@ Namespace Sta024
             Assert.Contains("<option value=""name"">Name</option>", page.Html)
             ' what the page's script posts: the first two query fields picked are the row and the column
             page.PostBack("code", run, "endcode", run & "Z", "AllQueryField", "code", "AllQueryField", "name", "SumField", "qty",
-                          "fieldV", "name", "fieldH", "code", "SumField_Value", "qty", "titletxtbox", "R2 totals",
+                          "fieldV", "name", "fieldH", "code", "SumField_Value", "qty", "titletxtbox", "Totals",
                           "btnhandle1$buttonclick", "qry", "btnhandle1$btnquery.x", "1", "btnhandle1$btnquery.y", "1")
             Dim report As String = Cells(page.Html)
             Assert.Contains("Name|" & run & "A|" & run & "B|" & run & "C|合計|" & vbLf, report)
@@ -46,7 +46,7 @@ Namespace Sta024
             Dim run As String = MenuProgram.Rows({"A", "qty<5", "2"})
             Dim page As SitePage = MenuProgram.Open("SAMPLESTA", ProgramContainerTests.LoggedIn())
             page.PostBack("code", run, "endcode", "", "name", "qty<5", "AllQueryField", "code", "AllQueryField", "name", "SumField", "qty",
-                          "fieldV", "name", "fieldH", "code", "SumField_Value", "qty", "titletxtbox", "R2 text",
+                          "fieldV", "name", "fieldH", "code", "SumField_Value", "qty", "titletxtbox", "Stored values",
                           "btnhandle1$buttonclick", "qry", "btnhandle1$btnquery.x", "1", "btnhandle1$btnquery.y", "1")
             Dim report As String = Cells(page.Html)
             Assert.Contains("qty<5|", report)
