@@ -22,7 +22,7 @@ Namespace Gen019
         End Function
 
         ''' <summary>
-        ''' A new field g2 of SAMPLEf through the field page opened as new (npg=newload, after a field of
+        ''' A new field extra of SAMPLEf through the field page opened as new (npg=newload, after a field of
         ''' the group set the selection), deleted from its toolbar at the end.
         ''' </summary>
         Private Class AddedField
@@ -33,15 +33,15 @@ Namespace Gen019
                 Dim opened As New SitePage(FormField & "code", cookies)
                 Dim page As New SitePage("/gen/gen01fieldf.aspx?npg=newload", cookies)
                 Assert.Equal("SAMPLEf", Regex.Match(page.Html, "<select name=""gid""[^>]*>.*?<option selected=""selected"" value=""([^""]*)""", RegexOptions.Singleline).Groups(1).Value)
-                Click(page, "Save", {"fid", "g2", "fname", "G2", "porder", "9", "IsDisplay", "on", "IsDisplayTitle", "on", "AllowNull", "on"}.Concat(settings).ToArray())
+                Click(page, "Save", {"fid", "extra", "fname", "Extra", "porder", "9", "IsDisplay", "on", "IsDisplayTitle", "on", "AllowNull", "on"}.Concat(settings).ToArray())
                 Assert.Contains(Saved, page.Html)
             End Sub
             Friend Function Page() As SitePage
-                Return New SitePage(FormField & "g2", _cookies)
+                Return New SitePage(FormField & "extra", _cookies)
             End Function
             Public Sub Dispose() Implements IDisposable.Dispose
                 Click(Page(), "Del")
-                Assert.DoesNotContain("<td>g2</td>", New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=SAMPLEf&fieldtype=f", _cookies).Html)
+                Assert.DoesNotContain("<td>extra</td>", New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=SAMPLEf&fieldtype=f", _cookies).Html)
             End Sub
         End Class
 
@@ -75,18 +75,18 @@ Namespace Gen019
             Dim field As New SitePage(FormField & "name", cookies)
             Dim title As String = Value(field.Html, "fname")
             Try
-                Click(field, "Save", "fname", "Name G2", "dataStyles", "width:222px;", "AllowNull", Nothing, "IsDisplayTitle", "on")
+                Click(field, "Save", "fname", "Name Extra", "dataStyles", "width:222px;", "AllowNull", Nothing, "IsDisplayTitle", "on")
                 Assert.Contains(Saved, field.Html)
                 Dim container As New SitePage("/common/pghandle1.aspx?pgid=SAMPLE", cookies)
                 Dim src As String = Regex.Match(container.Html, "<iframe name=""headform"" id=""headform"" src=""([^""]*)""").Groups(1).Value
                 Dim form As New SitePage("/common/" & WebUtility.HtmlDecode(src), cookies)
-                Assert.Contains(">Name G2</td>", form.Html)
+                Assert.Contains(">Name Extra</td>", form.Html)
                 Assert.Matches("name=""name"" id=""name"" style=""[^""]*width:222px;", form.Html)
-                Assert.Contains("AddSubmit(document.getElementById(""name""),""Name G2"")", form.Html)
+                Assert.Contains("AddSubmit(document.getElementById(""name""),""Name Extra"")", form.Html)
             Finally
                 Click(New SitePage(FormField & "name", cookies), "Save", "fname", title, "dataStyles", "", "AllowNull", "on", "IsDisplayTitle", "on", "autopb", "on")
             End Try
-            Assert.DoesNotContain("Name G2", New SitePage("/common/headform.aspx?gid=SAMPLEf", cookies).Html)
+            Assert.DoesNotContain("Name Extra", New SitePage("/common/headform.aspx?gid=SAMPLEf", cookies).Html)
         End Sub
 
         ' A grid field's title, width and required flag: the query input of SAMPLE's grid and its column.
@@ -97,19 +97,19 @@ Namespace Gen019
             Dim field As New SitePage(Url, cookies)
             Dim title As String = Value(field.Html, "fname")
             Dim row As New SitePage("/common/headform.aspx?gid=SAMPLEf&npg=newload", cookies)
-            row.PostBack("code", "G2", "name", "g2 row", "qty", "1", "btnupdate", "save")
+            row.PostBack("code", "EXTRA", "name", "extra row", "qty", "1", "btnupdate", "save")
             Try
-                Click(field, "Save", "fname", "Name G2g", "dataStyles", "width:123px;", "AllowNull", Nothing)
+                Click(field, "Save", "fname", "Name Extra grid", "dataStyles", "width:123px;", "AllowNull", Nothing)
                 Assert.Contains(Saved, field.Html)
                 Dim grid As New SitePage("/common/headgrid.aspx?gid=SAMPLEg", cookies)
-                grid.PostBack("code", "G2", "name", "", "btnquery", "query")
-                Assert.Contains("AllowEmpty=""0"" TitleName=""Name G2g""", grid.Html)
-                Assert.Contains("DataTextField=""name"">Name G2g</td>", grid.Html)
-                Assert.Contains("<td align=""left"" style=""width:123px;"">g2 row</td>", grid.Html)
+                grid.PostBack("code", "EXTRA", "name", "", "btnquery", "query")
+                Assert.Contains("AllowEmpty=""0"" TitleName=""Name Extra grid""", grid.Html)
+                Assert.Contains("DataTextField=""name"">Name Extra grid</td>", grid.Html)
+                Assert.Contains("<td align=""left"" style=""width:123px;"">extra row</td>", grid.Html)
             Finally
                 Click(New SitePage(Url, cookies), "Save", "fname", title, "dataStyles", "", "AllowNull", "on", "isdisplayqr", "on", "autopb", "on")
-                row = New SitePage("/common/headform.aspx?gid=SAMPLEf&code='G2'", cookies)
-                row.PostBack("code", "G2", "name", "g2 row", "qty", "1", "btndelete", "delete")
+                row = New SitePage("/common/headform.aspx?gid=SAMPLEf&code='EXTRA'", cookies)
+                row.PostBack("code", "EXTRA", "name", "extra row", "qty", "1", "btndelete", "delete")
             End Try
         End Sub
 
@@ -134,24 +134,24 @@ Namespace Gen019
         Public Sub LanguageTitleIsSetThroughSetLanguage()
             Dim cookies As CookieContainer = LoggedIn()
             Using added As New AddedField(cookies)
-                Dim frame As New SitePage("/gen/setALLHandle.aspx?pt=lan1&tbname=apfield&gid=SAMPLEf&fid=g2&titlekey=&ctlid=ishow", cookies)
+                Dim frame As New SitePage("/gen/setALLHandle.aspx?pt=lan1&tbname=apfield&gid=SAMPLEf&fid=extra&titlekey=&ctlid=ishow", cookies)
                 Dim src As String = WebUtility.HtmlDecode(Regex.Match(frame.Html, "<iframe src=""\.\./gen/([^""]*)""").Groups(1).Value)
                 Assert.StartsWith("setLanguage.aspx?pt=lan1&", src)
                 Dim lang As New SitePage("/gen/" & src, cookies)
-                Assert.Equal("FD1_SAMPLEf_g2", Value(lang.Html, "lgkey"))
+                Assert.Equal("FD1_SAMPLEf_extra", Value(lang.Html, "lgkey"))
                 Dim rows As MatchCollection = Regex.Matches(lang.Html, "<td>([a-z]{2}-[a-z]{2})</td><td>[^<]*</td><td><input[^>]*name=""([^""]*lgvalue)""")
                 Assert.Equal(3, rows.Count)
                 Dim post As New List(Of String)
                 For Each r As Match In rows
-                    post.AddRange({r.Groups(2).Value, "G2 " & r.Groups(1).Value})
+                    post.AddRange({r.Groups(2).Value, "Extra " & r.Groups(1).Value})
                 Next
                 post.AddRange({"btnSave", "x"})
                 Submit(lang, post.ToArray())
-                Assert.Contains("imd.returnValue('FD1_SAMPLEf_g2')", lang.Html)
-                Assert.Equal("FD1_SAMPLEf_g2", Value(added.Page().Html, "titlekey1"))
-                Dim again As New SitePage("/gen/setLanguage.aspx?pt=lan1&tbname=apfield&gid=SAMPLEf&fid=g2&titlekey=FD1_SAMPLEf_g2", cookies)
+                Assert.Contains("imd.returnValue('FD1_SAMPLEf_extra')", lang.Html)
+                Assert.Equal("FD1_SAMPLEf_extra", Value(added.Page().Html, "titlekey1"))
+                Dim again As New SitePage("/gen/setLanguage.aspx?pt=lan1&tbname=apfield&gid=SAMPLEf&fid=extra&titlekey=FD1_SAMPLEf_extra", cookies)
                 For Each r As Match In rows
-                    Assert.Contains("value=""G2 " & r.Groups(1).Value & """ name=""" & r.Groups(2).Value & """", again.Html)
+                    Assert.Contains("value=""Extra " & r.Groups(1).Value & """ name=""" & r.Groups(2).Value & """", again.Html)
                 Next
             End Using
         End Sub
@@ -167,10 +167,10 @@ Namespace Gen019
                 Dim link As String = Regex.Match(sta.Html, "LinkStr='([^']+)'").Groups(1).Value
                 Assert.Equal("../ACT/ACT010301.aspx?gid=ACT010301&", link)
                 Assert.Contains("window.opener.document.getElementById('NextLevelLink').value=LinkStr;", sta.Html)
-                Dim stat As New SitePage("/gen/gen02field.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=g2", cookies)
+                Dim stat As New SitePage("/gen/gen02field.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=extra", cookies)
                 Click(stat, "Save", "NextLevelLink", link, "NextLevelLink2", link)
                 Assert.Contains(Saved, stat.Html)
-                Assert.Equal(link, Value(New SitePage("/gen/gen02field.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=g2", cookies).Html, "NextLevelLink"))
+                Assert.Equal(link, Value(New SitePage("/gen/gen02field.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=extra", cookies).Html, "NextLevelLink"))
 
                 Dim pick As New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=SAMPLEf&fieldtype=f&ctlid=changeByDia", cookies)
                 Dim code As String = Regex.Match(pick.Html, "name=""([^""]*selected)""[^>]*/>[^<]*</td><td>code</td>").Groups(1).Value
@@ -180,7 +180,7 @@ Namespace Gen019
                 Click(field, "Save", "changeby", "code,")
                 Assert.Contains(Saved, field.Html)
                 Dim list As New SitePage("/gen/ChangeByList.aspx?fid=code&gid=SAMPLEf&tbname=apfield&changeby=changeby", cookies)
-                Assert.Contains("<td>g2</td><td>G2</td>", list.Html)
+                Assert.Contains("<td>extra</td><td>Extra</td>", list.Html)
             End Using
         End Sub
 
@@ -214,13 +214,13 @@ Namespace Gen019
             Assert.Matches(New Regex("<td>code</td><td>[^<]*</td><td><select[^>]*>((?!</select>).)*<option selected=""selected"" value=""code"">", RegexOptions.Singleline), importData.Html)
 
             Using added As New AddedField(cookies, "codeft", "11", "msgval", xml)
-                Assert.Contains("SelectForm(&#39;g2&#39;,&#39;../common/QueryHandle.aspx?gid=SAMPLEf&amp;fid=g2&#39;,640,480,false)", New SitePage("/common/headform.aspx?gid=SAMPLEf&npg=newload", cookies).Html)
+                Assert.Contains("SelectForm(&#39;extra&#39;,&#39;../common/QueryHandle.aspx?gid=SAMPLEf&amp;fid=extra&#39;,640,480,false)", New SitePage("/common/headform.aspx?gid=SAMPLEf&npg=newload", cookies).Html)
                 Dim field As SitePage = added.Page()
                 Assert.Contains(">明細設定<", field.Html)
                 Click(field, "Save", "codeft", "16", "msgval", import)
                 Dim form As New SitePage("/common/headform.aspx?gid=SAMPLEf&npg=newload", cookies)
                 Assert.Contains("Array_Parameters+='code=code,';", form.Html)
-                Assert.Contains("BelnerenScript_WebControls_ImportButton_ShowModelDailogs(""g2"",""g2"",""SAMPLEf"",""700"",""400"", Array_Parameters)", form.Html)
+                Assert.Contains("BelnerenScript_WebControls_ImportButton_ShowModelDailogs(""extra"",""extra"",""SAMPLEf"",""700"",""400"", Array_Parameters)", form.Html)
             End Using
         End Sub
 
@@ -242,11 +242,11 @@ Namespace Gen019
         Public Sub ChangeByListShowsTheGridDefaults()
             Dim cookies As CookieContainer = LoggedIn()
             Using added As New AddedField(cookies)
-                Dim grid As New SitePage("/gen/gen09fieldg.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=g2", cookies)
-                Click(grid, "Save", "codedfg", "dc", "changebyg", "code,", "definedfg", "G2 default", "insertdf", "on")
+                Dim grid As New SitePage("/gen/gen09fieldg.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=extra", cookies)
+                Click(grid, "Save", "codedfg", "dc", "changebyg", "code,", "definedfg", "Extra default", "insertdf", "on")
                 Assert.Contains(Saved, grid.Html)
                 Dim list As New SitePage("/gen/ChangeByList.aspx?fid=code&gid=SAMPLEf&tbname=apfield&changeby=changebyg", cookies)
-                Assert.Contains("<td>g2</td><td>G2</td><td>Constant</td><td>code,</td><td>G2 default</td><td>1</td><td>0</td><td>0</td>", list.Html)
+                Assert.Contains("<td>extra</td><td>Extra</td><td>Constant</td><td>code,</td><td>Extra default</td><td>1</td><td>0</td><td>0</td>", list.Html)
             End Using
         End Sub
 
@@ -256,10 +256,10 @@ Namespace Gen019
             Dim cookies As CookieContainer = LoggedIn()
             Using added As New AddedField(cookies)
                 Dim help As New SitePage("/gen/HelpFieldTitle.aspx?pgid=SAMPLE", cookies)
-                Dim row As Match = Regex.Match(help.Html, "name=""([^""]*)\$ck""[^>]*/></td><td>G2</td><td>g2</td><td>SAMPLEf</td>")
+                Dim row As Match = Regex.Match(help.Html, "name=""([^""]*)\$ck""[^>]*/></td><td>Extra</td><td>extra</td><td>SAMPLEf</td>")
                 Assert.True(row.Success, help.Html)
-                Submit(help, row.Groups(1).Value & "$ck", "on", row.Groups(1).Value & "$ft", "g2 tip", "SaveBtn", "存檔")
-                Assert.Equal("g2 tip", Value(added.Page().Html, "fieldtip"))
+                Submit(help, row.Groups(1).Value & "$ck", "on", row.Groups(1).Value & "$ft", "extra tip", "SaveBtn", "存檔")
+                Assert.Equal("extra tip", Value(added.Page().Html, "fieldtip"))
             End Using
         End Sub
 
@@ -270,10 +270,10 @@ Namespace Gen019
             Dim cookies As CookieContainer = LoggedIn()
             Const Url As String = "/gen/imagePreviewSelect.aspx?gid=SAMPLEf&imagefilename=&modelpgid=SAMPLE"
             Dim page As New SitePage(Url, cookies)
-            Dim html As String = PostFile(Url, cookies, page.Html, "UploadBtn", "File1", "g2.png", "g2 image")
+            Dim html As String = PostFile(Url, cookies, page.Html, "UploadBtn", "File1", "extra.png", "extra image")
             Dim name As String = Regex.Match(html, "ReturnV\(""(SAMPLE_\d{14}\.png)""\)").Groups(1).Value
             Assert.NotEqual("", name)
-            Assert.Equal("g2 image", New SitePage("/GenSpecImage/SAMPLEf/" & name, cookies).Html)
+            Assert.Equal("extra image", New SitePage("/GenSpecImage/SAMPLEf/" & name, cookies).Html)
             Assert.Contains("src=""../GenSpecImage/SAMPLEf/" & name & """", New SitePage("/gen/imagePreviewSelect.aspx?gid=SAMPLEf&imagefilename=" & name & "&modelpgid=SAMPLE", cookies).Html)
             html = PostFile(Url, cookies, page.Html, "UploadBtn", "File1", "", "")
             Assert.Contains("var errmsg=""Please Select a file that you want to upload"";", html)
@@ -284,7 +284,7 @@ Namespace Gen019
         Public Sub SpecImageRefusesAFileThatIsNotAnImage()
             Dim cookies As CookieContainer = LoggedIn()
             Const Url As String = "/gen/imagePreviewSelect.aspx?gid=SAMPLEf&imagefilename=&modelpgid=SAMPLE"
-            Dim html As String = PostFile(Url, cookies, New SitePage(Url, cookies).Html, "UploadBtn", "File1", "g2.txt", "g2 text")
+            Dim html As String = PostFile(Url, cookies, New SitePage(Url, cookies).Html, "UploadBtn", "File1", "extra.txt", "extra text")
             Assert.Contains("var errmsg=""Invalid file type"";", html)
             Assert.DoesNotContain("ReturnV(", html)
         End Sub
