@@ -25,7 +25,7 @@ Namespace Gen019
         Public Sub SpecProgramOnAVirtualTableGetsItsGroupsAndKeyFields()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
             Dim tbid As String = Regex.Match(SpecModeTests.MakeTable(cookies).Html, "tbid=(vt[0-9a-f]{5})").Groups(1).Value
-            Dim pgid As String = "D2" & Guid.NewGuid().ToString("N").Substring(0, 5)
+            Dim pgid As String = "SP" & Guid.NewGuid().ToString("N").Substring(0, 5)
             Dim form As New SitePage("/gen/SpecForm.aspx?npg=newload", cookies)
             form.PostBack("pgid", pgid, "name", "spec program", "pid", "ACT", "codept", "01", "porder", "1", "tbnamem", tbid, "tbnames", "", "isdisplay", "0", "codeap", "01", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "save")
             Assert.Equal("儲存成功!;", DesignerSite.Alerts(form.Html))
@@ -59,7 +59,7 @@ Namespace Gen019
         Public Sub AutoNumberSeriesAreListedFilteredAndDeleted()
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
             Dim list As SitePage = DesignerSite.Program(cookies, "02", "bas010109", "bas010109g.aspx")
-            Dim hid As String = "d2" & DateTime.Now.Ticks.ToString
+            Dim hid As String = "an" & DateTime.Now.Ticks.ToString
             For Each n As String In {"1", "2"}
                 Dim form As New SitePage("/gen/bas010109f.aspx?npg=newload", cookies)
                 form.PostBack("hid", hid & n, "name", "series " & n, "maxid", "0", "idlength", "4", "btnhandle1$buttonclick", "upd")
@@ -98,14 +98,14 @@ Namespace Gen019
             Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
             Dim field As New SitePage("/gen/gen01fieldf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=code", cookies)
             Dim page As New SitePage("/gen/gen01fieldf.aspx?npg=newload", cookies)
-            page.PostBack("fid", "d2", "fname", "D2", "porder", "9", "IsDisplay", "on", "IsDisplayTitle", "on", "AllowNull", "on", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save")
+            page.PostBack("fid", "gone", "fname", "Gone", "porder", "9", "IsDisplay", "on", "IsDisplayTitle", "on", "AllowNull", "on", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save")
             Assert.Equal("儲存成功!;", DesignerSite.Alerts(page.Html))
-            Dim added As New SitePage("/gen/gen01fieldf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=d2", cookies)
-            Assert.Equal("D2", DesignerSite.Value(added.Html, "fname"))
+            Dim added As New SitePage("/gen/gen01fieldf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=gone", cookies)
+            Assert.Equal("Gone", DesignerSite.Value(added.Html, "fname"))
             added.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Del")
             Assert.Equal("", DesignerSite.Alerts(added.Html))
             Assert.Equal("", DesignerSite.Value(added.Html, "fid"))
-            Assert.DoesNotContain("<td>d2</td>", New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=SAMPLEf&fieldtype=f", cookies).Html)
+            Assert.DoesNotContain("<td>gone</td>", New SitePage("/gen/SelectChangeByFields.aspx?changeByStr=&gid=SAMPLEf&fieldtype=f", cookies).Html)
         End Sub
 
     End Class
