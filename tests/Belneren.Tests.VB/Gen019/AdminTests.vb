@@ -20,8 +20,8 @@ Namespace Gen019
             Dim page As SitePage = DesignerSite.Program(cookies, "03", "SysSetting", "SysSetting.aspx")
             Dim old As String = DesignerSite.Value(page.Html, "HelpUrl")
             Try
-                Save(page, old & "?g4")
-                Assert.True(PortalReads(old & "?g4"))
+                Save(page, old & "?saved")
+                Assert.True(PortalReads(old & "?saved"))
             Finally
                 Save(DesignerSite.Program(ProgramContainerTests.LoggedIn(), "03", "SysSetting", "SysSetting.aspx"), old)
             End Try
@@ -79,7 +79,7 @@ Namespace Gen019
             Dim manager As SitePage = DesignerSite.Program(cookies, "03", "FileManage", "FileManage.aspx")
             Assert.Contains("src=""FileTree.aspx""", manager.Html)
             Dim dir As String = SiteFolder(cookies) & "common/tmp"
-            Dim name As String = "g4-" & DateTime.Now.Ticks.ToString & ".txt"
+            Dim name As String = "file-" & DateTime.Now.Ticks.ToString & ".txt"
             Upload(cookies, dir, name, "file manager text")
             Dim list As New SitePage("/gen/FileList.aspx?dir=" & Uri.EscapeDataString(dir), cookies)
             Assert.Contains(">" & name & "</a>", list.Html)

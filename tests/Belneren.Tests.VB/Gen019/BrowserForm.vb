@@ -62,7 +62,7 @@ Namespace Gen019
         ''' its hidden fields, the button pressed and the file (an empty name: no file chosen).
         ''' </summary>
         Friend Function PostFile(ByVal path As String, ByVal cookies As CookieContainer, ByVal html As String, ByVal button As String, ByVal field As String, ByVal fileName As String, ByVal content As String) As String
-            Dim boundary As String = "----g2" & Guid.NewGuid().ToString("N")
+            Dim boundary As String = "----" & Guid.NewGuid().ToString("N")
             Dim body As New Text.StringBuilder
             For Each m As Match In Regex.Matches(html, "<input[^>]*type=""hidden""[^>]*>")
                 body.Append("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & Attr(m.Value, "name") & """" & vbCrLf & vbCrLf & Attr(m.Value, "value") & vbCrLf)

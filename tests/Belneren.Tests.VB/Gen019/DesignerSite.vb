@@ -51,7 +51,7 @@ Namespace Gen019
         ' Posts the page back as multipart/form-data: its hidden fields, the given fields (name, value …) and
         ' the files (field name, file name, content).
         Friend Shared Function PostFiles(ByVal path As String, ByVal cookies As CookieContainer, ByVal html As String, ByVal fields() As String, ByVal ParamArray files() As Object) As String
-            Dim boundary As String = "----g4" & Guid.NewGuid().ToString("N")
+            Dim boundary As String = "----" & Guid.NewGuid().ToString("N")
             Dim body As New IO.MemoryStream
             Dim part = Sub(head As String, content() As Byte)
                            Dim h() As Byte = Encoding.UTF8.GetBytes("--" & boundary & vbCrLf & head & vbCrLf & vbCrLf)

@@ -84,9 +84,9 @@ Namespace Gen019
             import.Html = DesignerSite.PostFiles(path, cookies, import.Html, {"Code", "settings", "btnImport", "Import"}, "ImportFile", "export.xml", Encoding.UTF8.GetBytes(xml))
             Assert.Equal("匯入完成!", DesignerSite.Text(import.Html, "msg"))
 
-            Dim newid As String = "G4" & (DateTime.Now.Ticks Mod 100000000).ToString
+            Dim newid As String = "CP" & (DateTime.Now.Ticks Mod 100000000).ToString
             import.PostBack("pid", "POP", "__EVENTTARGET", "pid")
-            import.PostBack("pid", "POP", "OldProgId", "SAMPLE", "NewProgId", newid, "ProgName", "g4 copy", "CopyBtn", "Copy")
+            import.PostBack("pid", "POP", "OldProgId", "SAMPLE", "NewProgId", newid, "ProgName", "program copy", "CopyBtn", "Copy")
             Assert.Equal("[" & newid & "] 複製完成!", DesignerSite.Text(import.Html, "msg2"))
             Dim container As New SitePage("/common/pghandle1.aspx?pgid=" & newid, cookies)
             Assert.Contains("headform.aspx?gid=" & newid & "f", container.Html)
