@@ -70,7 +70,7 @@ namespace Belneren.Tests.INC
         public void ReceiptsUseUpTheirChequesAndSourceLinesAndADeletedOneGivesThemBack()
         {
             string cust = "C" + run;
-            ApprovalTests.Sql("insert into cust (compid, custid, shortname, empid) values ('01', '" + cust + "', 'M2 " + run + "', 'admin')");
+            ApprovalTests.Sql("insert into cust (compid, custid, shortname, empid) values ('01', '" + cust + "', 'Offsets " + run + "', 'admin')");
             ApprovalTests.Sql("insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'K1" + run + "', '" + cust + "', 1000, 0)");
             ApprovalTests.Sql("insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed) values " +
                               "('01', 'E1" + run + "', '2026/11/05', '" + cust + "', 1000, 1000, 0, 1000, '0'), ('01', 'E2" + run + "', '2026/11/06', '" + cust + "', 600, 600, 0, 600, '0')");
@@ -91,7 +91,7 @@ namespace Belneren.Tests.INC
         public void PaymentsUseUpTheirChequesAndAssetLinesAndADeletedOneGivesThemBack()
         {
             string vend = "V" + run;
-            ApprovalTests.Sql("insert into vend (compid, vendid, shortname) values ('01', '" + vend + "', 'M2 " + run + "')");
+            ApprovalTests.Sql("insert into vend (compid, vendid, shortname) values ('01', '" + vend + "', 'Offsets " + run + "')");
             ApprovalTests.Sql("insert into astpaychk (compid, paychkid, vendid, chkval, scredit) values ('01', 'P1" + run + "', '" + vend + "', 800, 0)");
             ApprovalTests.Sql("insert into assmeans (compid, meansid, meansname, qty, purchasedate, vendid, purchaseamt) values " +
                               "('01', 'M1" + run + "', 'Copier', 1, '2026/11/10', '" + vend + "', 800), ('01', 'M2" + run + "', 'Desk', 1, '2026/11/11', '" + vend + "', 300)");
