@@ -16,13 +16,13 @@ Namespace Modular021
             Dim code As String = "C" & Guid.NewGuid().ToString("N").Substring(0, 6)
             Dim form As New SitePage("/common/bodyform.aspx?gid=SAMPLEf&npg=newload", cookies)
             Try
-                form.PostBack("code", code, "name", "c1 body form", "qty", "1", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
+                form.PostBack("code", code, "name", "body form", "qty", "1", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
                 Assert.Equal("新增完成", Message(form.Html))
-                form.PostBack("code", code, "name", "c1 changed", "qty", "2", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
+                form.PostBack("code", code, "name", "changed", "qty", "2", "btnhandle1$buttonclick", "upd", "btnhandle1$btnupdate.x", "1", "btnhandle1$btnupdate.y", "1")
                 Assert.Equal("修改完成", Message(form.Html))
             Finally
                 Dim edit As New SitePage("/common/headform.aspx?gid=SAMPLEf&code='" & code & "'", cookies)
-                edit.PostBack("code", code, "name", "c1 changed", "qty", "2", "btndelete", "delete")
+                edit.PostBack("code", code, "name", "changed", "qty", "2", "btndelete", "delete")
             End Try
         End Sub
 
