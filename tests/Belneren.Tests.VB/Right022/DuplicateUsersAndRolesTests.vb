@@ -36,7 +36,7 @@ Namespace Right022
 
         <Fact>
         Public Sub RefusedDuplicateUserKeepsItsRolesAndItsDeleteAnswersOnce()
-            Dim user As String = "r3u" & run, role As String = "R3R" & run
+            Dim user As String = "usr" & run, role As String = "ROL" & run
             NewForm("pop010102").PostBack("RoleID", role, "RoleName", "role " & run, "TextValue", "", "btnhandle1$buttonclick", "upd")
             NewForm("pop010101").PostBack("empid", user, "empname", "user " & run, "userpwd", "pw", "TextValue", role, "btnhandle1$buttonclick", "upd")
             Dim refused As String = NewForm("pop010101").PostBack("empid", user, "empname", "other", "userpwd", "x", "TextValue", "", "btnhandle1$buttonclick", "upd")
@@ -53,7 +53,7 @@ Namespace Right022
 
         <Fact>
         Public Sub RefusedDuplicateRoleKeepsItsMembersAndItsDeleteAnswersOnce()
-            Dim user As String = "r3m" & run, role As String = "R3S" & run
+            Dim user As String = "mbr" & run, role As String = "GRP" & run
             NewForm("pop010101").PostBack("empid", user, "empname", "member " & run, "userpwd", "pw", "TextValue", "", "btnhandle1$buttonclick", "upd")
             NewForm("pop010102").PostBack("RoleID", role, "RoleName", "role " & run, "TextValue", user, "btnhandle1$buttonclick", "upd")
             Dim refused As String = NewForm("pop010102").PostBack("RoleID", role, "RoleName", "other", "TextValue", "", "btnhandle1$buttonclick", "upd")

@@ -70,7 +70,7 @@ Namespace Right022
         <Fact>
         Public Sub UsersAreAddedEditedAndDeletedFromTheMenu()
             Dim f() As String = Frames("pop010101")
-            Dim ids() As String = {"p1a" & run, "p1b" & run}
+            Dim ids() As String = {"usra" & run, "usrb" & run}
             For Each id As String In ids
                 SaveUser(NewForm(f(1)), id, "name " & id, "pw" & id)
             Next
@@ -99,7 +99,7 @@ Namespace Right022
         ' role keeps its member; deleted, it takes its rights away from the member.
         <Fact>
         Public Sub RoleGivesItsMembersItsRightsInTheMenu()
-            Dim member As String = "p1m" & run, role As String = "P1R" & run
+            Dim member As String = "mbr" & run, role As String = "ROL" & run
             SaveUser(NewForm(Frames("pop010101")(1)), member, "member " & run, "pw" & run)
             Dim f() As String = Frames("pop010102")
             NewForm(f(1)).PostBack("RoleID", role, "RoleName", "role " & run, "TextValue", member, "btnhandle1$buttonclick", "upd")
