@@ -28,7 +28,7 @@ Namespace Grid
     Public Class ContainerTests
 
         Private Shared Function ContainerFrames(ByVal host As GridHost, ByVal codept As String, ByVal groups As String(,)) As String
-            Dim pgid As String = "C1T" & codept
+            Dim pgid As String = "CNT" & codept
             host.AddMetadata("apmodel", New String(,) {{"pgid", pgid}, {"pid", "ACT"}, {"name", pgid}, {"codept", codept}, {"isdisplay", "1"}})
             For i As Integer = 0 To groups.GetUpperBound(0)
                 host.AddMetadata("apmodelg", New String(,) {{"gid", pgid & groups(i, 0)}, {"pgid", pgid}, {"pid", "ACT"}, {"tbname", "apuser"}, {"formtype", groups(i, 0)}, {"formpage", groups(i, 1)}})

@@ -10,7 +10,7 @@ Namespace Help010
 
         <Fact>
         Public Sub HelpOfAnUnknownProgramShowsTheSystemOverview()
-            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/help/Conten.aspx?pid=POP&pgid=R3NONE"), HttpWebRequest)
+            Dim request As HttpWebRequest = CType(WebRequest.Create(SitePage.Site & "/help/Conten.aspx?pid=POP&pgid=NOSUCH"), HttpWebRequest)
             request.CookieContainer = ProgramContainerTests.LoggedIn()
             request.AllowAutoRedirect = False
             Using response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
