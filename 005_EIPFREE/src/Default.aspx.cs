@@ -266,7 +266,7 @@ namespace EIPFREE
             }
         }
 
-        #region NameBrett: ProgramImgs
+        #region ProgramImgs
         //ProgramImgs 应用程序图标集合
         private static int imgIndex = 0;
         private static System.Collections.ArrayList ProgramImgs = new System.Collections.ArrayList();
