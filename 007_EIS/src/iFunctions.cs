@@ -19,11 +19,11 @@ namespace EIS
             if (newWidth >= newHeight)
             {
                 myWidth = MyWidth;
-                myHeight = Convert.ToInt32((newHeight * MyWidth) / newWidth);
+                myHeight = (newHeight * MyWidth) / newWidth;
             }
             else
             {
-                myWidth = Convert.ToInt32((newWidth * MyHeight) / newHeight);
+                myWidth = (newWidth * MyHeight) / newHeight;
                 myHeight = MyHeight;
             }
 
