@@ -15,7 +15,7 @@ namespace EIS
             this.Userid.iValue = LoginUser.Userid;
             this.UserName.iValue = EisShare.UserName();
             BaseDataProvider db = DbSelector.GetDbClass();
-            string role = "select aprole.rolename from apuserrole ur left join aprole on aprole.roleid=ur.roleid where userid='"+Convert.ToString(Business.Userid).Replace("'", "''")+"'";
+            string role = "select aprole.rolename from apuserrole ur left join aprole on aprole.roleid=ur.roleid where userid='"+Business.Userid.Replace("'", "''")+"'";
             System.Data.IDataReader rd = db.GetDataReader(role);
             while (rd.Read())
             {
