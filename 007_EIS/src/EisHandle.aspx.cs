@@ -19,32 +19,32 @@ namespace EIS
         {
             if (Request["HD"].ToString() == "RiCheng")
             {
-                src = "RiCheng.aspx?" + Request.QueryString.ToString();
+                src = "RiCheng.aspx?" + Request.QueryString;
                 this.Title = iMessage.GetTitle("EIS_EisHandle_dateplan");
             }
             if (Request["HD"].ToString() == "GongGao")
             {
-                src = "GongGao.aspx?" + Request.QueryString.ToString();
+                src = "GongGao.aspx?" + Request.QueryString;
                 this.Title = iMessage.GetTitle("EIS_EisHandle_lookmemo");
             }
             if (Request["HD"].ToString() == "Alerts")
             {
-                src = "OpenAlerts.aspx?" + Request.QueryString.ToString();
+                src = "OpenAlerts.aspx?" + Request.QueryString;
                 this.Title = iMessage.GetTitle("EIS_EisHandle_recmessage");
             }
             if (Request["HD"].ToString()=="set")
             {
-                src = "EisSetingHandle.aspx?" + Request.QueryString.ToString();
+                src = "EisSetingHandle.aspx?" + Request.QueryString;
                 this.Title = iMessage.GetTitle("EIS_EisSetting_set");
             }
             if (Request["HD"].ToString() == "tmp")
             {
-                src = "tmpPerset.aspx?" + Request.QueryString.ToString();
+                src = "tmpPerset.aspx?" + Request.QueryString;
                 this.Title = iMessage.GetTitle("EIS_EisSetting_set");
             }
             if (Request["HD"].ToString() == "RoleSet")
             {
-                src = "tmpRole.aspx?" + Request.QueryString.ToString();
+                src = "tmpRole.aspx?" + Request.QueryString;
                 this.Title = iMessage.GetTitle("EIS_EisSetting_set");
             }
         }
