@@ -180,7 +180,7 @@ namespace EIPFREE
                 _dataProvider = DbSelector.GetDbClass(getConnectString(_StoreId));
             }catch(Exception er)
             {
-                throw new Exception("Database connection failed! \n" + er.Message.ToString());
+                throw new Exception("Database connection failed! \n" + er.Message);
             }
             DataTable dt = new DataTable();
             dt= iXmlProvider.GetDataTable("aplanguageh").Copy();
