@@ -796,7 +796,7 @@ namespace EIS
             }
             catch (Exception ex)
             {
-                throw new Exception("Database connection failed! \n" + ex.Message.ToString());
+                throw new Exception("Database connection failed! \n" + ex.Message);
             }
 
             DataTable dt = new DataTable();
