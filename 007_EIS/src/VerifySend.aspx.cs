@@ -84,7 +84,7 @@ namespace EIS
             string MessageSubject = "";
             string MessageBody = "";
             string mailto = "";
-            string moteltype = "";
+            string mobile = "";
             string uname = "";
             string sexty = "0";
             //发送确认消息并到新界面
@@ -94,7 +94,7 @@ namespace EIS
             if (rdm.Read())
             {
                 mailto = rdm["mail"].ToString();
-                moteltype = rdm["motel"].ToString();
+                mobile = rdm["motel"].ToString();
                 uname = rdm["uname"].ToString();
                 sexty = rdm["sexty"].ToString();
             }
@@ -155,7 +155,7 @@ namespace EIS
             }
             else
             {
-                if (moteltype == "")
+                if (mobile == "")
                 {
                     if (Session["verifylg"].ToString().ToLower() == "zh-cn")
                     {
@@ -174,7 +174,7 @@ namespace EIS
                 }
                 string xmlmobile = "<ds><sendsms><mobile><![CDATA[{0}]]></mobile><smsmemo><![CDATA[{1}]]></smsmemo></sendsms></ds>";
                 MessageBody = "親愛的" + uname + sexty + ",您好!動態密碼:" + verifycode + ".來自Contoso會員中心";
-                MessageXml = string.Format(xmlmobile, moteltype, MessageBody);
+                MessageXml = string.Format(xmlmobile, mobile, MessageBody);
             }
             //到中央端发送
             try
