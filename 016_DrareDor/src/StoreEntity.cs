@@ -322,8 +322,8 @@ namespace DrareDor
             if (Category != "") Condition += string.Format(" {0} Category = '{1}'", (Condition == "") ? "WHERE" : "AND", QuoteSql(Category));
             if (Owner != "") Condition += string.Format(" {0} Owner = '{1}'", (Condition == "") ? "WHERE" : "AND", QuoteSql(Owner));
             if (Source != "") Condition += string.Format(" {0} Source = '{1}'", (Condition == "") ? "WHERE" : "AND", QuoteSql(Source));
-            AppSettingManager GetM = new AppSettingManager(_LocalDatabase, _UserName);
-            return GetM.Query(Condition, OrderBy); 
+            AppSettingManager Manager = new AppSettingManager(_LocalDatabase, _UserName);
+            return Manager.Query(Condition, OrderBy); 
         }
         private static string QuoteSql(string Value)
         {
@@ -334,45 +334,45 @@ namespace DrareDor
         public void SaveSetting(AppSetting MySetting)
         {
             if (!_IsLogon) throw new Exception("Not Login yet !");
-            AppSettingManager GetM = new AppSettingManager(_LocalDatabase, _UserName);
+            AppSettingManager Manager = new AppSettingManager(_LocalDatabase, _UserName);
             // Inserts only when Update returns false.
-            if (!GetM.Update(MySetting)) GetM.Insert(MySetting);
+            if (!Manager.Update(MySetting)) Manager.Insert(MySetting);
         }
         public AppSetting InsertSetting(string Name, string Category, string Owner, string Source,
                                          int SeqNo, string Value, DateTime DateStamp, DateTime StartDate,
                                          DateTime EndDate, params string[] Argument )
         {
             if (!_IsLogon) throw new Exception("Not Login yet !");
-            AppSetting NewM = new AppSetting();
-            NewM.Name = Name;
-            NewM.Category = Category;
-            NewM.Owner = Owner;
-            NewM.Source = Source;
-            NewM.SeqNo = SeqNo;
-            NewM.Value = Value;
-            NewM.DateStamp = DateStamp;
-            NewM.EndDate = EndDate;
-            NewM.StartDate = StartDate;
+            AppSetting NewSetting = new AppSetting();
+            NewSetting.Name = Name;
+            NewSetting.Category = Category;
+            NewSetting.Owner = Owner;
+            NewSetting.Source = Source;
+            NewSetting.SeqNo = SeqNo;
+            NewSetting.Value = Value;
+            NewSetting.DateStamp = DateStamp;
+            NewSetting.EndDate = EndDate;
+            NewSetting.StartDate = StartDate;
             // At most ten arguments are used. Any beyond index 9 are ignored, and missing ones are
             // left unset.
-            if( Argument.Length>0) NewM.Argument0 = Argument[0];
-            if( Argument.Length>1) NewM.Argument1 = Argument[1];
-            if( Argument.Length>2) NewM.Argument2 = Argument[2];
-            if( Argument.Length>3) NewM.Argument3 = Argument[3];
-            if( Argument.Length>4) NewM.Argument4 = Argument[4];
-            if( Argument.Length>5) NewM.Argument5 = Argument[5];
-            if( Argument.Length>6) NewM.Argument6 = Argument[6];
-            if( Argument.Length>7) NewM.Argument7 = Argument[7];
-            if( Argument.Length>8) NewM.Argument8 = Argument[8];
-            if( Argument.Length>9) NewM.Argument9 = Argument[9];
-            AppSettingManager SaveM = new AppSettingManager(_LocalDatabase, _UserName);
-            return SaveM.Insert(NewM);
+            if( Argument.Length>0) NewSetting.Argument0 = Argument[0];
+            if( Argument.Length>1) NewSetting.Argument1 = Argument[1];
+            if( Argument.Length>2) NewSetting.Argument2 = Argument[2];
+            if( Argument.Length>3) NewSetting.Argument3 = Argument[3];
+            if( Argument.Length>4) NewSetting.Argument4 = Argument[4];
+            if( Argument.Length>5) NewSetting.Argument5 = Argument[5];
+            if( Argument.Length>6) NewSetting.Argument6 = Argument[6];
+            if( Argument.Length>7) NewSetting.Argument7 = Argument[7];
+            if( Argument.Length>8) NewSetting.Argument8 = Argument[8];
+            if( Argument.Length>9) NewSetting.Argument9 = Argument[9];
+            AppSettingManager Manager = new AppSettingManager(_LocalDatabase, _UserName);
+            return Manager.Insert(NewSetting);
         }
         public void Remove(AppSetting MySetting)
         {
             if (!_IsLogon) throw new Exception("Not Login yet !");
-            AppSettingManager GetM = new AppSettingManager(_LocalDatabase, _UserName);
-            GetM.Remove(MySetting);
+            AppSettingManager Manager = new AppSettingManager(_LocalDatabase, _UserName);
+            Manager.Remove(MySetting);
         }
         #endregion
         #region
