@@ -113,15 +113,15 @@ namespace EIS
                 if (row != null)
                 {
                     string codept = row["codept"].ToString();
-                    string ifrmId = "../WorkFlow/CheckHandle.aspx?";
-                    string psr = "";
+                    string url = "../WorkFlow/CheckHandle.aspx?";
+                    string caption = "";
 
-                    ifrmId = ifrmId + "programid=" + dr["programid"].ToString() + "&hid=" + dr["hid"] + "&compid=" + dr["compid"];
-                    psr = dr["name"] + "--" + dr["uname"];
+                    url = url + "programid=" + dr["programid"].ToString() + "&hid=" + dr["hid"] + "&compid=" + dr["compid"];
+                    caption = dr["name"] + "--" + dr["uname"];
 
                     DataRow NewRow = dtable.NewRow();
-                    NewRow["HID"] = psr;
-                    NewRow["Hpstr"] = ifrmId;
+                    NewRow["HID"] = caption;
+                    NewRow["Hpstr"] = url;
                     dtable.Rows.Add(NewRow);
                 }
                 row = null;
