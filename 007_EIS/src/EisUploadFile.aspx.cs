@@ -47,8 +47,7 @@ namespace EIS
         public static string getProcess(string UploadID)
         { 
             UploadFileInfo myUpload=(UploadFileInfo)HttpContext.Current.Cache[UploadID];
-            string strReturn = myUpload.Status + "," + myUpload.fSpeed + "," + myUpload.iPercent;
-            return strReturn;
+            return myUpload.Status + "," + myUpload.fSpeed + "," + myUpload.iPercent;
         }
 
         protected void UpBtn_Click(object sender, EventArgs e)
