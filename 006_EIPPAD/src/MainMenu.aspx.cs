@@ -61,16 +61,16 @@ namespace EIPPAD
         /// </summary>
         private void bindDataList()
         {
-            List<string> program = new List<string>();
+            List<string> icons = new List<string>();
 
             string[] f = Directory.GetFiles(HttpContext.Current.Request.PhysicalApplicationPath + "/EIPPAD/images/Program/", "*.png");
             foreach (string a in f)
             {
-                program.Add(Path.GetFileNameWithoutExtension(a));
+                icons.Add(Path.GetFileNameWithoutExtension(a));
             }
 
             // Sorting keeps the fallback icon order independent of file system order.
-            program.Sort();
+            icons.Sort();
 
 
             // ShortCut 表
@@ -120,7 +120,7 @@ namespace EIPPAD
                     DataRow dr = dt.NewRow();
 
                     dr["pgid"] = drmp["pgid"];
-                    if (program.IndexOf(drmp["pgid"].ToString()) > -1)
+                    if (icons.IndexOf(drmp["pgid"].ToString()) > -1)
                     {
                         dr["imgid"] = drmp["pgid"];
                     }
@@ -128,7 +128,7 @@ namespace EIPPAD
                     {
                         // num advances only for shortcuts without their own icon. With icons A, B,
                         // C and four such shortcuts, they get A, B, C, A.
-                        dr["imgid"] = program[num];
+                        dr["imgid"] = icons[num];
                         num++;
                     }
 
@@ -138,7 +138,7 @@ namespace EIPPAD
 
                     dt.Rows.Add(dr);
 
-                    if (num >= program.Count)
+                    if (num >= icons.Count)
                         num = 0;
 
                     if (string.IsNullOrEmpty(scLists) == false)
@@ -177,15 +177,15 @@ namespace EIPPAD
         /// </summary>
         private void GenerateOutLookBar()
         {
-            List<string> program = new List<string>();
+            List<string> icons = new List<string>();
 
             string[] f = Directory.GetFiles(HttpContext.Current.Request.PhysicalApplicationPath + "/EIPPAD/images/projects/", "*.png");
             foreach (string a in f)
             {
-                program.Add(Path.GetFileNameWithoutExtension(a));
+                icons.Add(Path.GetFileNameWithoutExtension(a));
             }
 
-            program.Sort();
+            icons.Sort();
 
             DataTable dt = new DataTable();
             dt.Columns.Add(new DataColumn("pgid", typeof(String)));
@@ -209,12 +209,12 @@ namespace EIPPAD
                             string strLink = "locationSys('" + row["pid"].ToString() + "')";
                             dr = dt.NewRow();
                             dr["pgid"] = row["pid"];
-                            if (program.IndexOf(row["pid"].ToString()) > -1)
+                            if (icons.IndexOf(row["pid"].ToString()) > -1)
                                 dr["imgid"] = row["pid"].ToString();
                             else
-                                dr["imgid"] = program[index++];
+                                dr["imgid"] = icons[index++];
 
-                            if (index >= program.Count)
+                            if (index >= icons.Count)
                                 index = 0;
 
                             dr["name"] = row["name"];
@@ -228,12 +228,12 @@ namespace EIPPAD
                         string strLink = "locationSys('" + row["pid"].ToString() + "')";
                         dr = dt.NewRow();
                         dr["pgid"] = row["pid"];
-                        if (program.IndexOf(row["pid"].ToString()) > -1)
+                        if (icons.IndexOf(row["pid"].ToString()) > -1)
                             dr["imgid"] = row["pid"].ToString();
                         else
-                            dr["imgid"] = program[index++];
+                            dr["imgid"] = icons[index++];
 
-                        if (index >= program.Count)
+                        if (index >= icons.Count)
                             index = 0;
 
                         dr["name"] = row["name"];
