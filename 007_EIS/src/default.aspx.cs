@@ -302,13 +302,13 @@ namespace EIS
             }
 
             string strSql = "select firstlogin from stores where storeid='" + SqlText(_CompanyCode) + "'";
-			object test = bd2.ExecuteScalar(strSql);
-            if (test is DBNull)
+			object firstlogin = bd2.ExecuteScalar(strSql);
+            if (firstlogin is DBNull)
             {
                 iMessage.MsgBox(this, msg, "document.location.href='ModifyPwd.aspx?storeid=" + _CompanyCode + "';");
                 return;
             }
-            else if (test.ToString() == "1")
+            else if (firstlogin.ToString() == "1")
             {
                 iMessage.MsgBox(this, msg, "document.location.href='ModifyPwd.aspx?storeid=" + _CompanyCode + "';");
                 return;
