@@ -644,37 +644,37 @@ Public Class SqlAnalyzer
                             QRTC1.Controls.Add(QRLiteral1)
                             TR.Cells.Add(QRTC1)
                             Dim QRTC2 As New TableCell()
-                            Dim be11 As New iDropDownInput
+                            Dim ddi As New iDropDownInput
 
-                            be11.ID = _fid
+                            ddi.ID = _fid
                             If BarExit = False Then
-                                be11.AutoPostBack = True
+                                ddi.AutoPostBack = True
                             End If
                             If AllownULL = "0" Then
-                                be11.AllowNull = False
+                                ddi.AllowNull = False
                             Else
-                                be11.AllowNull = True
+                                ddi.AllowNull = True
                             End If
-                            be11.Title = FieldName
-                            be11.Width = System.Web.UI.WebControls.Unit.Pixel(185)
+                            ddi.Title = FieldName
+                            ddi.Width = System.Web.UI.WebControls.Unit.Pixel(185)
 
-                            If Params("__EVENTTARGET") = be11.ID Then
-                                AddHandler be11.OnSelectedChange, AddressOf Me.HandlePostBack
+                            If Params("__EVENTTARGET") = ddi.ID Then
+                                AddHandler ddi.OnSelectedChange, AddressOf Me.HandlePostBack
                             End If
-                            be11.DataTextField = ddl_dtv
-                            be11.DataValueField = ddl_dvv
+                            ddi.DataTextField = ddl_dtv
+                            ddi.DataValueField = ddl_dvv
                             Select Case sofs.ToUpper
                                 Case "TEXTANDVALUE"
-                                    be11.DisplayType = iDisplayType.TextAndValue
+                                    ddi.DisplayType = iDisplayType.TextAndValue
                                 Case "ONLYVALUE"
-                                    be11.DisplayType = iDisplayType.OnlyValue
+                                    ddi.DisplayType = iDisplayType.OnlyValue
                                 Case Else
-                                    be11.DisplayType = iDisplayType.onlyText
+                                    ddi.DisplayType = iDisplayType.onlyText
                             End Select
-                            be11.Gid = Gid
-                            be11.DataValueField = ddl_dvv
-                            be11.DataTextField = ddl_dtv
-                            be11.URL = "../common/QueryHandle.aspx"
+                            ddi.Gid = Gid
+                            ddi.DataValueField = ddl_dvv
+                            ddi.DataTextField = ddl_dtv
+                            ddi.URL = "../common/QueryHandle.aspx"
                             Dim changeby As String = drow("changeby")
                             Dim _str As String = _fid
                             For Each s As String In changeby.Split(CType(",", Char))
@@ -682,11 +682,11 @@ Public Class SqlAnalyzer
                                     _str &= "&" & s & "=" & HttpContext.Current.Server.UrlEncode(GetValueFromTable(s))
                                 End If
                             Next
-                            be11.FieldID = _str
-                            be11.iValue = VALUE
-                            be11.Text = getControlText(ddl_cdty, ddl_ExTbName, ddl_dvv, ddl_dtv, VALUE, Params, NewLoad)
+                            ddi.FieldID = _str
+                            ddi.iValue = VALUE
+                            ddi.Text = getControlText(ddl_cdty, ddl_ExTbName, ddl_dvv, ddl_dtv, VALUE, Params, NewLoad)
 
-                            QRTC2.Controls.Add(be11)
+                            QRTC2.Controls.Add(ddi)
                             TR.Cells.Add(QRTC2)
                         ElseIf CodeQR = "02" Then
 
@@ -698,42 +698,42 @@ Public Class SqlAnalyzer
                             QRTC1.Controls.Add(QRLiteral1)
                             TR.Cells.Add(QRTC1)
                             Dim QRTC2 As New TableCell()
-                            Dim be1112 As New Table()
-                            be1112.BorderWidth = Unit.Pixel(0)
-                            be1112.CellPadding = 0
-                            be1112.CellSpacing = 0
-                            Dim be11121 As New TableRow
-                            Dim be11122 As New TableCell
+                            Dim subTable As New Table()
+                            subTable.BorderWidth = Unit.Pixel(0)
+                            subTable.CellPadding = 0
+                            subTable.CellSpacing = 0
+                            Dim subRow As New TableRow
+                            Dim subCell As New TableCell
 
-                            Dim be11 As New iDropDownInput
+                            Dim ddi As New iDropDownInput
 
-                            be11.ID = _fid
+                            ddi.ID = _fid
                             If BarExit = False Then
-                                be11.AutoPostBack = True
+                                ddi.AutoPostBack = True
                             End If
                             If AllownULL = "0" Then
-                                be11.AllowNull = False
+                                ddi.AllowNull = False
                             Else
-                                be11.AllowNull = True
+                                ddi.AllowNull = True
                             End If
-                            be11.Title = FieldName
-                            If Params("__EVENTTARGET") = be11.ID Then
-                                AddHandler be11.OnSelectedChange, AddressOf Me.HandlePostBack
+                            ddi.Title = FieldName
+                            If Params("__EVENTTARGET") = ddi.ID Then
+                                AddHandler ddi.OnSelectedChange, AddressOf Me.HandlePostBack
                             End If
-                            be11.DataTextField = ddl_dtv
-                            be11.DataValueField = ddl_dvv
+                            ddi.DataTextField = ddl_dtv
+                            ddi.DataValueField = ddl_dvv
                             Select Case sofs.ToUpper
                                 Case "TEXTANDVALUE"
-                                    be11.DisplayType = iDisplayType.TextAndValue
+                                    ddi.DisplayType = iDisplayType.TextAndValue
                                 Case "ONLYVALUE"
-                                    be11.DisplayType = iDisplayType.OnlyValue
+                                    ddi.DisplayType = iDisplayType.OnlyValue
                                 Case Else
-                                    be11.DisplayType = iDisplayType.onlyText
+                                    ddi.DisplayType = iDisplayType.onlyText
                             End Select
-                            be11.Gid = Gid
-                            be11.DataValueField = ddl_dvv
-                            be11.DataTextField = ddl_dtv
-                            be11.URL = "../common/QueryHandle.aspx"
+                            ddi.Gid = Gid
+                            ddi.DataValueField = ddl_dvv
+                            ddi.DataTextField = ddl_dtv
+                            ddi.URL = "../common/QueryHandle.aspx"
                             Dim changeby As String = drow("changeby")
                             Dim _str As String = _fid
                             For Each s As String In changeby.Split(CType(",", Char))
@@ -741,50 +741,50 @@ Public Class SqlAnalyzer
                                     _str &= "&" & s & "=" & HttpContext.Current.Server.UrlEncode(GetValueFromTable(s))
                                 End If
                             Next
-                            be11.FieldID = _str
-                            be11.iValue = VALUE
-                            be11.Text = getControlText(ddl_cdty, ddl_ExTbName, ddl_dvv, ddl_dtv, VALUE, Params, NewLoad)
-                            be11122.Controls.Add(be11)
-                            be11121.Cells.Add(be11122)
+                            ddi.FieldID = _str
+                            ddi.iValue = VALUE
+                            ddi.Text = getControlText(ddl_cdty, ddl_ExTbName, ddl_dvv, ddl_dtv, VALUE, Params, NewLoad)
+                            subCell.Controls.Add(ddi)
+                            subRow.Cells.Add(subCell)
 
 
-                            be11122 = New TableCell
-                            Dim be11111 As New Literal
-                            be11111.Text = "~"
-                            be11122.Controls.Add(be11111)
-                            be11121.Cells.Add(be11122)
+                            subCell = New TableCell
+                            Dim tildeLiteral As New Literal
+                            tildeLiteral.Text = "~"
+                            subCell.Controls.Add(tildeLiteral)
+                            subRow.Cells.Add(subCell)
 
-                            be11122 = New TableCell
-                            be11 = New iDropDownInput
-                            be11.ID = "end" & _fid
+                            subCell = New TableCell
+                            ddi = New iDropDownInput
+                            ddi.ID = "end" & _fid
 
                             If AllownULL = "0" Then
-                                be11.AllowNull = False
+                                ddi.AllowNull = False
                             Else
-                                be11.AllowNull = True
+                                ddi.AllowNull = True
                             End If
-                            be11.Title = FieldName
+                            ddi.Title = FieldName
                             If BarExit = False Then
-                                be11.AutoPostBack = True
+                                ddi.AutoPostBack = True
                             End If
-                            If Params("__EVENTTARGET") = be11.ID Then
-                                AddHandler be11.OnSelectedChange, AddressOf Me.HandlePostBack
+                            If Params("__EVENTTARGET") = ddi.ID Then
+                                AddHandler ddi.OnSelectedChange, AddressOf Me.HandlePostBack
                             End If
-                            be11.DataTextField = ddl_dtv
-                            be11.DataValueField = ddl_dvv
+                            ddi.DataTextField = ddl_dtv
+                            ddi.DataValueField = ddl_dvv
                             Select Case sofs.ToUpper
                                 Case "TEXTANDVALUE"
-                                    be11.DisplayType = iDisplayType.TextAndValue
+                                    ddi.DisplayType = iDisplayType.TextAndValue
                                 Case "ONLYVALUE"
-                                    be11.DisplayType = iDisplayType.OnlyValue
+                                    ddi.DisplayType = iDisplayType.OnlyValue
                                 Case Else
-                                    be11.DisplayType = iDisplayType.onlyText
+                                    ddi.DisplayType = iDisplayType.onlyText
                             End Select
-                            be11.Gid = Gid
-                            be11.DataValueField = ddl_dvv
-                            be11.DataTextField = ddl_dtv
+                            ddi.Gid = Gid
+                            ddi.DataValueField = ddl_dvv
+                            ddi.DataTextField = ddl_dtv
 
-                            be11.URL = "../common/QueryHandle.aspx"
+                            ddi.URL = "../common/QueryHandle.aspx"
                             changeby = drow("changeby")
                             _str = _fid
                             For Each s As String In changeby.Split(CType(",", Char))
@@ -792,15 +792,15 @@ Public Class SqlAnalyzer
                                     _str &= "&" & s & "=" & HttpContext.Current.Server.UrlEncode(GetValueFromTable(s))
                                 End If
                             Next
-                            be11.FieldID = _str
-                            be11.iValue = enVALUE
-                            be11.Text = getControlText(ddl_cdty, ddl_ExTbName, ddl_dvv, ddl_dtv, enVALUE, Params, NewLoad)
+                            ddi.FieldID = _str
+                            ddi.iValue = enVALUE
+                            ddi.Text = getControlText(ddl_cdty, ddl_ExTbName, ddl_dvv, ddl_dtv, enVALUE, Params, NewLoad)
 
-                            be11122.Controls.Add(be11)
-                            be11121.Cells.Add(be11122)
+                            subCell.Controls.Add(ddi)
+                            subRow.Cells.Add(subCell)
 
-                            be1112.Rows.Add(be11121)
-                            QRTC2.Controls.Add(be1112)
+                            subTable.Rows.Add(subRow)
+                            QRTC2.Controls.Add(subTable)
                             TR.Cells.Add(QRTC2)
                         End If
                     Case "15"   '日期选择框
