@@ -102,7 +102,7 @@ Public Class SqlAnalyzer
             Dim JoinConditions As String = drow("JoinConditions")
             Dim CodeQR As String = drow("CodeQR")
             Dim IsQuery As String = drow("IsQuery")
-            Dim sofs As String = drow("DisplayType")
+            Dim displayType As String = drow("DisplayType")
             IsBlankV = drow("isblankD")
             AllownULL = drow("allownull")
             grouptype = IIf(String.IsNullOrEmpty(drow.Item("grouptype")) Or (drow.Item("grouptype") = "none"), "sum", drow.Item("grouptype"))
@@ -579,7 +579,7 @@ Public Class SqlAnalyzer
                         Dim _checkBox As New iCheckBox()
                         _checkBox.ID = _fid
                         _checkBox.AutoPostBack = False
-                        Select Case sofs.ToUpper
+                        Select Case displayType.ToUpper
                             Case "YN"
                                 _checkBox.ValueType = iValueType.YN
                             Case "YESNO"
@@ -663,7 +663,7 @@ Public Class SqlAnalyzer
                             End If
                             ddi.DataTextField = ddl_dtv
                             ddi.DataValueField = ddl_dvv
-                            Select Case sofs.ToUpper
+                            Select Case displayType.ToUpper
                                 Case "TEXTANDVALUE"
                                     ddi.DisplayType = iDisplayType.TextAndValue
                                 Case "ONLYVALUE"
@@ -722,7 +722,7 @@ Public Class SqlAnalyzer
                             End If
                             ddi.DataTextField = ddl_dtv
                             ddi.DataValueField = ddl_dvv
-                            Select Case sofs.ToUpper
+                            Select Case displayType.ToUpper
                                 Case "TEXTANDVALUE"
                                     ddi.DisplayType = iDisplayType.TextAndValue
                                 Case "ONLYVALUE"
@@ -772,7 +772,7 @@ Public Class SqlAnalyzer
                             End If
                             ddi.DataTextField = ddl_dtv
                             ddi.DataValueField = ddl_dvv
-                            Select Case sofs.ToUpper
+                            Select Case displayType.ToUpper
                                 Case "TEXTANDVALUE"
                                     ddi.DisplayType = iDisplayType.TextAndValue
                                 Case "ONLYVALUE"
