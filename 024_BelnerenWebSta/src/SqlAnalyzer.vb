@@ -83,7 +83,7 @@ Public Class SqlAnalyzer
         ssfList = Array.FindAll(ssfList, Function(f As String) fieldIds.Contains(f))
         sclv = ssfList.GetLength(0)
         UIParams.Item("SumField") = String.Join(",", ssfList)
-        Dim BarExit As Boolean
+        Dim noAutoPostBack As Boolean
         Dim _fid As String
         For Each drow In dr
             _fid = drow("fid")
@@ -109,9 +109,9 @@ Public Class SqlAnalyzer
             If (fieldtype = "date" Or fieldtype = "month" Or fieldtype = "string") And IsQuery = "0" Then grouptype = "count"
             If AllownULL = "" Then AllownULL = "1"
             If drow("autopb") = "0" Then
-                BarExit = True
+                noAutoPostBack = True
             Else
-                BarExit = False
+                noAutoPostBack = False
             End If
 
             'Getting the values in the textbox ...
@@ -299,7 +299,7 @@ Public Class SqlAnalyzer
                                 Case "date", "month"
                                     Dim datebox1 As New iTextBoxDate
                                     datebox1.ID = _fid
-                                    If BarExit = False Then
+                                    If noAutoPostBack = False Then
                                         datebox1.AutoPostBack = True
                                     End If
                                     Dim maxStr As String
@@ -329,7 +329,7 @@ Public Class SqlAnalyzer
                                 Case "numeric", "money", "int", "idy"
                                     Dim Numeric As New iTextBoxNumeric
                                     'exist the back-data event
-                                    If BarExit = False Then
+                                    If noAutoPostBack = False Then
                                         Numeric.AutoPostBack = True
                                     End If
                                     If Params("__EVENTTARGET") = _fid Then
@@ -360,7 +360,7 @@ Public Class SqlAnalyzer
                                 Case "string"
                                     Dim strBox As New iTextBox()
                                     strBox.ID = _fid
-                                    If BarExit = False Then
+                                    If noAutoPostBack = False Then
                                         strBox.AutoPostBack = True
                                     End If
                                     If Params("__EVENTTARGET") = _fid Then
@@ -400,7 +400,7 @@ Public Class SqlAnalyzer
                                 Case "date", "month"
                                     Dim datebox1 As New iTextBoxDate
                                     datebox1.ID = _fid
-                                    If BarExit = False Then
+                                    If noAutoPostBack = False Then
                                         datebox1.AutoPostBack = True
                                     End If
                                     Dim maxStr As String
@@ -430,7 +430,7 @@ Public Class SqlAnalyzer
                                 Case "numeric", "money", "int", "idy"
                                     Dim Numeric As New iTextBoxNumeric
                                     'exist the back-data event
-                                    If BarExit = False Then
+                                    If noAutoPostBack = False Then
                                         Numeric.AutoPostBack = True
                                     End If
                                     If Params("__EVENTTARGET") = _fid Then
@@ -463,7 +463,7 @@ Public Class SqlAnalyzer
                                 Case "string"
                                     Dim Str As New iTextBox()
                                     Str.ID = _fid
-                                    If BarExit = False Then
+                                    If noAutoPostBack = False Then
                                         Str.AutoPostBack = True
                                     End If
                                     If Params("__EVENTTARGET") = _fid Then
@@ -488,7 +488,7 @@ Public Class SqlAnalyzer
                                 Case "date", "month"
                                     Dim datebox2 As New iTextBoxDate
                                     datebox2.ID = "end" + _fid
-                                    If BarExit = False Then
+                                    If noAutoPostBack = False Then
                                         datebox2.AutoPostBack = True
                                     End If
                                     Dim maxStr As String
@@ -530,7 +530,7 @@ Public Class SqlAnalyzer
                                     End Select
                                     Numeric.ID = "end" + _fid
                                     'exist the back-data event
-                                    If BarExit = False Then
+                                    If noAutoPostBack = False Then
                                         Numeric.AutoPostBack = True
                                     End If
                                     If Params("__EVENTTARGET") = Numeric.ID Then
@@ -550,7 +550,7 @@ Public Class SqlAnalyzer
                                 Case "string"
                                     Dim Str As New iTextBox()
                                     Str.ID = "end" + _fid
-                                    If BarExit = False Then
+                                    If noAutoPostBack = False Then
                                         Str.AutoPostBack = True
                                     End If
                                     If Params("__EVENTTARGET") = Str.ID Then
@@ -609,7 +609,7 @@ Public Class SqlAnalyzer
                         Dim QRTC2 As New TableCell()
                         Dim ddl_QR As New iDropDownList()
                         ddl_QR.ID = _fid
-                        If BarExit = False Then
+                        If noAutoPostBack = False Then
                             ddl_QR.AutoPostBack = True
                         End If
                         If AllownULL = "0" Then
@@ -647,7 +647,7 @@ Public Class SqlAnalyzer
                             Dim ddi As New iDropDownInput
 
                             ddi.ID = _fid
-                            If BarExit = False Then
+                            If noAutoPostBack = False Then
                                 ddi.AutoPostBack = True
                             End If
                             If AllownULL = "0" Then
@@ -708,7 +708,7 @@ Public Class SqlAnalyzer
                             Dim ddi As New iDropDownInput
 
                             ddi.ID = _fid
-                            If BarExit = False Then
+                            If noAutoPostBack = False Then
                                 ddi.AutoPostBack = True
                             End If
                             If AllownULL = "0" Then
@@ -764,7 +764,7 @@ Public Class SqlAnalyzer
                                 ddi.AllowNull = True
                             End If
                             ddi.Title = FieldName
-                            If BarExit = False Then
+                            If noAutoPostBack = False Then
                                 ddi.AutoPostBack = True
                             End If
                             If Params("__EVENTTARGET") = ddi.ID Then
