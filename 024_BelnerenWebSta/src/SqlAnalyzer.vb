@@ -1061,7 +1061,7 @@ Public Class SqlAnalyzer
 
             _dr = iXmlProvider.SelectRecordsRunTime("apfield", Pgid, "gid='" + Gid + "'", "porder asc")
             Dim _sortId As Integer = 1
-            Dim _teiaj As String = ""
+            Dim queryText As String = ""
             Dim _fid As String
             Dim _isQuery As String
             For Each drow As DataRow In _dr
@@ -1087,19 +1087,19 @@ Public Class SqlAnalyzer
 
                     If CodeQR = "01" Then
                         If RequestParams.Item(_fid + "_Value") <> "" Then
-                            If _teiaj <> "" Then _teiaj &= "&nbsp;&nbsp;&nbsp;&nbsp;"
-                            _teiaj &= RequestParams.Item(_fid + "_Title") + ":" + HttpUtility.HtmlEncode(RequestParams.Item(_fid + "_Value"))
+                            If queryText <> "" Then queryText &= "&nbsp;&nbsp;&nbsp;&nbsp;"
+                            queryText &= RequestParams.Item(_fid + "_Title") + ":" + HttpUtility.HtmlEncode(RequestParams.Item(_fid + "_Value"))
                             If _sortId Mod 2 = 0 Then
-                                _teiaj &= vbCrLf
+                                queryText &= vbCrLf
                             End If
                             _sortId += 1
                         End If
                     ElseIf CodeQR = "02" Then
                         If RequestParams.Item(_fid + "_Value") <> "" Or RequestParams.Item(_fid + "_endValue") <> "" Then
-                            If _teiaj <> "" Then _teiaj &= "&nbsp;&nbsp;&nbsp;&nbsp;"
-                            _teiaj &= GetString("Titile_Between") + RequestParams.Item(_fid + "_Title") + ":" + HttpUtility.HtmlEncode(RequestParams.Item(_fid + "_Value")) + "~" + HttpUtility.HtmlEncode(RequestParams.Item(_fid + "_endValue"))
+                            If queryText <> "" Then queryText &= "&nbsp;&nbsp;&nbsp;&nbsp;"
+                            queryText &= GetString("Titile_Between") + RequestParams.Item(_fid + "_Title") + ":" + HttpUtility.HtmlEncode(RequestParams.Item(_fid + "_Value")) + "~" + HttpUtility.HtmlEncode(RequestParams.Item(_fid + "_endValue"))
                             If _sortId Mod 2 = 0 Then
-                                _teiaj &= vbCrLf
+                                queryText &= vbCrLf
                             End If
                             _sortId += 1
                         End If
@@ -1138,13 +1138,13 @@ Public Class SqlAnalyzer
             tr.Cells.Add(tc)
             ReportTable.Rows.Add(tr)
 
-            If Not Trim(_teiaj) = "" Then
+            If Not Trim(queryText) = "" Then
                 tr = New TableRow
                 tc = New TableCell
 
                 tc.ColumnSpan = (ht.Count + 1) * i + 1
 
-                tc.Text = _teiaj
+                tc.Text = queryText
                 tc.CssClass = "reportquery"
                 tr.Cells.Add(tc)
                 ReportTable.Rows.Add(tr)
