@@ -45,10 +45,10 @@ Public Class PgSqlAnlayzer
         Dim i As Integer
         Dim SumFieldValue As String = _FieldString("SumField_Value")
         rtn("SumField") = SumFieldValue
-        Dim log() As String = Split(SumFieldValue, ",")
-        Dim log_length As Integer = log.GetLength(0)
-        For i = 0 To log_length - 1
-            log(i) = Regex.Replace(log(i) & "", "[^\w]", "")
+        Dim sumFields() As String = Split(SumFieldValue, ",")
+        Dim sumFieldCount As Integer = sumFields.GetLength(0)
+        For i = 0 To sumFieldCount - 1
+            sumFields(i) = Regex.Replace(sumFields(i) & "", "[^\w]", "")
         Next
 
         Dim strAnd As String
@@ -238,23 +238,23 @@ Public Class PgSqlAnlayzer
                         Else
                             FullValue = FullValue & ",coalesce(datatable1.H,'') as H ,coalesce(datatable1.H,'') as FullH"
                         End If
-                        For i = 0 To log_length - 1
+                        For i = 0 To sumFieldCount - 1
                             FullValue = FullValue & " ,datatable1.D" & i.ToString()
                         Next
                         strObjH = tableName & "." & fid
                     Case Else
                         IsAddRow = False
-                        For i = 0 To log_length - 1
-                            If log(i) = fid Then
+                        For i = 0 To sumFieldCount - 1
+                            If sumFields(i) = fid Then
                                 IsAddRow = True
                                 Exit For
                             End If
                         Next
                         If IsQuery = "0" And IsAddRow Then
                             If ftype = "int" Then
-                                FieldV = FieldV & ", cast(coalesce(" & GrouType & "(" & tableName & "." & log(i) & "),0) as int) as D" & i.ToString
+                                FieldV = FieldV & ", cast(coalesce(" & GrouType & "(" & tableName & "." & sumFields(i) & "),0) as int) as D" & i.ToString
                             Else
-                                FieldV = FieldV & ",coalesce(" & GrouType & "(" & tableName & "." & log(i) & "),0) as D" & i.ToString
+                                FieldV = FieldV & ",coalesce(" & GrouType & "(" & tableName & "." & sumFields(i) & "),0) as D" & i.ToString
                             End If
                             currentColIndex = currentColIndex + 1
                         Else
@@ -909,9 +909,9 @@ Public Class PgSqlAnlayzer
             strAnd = strAnd & " and TRIM(coalesce(" & tableName & "." & safeFieldV & ",''))<>''"
         End If
         strWhereCondition = ""
-        For Each log_item As String In log
+        For Each sumField As String In sumFields
             If strWhereCondition <> "" Then strWhereCondition = strWhereCondition & " or "
-            strWhereCondition = strWhereCondition & "coalesce(" & tableName & "." & log_item & ",'0')<>0 "
+            strWhereCondition = strWhereCondition & "coalesce(" & tableName & "." & sumField & ",'0')<>0 "
         Next
         strAnd = strAnd & " and (" & strWhereCondition & ")"
         If PostBack Then
