@@ -495,8 +495,7 @@ Partial Public Class Hdb
                         rbl.RepeatDirection = System.Web.UI.WebControls.RepeatDirection.Horizontal
                         rbl.DataTextField = sdatatextd
                         rbl.DataValueField = sdatavalued
-                        Dim crealsql4 As String = GetRealSQL(sDDLconditions, NewLoad, FormTable, RequestForm)
-                        rbl.DataBind(crealsql4, "")
+                        rbl.DataBind(GetRealSQL(sDDLconditions, NewLoad, FormTable, RequestForm), "")
 
                         Dim target As String = ""
                         ' StartsWith on Nothing would throw, so a missing __EVENTTARGET is first
@@ -733,8 +732,7 @@ Partial Public Class Hdb
                         cbl.DataValueField = sdatavalued
                         cbl.AllowNull = (intAllowEmpty = "1")
                         cbl.Title = titlename
-                        Dim crealsql16 As String = GetRealSQL(sDDLconditions, NewLoad, FormTable, RequestForm)
-                        cbl.DataBind(crealsql16, "")
+                        cbl.DataBind(GetRealSQL(sDDLconditions, NewLoad, FormTable, RequestForm), "")
                         ' No change handler is attached for this type; the value always comes from
                         ' the collection, even on its own postback.
                         cbl.iValue = RequestValue(sControlID)
