@@ -64,12 +64,12 @@ Partial Public Class Hdb
 
         Dim dalInstance As BaseDataProvider = DbSelector.GetDbClass()
 
-        Dim dt_Dbxxx As DataTable = dalInstance.GetDataTableSchemaOnly(TableName)
+        Dim schemaTable As DataTable = dalInstance.GetDataTableSchemaOnly(TableName)
         Dim dcol As DataColumn
-        For Each dcol In dt_Dbxxx.PrimaryKey
+        For Each dcol In schemaTable.PrimaryKey
             FormAllKeys = FormAllKeys & dcol.ColumnName.ToLower & ";"
         Next
-        dt_Dbxxx.Dispose()
+        schemaTable.Dispose()
 
         dalInstance.Disconnect()
         dalInstance.Dispose()
