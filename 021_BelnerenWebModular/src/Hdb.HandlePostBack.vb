@@ -96,7 +96,7 @@ Partial Public Class Hdb
 
         Dim addStr As String = "", _
             changeby As String, _
-            CodePTD As String, _
+            CodeDF As String, _
             DataTextD As String, _
             DataValueD As String, _
             DDLConditions As String, _
@@ -118,7 +118,7 @@ Partial Public Class Hdb
 
             DataTextD = oneRecord("DataTextD")
             DataValueD = oneRecord("DataValueD")
-            CodePTD = Trim(oneRecord("CodeDF"))
+            CodeDF = Trim(oneRecord("CodeDF"))
             IsBlankD = oneRecord("IsBlankD")
             FieldType = oneRecord("Fieldtype")
             DDLConditions = oneRecord("DDLConditions")
@@ -128,7 +128,7 @@ Partial Public Class Hdb
             ForProperty = oneRecord("ForProperty")
             MsgVal = oneRecord("MsgVal")
             MsgText = oneRecord("MsgText")
-            Select Case CodePTD
+            Select Case CodeDF
                 Case "01"
                     If DefineDF = "" Then
                         addStr = UserProfile.Items(fid)
