@@ -623,8 +623,7 @@ Public Class SqlAnalyzer
                         End If
                         ddl_QR.DataTextField = ddl_dtv
                         ddl_QR.DataValueField = ddl_dvv
-                        Dim ccy As String = GetRealSQL(ddl_cdty, NewLoad, FormTable, Params)
-                        ddl_QR.DataBind(ccy, IsBlankV = "1")
+                        ddl_QR.DataBind(GetRealSQL(ddl_cdty, NewLoad, FormTable, Params), IsBlankV = "1")
 
                         Try
                             ddl_QR.iValue = VALUE
