@@ -611,8 +611,7 @@ Public Class PgSqlAnlayzer
                         End If
                         ddl.DataTextField = TextField
                         ddl.DataValueField = ValueField
-                        Dim strSql As String = GetRealSQL(DDLConditions, NewLoad, FormTable, _FieldString)
-                        ddl.DataBind(strSql, isblankD = "1")
+                        ddl.DataBind(GetRealSQL(DDLConditions, NewLoad, FormTable, _FieldString), isblankD = "1")
                         Try
                             ddl.iValue = PBValue
                         Catch ex As Exception
