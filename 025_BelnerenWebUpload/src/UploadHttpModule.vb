@@ -326,8 +326,7 @@ Public Class UploadHttpModule
         End If
 
         Dim webAssembly As [Assembly] = [Assembly].GetAssembly(GetType(HttpRequest))
-        Dim _HRUC As Type = webAssembly.[GetType]("System.Web.HttpRawUploadedContent")
-        Dim uploadedContent As Object = [Activator].CreateInstance(_HRUC, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Object() {textParts.Length + 1024, textParts.Length}, System.Globalization.CultureInfo.CurrentCulture, Nothing)
+        Dim uploadedContent As Object = [Activator].CreateInstance(webAssembly.[GetType]("System.Web.HttpRawUploadedContent"), BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Object() {textParts.Length + 1024, textParts.Length}, System.Globalization.CultureInfo.CurrentCulture, Nothing)
         Dim _uploadedType As Type = uploadedContent.[GetType]()
 
         Dim _completed As FieldInfo = _uploadedType.GetField("_completed", flags)
