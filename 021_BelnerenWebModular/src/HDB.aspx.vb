@@ -62,7 +62,7 @@ Partial Public Class Hdb : Implements IDisposable
                 IsDisplay = row.Item("isdisplay")
                 IsPrint = row.Item("IsPrint")
 
-                precision = row.Item("precision") 'BUGS#250
+                precision = row.Item("precision")
                 Separator = row.Item("separator") '20071126
 
                 If IsPrint = "1" Then
