@@ -14,7 +14,7 @@ Imports Belneren.Web.UI.HtmlControls
 Partial Public Class Hdb
     Implements IDisposable
 
-#Region "H3"
+#Region "GenerateFieldSet"
     Public Sub GenerateFieldSet(ByVal _FieldsAndValue As System.Collections.Specialized.NameValueCollection, ByVal _PgMode As PageMode, ByVal _NewLoad As Boolean, ByVal _btnid As ButtionID, ByVal tbRow As System.Web.UI.WebControls.TableRow, ByVal TabId As String, ByVal colSpan As Integer)
         Dim tableTditem As TableCell = New TableCell
         tableTditem.ColumnSpan = colSpan
@@ -51,7 +51,7 @@ Partial Public Class Hdb
         GenerateFormTableArea(_FieldsAndValue, _PgMode, _NewLoad, _btnid, FieldTable, TabId, True)
     End Sub
 #End Region
-#Region "H3"
+#Region "GenerateFormTable"
     Public Sub GenerateFormTable(ByVal _FieldsAndValue As System.Collections.Specialized.NameValueCollection, ByVal _PgMode As PageMode, ByVal _NewLoad As Boolean, ByVal _btnid As ButtionID)
         Dim Apmodelg As DataRow = iXmlProvider.SelectSingleRecordRunTime("apmodelg", Pgid, Gid)
 
@@ -204,7 +204,7 @@ Partial Public Class Hdb
         End If
     End Sub
 #End Region
-#Region "H3"
+#Region "GenerateHTMLForm"
     Public Function GenerateHTMLForm(ByVal _FieldsAndValue As System.Collections.Specialized.NameValueCollection, ByVal _PgMode As PageMode, ByVal _NewLoad As Boolean, ByVal _btnid As ButtionID, ByVal AreaTable As System.Web.UI.WebControls.Table, ByVal HtmlCustomString As String) As String
         Dim tableRow As TableRow = New TableRow
         AreaTable.Rows.Add(tableRow)
