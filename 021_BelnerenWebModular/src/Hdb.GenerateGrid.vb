@@ -16,7 +16,7 @@ Imports System.Web.UI.WebControls
 Partial Public Class Hdb
     Implements IDisposable
 
-#Region "List417"
+#Region "GenerateGrid"
 
     ''' <summary>
     ''' 生成报表GRID
