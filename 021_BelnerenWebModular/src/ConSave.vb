@@ -7,8 +7,8 @@ Imports Belneren.Web.Business
 ''' </summary>
 Public Class ConSave
     Public Shared Function SaveConditon(ByVal _Gid As String, ByVal _ConMode As ConMode) As Boolean
-        Dim _Pgid, _PageType, _ConStr, _DataPage, _FormType, _TableName As String
-        Dim _RealSQL, _Experr, _RetValue As String
+        Dim _Pgid, _PageType, _AddCondition, _DataPage, _FormType, _TableName As String
+        Dim _RealSQL, _EditCondition, _RetValue As String
         Dim Obj As BaseDataProvider
         Dim _TrueFalse As Boolean
         Dim Dr As DataRow
@@ -23,14 +23,14 @@ Public Class ConSave
             _TableName = ModularService.GetTableName(_Gid)
             Dr = iXmlProvider.SelectSingleRecordRunTime("apmodelg", _Pgid, _Gid)
             If IsDBNull(Dr("addcondition")) = False Then
-                _ConStr = CType(Dr("addcondition"), String)
+                _AddCondition = CType(Dr("addcondition"), String)
             Else
-                _ConStr = ""
+                _AddCondition = ""
             End If
             If IsDBNull(Dr("editcondition")) = False Then
-                _Experr = CType(Dr("editcondition"), String)
+                _EditCondition = CType(Dr("editcondition"), String)
             Else
-                _Experr = ""
+                _EditCondition = ""
             End If
             If IsDBNull(Dr("delcondition")) = False Then
                 _DataPage = CType(Dr("delcondition"), String)
@@ -41,8 +41,8 @@ Public Class ConSave
             If _Pgid = "1" Then
                 Select Case _ConMode
                     Case ConMode.Add
-                        If _ConStr <> "" Then
-                            _RealSQL = GetRealSQL(_Gid, _ConStr, _ConMode)
+                        If _AddCondition <> "" Then
+                            _RealSQL = GetRealSQL(_Gid, _AddCondition, _ConMode)
                             _DataPage = "不符合新增條件,不能新增!"
                             If _RealSQL <> "" Then
                                 _RetValue = Obj.ExecuteScalar(_RealSQL)
@@ -54,8 +54,8 @@ Public Class ConSave
                             End If
                         End If
                     Case ConMode.Edit
-                        If _Experr <> "" Then
-                            _RealSQL = GetRealSQL(_Gid, _Experr, _ConMode)
+                        If _EditCondition <> "" Then
+                            _RealSQL = GetRealSQL(_Gid, _EditCondition, _ConMode)
                             _DataPage = "不符合修改條件,不能修改!"
                             If _RealSQL <> "" Then
                                 _RetValue = Obj.ExecuteScalar(_RealSQL)
