@@ -243,8 +243,8 @@ Public MustInherit Class btnhandleb
     'History : [Date] : [Maintainer] : [Description]
     '================================================
     Public Sub btnclick()
-        Dim strrr As String = buttonclick.Text
-        Select Case strrr
+        Dim clickCode As String = buttonclick.Text
+        Select Case clickCode
             Case "upd"
             Case "yes"
                 fdeleteall()
