@@ -926,20 +926,20 @@ Public Class SqlAnalyzer
         tc3.Controls.Add(Literal2)
         TR.Cells.Add(tc3)
         Dim tc4 As New TableCell
-        Dim ddO3 As New iTextBox
-        ddO3.ID = "titletxtbox"
+        Dim tbTitle As New iTextBox
+        tbTitle.ID = "titletxtbox"
         If Not PostBack Then
             Dim drp As DataRow = iXmlProvider.SelectDataRowProgramm(Gid)
             If Not drp Is Nothing Then
-                ddO3.iValue = iMessage.GetTitle(drp("titlekey"), CType(drp("name"), String))
+                tbTitle.iValue = iMessage.GetTitle(drp("titlekey"), CType(drp("name"), String))
             Else
-                ddO3.iValue = ""
+                tbTitle.iValue = ""
             End If
             drp = Nothing
         End If
 
-        ddO3.Width = System.Web.UI.WebControls.Unit.Pixel(210)
-        tc4.Controls.Add(CType(ddO3, System.Web.UI.Control))
+        tbTitle.Width = System.Web.UI.WebControls.Unit.Pixel(210)
+        tc4.Controls.Add(CType(tbTitle, System.Web.UI.Control))
         TR.Cells.Add(tc4)
         FormTable.Rows.Add(TR)
 
