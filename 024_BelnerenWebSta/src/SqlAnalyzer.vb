@@ -939,7 +939,7 @@ Public Class SqlAnalyzer
         End If
 
         tbTitle.Width = System.Web.UI.WebControls.Unit.Pixel(210)
-        tc4.Controls.Add(CType(tbTitle, System.Web.UI.Control))
+        tc4.Controls.Add(tbTitle)
         TR.Cells.Add(tc4)
         FormTable.Rows.Add(TR)
 
