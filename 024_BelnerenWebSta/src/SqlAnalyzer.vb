@@ -963,23 +963,23 @@ Public Class SqlAnalyzer
         If str2 <> "" Then RC = RC & " and (" & str2 & ")"
 
         If PostBack Then
-            Dim mingcheng As String = RN + " " + RNH
-            If mingcheng.ToLower.IndexOf(" join ") > -1 Then
-                mingcheng = RN + " " + RNH
+            Dim exConditionWhere As String = RN + " " + RNH
+            If exConditionWhere.ToLower.IndexOf(" join ") > -1 Then
+                exConditionWhere = RN + " " + RNH
             Else
                 If Trim(RN) = "" And Trim(RNH) = "" Then
-                    mingcheng = CL
+                    exConditionWhere = CL
                 ElseIf Trim(RN) = "" And Trim(RNH) <> "" Then
-                    mingcheng = CL + " where " + RNH + " "
+                    exConditionWhere = CL + " where " + RNH + " "
                 ElseIf Trim(RN) <> "" And Trim(RNH) = "" Then
-                    mingcheng = CL + " where " + RN + " "
+                    exConditionWhere = CL + " where " + RN + " "
                 Else
-                    mingcheng = CL + " where " + RN + " and " + RNH + " "
+                    exConditionWhere = CL + " where " + RN + " and " + RNH + " "
                 End If
             End If
 
 
-            FullSQ = SUF + " from ( " + DN + ",count(*) as icount from " + MainTable + RC + SQ + ") datatable1 " + mingcheng
+            FullSQ = SUF + " from ( " + DN + ",count(*) as icount from " + MainTable + RC + SQ + ") datatable1 " + exConditionWhere
 
             FullSQ &= " Where isnull(V,'')<>'' and isnull(H,'')<>'' order by V,H"
             UIParams("TableName") = MainTable      ''把通过泛型传递的参数传到全局参数中
