@@ -392,7 +392,7 @@ Partial Public Class OracleDB
                     Exit For
                 End If
             Next
-            mcc = CType(FieldValues, Control).FindControl(pkcolname)
+            mcc = FieldValues.FindControl(pkcolname)
             If IsAuto And mcc Is Nothing Then
                 dt.Dispose()
                 mdb.Disconnect()
@@ -490,7 +490,7 @@ Partial Public Class OracleDB
                 sql = "Select " + ModularService.GetDefineDF(_GID, AutoID) + ".CURRVAL as aa from " + TableName + " Where rownum=1"
                 Dim mdr As OracleDataReader = mdb.GetDataReader(sql)
                 If mdr.Read Then
-                    mcc = CType(FieldValues, Control).FindControl(AutoID)
+                    mcc = FieldValues.FindControl(AutoID)
                     mcc.iValue = CStr(mdr.GetValue(0))
                     rtnValues.Add(AutoID, CStr(mdr.GetValue(0)))
                 End If
@@ -539,7 +539,7 @@ Partial Public Class OracleDB
                     Exit For
                 End If
             Next
-            mcc = CType(FieldValues, Control).FindControl(pkcolname)
+            mcc = FieldValues.FindControl(pkcolname)
 
             If hasPK And mcc Is Nothing Then
                 dt.Dispose()
@@ -654,7 +654,7 @@ Partial Public Class OracleDB
                 cnt = mdr.FieldCount - 1
                 For idx = 0 To cnt
                     pkcolname = mdr.GetName(idx)
-                    mcc = CType(FieldValues, Control).FindControl(pkcolname)
+                    mcc = FieldValues.FindControl(pkcolname)
                     If Not mcc Is Nothing Then
                         ' NULL columns show as an empty string.
                         If Not IsDBNull(mdr(idx)) Then
@@ -709,7 +709,7 @@ Partial Public Class OracleDB
 
         For Each dc As DataColumn In dt.PrimaryKey
             pkcolname = dc.ColumnName
-            mcc = CType(FieldValues, Control).FindControl(pkcolname)
+            mcc = FieldValues.FindControl(pkcolname)
             If mcc Is Nothing Then
                 dt.Dispose()
                 mcmd.Dispose()
