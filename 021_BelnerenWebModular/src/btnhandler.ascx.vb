@@ -165,10 +165,10 @@ Public MustInherit Class btnhandler
             nListItem.Value = ""
             chooseprinter.Items.Add(nListItem)
             For Each pName In System.Drawing.Printing.PrinterSettings.InstalledPrinters
-                MyPrintDoc.PrinterSettings.PrinterName = CStr(pName)
-                chooseprinter.Items.Add(CStr(pName))
+                MyPrintDoc.PrinterSettings.PrinterName = pName
+                chooseprinter.Items.Add(pName)
                 If MyPrintDoc.PrinterSettings.IsDefaultPrinter = True Then
-                    chooseprinter.iValue = CStr(pName)
+                    chooseprinter.iValue = pName
                 End If
             Next
         Else
