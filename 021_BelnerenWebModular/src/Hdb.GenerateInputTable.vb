@@ -34,10 +34,10 @@ Partial Public Class Hdb
         Dim lvPrecision As String
         Dim lvAllowNull As String
         Dim lvSearchType = ModularService.GetPageType(Pgid)
-        Dim lvig As NameValueCollection
+        Dim lvRequestForm As NameValueCollection
         ' On the first GET nothing is posted: the values handed in (headgrid: the address, as a drill-down
         ' link gives them) fill the fields that have no default. Once posted, the form.
-        lvig = If(HttpContext.Current.Request.Form.Count = 0 AndAlso objRequestValue IsNot Nothing, objRequestValue, HttpContext.Current.Request.Form)
+        lvRequestForm = If(HttpContext.Current.Request.Form.Count = 0 AndAlso objRequestValue IsNot Nothing, objRequestValue, HttpContext.Current.Request.Form)
         Dim lvTableName As String
         Dim lvSeparator As String
         Dim lvMainTableName As String
@@ -142,11 +142,11 @@ Partial Public Class Hdb
                     End If
                 Case "02", "06"
                     If lvDefDataType = "" Then
-                        RequestValue(lvTableName) = lvig.Item(lvTableName)
-                        RequestValue("end" & lvTableName) = lvig.Item("end" & lvTableName)
+                        RequestValue(lvTableName) = lvRequestForm.Item(lvTableName)
+                        RequestValue("end" & lvTableName) = lvRequestForm.Item("end" & lvTableName)
                     Else
-                        RequestValue(lvTableName) = lvig.Item(lvDefDataType)
-                        RequestValue("end" & lvTableName) = lvig.Item("end" & lvDefDataType)
+                        RequestValue(lvTableName) = lvRequestForm.Item(lvDefDataType)
+                        RequestValue("end" & lvTableName) = lvRequestForm.Item("end" & lvDefDataType)
                     End If
                 Case "03" '系统日期
                     RequestValue(lvTableName) = Belneren.Web.Utility.iDateFunctions.Today()
@@ -169,8 +169,8 @@ Partial Public Class Hdb
                     RequestValue(lvTableName) = GetSqlResult(lvDefDataType, RequestValue)
                     RequestValue("end" & lvTableName) = GetSqlResult(lvDefDataType, RequestValue)
                 Case Else
-                    RequestValue(lvTableName) = lvig.Item(lvTableName)
-                    RequestValue("end" & lvTableName) = lvig.Item("end" & lvTableName)
+                    RequestValue(lvTableName) = lvRequestForm.Item(lvTableName)
+                    RequestValue("end" & lvTableName) = lvRequestForm.Item("end" & lvTableName)
             End Select
 
             ' Once anything has been posted, every displayed field takes its value from the form,
@@ -178,8 +178,8 @@ Partial Public Class Hdb
             ' while hidden fields keep them on every request. A displayed field missing from the
             ' post ends up as Nothing, not as its default.
             If HttpContext.Current.Request.Form.Count > 0 And lvIsDisplayQR = "1" Then
-                RequestValue(lvTableName) = lvig.Item(lvTableName)
-                RequestValue("end" & lvTableName) = lvig.Item("end" & lvTableName)
+                RequestValue(lvTableName) = lvRequestForm.Item(lvTableName)
+                RequestValue("end" & lvTableName) = lvRequestForm.Item("end" & lvTableName)
             End If
 
             If lvCodeQR <> "02" Then
@@ -242,7 +242,7 @@ Partial Public Class Hdb
                             ' The handler is attached only to the control named in __EVENTTARGET.
                             ' HandlePostBack then runs just for the field that caused the
                             ' postback.
-                            If lvig("__EVENTTARGET") = lvTableName Then
+                            If lvRequestForm("__EVENTTARGET") = lvTableName Then
                                 AddHandler lvTextBox.TextChanged, AddressOf HandlePostBack
                             End If
                             ' Only "1" allows blank input. Any other value makes the field
@@ -313,7 +313,7 @@ Partial Public Class Hdb
                             lvTextBoxright_td = New iTableCell
                             lvTextBox = New iTextBox
                             lvTextBox.AutoPostBack = isOwnValue
-                            If lvig("__EVENTTARGET") = lvTableName Then
+                            If lvRequestForm("__EVENTTARGET") = lvTableName Then
                                 AddHandler lvTextBox.TextChanged, AddressOf HandlePostBack
                             End If
                             lvTextBox.AllowNull = (lvAllowNull = "1")
@@ -346,7 +346,7 @@ Partial Public Class Hdb
                             lvTextBoxright_td = New iTableCell
                             lvTextBoxEnd = New iTextBox
                             lvTextBoxEnd.AutoPostBack = isOwnValue
-                            If lvig("__EVENTTARGET") = "end" & lvTableName Then
+                            If lvRequestForm("__EVENTTARGET") = "end" & lvTableName Then
                                 AddHandler lvTextBoxEnd.TextChanged, AddressOf HandlePostBack
                             End If
                             lvTextBoxEnd.AllowNull = (lvAllowNull = "1")
@@ -401,7 +401,7 @@ Partial Public Class Hdb
                         If isOwnValue = True Then
                             lvCheckBox.AutoPostBack = True
                         End If
-                        If lvig("__EVENTTARGET") = lvTableName Then
+                        If lvRequestForm("__EVENTTARGET") = lvTableName Then
                             AddHandler lvCheckBox.CheckedChanged, AddressOf HandlePostBack
                         End If
                         ' The checkbox value is normalised to the pair the display type expects
@@ -505,7 +505,7 @@ Partial Public Class Hdb
                         If isOwnValue = True Then
                             lvDropDownList.AutoPostBack = True
                         End If
-                        If lvig("__EVENTTARGET") = lvTableName Then
+                        If lvRequestForm("__EVENTTARGET") = lvTableName Then
                             AddHandler lvDropDownList.SelectedIndexChanged, AddressOf HandlePostBack
                         End If
 
@@ -515,7 +515,7 @@ Partial Public Class Hdb
                         ' The item query is built from DDLconditions and the current form, so a
                         ' list can depend on other fields' posted values. isblankD is passed to
                         ' the binding.
-                        lvDataSql = GetRealSQL(lvDDLconditions, NewLoad, FormTable, lvig)
+                        lvDataSql = GetRealSQL(lvDDLconditions, NewLoad, FormTable, lvRequestForm)
                         lvDropDownList.DataBind(lvDataSql, lvisBlank)
                         ' The value is assigned after DataBind, so it is applied to the item list
                         ' just loaded.
@@ -559,8 +559,8 @@ Partial Public Class Hdb
                             lvRadioButtonList.AutoPostBack = True
                         End If
                         lvChangeQueryIDHidden = ""
-                        If Not lvig("__EVENTTARGET") Is Nothing Then
-                            lvChangeQueryIDHidden = lvig("__EVENTTARGET")
+                        If Not lvRequestForm("__EVENTTARGET") Is Nothing Then
+                            lvChangeQueryIDHidden = lvRequestForm("__EVENTTARGET")
                         End If
                         ' A radio list posts back under its item names. These add "$" and the item
                         ' index to the list's ID, so this check matches on that prefix rather than
@@ -575,7 +575,7 @@ Partial Public Class Hdb
                         lvRadioButtonList.RepeatDirection = RepeatDirection.Horizontal
                         lvRadioButtonList.DataTextField = lvDefTvText
                         lvRadioButtonList.DataValueField = lvDefTvValue
-                        lvDataSql = GetRealSQL(lvDDLconditions, NewLoad, FormTable, lvig)
+                        lvDataSql = GetRealSQL(lvDDLconditions, NewLoad, FormTable, lvRequestForm)
                         ' The radio list is bound with an empty blank-item argument instead of
                         ' isblankD.
                         lvRadioButtonList.DataBind(lvDataSql, "")
@@ -618,7 +618,7 @@ Partial Public Class Hdb
                             If isOwnValue = True Then
                                 lvDropDownInput.AutoPostBack = True
                             End If
-                            If lvig("__EVENTTARGET") = lvTableName Then
+                            If lvRequestForm("__EVENTTARGET") = lvTableName Then
                                 AddHandler lvDropDownInput.OnSelectedChange, AddressOf HandlePostBack
                             End If
                             lvDropDownInput.ID = lvTableName
@@ -637,7 +637,7 @@ Partial Public Class Hdb
                                 lvDropDownInput.iValue = RequestValue(lvTableName)
                                 ' getControlText looks up the display text for the stored value,
                                 ' so the input can show a label rather than the raw value.
-                                lvDropDownInput.Text = getControlText(lvDDLconditions, lvDefTable, lvDefTvValue, lvDefTvText, RequestValue(lvTableName), lvig, NewLoad)
+                                lvDropDownInput.Text = getControlText(lvDDLconditions, lvDefTable, lvDefTvValue, lvDefTvText, RequestValue(lvTableName), lvRequestForm, NewLoad)
                             Else
 
                                 lvDropDownInput.iValue = ""
@@ -720,7 +720,7 @@ Partial Public Class Hdb
                                 lvDropDownInput.AutoPostBack = True
                             End If
                             lvDropDownInput.ID = lvTableName
-                            If lvig("__EVENTTARGET") = lvDropDownInput.ID Then
+                            If lvRequestForm("__EVENTTARGET") = lvDropDownInput.ID Then
                                 AddHandler lvDropDownInput.OnSelectedChange, AddressOf HandlePostBack
                             End If
 
@@ -734,7 +734,7 @@ Partial Public Class Hdb
                             If lvDefDataType <> "" Then
 
                                 lvDropDownInput.iValue = RequestValue(lvTableName)
-                                lvDropDownInput.Text = getControlText(lvDDLconditions, lvDefTable, lvDefTvValue, lvDefTvText, RequestValue(lvTableName), lvig, NewLoad)
+                                lvDropDownInput.Text = getControlText(lvDDLconditions, lvDefTable, lvDefTvValue, lvDefTvText, RequestValue(lvTableName), lvRequestForm, NewLoad)
                             Else
 
                                 lvDropDownInput.iValue = ""
@@ -793,7 +793,7 @@ Partial Public Class Hdb
                             If isOwnValue = True Then
                                 lvDropDownInput.AutoPostBack = True
                             End If
-                            If lvig("__EVENTTARGET") = "end" & lvTableName Then
+                            If lvRequestForm("__EVENTTARGET") = "end" & lvTableName Then
                                 AddHandler lvDropDownInput.OnSelectedChange, AddressOf HandlePostBack
                             End If
                             lvDropDownInput.ID = "end" & lvTableName
@@ -809,7 +809,7 @@ Partial Public Class Hdb
 
                                 lvDropDownInput.iValue = RequestValue("end" & lvTableName)
 
-                                lvDropDownInput.Text = getControlText(lvDDLconditions, lvDefTable, lvDefTvValue, lvDefTvText, RequestValue("end" & lvTableName), lvig, NewLoad)
+                                lvDropDownInput.Text = getControlText(lvDDLconditions, lvDefTable, lvDefTvValue, lvDefTvText, RequestValue("end" & lvTableName), lvRequestForm, NewLoad)
                             Else
 
                                 lvDropDownInput.iValue = ""
@@ -894,7 +894,7 @@ Partial Public Class Hdb
                             If isOwnValue = True Then
                                 lvSelectDate.AutoPostBack = True
                             End If
-                            If lvig("__EVENTTARGET") = lvTableName Then
+                            If lvRequestForm("__EVENTTARGET") = lvTableName Then
                                 AddHandler lvSelectDate.DateChanged, AddressOf HandlePostBack
                             End If
                             lvSelectDate.Font.Size = FontUnit.Point(10)
@@ -929,7 +929,7 @@ Partial Public Class Hdb
                             If isOwnValue = True Then
                                 lvSelectDate.AutoPostBack = True
                             End If
-                            If lvig("__EVENTTARGET") = "end" & lvTableName Then
+                            If lvRequestForm("__EVENTTARGET") = "end" & lvTableName Then
                                 AddHandler lvSelectDate.DateChanged, AddressOf HandlePostBack
                             End If
                             lvSelectDate.Font.Size = FontUnit.Point(10)
@@ -980,7 +980,7 @@ Partial Public Class Hdb
                             If isOwnValue = True Then
                                 lvSelectDate.AutoPostBack = True
                             End If
-                            If lvig("__EVENTTARGET") = lvTableName Then
+                            If lvRequestForm("__EVENTTARGET") = lvTableName Then
                                 AddHandler lvSelectDate.DateChanged, AddressOf HandlePostBack
                             End If
                             lvSelectDate.Font.Size = FontUnit.Point(10)
