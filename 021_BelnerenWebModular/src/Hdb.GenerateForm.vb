@@ -201,27 +201,27 @@ Partial Public Class Hdb
             ' every case.
             If Me.NewLoad Then
 
-                Dim bb As Boolean = False
+                Dim applyDefault As Boolean = False
 
                 ' Posted values are compared with "", so a missing key counts as empty.
                 If Me.PgMode = PageMode.Add And _FieldsAndValue(fid) = "" Then
                     If updatedf = "0" Then
-                        bb = True
+                        applyDefault = True
                     ElseIf insertdf = "1" Then
-                        bb = True
+                        applyDefault = True
                     Else
-                        bb = False
+                        applyDefault = False
                     End If
 
                 ElseIf updatedf = "1" And Me.PgMode = PageMode.Edit And Me.BtnID = ButtionID.Save Then
-                    bb = True
+                    applyDefault = True
                 End If
                 If alwaysdf = "1" Then
-                    bb = True
+                    applyDefault = True
                 End If
 
 
-                If bb Then
+                If applyDefault Then
 
                     Select Case codedf
                         Case "01" ''User Profile
