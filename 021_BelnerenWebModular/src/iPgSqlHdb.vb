@@ -45,7 +45,7 @@ Public Class iPgSqlHdb
         Dim JoinConditions As String
         Dim strWhere As String
         Dim keyStr As String = ""
-        Dim strColumnName, strPaName, prinrow As String
+        Dim strColumnName, strPaName, pageType As String
         Dim key As NameValueCollection
         Dim TableName As String
         Dim row As DataRow
@@ -55,7 +55,7 @@ Public Class iPgSqlHdb
         If TableName.ToLower = "order" Then
             TableName = """" & TableName & """"
         End If
-        prinrow = ModularService.GetPageType(Pgid)
+        pageType = ModularService.GetPageType(Pgid)
         strWhere = ""
         key = New NameValueCollection
         Dim db As BaseDataProvider
@@ -88,7 +88,7 @@ Public Class iPgSqlHdb
         If strWhere = "" Then
             SearchStr = "gid='" & Gid & "' and (isquery='1' or isdisplay='1' or isprint='1')"
         End If
-        If prinrow = "17" Or prinrow = "19" Then
+        If pageType = "17" Or pageType = "19" Then
             SearchStr = "gid='" & Gid & "'"
         End If
 
@@ -110,7 +110,7 @@ Public Class iPgSqlHdb
                 fid = """" & fid & """"
             End If
             codeft = row.Item("codeft")
-            If FormType = "g" And prinrow = "19" Then
+            If FormType = "g" And pageType = "19" Then
                 extbname = row.Item("extbnameg")
             Else
                 extbname = row.Item("extbname")
