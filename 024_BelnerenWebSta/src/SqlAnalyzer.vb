@@ -813,23 +813,23 @@ Public Class SqlAnalyzer
                             TR.Cells.Add(QRTC1)
                             Dim QRTC2 As New TableCell()
 
-                            Dim input8 As New iSelectDate
+                            Dim sd As New iSelectDate
 
-                            input8.ID = _fid
+                            sd.ID = _fid
                             If AllownULL = "0" Then
-                                input8.AllowNull = False
+                                sd.AllowNull = False
                             Else
-                                input8.AllowNull = True
+                                sd.AllowNull = True
                             End If
 
-                            input8.Title = FieldName
-                            input8.Width = Unit.Pixel(100)
+                            sd.Title = FieldName
+                            sd.Width = Unit.Pixel(100)
 
-                            input8.AutoPostBack = False
+                            sd.AutoPostBack = False
 
 
-                            input8.iValue = VALUE
-                            QRTC2.Controls.Add(input8)
+                            sd.iValue = VALUE
+                            QRTC2.Controls.Add(sd)
 
                             TR.Cells.Add(QRTC2)
                         ElseIf CodeQR = "02" Then
@@ -845,61 +845,61 @@ Public Class SqlAnalyzer
                             TR.Cells.Add(QRTC1)
                             Dim QRTC2 As New TableCell()
 
-                            Dim input8 As New Table
-                            input8.BorderWidth = Unit.Pixel(0)
-                            input8.CellPadding = 0
-                            input8.CellSpacing = 0
-                            Dim input81 As New TableRow
+                            Dim subTable As New Table
+                            subTable.BorderWidth = Unit.Pixel(0)
+                            subTable.CellPadding = 0
+                            subTable.CellSpacing = 0
+                            Dim subRow As New TableRow
 
 
-                            Dim input82 As New TableCell
+                            Dim subCell As New TableCell
 
                             QRTC2.Wrap = False
 
-                            Dim input32 As New iSelectDate
+                            Dim sd As New iSelectDate
 
-                            input32.ID = _fid
+                            sd.ID = _fid
                             If AllownULL = "0" Then
-                                input32.AllowNull = False
+                                sd.AllowNull = False
                             Else
-                                input32.AllowNull = True
+                                sd.AllowNull = True
                             End If
 
-                            input32.Title = FieldName
-                            input32.Width = Unit.Pixel(100)
-                            input32.iValue = VALUE
-                            input82.Controls.Add(input32)
+                            sd.Title = FieldName
+                            sd.Width = Unit.Pixel(100)
+                            sd.iValue = VALUE
+                            subCell.Controls.Add(sd)
 
-                            input81.Cells.Add(input82)
+                            subRow.Cells.Add(subCell)
 
-                            input82 = New TableCell
+                            subCell = New TableCell
 
-                            Dim input83 As New Literal
-                            input83.Text = "~"
-                            input82.Controls.Add(input83)
-                            input81.Cells.Add(input82)
-                            input82 = New TableCell
+                            Dim tildeLiteral As New Literal
+                            tildeLiteral.Text = "~"
+                            subCell.Controls.Add(tildeLiteral)
+                            subRow.Cells.Add(subCell)
+                            subCell = New TableCell
 
-                            input32 = New iSelectDate
-                            input32.ID = "end" & _fid
+                            sd = New iSelectDate
+                            sd.ID = "end" & _fid
 
                             If AllownULL = "0" Then
-                                input32.AllowNull = False
+                                sd.AllowNull = False
                             Else
-                                input32.AllowNull = True
+                                sd.AllowNull = True
                             End If
 
-                            input32.Title = FieldName
-                            input32.Width = Unit.Pixel(100)
-                            input32.iValue = enVALUE
-                            input82.Controls.Add(input32)
+                            sd.Title = FieldName
+                            sd.Width = Unit.Pixel(100)
+                            sd.iValue = enVALUE
+                            subCell.Controls.Add(sd)
 
-                            input81.Cells.Add(input82)
+                            subRow.Cells.Add(subCell)
 
-                            input8.Rows.Add(input81)
+                            subTable.Rows.Add(subRow)
 
 
-                            QRTC2.Controls.Add(input8)
+                            QRTC2.Controls.Add(subTable)
 
                             TR.Cells.Add(QRTC2)
                         End If
