@@ -41,8 +41,8 @@ Public MustInherit Class btncuber
 
     Private Sub SetUserRight()
         Dim _arg As String
-        Dim sar As New iUserRightFunctions
-        _arg = sar.SetUserRight("btnhandler", Belneren.Web.Business.Business.Userid, ProgID, Me._btndis, ProgID)
+        Dim iuf As New iUserRightFunctions
+        _arg = iuf.SetUserRight("btnhandler", Belneren.Web.Business.Business.Userid, ProgID, Me._btndis, ProgID)
 
         Me.ViewState("_arg") = _arg
         '根据权限决定该页是否可用
