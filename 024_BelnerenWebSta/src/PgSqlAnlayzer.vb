@@ -20,7 +20,7 @@ Public Class PgSqlAnlayzer
         Dim _rows As DataRow()
         Dim _row As DataRow
 
-        Dim _FieldString As NameValueCollection = HttpContext.Current.Request.Form
+        Dim Params As NameValueCollection = HttpContext.Current.Request.Form
         Dim IsAddRow As Boolean = False
         Dim IsAddTr As Boolean
         Dim strObjV As String
@@ -43,7 +43,7 @@ Public Class PgSqlAnlayzer
         Dim currentRowInTable As Integer = 0
         Dim currentColIndex As Integer = 0
         Dim i As Integer
-        Dim SumFieldValue As String = _FieldString("SumField_Value")
+        Dim SumFieldValue As String = Params("SumField_Value")
         rtn("SumField") = SumFieldValue
         Dim sumFields() As String = Split(SumFieldValue, ",")
         Dim sumFieldCount As Integer = sumFields.GetLength(0)
@@ -117,8 +117,8 @@ Public Class PgSqlAnlayzer
             Dim PBValue As String
             Dim EndPBValue As String
             If PostBack Then
-                PBValue = _FieldString.Item(fid)
-                EndPBValue = _FieldString.Item("end" & fid)
+                PBValue = Params.Item(fid)
+                EndPBValue = Params.Item("end" & fid)
             Else
                 PBValue = HttpContext.Current.Request.QueryString(fid)
                 EndPBValue = HttpContext.Current.Request.QueryString("end" & fid)
@@ -133,7 +133,7 @@ Public Class PgSqlAnlayzer
                         End If
                         EndPBValue = PBValue
                     Case "02"
-                        PBValue = _FieldString(fid)
+                        PBValue = Params(fid)
                         EndPBValue = PBValue
                     Case "03"
                         PBValue = iDateFunctions.Today()
@@ -151,10 +151,10 @@ Public Class PgSqlAnlayzer
                         PBValue = DefinedDF
                         EndPBValue = PBValue
                     Case "ds"
-                        PBValue = GetSqlResult(DefinedDF, _FieldString)
+                        PBValue = GetSqlResult(DefinedDF, Params)
                         EndPBValue = PBValue
                     Case Else
-                        PBValue = _FieldString(fid)
+                        PBValue = Params(fid)
                         EndPBValue = PBValue
                 End Select
             End If
@@ -193,7 +193,7 @@ Public Class PgSqlAnlayzer
                 End Select
 
                 Select Case fid
-                    Case _FieldString("fieldV") '字段V
+                    Case Params("fieldV") '字段V
                         rtn("VField") = fid
                         FieldV = " select coalesce(cast(" & tableName & "." & fid & "  as varchar), '') as  V " & FieldV
                         If ExTbName <> "" And DDLTextField <> "" Then '具有附加表
@@ -202,12 +202,12 @@ Public Class PgSqlAnlayzer
                             Dim sr As New System.IO.StringReader(JoinConditions)
                             Dim strLine As String
                             strLine = sr.ReadLine
-                            strLine = iFunctions.GetRealSql(strLine, _FieldString)
+                            strLine = iFunctions.GetRealSql(strLine, Params)
                             joinCondition = joinCondition & strLine & "= datatable1.V "
                             strLine = sr.ReadLine
                             While strLine IsNot Nothing
                                 If Not strLine = "" Then
-                                    joinCondition = joinCondition & iFunctions.GetRealSql(strLine, _FieldString)
+                                    joinCondition = joinCondition & iFunctions.GetRealSql(strLine, Params)
                                 End If
                                 strLine = sr.ReadLine()
                                 joinCondition = joinCondition & " "
@@ -216,7 +216,7 @@ Public Class PgSqlAnlayzer
                             FullValue = " select coalesce(datatable1.V,' ') as V , coalesce(datatable1.V,' ') as  FullV " & FullValue
                         End If
                         strObjV = tableName & "." & fid
-                    Case _FieldString("fieldH") '字段H
+                    Case Params("fieldH") '字段H
                         rtn("HField") = fid
                         FieldV = FieldV & ",coalesce(cast(" & tableName & "." & fid & " as varchar),'') as H"
                         If ExTbName <> "" And DDLTextField <> "" Then '具有附加表
@@ -225,12 +225,12 @@ Public Class PgSqlAnlayzer
                             Dim sr As New System.IO.StringReader(JoinConditions)
                             Dim strLine As String
                             strLine = sr.ReadLine
-                            strLine = iFunctions.GetRealSql(strLine, _FieldString)
+                            strLine = iFunctions.GetRealSql(strLine, Params)
                             joinConditionH = joinConditionH & strLine & "=datatable1.H "
                             strLine = sr.ReadLine
                             While strLine IsNot Nothing
                                 If Not strLine = "" Then
-                                    joinConditionH = joinConditionH & iFunctions.GetRealSql(strLine, _FieldString)
+                                    joinConditionH = joinConditionH & iFunctions.GetRealSql(strLine, Params)
                                 End If
                                 strLine = sr.ReadLine()
                                 joinConditionH = joinConditionH & " "
@@ -310,7 +310,7 @@ Public Class PgSqlAnlayzer
                                         strMaxValue = "9999/01/01"
                                         txtDate.MaxLength = 10
                                     End If
-                                    If _FieldString("__EVENTTARGET") = fid Then
+                                    If Params("__EVENTTARGET") = fid Then
                                         txtDate.iValue = strMaxValue
                                         AddHandler txtDate.TextChanged, AddressOf HandlePostBack
                                     End If
@@ -329,7 +329,7 @@ Public Class PgSqlAnlayzer
                                     If autopb Then
                                         ci.AutoPostBack = True
                                     End If
-                                    If _FieldString("__EVENTTARGET") = fid Then
+                                    If Params("__EVENTTARGET") = fid Then
                                         ci.iValue = "-9923453"
                                         AddHandler ci.TextChanged, AddressOf HandlePostBack
                                     End If
@@ -360,7 +360,7 @@ Public Class PgSqlAnlayzer
                                     If autopb Then
                                         tb.AutoPostBack = True
                                     End If
-                                    If _FieldString("__EVENTTARGET") = fid Then
+                                    If Params("__EVENTTARGET") = fid Then
                                         AddHandler tb.TextChanged, AddressOf HandlePostBack
                                     End If
                                     If allownull = "0" Then
@@ -408,7 +408,7 @@ Public Class PgSqlAnlayzer
                                         strMaxValue = "9999/01/01"
                                         txtDate.MaxLength = 10
                                     End If
-                                    If _FieldString("__EVENTTARGET") = fid Then
+                                    If Params("__EVENTTARGET") = fid Then
                                         txtDate.iValue = strMaxValue
                                         AddHandler txtDate.TextChanged, AddressOf HandlePostBack
                                     End If
@@ -427,7 +427,7 @@ Public Class PgSqlAnlayzer
                                     If autopb Then
                                         ci.AutoPostBack = True
                                     End If
-                                    If _FieldString("__EVENTTARGET") = fid Then
+                                    If Params("__EVENTTARGET") = fid Then
                                         AddHandler ci.TextChanged, AddressOf HandlePostBack
                                     End If
                                     Select Case ftype
@@ -457,7 +457,7 @@ Public Class PgSqlAnlayzer
                                     If autopb Then
                                         tb.AutoPostBack = True
                                     End If
-                                    If _FieldString("__EVENTTARGET") = fid Then
+                                    If Params("__EVENTTARGET") = fid Then
                                         AddHandler tb.TextChanged, AddressOf HandlePostBack
                                     End If
                                     If allownull = "0" Then
@@ -491,7 +491,7 @@ Public Class PgSqlAnlayzer
                                         strMaxValue = "9999/01/01"
                                         txtDate.MaxLength = 10
                                     End If
-                                    If _FieldString("__EVENTTARGET") = txtDate.ID Then
+                                    If Params("__EVENTTARGET") = txtDate.ID Then
                                         txtDate.iValue = strMaxValue
                                         AddHandler txtDate.TextChanged, AddressOf HandlePostBack
                                     End If
@@ -521,7 +521,7 @@ Public Class PgSqlAnlayzer
                                     If autopb Then
                                         ci.AutoPostBack = True
                                     End If
-                                    If _FieldString("__EVENTTARGET") = ci.ID Then
+                                    If Params("__EVENTTARGET") = ci.ID Then
                                         AddHandler ci.TextChanged, AddressOf HandlePostBack
                                     End If
                                     If allownull = "0" Then
@@ -540,7 +540,7 @@ Public Class PgSqlAnlayzer
                                     If autopb Then
                                         tb.AutoPostBack = True
                                     End If
-                                    If _FieldString("__EVENTTARGET") = tb.ID Then
+                                    If Params("__EVENTTARGET") = tb.ID Then
                                         AddHandler tb.TextChanged, AddressOf HandlePostBack
                                     End If
                                     If allownull = "0" Then
@@ -606,12 +606,12 @@ Public Class PgSqlAnlayzer
                             ddl.AllowNull = True
                         End If
                         ddl.Title = strTitle
-                        If _FieldString("__EVENTTARGET") = ddl.ID Then
+                        If Params("__EVENTTARGET") = ddl.ID Then
                             AddHandler ddl.SelectedIndexChanged, AddressOf HandlePostBack
                         End If
                         ddl.DataTextField = TextField
                         ddl.DataValueField = ValueField
-                        ddl.DataBind(GetRealSQL(DDLConditions, NewLoad, FormTable, _FieldString), isblankD = "1")
+                        ddl.DataBind(GetRealSQL(DDLConditions, NewLoad, FormTable, Params), isblankD = "1")
                         Try
                             ddl.iValue = PBValue
                         Catch ex As Exception
@@ -641,7 +641,7 @@ Public Class PgSqlAnlayzer
                             End If
                             ddi.Title = strTitle
                             ddi.Width = Unit.Pixel(185)
-                            If _FieldString("__EVENTTARGET") = ddi.ID Then
+                            If Params("__EVENTTARGET") = ddi.ID Then
                                 AddHandler ddi.OnSelectedChange, AddressOf HandlePostBack
                             End If
                             ddi.DataTextField = TextField
@@ -667,7 +667,7 @@ Public Class PgSqlAnlayzer
                             Next
                             ddi.FieldID = fieldIds
                             ddi.iValue = PBValue
-                            ddi.Text = getControlText(DDLConditions, ExTbName, ValueField, TextField, PBValue, _FieldString, NewLoad)
+                            ddi.Text = getControlText(DDLConditions, ExTbName, ValueField, TextField, PBValue, Params, NewLoad)
                             td.Controls.Add(ddi)
                             tr.Cells.Add(td)
                         ElseIf QR = "02" Then
@@ -697,7 +697,7 @@ Public Class PgSqlAnlayzer
                             Else
                                 ddi.AllowNull = True
                             End If
-                            If _FieldString("__EVENTTARGET") = ddi.ID Then
+                            If Params("__EVENTTARGET") = ddi.ID Then
                                 AddHandler ddi.OnSelectedChange, AddressOf HandlePostBack
                             End If
                             ddi.DataTextField = TextField
@@ -723,7 +723,7 @@ Public Class PgSqlAnlayzer
                             Next
                             ddi.FieldID = fieldIds
                             ddi.iValue = PBValue
-                            ddi.Text = getControlText(DDLConditions, ExTbName, ValueField, TextField, PBValue, _FieldString, NewLoad)
+                            ddi.Text = getControlText(DDLConditions, ExTbName, ValueField, TextField, PBValue, Params, NewLoad)
                             subCell.Controls.Add(ddi)
                             subRow.Cells.Add(subCell)
                             subCell = New TableCell
@@ -743,7 +743,7 @@ Public Class PgSqlAnlayzer
                                 ddi.AllowNull = True
                             End If
                             ddi.Title = strTitle
-                            If _FieldString("__EVENTTARGET") = ddi.ID Then
+                            If Params("__EVENTTARGET") = ddi.ID Then
                                 AddHandler ddi.OnSelectedChange, AddressOf HandlePostBack
                             End If
                             ddi.DataTextField = TextField
@@ -769,7 +769,7 @@ Public Class PgSqlAnlayzer
                             Next
                             ddi.FieldID = fieldIds
                             ddi.iValue = EndPBValue
-                            ddi.Text = getControlText(DDLConditions, ExTbName, ValueField, TextField, EndPBValue, _FieldString, NewLoad)
+                            ddi.Text = getControlText(DDLConditions, ExTbName, ValueField, TextField, EndPBValue, Params, NewLoad)
                             subCell.Controls.Add(ddi)
                             subRow.Cells.Add(subCell)
                             subTable.Rows.Add(subRow)
@@ -895,10 +895,10 @@ Public Class PgSqlAnlayzer
         tr.Cells.Add(td)
         FormTable.Rows.Add(tr)
 
-        rtn("TitleName") = _FieldString("titletxtbox")
+        rtn("TitleName") = Params("titletxtbox")
 
-        Dim safeFieldH As String = Regex.Replace(_FieldString("fieldH") & "", "[^\w]", "")
-        Dim safeFieldV As String = Regex.Replace(_FieldString("fieldV") & "", "[^\w]", "")
+        Dim safeFieldH As String = Regex.Replace(Params("fieldH") & "", "[^\w]", "")
+        Dim safeFieldV As String = Regex.Replace(Params("fieldV") & "", "[^\w]", "")
         If strAnd <> "" Then
             strAnd = " where " & Left(strAnd, Len(strAnd) - 5)
             strAnd = strAnd & " and TRIM(coalesce(" & tableName & "." & safeFieldH & ",''))<>''"
