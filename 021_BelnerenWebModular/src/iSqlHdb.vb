@@ -234,7 +234,7 @@ Public Class iSqlHdb
 
         Dim tablename As String = ModularService.GetTableName(Gid)
         Dim dataProvider As BaseDataProvider = DbSelector.GetDbClass
-        Dim myuserprofileDt As DataTable = dataProvider.GetDataTableSchemaOnly(tablename)
+        Dim schemaTable As DataTable = dataProvider.GetDataTableSchemaOnly(tablename)
 
         Dim MyNameValueC As New System.Collections.Specialized.NameValueCollection
         Dim SqlCheckNameValueC As New System.Collections.Specialized.NameValueCollection
@@ -265,7 +265,7 @@ Public Class iSqlHdb
                 MyNameValueC.Add(CType(MyDr.Item("parentkey"), String), CType(MyDr.Item("bodykey"), String))     'HTTP傳遞值
             Next
         Else
-            For Each column As DataColumn In myuserprofileDt.PrimaryKey
+            For Each column As DataColumn In schemaTable.PrimaryKey
                 If pkstring = "" Then
                     pkstring += "'" & column.ColumnName.ToLower() & "'"
                 Else
@@ -290,7 +290,7 @@ Public Class iSqlHdb
                 SqlCheckNameValueC.Add(CType(MyDr.Item("parentkey").ToLower(), String), CType(MyDr.Item("bodykey").ToLower(), String))     'HTTP傳遞值
             Next
         Else
-            For Each column As DataColumn In myuserprofileDt.PrimaryKey
+            For Each column As DataColumn In schemaTable.PrimaryKey
                 If SqlCheckpkstring = "" Then
                     SqlCheckpkstring += "'" & column.ColumnName.ToLower() & "'"
                 Else
@@ -305,12 +305,12 @@ Public Class iSqlHdb
 
         '沒有設定pkstring擺放到列表欄位，將無法取出完整資料內容，只有Columns.Add的欄位，欄位的值才能傳值到編輯器
         If pkstring = "" Then
-            myuserprofileDt.Dispose()
+            schemaTable.Dispose()
             dataProvider.Dispose()
             Throw New Exception(tablename & "沒有設定主鍵列。")
         End If
 
-        myuserprofileDt.Dispose()
+        schemaTable.Dispose()
         dataProvider.Dispose()
 
         Dim ListFields = iXmlProvider.SelectRecordsRunTime("apfield", Pgid, "gid='" & Gid & "' ", "porder asc")
@@ -350,7 +350,7 @@ Public Class iSqlHdb
 
             If pkstring.IndexOf("'" & fid.ToLower() & "'") > -1 Then
                 If fieldtype = "string" Or fieldtype = "date" Or fieldtype = "month" Then
-                    If myuserprofileDt.Columns(fid).DataType.ToString = "System.DateTime" Then
+                    If schemaTable.Columns(fid).DataType.ToString = "System.DateTime" Then
                         Hpstr = Hpstr + "+'&" & MyNameValueC(fid) & "='+char(39)+convert(nvarchar," & tablename & "." & fid & ",111)+char(39)"
                     Else
                         Hpstr = Hpstr + "+'&" & MyNameValueC(fid) & "='+char(39)+" & tablename & "." & fid & "+char(39)"
@@ -362,7 +362,7 @@ Public Class iSqlHdb
 
             If SqlCheckpkstring.IndexOf("'" & fid.ToLower() & "'") > -1 Then
                 If fieldtype = "string" Or fieldtype = "date" Or fieldtype = "month" Then
-                    If myuserprofileDt.Columns(fid).DataType.ToString = "System.DateTime" Then
+                    If schemaTable.Columns(fid).DataType.ToString = "System.DateTime" Then
                         SqlCheckHpstr = SqlCheckHpstr + "+'&" & SqlCheckNameValueC(fid) & "='+char(39)+convert(nvarchar," & tablename & "." & fid & ",111)+char(39)"
                     Else
                         SqlCheckHpstr = SqlCheckHpstr + "+'&" & SqlCheckNameValueC(fid) & "='+char(39)+ISNULL(" & tablename & "." & fid & ",'')+char(39)"
