@@ -392,7 +392,7 @@ Public Class iAs400Hdb
             except_TableCondition = " where " & Right(except_TableCondition, Len(except_TableCondition) - 4)
         End If
         Dim rowJoinTableSql As String = ""
-        Dim tc As String = ""
+        Dim sql As String = ""
         If qrfield <> "" Then
             qrfield = ",concat('" & Right(qrfield, Len(qrfield) - 3) & ") as hpstr"
         End If
@@ -401,23 +401,23 @@ Public Class iAs400Hdb
         rowJoinTableSql = "concat(" & rowJoinTableSql & ")"
         CountFieldList = Strings.Left(CountFieldList, CountFieldList.Length - 5)
         CountFieldList = "concat(" & CountFieldList & ")"
-        tc = "Select "
-        tc = tc & CountFieldList & " As FieldListName"
-        tc = tc & qrfield & "," & rowJoinTableSql & " as SqlKey"
-        tc = tc & " From " & tablename & strUsername & " "
-        tc += jointablesql
-        tc = tc & whereSQL & except_TableCondition
+        sql = "Select "
+        sql = sql & CountFieldList & " As FieldListName"
+        sql = sql & qrfield & "," & rowJoinTableSql & " as SqlKey"
+        sql = sql & " From " & tablename & strUsername & " "
+        sql += jointablesql
+        sql = sql & whereSQL & except_TableCondition
         If Not Trim(whereSQL & except_TableCondition) = "" Then
             If Not Trim(WhereString) = "" Then
-                tc = tc & " and " & WhereString
+                sql = sql & " and " & WhereString
             End If
         Else
             If Not Trim(WhereString) = "" Then
-                tc = tc & " Where " & WhereString
+                sql = sql & " Where " & WhereString
             End If
         End If
-        tc = tc & orderSQL
-        Return tc
+        sql = sql & orderSQL
+        Return sql
     End Function
     Private Shared Function SqlText(ByVal value As String) As String
         If value Is Nothing Then Return value
