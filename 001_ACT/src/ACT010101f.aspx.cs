@@ -21,7 +21,7 @@ namespace ACT
         {
             btn.DataContainer = this.Panel1;
 
-            ((iToolBar)btn).IsDisplay = false;
+            btn.IsDisplay = false;
 
             if (!Page.IsPostBack)
             {
