@@ -80,7 +80,7 @@ namespace Asset
                 AccessRight.SetUserRight(btn);
                 
 
-                compid.iValue = Belneren.Web.Business.Business.Compid.ToString();
+                compid.iValue = Belneren.Web.Business.Business.Compid;
 
                 //* start 注意一些無法於 aspx裡設定的資料進行繫結工作
                 //* 繫結後才做帶值的工作
@@ -197,7 +197,7 @@ namespace Asset
         {
             string sql = "";
             BaseDataProvider dc = DbSelector.GetDbClass();
-            sql = "select assmeans.deptid,dept.name from assmeans left join dept on dept.deptid=assmeans.deptid where assmeans.meansid='" + SqlValue(this.meansid.iValue) + "' and assmeans.compid = '" + SqlValue(Belneren.Web.Business.Business.Compid.ToString()) + "'";
+            sql = "select assmeans.deptid,dept.name from assmeans left join dept on dept.deptid=assmeans.deptid where assmeans.meansid='" + SqlValue(this.meansid.iValue) + "' and assmeans.compid = '" + SqlValue(Belneren.Web.Business.Business.Compid) + "'";
             IDataReader ir = dc.GetDataReader(sql);
             if (ir.Read())
             {
