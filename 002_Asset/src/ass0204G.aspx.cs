@@ -122,7 +122,7 @@ namespace Asset
             //start Refine
             where = "";
             
-            where += "assmeanstrn.compid='" + SqlValue(Belneren.Web.Business.Business.Compid.ToString()) + "' and ";
+            where += "assmeanstrn.compid='" + SqlValue(Belneren.Web.Business.Business.Compid) + "' and ";
             //end Refine
 
             where = where.Substring(0, where.Length - 5);
