@@ -90,7 +90,7 @@ namespace CRM
                 ClientScript.RegisterHiddenField("UploadID", uploadF.strFileGuid);
 
                 //最大允许上传的文件大小
-                uploadF.MaxSize = Convert.ToInt64(20);
+                uploadF.MaxSize = 20;
                 HttpContext.Current.Cache.Add(uploadF.strFileGuid, uploadF, null, DateTime.Now.AddDays(10), TimeSpan.Zero, System.Web.Caching.CacheItemPriority.High, null);
                 
             }
