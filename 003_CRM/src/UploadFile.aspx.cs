@@ -243,8 +243,7 @@ namespace CRM
         public static string getProcess( string UploadID)
         {
             UploadFileInfo myFiles = (UploadFileInfo)HttpContext.Current.Cache[UploadID];
-            string result = myFiles.Status + "," + myFiles.fSpeed + "," + myFiles.iPercent;
-            return result;
+            return myFiles.Status + "," + myFiles.fSpeed + "," + myFiles.iPercent;
         }
         
     }
