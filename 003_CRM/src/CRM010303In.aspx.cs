@@ -31,9 +31,9 @@ namespace CRM
             if (!string.IsNullOrEmpty(Request["delRecord"]))
             {
                 ArrayList sql=new ArrayList();
-                foreach (string quansz in Request["delRecord"].Split(','))
+                foreach (string mailId in Request["delRecord"].Split(','))
                 {
-                    sql.Add("delete from crmmails where mailid=" + SqlText.Number(quansz) + " and rcuser='" + SqlText.Quote(Business.Userid) + "'");
+                    sql.Add("delete from crmmails where mailid=" + SqlText.Number(mailId) + " and rcuser='" + SqlText.Quote(Business.Userid) + "'");
                 }
                 try
                 {
