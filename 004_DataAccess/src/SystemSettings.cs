@@ -41,8 +41,7 @@ namespace DataAccess
         {
             XmlDocument oXML = getXML();
             // Throws NullReferenceException if the node or the attribute does not exist.
-            string tmpValue = oXML.SelectSingleNode("SystemSettings/" + SettingKey).Attributes[AttributeName].Value;            
-            return tmpValue;
+            return oXML.SelectSingleNode("SystemSettings/" + SettingKey).Attributes[AttributeName].Value;
         }
 
         /// <summary>
@@ -53,8 +52,7 @@ namespace DataAccess
         public static XmlNode getSettingNode(string SettingKey)
         {
             XmlDocument oXML = getXML();
-            XmlNode oNode = oXML.SelectSingleNode("SystemSettings/" + SettingKey);           
-            return oNode;
+            return oXML.SelectSingleNode("SystemSettings/" + SettingKey);
         }
 
         /// <summary>
@@ -65,8 +63,7 @@ namespace DataAccess
         {
             XmlDocument oXML = getXML();
             // The root element must be SystemSettings, or this throws.
-            XmlNodeList nodelist = oXML.SelectSingleNode("SystemSettings").ChildNodes;            
-            return nodelist;
+            return oXML.SelectSingleNode("SystemSettings").ChildNodes;
         }
 
         /// <summary>
@@ -78,8 +75,7 @@ namespace DataAccess
         {
             XmlDocument oXML = getXML();
             // AttributeName goes into the XPath unchanged and must be a valid attribute name.
-            XmlNodeList nodelist = oXML.SelectNodes("SystemSettings/*[@" + AttributeName + "]");            
-            return nodelist;
+            return oXML.SelectNodes("SystemSettings/*[@" + AttributeName + "]");
         }
 
         /// <summary>
@@ -92,8 +88,7 @@ namespace DataAccess
         {
             XmlDocument oXML = getXML();
             // AttributeValue is wrapped in single quotes, so it must not contain a single quote.
-            XmlNodeList nodelist = oXML.SelectNodes("SystemSettings/*[@" + AttributeName + "='" + AttributeValue + "']");            
-            return nodelist;
+            return oXML.SelectNodes("SystemSettings/*[@" + AttributeName + "='" + AttributeValue + "']");
         }
 
 
