@@ -125,8 +125,7 @@ namespace DataAccess
 		//获得数据适配器
 		public NpgsqlDataAdapter GetDataAdapter(string sqlstr)
 		{
-			NpgsqlCommand _Cmd=	GetCommand(sqlstr);
-			return GetDataAdapter(_Cmd);
+			return GetDataAdapter(GetCommand(sqlstr));
 		}
 		/// <summary>
 		/// 获得数据适配器
