@@ -114,8 +114,7 @@ namespace DataAccess
 		//获得数据适配器
 		public SqlDataAdapter GetDataAdapter(string sqlstr)
 		{
-			SqlCommand _Cmd=	GetCommand(sqlstr);
-			return GetDataAdapter(_Cmd);
+			return GetDataAdapter(GetCommand(sqlstr));
 		}
 		public SqlDataAdapter GetDataAdapter(SqlCommand _Cmd)
 		{
