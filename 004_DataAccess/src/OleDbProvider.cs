@@ -112,8 +112,7 @@ namespace DataAccess
 		//获得数据适配器
 		public OleDbDataAdapter GetDataAdapter(string sqlstr)
 		{
-			OleDbCommand _Cmd=	GetCommand(sqlstr);
-			return GetDataAdapter(_Cmd);
+			return GetDataAdapter(GetCommand(sqlstr));
 		}
 		public OleDbDataAdapter GetDataAdapter(OleDbCommand _Cmd)
 		{
