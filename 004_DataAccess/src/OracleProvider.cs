@@ -125,8 +125,7 @@ namespace DataAccess
 		//获得数据适配器
 		public OracleDataAdapter GetDataAdapter(string sqlstr)
 		{
-			OracleCommand _Cmd=	GetCommand(sqlstr);
-			return GetDataAdapter(_Cmd);
+			return GetDataAdapter(GetCommand(sqlstr));
 		}
 		/// <summary>
 		/// 获得数据适配器
