@@ -60,35 +60,35 @@ namespace Asset
         /// </summary>
         private void GetSql()
         {
-            string sqlpublicid = "";
+            string sqlwhere = "";
             // 固定資產類別
             if (classhid.iValue != "")
             {
-                sqlpublicid = sqlpublicid + "assmeans.classhid='" + SqlQuote(classhid.iValue) + "' and ";
+                sqlwhere = sqlwhere + "assmeans.classhid='" + SqlQuote(classhid.iValue) + "' and ";
             }
             // 固定資產類別
             if (classmid.iValue != "")
             {
-                sqlpublicid = sqlpublicid + "assmeans.classmid='" + SqlQuote(classmid.iValue) + "' and ";
+                sqlwhere = sqlwhere + "assmeans.classmid='" + SqlQuote(classmid.iValue) + "' and ";
             }
             // 固定資產類別
             if (classbid.iValue != "")
             {
-                sqlpublicid = sqlpublicid + "assmeans.classbid='" + SqlQuote(classbid.iValue) + "' and ";
+                sqlwhere = sqlwhere + "assmeans.classbid='" + SqlQuote(classbid.iValue) + "' and ";
             }
 
             // 財產編號
             if (endmeansid.iValue != "" && meansid.iValue == "")
             {
-                sqlpublicid = sqlpublicid + "assmeans.meansid <= '" + SqlQuote(endmeansid.iValue) + "' and ";
+                sqlwhere = sqlwhere + "assmeans.meansid <= '" + SqlQuote(endmeansid.iValue) + "' and ";
             }
             else if (endmeansid.iValue == "" && meansid.iValue != "")
             {
-                    sqlpublicid = sqlpublicid + "assmeans.meansid >= '" + SqlQuote(meansid.iValue) + "' and ";
+                    sqlwhere = sqlwhere + "assmeans.meansid >= '" + SqlQuote(meansid.iValue) + "' and ";
             }
             else if (endmeansid.iValue != "" && meansid.iValue != "")
             {
-               sqlpublicid = sqlpublicid + "assmeans.meansid between '" + SqlQuote(meansid.iValue) + "' and '" + SqlQuote(endmeansid.iValue) + "' and ";
+               sqlwhere = sqlwhere + "assmeans.meansid between '" + SqlQuote(meansid.iValue) + "' and '" + SqlQuote(endmeansid.iValue) + "' and ";
             }
 
             // 財產名稱
@@ -96,25 +96,25 @@ namespace Asset
             {
                 // Matches the name anywhere, e.g. "desk" finds "office desk". A % or _ typed by
                 // the user keeps its LIKE wildcard meaning.
-                sqlpublicid = sqlpublicid + "assmeans.meansname like '%" + SqlQuote(meansname.iValue) + "%' and ";
+                sqlwhere = sqlwhere + "assmeans.meansname like '%" + SqlQuote(meansname.iValue) + "%' and ";
             }
 
-            sqlpublicid = sqlpublicid + sqlpublicid;
-            string sqlarchitecture = "";
-            sqlarchitecture = sqlarchitecture + "assmeans.compid='" + Business.Compid + "' and ";
+            sqlwhere = sqlwhere + sqlwhere;
+            string basesqlwhere = "";
+            basesqlwhere = basesqlwhere + "assmeans.compid='" + Business.Compid + "' and ";
             // Strips the trailing " and " (5 characters): "assmeans.compid='01' and " becomes
             // "assmeans.compid='01'".
-            sqlarchitecture = sqlarchitecture.Substring(0, sqlarchitecture.Length - 5);
-            if (sqlpublicid != "")
+            basesqlwhere = basesqlwhere.Substring(0, basesqlwhere.Length - 5);
+            if (sqlwhere != "")
             {
-                sqlpublicid = " where " + sqlpublicid + sqlarchitecture;
+                sqlwhere = " where " + sqlwhere + basesqlwhere;
             }
             else
             {
-                sqlpublicid = " where " + sqlarchitecture;
+                sqlwhere = " where " + basesqlwhere;
             }
             // hpstr holds a query-string fragment per row, e.g. compid=01&meansid=A001.
-            SqlStr = " select assmeans.*  ,'compid='||assmeans.compid||'&meansid='||assmeans.meansid as hpstr  from assmeans " + sqlpublicid;
+            SqlStr = " select assmeans.*  ,'compid='||assmeans.compid||'&meansid='||assmeans.meansid as hpstr  from assmeans " + sqlwhere;
         }
 
         private static string SqlQuote(string value)
