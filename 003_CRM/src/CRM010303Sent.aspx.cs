@@ -52,10 +52,10 @@ namespace CRM
 
                 try
                 {
-                    BaseDataProvider UrlDB = DbSelector.GetDbClass();
-                    UrlDB.RunSqlTransaction(sqllist);
-                    UrlDB.Disconnect();
-                    UrlDB.Dispose();
+                    BaseDataProvider db = DbSelector.GetDbClass();
+                    db.RunSqlTransaction(sqllist);
+                    db.Disconnect();
+                    db.Dispose();
 
                     BindGrid();
                 }
@@ -79,12 +79,12 @@ namespace CRM
                             from crmsentmails 
 
                             where crmsentmails.senduser='" + Business.Userid + "' order by crmsentmails.ddatetime desc";
-            BaseDataProvider UrlDB = DbSelector.GetDbClass();
-            DataView dr = UrlDB.GetDataView(sql);
+            BaseDataProvider db = DbSelector.GetDbClass();
+            DataView dr = db.GetDataView(sql);
             iDataGrid1.DataSource = dr;
             iDataGrid1.DataBind();
-            UrlDB.Disconnect();
-            UrlDB.Dispose();
+            db.Disconnect();
+            db.Dispose();
             dr = null;
 
             iDataGrid1.Attributes["bordercolor"] = "Gray";
