@@ -57,8 +57,8 @@ namespace CRM
                     KSBtn.Visible = false;
                 }
                 string sessionId = "";
-                BaseDataProvider UrlDB = DbSelector.GetDbClass();
-                IDataReader dr = UrlDB.GetDataReader(strsql);
+                BaseDataProvider db = DbSelector.GetDbClass();
+                IDataReader dr = db.GetDataReader(strsql);
                 if (dr.Read())
                 {
                     if (!(dr["title"] is DBNull))
@@ -108,7 +108,7 @@ namespace CRM
                 {
                     string fileLis = "";
                     string strsql2 = "select filename,bodyno from crmmailsfile where sessionid=@sessionid";
-                    NpgsqlCommand cmd2 = (NpgsqlCommand)UrlDB.GetCommand(strsql2);
+                    NpgsqlCommand cmd2 = (NpgsqlCommand)db.GetCommand(strsql2);
                     cmd2.Parameters.AddWithValue("@sessionid", sessionId);
                     if (cmd2.Connection.State == ConnectionState.Closed)
                     {
@@ -129,10 +129,10 @@ namespace CRM
 
                 if (Request["SentOrIN"] == "IN")
                 {
-                    UrlDB.ExecuteSQL("update crmmails set isreader='1' where mailid=" + mailId + " and rcuser='" + SqlText.Quote(Business.Userid) + "'");
+                    db.ExecuteSQL("update crmmails set isreader='1' where mailid=" + mailId + " and rcuser='" + SqlText.Quote(Business.Userid) + "'");
                 }
-                UrlDB.Disconnect();
-                UrlDB.Dispose();
+                db.Disconnect();
+                db.Dispose();
 
 
             }
@@ -154,14 +154,14 @@ namespace CRM
         }
 
         private void GoToHid(string hCode){
-            BaseDataProvider UrlDB = DbSelector.GetDbClass();
+            BaseDataProvider db = DbSelector.GetDbClass();
 
             long mailId;
             long.TryParse(Request["MailId"], out mailId);
             string sql = "select sp_crm010303('"+hCode+"',(select mailid from crmmails where mailid="+mailId+" and rcuser='"+SqlText.Quote(Business.Userid)+"'))";
             try
             {
-                UrlDB.ExecuteSQL(sql);
+                db.ExecuteSQL(sql);
                 iMessage.MsgBox(this, "單據已生成!");
             }
             catch (Exception ex)
@@ -170,8 +170,8 @@ namespace CRM
             }
             finally
             {
-                UrlDB.Disconnect();
-                UrlDB.Dispose();
+                db.Disconnect();
+                db.Dispose();
             }
         }
     }
