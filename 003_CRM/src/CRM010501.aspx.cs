@@ -53,26 +53,26 @@ namespace CRM
                 GUIDTxt.Text = Business.Userid+"_"+new Random().Next().ToString();
 
                 //绑定AR下类别
-                BaseDataProvider UrlDB = DbSelector.GetDbClass(LoginUser.DefaultConnectString);
+                BaseDataProvider db = DbSelector.GetDbClass(LoginUser.DefaultConnectString);
                 DataView dr = null;
                 string sql;
                 sql = "select othername,chr(39)||code||chr(39) as code from apcodeb where otherid='ar'";
-                dr = UrlDB.GetDataView(sql);
+                dr = db.GetDataView(sql);
                 codeAR.DataBind(dr, "");
 
                 //绑定代碼類別
                 sql = "select othername,code from apcodeb where otherid='sx'";
-                dr = UrlDB.GetDataView(sql);
+                dr = db.GetDataView(sql);
                 codesx.DataBind(dr, true);
                 //绑定级别
                 sql = "select othername,code from apcodeb where otherid='c'";
-                dr = UrlDB.GetDataView(sql);
+                dr = db.GetDataView(sql);
                 crlevel.DataBind(dr, true);
 
 
                 //添加郵箱信息   
                 sql = "select mail,uname from apuser where userid='" + Business.Userid + "'";
-                dr = UrlDB.GetDataView(sql);
+                dr = db.GetDataView(sql);
                 if (dr.Count > 0)
                 {
 
@@ -87,15 +87,15 @@ namespace CRM
                     }
                 }
                 dr.Dispose();
-                UrlDB.Disconnect();
-                UrlDB.Dispose();
+                db.Disconnect();
+                db.Dispose();
             }
             else
             {
-                BaseDataProvider UrlDB = DbSelector.GetDbClass(LoginUser.DefaultConnectString);
+                BaseDataProvider db = DbSelector.GetDbClass(LoginUser.DefaultConnectString);
 
                 string sql1 = "select * from crmdmsfile where sessionid=@sessionid";
-                NpgsqlCommand cmd1 = (NpgsqlCommand)UrlDB.GetCommand(sql1);
+                NpgsqlCommand cmd1 = (NpgsqlCommand)db.GetCommand(sql1);
                 cmd1.Parameters.AddWithValue("@sessionid", GUIDTxt.iValue ?? "");
                 DataTable dt2 = new DataTable();
                 new NpgsqlDataAdapter(cmd1).Fill(dt2);
@@ -118,21 +118,21 @@ namespace CRM
                 }
 
                 dr2.Dispose();
-                UrlDB.Disconnect();
-                UrlDB.Dispose();
+                db.Disconnect();
+                db.Dispose();
             }  
         }
 
         protected void btn_ToolBarClick(object sender, EventArgs e)
         {
-            BaseDataProvider UrlDB = DbSelector.GetDbClass(LoginUser.DefaultConnectString);
+            BaseDataProvider db = DbSelector.GetDbClass(LoginUser.DefaultConnectString);
             MessageLBL.Text = "";
 
             if (btn.ButtonID == iButtonID.iQuery)
             {
                 string sql;
                 sql = "select email from cust where coalesce(email,'')<>''";
-                NpgsqlCommand qcmd = (NpgsqlCommand)UrlDB.GetCommand(sql);
+                NpgsqlCommand qcmd = (NpgsqlCommand)db.GetCommand(sql);
                
                 if (crlevel.iValue != "")
                 {
@@ -200,16 +200,16 @@ namespace CRM
                 string sql;
                 //得到hid
                 sql = "select gf_autohid_gid('','CRM010503','" + DateTime.Now.ToString("yyyy-MM-dd").Replace("-", "/") + "')";
-                string hid=UrlDB.ExecuteScalar(sql).ToString();
+                string hid=db.ExecuteScalar(sql).ToString();
                 //判斷有無審核設置
                 sql = "select count(*) from apsetidb where prg_name='CRM010503'";
-                string status = UrlDB.ExecuteScalar(sql).ToString();
+                string status = db.ExecuteScalar(sql).ToString();
                 status = status == "0" ? "0" : "1";
 
                
                 sql = "insert into crmdms(hid,ddate,storeid,mail,mailtitle,mailto,mailuname,addid,addname,adddate,addtime,status,mailmemo,sessionid)";
                 sql +="values(@hid,@ddate,@storeid,@mail,@mailtitle,@mailto,@mailuname,@addid,@addname,@adddate,@addtime,@status,@mailmemo,@sessionid)";
-                NpgsqlCommand cmd = (NpgsqlCommand)UrlDB.GetCommand(sql);
+                NpgsqlCommand cmd = (NpgsqlCommand)db.GetCommand(sql);
                 cmd.Parameters.AddWithValue("@hid", hid);          
                 cmd.Parameters.AddWithValue("@ddate", DateTime.Now.ToString("yyyy-MM-dd").Replace("-", "/"));
                 cmd.Parameters.AddWithValue("@storeid", LoginUser.ApplicationId);           
@@ -235,8 +235,8 @@ namespace CRM
                 iMessage.MsgBox(this, "提交成功!");
                 
             }
-            UrlDB.Disconnect();
-            UrlDB.Dispose();
+            db.Disconnect();
+            db.Dispose();
         }
 
         public bool isEmail(string inputEmail)
@@ -255,16 +255,16 @@ namespace CRM
             long bodyNo;
             long.TryParse(BodyNo, out bodyNo);
             string strsql = "delete from crmdmsfile where sessionid=@sessionid and bodyno="+bodyNo;
-            BaseDataProvider UrlDB = DbSelector.GetDbClass();
-            NpgsqlCommand cmd = (NpgsqlCommand)UrlDB.GetCommand(strsql);
+            BaseDataProvider db = DbSelector.GetDbClass();
+            NpgsqlCommand cmd = (NpgsqlCommand)db.GetCommand(strsql);
             cmd.Parameters.AddWithValue("@sessionid", SessionID ?? "");
             if (cmd.Connection.State == ConnectionState.Closed)
             {
                 cmd.Connection.Open();
             }
             cmd.ExecuteNonQuery();
-            UrlDB.Disconnect();
-            UrlDB.Dispose();
+            db.Disconnect();
+            db.Dispose();
             return true;
         }
      }
