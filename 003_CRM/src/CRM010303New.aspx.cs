@@ -156,11 +156,11 @@ namespace CRM
             {
                 NameValueCollection section = new NameValueCollection();
                 BaseDataProcess db = DbSelector.GetDbProcess();
-                foreach (string ady in addrstr.Split(','))
+                foreach (string address in addrstr.Split(','))
                 {
                     section.Add("title", title.iValue);
                     section.Add("senduser", Business.Userid);
-                    section.Add("rcuser", ady);
+                    section.Add("rcuser", address);
                     section.Add("memo", memo.iValue);
                     section.Add("sessionid", GUIDTxt.iValue);                    
                     db.NV_Insert(section, "crmmails", null);
@@ -173,11 +173,11 @@ namespace CRM
                 try
                 {
                     string toMail = null;
-                    foreach (string ady in addrstr.Split(',').Select(s => s.Trim()))
+                    foreach (string address in addrstr.Split(',').Select(s => s.Trim()))
                     {
-                        if (isEmail(ady))
+                        if (isEmail(address))
                         {
-                            toMail=toMail+ady+",";
+                            toMail=toMail+address+",";
                         }
                     }
                     if (toMail != "")
@@ -237,11 +237,11 @@ namespace CRM
                         message.Subject = mailSubject;    //郵件標題
                         message.SubjectEncoding = System.Text.Encoding.UTF8;    //郵件標題的編碼
                         //收件人
-                        foreach (string ady in addrstr.Split(',').Select(s => s.Trim()))
+                        foreach (string address in addrstr.Split(',').Select(s => s.Trim()))
                         {
-                            if (isEmail(ady))
+                            if (isEmail(address))
                             {
-                                message.To.Add(ady);                                
+                                message.To.Add(address);                                
                             }
                         }
                         snl = "select filename,filepath from crmmailsfile where sessionid='" + SqlText.Quote(GUIDTxt.iValue) + "'";
