@@ -99,7 +99,7 @@ namespace INC
 					dbProvider.Disconnect();
 					break;
 					//*************加入删除的动作*******************
-				case Belneren.Web.iButtonID.Delete:
+				case Belneren.Web.iButtonID.ConfirmDel:
 					(this.btn).DeleteAction(Grid1,SqlStr);
 					break;
 

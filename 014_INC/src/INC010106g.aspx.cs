@@ -119,7 +119,7 @@ namespace INC
 
                     break;
 
-                case Belneren.Web.iButtonID.Delete:
+                case Belneren.Web.iButtonID.ConfirmDel:
                     btn.DeleteAction((DataGrid)Grid1, this.SqlStr);
                     break;
 

@@ -88,7 +88,7 @@ namespace INC
 			string strsql;
 			// Only a Submit in New mode is checked, so saving an edited record is never refused as
 			// a duplicate.
-			if (btn.PgMode == Belneren.Web.PageMode.New && btn.ButtonID==Belneren.Web.iButtonID.Submit){
+			if (btn.PgMode == Belneren.Web.PageMode.New && btn.ButtonID==Belneren.Web.iButtonID.Save){
 				strsql="select count(*) from incoreset";
 				strsql=strsql+" where hid='"+(hid.iValue ?? "").Replace("'", "''")+"' and type='pa'";
 				strsql=strsql+" and compid='"+(compid.iValue ?? "").Replace("'", "''")+"'";

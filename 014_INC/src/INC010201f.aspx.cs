@@ -814,7 +814,7 @@ rr.Close();
 
             switch (btn.ButtonID)
             {
-                case iButtonID.Delete:
+                case iButtonID.ConfirmDel:
                     // A delete goes ahead only for a date after the closing date and with
                     // checkcode not "1".
                     if (!(checkcloseddate(ddate.iValue)) || (checkcode.iValue == "1"))

@@ -99,7 +99,7 @@ namespace INC
                     btnquery();
                     break;
 
-                case Belneren.Web.iButtonID.Delete:
+                case Belneren.Web.iButtonID.ConfirmDel:
                     deletegrid();
                     break;
             }

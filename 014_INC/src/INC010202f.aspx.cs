@@ -591,7 +591,7 @@ namespace INC
 		protected void btn_ToolBarClick(object sender, System.EventArgs e) {
 			switch(btn.ButtonID) 
 			{
-			case iButtonID.Delete:
+			case iButtonID.ConfirmDel:
 				if (!(checkcloseddate(ddate.iValue) && checkcode.iValue != "1")){
 					btn.MsgBox(Belneren.Web.Utility.iMessage.GetTitle("MSG_inc010202f_5","資料已結轉, 不能刪除！"));
 					return;

@@ -107,7 +107,7 @@ namespace INC
                         break;
                     }
 
-                case iButtonID.Delete: 
+                case iButtonID.ConfirmDel: 
                 {
 					
 					deletegrid();

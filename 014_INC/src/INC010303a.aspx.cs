@@ -55,13 +55,13 @@ namespace INC
 				case Belneren.Web.iButtonID.Query:
 					iReport1.QueryAction();
 					break;
-				case Belneren.Web.iButtonID.PrintView:
+				case Belneren.Web.iButtonID.ExportExcel:
 					iReport1.ExportAction();
 					break;
 				case Belneren.Web.iButtonID.FirstPage:
 					iReport1.toFirstPage();
 					break;
-				case Belneren.Web.iButtonID.PrevPage:
+				case Belneren.Web.iButtonID.PreviousPage:
 					iReport1.toPreviousPage();
 					break;
 				case Belneren.Web.iButtonID.NextPage:
@@ -70,7 +70,7 @@ namespace INC
 				case Belneren.Web.iButtonID.LastPage:
 					iReport1.toLastPage();
 					break;
-				case Belneren.Web.iButtonID.PageGo:
+				case Belneren.Web.iButtonID.Run:
 					// The target page number comes from the toolbar.
 					iReport1.toGotoPage(this.btn.PageIndex);
 					break;

@@ -30,7 +30,7 @@ namespace INC
                 case Belneren.Web.iButtonID.Query:
                     iReport1.QueryAction();
                     break;
-                case Belneren.Web.iButtonID.Export:
+                case Belneren.Web.iButtonID.ExportExcel:
                     iReport1.ExportAction();
                     break;
                 case Belneren.Web.iButtonID.FirstPage:
@@ -45,7 +45,7 @@ namespace INC
                 case Belneren.Web.iButtonID.LastPage:
                     iReport1.toLastPage();
                     break;
-                case Belneren.Web.iButtonID.GotoPage:
+                case Belneren.Web.iButtonID.Run:
                     iReport1.toGotoPage(btn.PageIndex);
                     break;
             }

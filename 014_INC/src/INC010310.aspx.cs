@@ -47,17 +47,17 @@ namespace INC
 			{
 				case iButtonID.Query: iReport1.QueryAction();
 					break;
-				case iButtonID.XlsPreview: iReport1.ExportAction();
+				case iButtonID.ExportExcel: iReport1.ExportAction();
 					break;
-				case iButtonID.First: iReport1.toFirstPage();
+				case iButtonID.FirstPage: iReport1.toFirstPage();
 					break;
-				case iButtonID.Previous: iReport1.toPreviousPage();
+				case iButtonID.PreviousPage: iReport1.toPreviousPage();
 					break;
-				case iButtonID.Next: iReport1.toNextPage();
+				case iButtonID.NextPage: iReport1.toNextPage();
 					break;
-				case iButtonID.Last: iReport1.toLastPage();
+				case iButtonID.LastPage: iReport1.toLastPage();
 					break;
-				case iButtonID.Goto: iReport1.toGotoPage(btn.PageIndex);
+				case iButtonID.Run: iReport1.toGotoPage(btn.PageIndex);
 					break;
 				default:
 					break;

@@ -47,25 +47,25 @@ namespace INC
 		{
 			switch (btn.ButtonID)
 			{
-				case iButtonID.iQuery://查詢
+				case iButtonID.Query://查詢
 					iReport1.QueryAction();
 					break;
-				case iButtonID.iToPDF://轉成pdf
+				case iButtonID.ExportExcel://轉成pdf
 					iReport1.ExportAction();
 					break;
-				case iButtonID.iFirstPage://到第一頁
+				case iButtonID.FirstPage://到第一頁
 					iReport1.toFirstPage();
 					break;
-				case iButtonID.iPreviousPage://上一頁
+				case iButtonID.PreviousPage://上一頁
 					iReport1.toPreviousPage();
 					break;
-				case iButtonID.iNextPage://下一頁
+				case iButtonID.NextPage://下一頁
 					iReport1.toNextPage();
 					break;
-				case iButtonID.iLastPage://到最後一頁
+				case iButtonID.LastPage://到最後一頁
 					iReport1.toLastPage();
 					break;
-				case iButtonID.iGotoPage://到指定頁數
+				case iButtonID.Run://到指定頁數
 					iReport1.toGotoPage(btn.PageIndex);
 					break;			
 			}

@@ -110,7 +110,7 @@ namespace SOR
 					cp.Disconnect();
 					break;
 
-				case iButtonID.Delete:
+				case iButtonID.ConfirmDel:
 					btn.DeleteAction(this.Grid1, SqlStr);
 					break;
 			}

@@ -118,7 +118,7 @@ namespace POR
 		    dp.Disconnect();
 	   break;
 
-	     case iButtonID.Delete :
+	     case iButtonID.ConfirmDel :
 		   btn.DeleteAction(Grid1, SqlStr);
 	   break;
       }

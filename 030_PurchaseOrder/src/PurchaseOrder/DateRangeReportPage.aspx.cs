@@ -54,27 +54,27 @@ namespace PurchaseOrder
                 case iButtonID.Query:
                     iReport1.QueryAction();
                     break;
-                case iButtonID.Export:
+                case iButtonID.ExportExcel:
                     iReport1.ExportAction();
                     break;
                 
-                case iButtonID.ToFisrtPage:
+                case iButtonID.FirstPage:
                     iReport1.toFirstPage();
                     break;
 
-                case iButtonID.ToPreviousPage:
+                case iButtonID.PreviousPage:
                     iReport1.toPreviousPage();
                     break;
 
-                case iButtonID.ToNextPage:
+                case iButtonID.NextPage:
                     iReport1.toNextPage();
                     break;
 
-                case iButtonID.ToLastPage:
+                case iButtonID.LastPage:
                     iReport1.toLastPage();
                     break;
 
-                case iButtonID.ToPage:
+                case iButtonID.Run:
                     iReport1.toGotoPage(btn.PageIndex);
                     break;
 

@@ -129,7 +129,7 @@ namespace PurchaseOrder
 			    		}
 			    		Database.Disconnect();
 				    	break;
-				    case iButtonID.Delete:
+				    case iButtonID.ConfirmDel:
 						btn.DeleteAction(Grid1, SqlStr);
 				    	break;
 		        }

@@ -121,7 +121,7 @@ namespace PurchaseOrder
                     dp.Disconnect();
                     break;
 
-                case iButtonID.Del:
+                case iButtonID.ConfirmDel:
                     btn.DeleteAction(Grid1, SqlStr);
                     break;
 

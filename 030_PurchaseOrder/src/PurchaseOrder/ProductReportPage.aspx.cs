@@ -57,19 +57,19 @@ namespace PurchaseOrder
 				case iButtonID.ExportExcel:
 					iReport1.ExportAction();
 					break;
-				case iButtonID.MoveFirst:
+				case iButtonID.FirstPage:
 					iReport1.toFirstPage();
 					break;
-				case iButtonID.MovePrevious:
+				case iButtonID.PreviousPage:
 					iReport1.toPreviousPage();
 					break;
-				case iButtonID.MoveNext:
+				case iButtonID.NextPage:
 					iReport1.toNextPage();
 					break;
-				case iButtonID.MoveLast:
+				case iButtonID.LastPage:
 					iReport1.toLastPage();
 					break;
-				case iButtonID.Execute:
+				case iButtonID.Run:
 					// Jumps to the page number held in btn.PageIndex.
 					iReport1.toGotoPage(btn.PageIndex);
 					break;

@@ -60,7 +60,7 @@ namespace PurchaseOrder
                     iReport1.toNextPage();                        break;
                 case iButtonID.LastPage:
                     iReport1.toLastPage();                        break;
-                case iButtonID.GotoPage:
+                case iButtonID.Run:
                     iReport1.toGotoPage(btn.PageIndex);                        break;
                 default:
                     break;
