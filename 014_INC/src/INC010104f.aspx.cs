@@ -62,7 +62,7 @@ namespace INC
         {
             BaseDataProvider db = DbSelector.GetDbClass();
             // Duplicates are refused only when inserting a new record, one per hid and company.
-            if (btn.PgMode == PageMode.NewMode && btn.ButtonID == iButtonID.Save)
+            if (btn.PgMode == PageMode.Add && btn.ButtonID == iButtonID.Save)
             {
                 string sqlstr = "select count(*) from incset";
                 sqlstr = sqlstr + " where hid='" + SqlText(hid.iValue) + "' ";

@@ -68,7 +68,7 @@ namespace INC
         {
             #region 檢查重複性
 
-            if (btn.PgMode == Belneren.Web.PageMode.Insert && btn.ButtonID == Belneren.Web.iButtonID.Save)
+            if (btn.PgMode == Belneren.Web.PageMode.Add && btn.ButtonID == Belneren.Web.iButtonID.Save)
             {
                 string LSqlStr = "";
                 Belneren.Web.DataAccess.BaseDataProvider lSql = Belneren.Web.DataAccess.DbSelector.GetDbClass();
@@ -77,7 +77,7 @@ namespace INC
                 LSqlStr = LSqlStr + " and compid='" + SqlEscape(compid.iValue) + "'";
                 if (Convert.ToInt16(lSql.ExecuteScalar(LSqlStr)) > 0)
                 {
-                    btn.MsgBox("紀錄已經存在", Belneren.Web.PageMode.Browse);
+                    btn.MsgBox("紀錄已經存在", Belneren.Web.PageMode.NoSet);
                     return;
                 }
             }

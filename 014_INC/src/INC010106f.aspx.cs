@@ -73,7 +73,7 @@ namespace INC
 				// Convert.ToInt16 throw.
 				if (Convert.ToInt16(dbClass.ExecuteScalar(sSql)) > 0)
 				{
-					this.btn.MsgBox("紀錄已經存在", PageMode.None);
+					this.btn.MsgBox("紀錄已經存在", PageMode.NoSet);
 					return;
 				}
 			}

@@ -88,14 +88,14 @@ namespace INC
 			string strsql;
 			// Only a Submit in New mode is checked, so saving an edited record is never refused as
 			// a duplicate.
-			if (btn.PgMode == Belneren.Web.PageMode.New && btn.ButtonID==Belneren.Web.iButtonID.Save){
+			if (btn.PgMode == Belneren.Web.PageMode.Add && btn.ButtonID==Belneren.Web.iButtonID.Save){
 				strsql="select count(*) from incoreset";
 				strsql=strsql+" where hid='"+(hid.iValue ?? "").Replace("'", "''")+"' and type='pa'";
 				strsql=strsql+" and compid='"+(compid.iValue ?? "").Replace("'", "''")+"'";
 				// A match on hid, type and compid shows the message, puts the page back in Normal
 				// mode and returns before BtnClick, so nothing is saved.
 				if (Convert.ToInt16(dbProvider.ExecuteScalar(strsql))>0){
-					btn.MsgBox("紀錄已經存在",Belneren.Web.PageMode.Normal);
+					btn.MsgBox("紀錄已經存在",Belneren.Web.PageMode.NoSet);
 					return;
 				}
 			}

@@ -311,7 +311,7 @@ namespace INC
             {
                 
                   
-                this.btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_1", "沖帳金額不符合!"), PageMode.Query);
+                this.btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_1", "沖帳金額不符合!"), PageMode.Edit);
                 // After the message, the script clicks Addbtn so the page posts back with grid2
                 // rebuilt plus a blank row.
                 String scriptString1 = "<script language=javascript>\r\n";
@@ -340,7 +340,7 @@ namespace INC
                      if (Convert.ToDecimal(dr.GetValue(1)) < Convert.ToDecimal(amt.iValue))
                      {
                          msg = iMessage.GetTitle("MSG_inc010201f_2", "支票" + recchkid.iValue + "超過未沖帳金額!");
-                         this.btn.MsgBox(msg, PageMode.Query);
+                         this.btn.MsgBox(msg, PageMode.Edit);
                          return;
                      }
                  }
@@ -408,13 +408,13 @@ namespace INC
                 }
 
                 fdisable();
-                this.btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_3", "沖帳完成!"), PageMode.QueryOnly);
+                this.btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_3", "沖帳完成!"), PageMode.NoSet);
 
             }
             catch (Exception erc)
             {
-                this.btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_4", "資料輸入有誤"), PageMode.Query);
-                this.btn.MsgBox(erc.Message, PageMode.Query);
+                this.btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_4", "資料輸入有誤"), PageMode.Edit);
+                this.btn.MsgBox(erc.Message, PageMode.Edit);
             }
         }
 
@@ -616,7 +616,7 @@ namespace INC
             }
             catch (Exception E)
             {
-                this.btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_5", E.ToString() + "明細資料產生有誤,請檢查是否做了正確的結帳設定"), PageMode.Query);
+                this.btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_5", E.ToString() + "明細資料產生有誤,請檢查是否做了正確的結帳設定"), PageMode.Edit);
             }
         }
 
@@ -776,7 +776,7 @@ rr.Close();
         {
             if (ddate1.iValue == "" || ddate2.iValue == "")
             {
-                btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_6", "請輸入起迄日期!"), PageMode.Query);
+                btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_6", "請輸入起迄日期!"), PageMode.Edit);
                 setfocus("ddate1");
                 return;
             }
@@ -819,7 +819,7 @@ rr.Close();
                     // checkcode not "1".
                     if (!(checkcloseddate(ddate.iValue)) || (checkcode.iValue == "1"))
                     {
-                        this.btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_7", "資料已結轉, 不能刪除！"), PageMode.Query);
+                        this.btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_7", "資料已結轉, 不能刪除！"), PageMode.Edit);
                         return;
                     }
                     else

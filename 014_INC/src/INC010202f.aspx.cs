@@ -235,7 +235,7 @@ namespace INC
 			iAutoID AutoID = new iAutoID();
 			if (total.iValue.Replace(",","") != seltotal.iValue.Replace(",",""))//檢查沖帳金額和可沖帳金額是否相等
 			{
-				btn.MsgBox(Belneren.Web.Utility.iMessage.GetTitle("MSG_inc010202f_1","沖帳金額不符合!"), Belneren.Web.PageMode.Append);
+				btn.MsgBox(Belneren.Web.Utility.iMessage.GetTitle("MSG_inc010202f_1","沖帳金額不符合!"), Belneren.Web.PageMode.Add);
 				return;
 			}
 			
@@ -307,7 +307,7 @@ namespace INC
 			}
 			
 			fdisable();
-			btn.MsgBox(Belneren.Web.Utility.iMessage.GetTitle("MSG_inc010202f_2","沖帳完成!"), Belneren.Web.PageMode.Query);
+			btn.MsgBox(Belneren.Web.Utility.iMessage.GetTitle("MSG_inc010202f_2","沖帳完成!"), Belneren.Web.PageMode.Edit);
 		}//try
 
 			catch(Exception exce)
@@ -600,7 +600,7 @@ namespace INC
 										
 				break;
 			case iButtonID.Save:
-				if (btn.PgMode==Belneren.Web.PageMode.Append) //新增存檔程式
+				if (btn.PgMode==Belneren.Web.PageMode.Add) //新增存檔程式
 				{
 					fsave();
 				}

@@ -65,7 +65,7 @@ namespace POR
 	
     protected void btn_ToolBarClick(object sender, System.EventArgs e)
 	{
-       if (btn.PgMode==PageMode.Insert && btn.ButtonID==iButtonID.Save )
+       if (btn.PgMode==PageMode.Add && btn.ButtonID==iButtonID.Save )
        {
           iAutoID ia = new iAutoID();
           ia.Hid="PA";
