@@ -29,10 +29,10 @@ namespace INC
                 AccessRight.SetUserRight(btn);
 
                 string SqlStr = "select othername,code from apcodeb where otherid='nt'";
-                codent.DataBind(SqlStr, true, iItemType.EmptyItem);
+                codent.DataBind(SqlStr, true, iItemType.ItemIsString);
 
                 string sqlstr = "select name,hid from apsetidh";
-                hid.DataBind(sqlstr, true, iItemType.EmptyItem);
+                hid.DataBind(sqlstr, true, iItemType.ItemIsString);
 
                 // Default column names are filled only on the first load; the user may edit them
                 // afterwards.
@@ -81,7 +81,7 @@ namespace INC
             // Narrows the hid list to headers of the chosen category, keeping the empty first
             // item.
             string SqlStr = "select name,hid from apsetidh where codent = '" + SqlText(codent.iValue) + "'";
-            hid.DataBind(SqlStr, true, iItemType.EmptyItem);
+            hid.DataBind(SqlStr, true, iItemType.ItemIsString);
         }
 
         private static string SqlText(string value)

@@ -36,7 +36,7 @@ namespace INC
 
                 //資料來源
                 string SqlIty = "select othername,code from apcodeb where otherid='ity'";
-                codeity.DataBind(SqlIty, false, Belneren.Web.iItemType.NormalItem, "0");
+                codeity.DataBind(SqlIty, false, Belneren.Web.iItemType.ItemIsString, "0");
 
                 //是否列在審計與主管總覽表
                 string SqlCdit = "select othername,code from apcodeb where otherid='acd'";

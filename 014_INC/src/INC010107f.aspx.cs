@@ -53,7 +53,7 @@ namespace INC
 
 				//绑定种类选项
 				string passSql="select othername,code from apcodeb where otherid='pty'";
-				this.codeity.DataBind(passSql,false,iItemType.UserDefined,"0");
+				this.codeity.DataBind(passSql,false,iItemType.ItemIsString,"0");
 
 				//绑定费用id
 				string cdiSql="select othername,code from apcodeb where otherid='acd'";

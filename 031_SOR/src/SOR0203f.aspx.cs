@@ -155,7 +155,7 @@ namespace SOR
 
 
                SqlStr = "select othername,code from apcodeb where otherid='tx'";
-                codetx.DataBind(SqlStr, false, Belneren.Web.iItemType.None, "");
+                codetx.DataBind(SqlStr, false, Belneren.Web.iItemType.ItemIsString, "");
                 BDC = Belneren.Web.DataAccess.DbSelector.GetDbClass();
                 SqlStr = "select codetx from pororderh where compid = '" + Belneren.Web.Business.UserProfile.get_Items("compid").ToString() + "' and hid = ''";
                 objValue = BDC.ExecuteScalar(SqlStr);

@@ -166,7 +166,7 @@ namespace PurchaseOrder
                 dbuser.Dispose();
 
                 string SQLStrcodetx = "select othername,code from apcodeb where otherid='tx'";
-                codetx.DataBind(SQLStrcodetx, false, iItemType.None, "0");
+                codetx.DataBind(SQLStrcodetx, false, iItemType.ItemIsString, "0");
                 BaseDataProvider dbcodetx = DbSelector.GetDbClass();
                 string SQLStrtx = "select codetx from pororderh where compid = '" + SqlEscape(compid.iValue) + "' and hid = ''";
                 object objAdu2 = dbcodetx.ExecuteScalar(SQLStrtx);

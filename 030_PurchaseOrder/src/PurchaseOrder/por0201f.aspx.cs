@@ -135,14 +135,14 @@ namespace PurchaseOrder
                 addr.FieldID = "addr";
 
                 string SqlStrtd = "select othername,code from apcodeb where otherid='tx'";
-                codetx.DataBind(SqlStrtd, true, iItemType.iCode, "0");
+                codetx.DataBind(SqlStrtd, true, iItemType.ItemIsString, "0");
                 codetx.iValue = "1";
 
                 string SqlStrpz = "select othername,code from apcodeb where otherid='pz'";
-                codepz.DataBind(SqlStrpz, true, iItemType.iOther, "0");
+                codepz.DataBind(SqlStrpz, true, iItemType.ItemIsString, "0");
 
                 string SqlStrtpa = "select othername,code from apcodeb where otherid='tpa'";
-                codetpa.DataBind(SqlStrtpa, true, iItemType.iOther, "0");
+                codetpa.DataBind(SqlStrtpa, true, iItemType.ItemIsString, "0");
 
                 BaseDataProvider dt;
                 dt = DbSelector.GetDbClass();
@@ -192,7 +192,7 @@ namespace PurchaseOrder
                 isjf_GridViewEdit.iValue = "1";
 
                 string SqlStrxm = "select rem.othername,rem.code from apcodeb rem where rem.otherid='rem'";
-                coderem_GridViewEdit.DataBind(SqlStrxm, false, iItemType.iOther, "0");
+                coderem_GridViewEdit.DataBind(SqlStrxm, false, iItemType.ItemIsString, "0");
 
                 if (Request.QueryString["npg"] != "newload")
                 {

@@ -109,7 +109,7 @@ namespace PurchaseOrder
                 stkid_GridViewEdit.FieldID = "stkid";
 
                 string SqlstrexpohidF = "select hid||'('||ddate||')' as hname,hid  from porexporth where custid=''";
-                exhid.DataBind(SqlstrexpohidF, true, iItemType.iOther, "0");
+                exhid.DataBind(SqlstrexpohidF, true, iItemType.ItemIsString, "0");
 
                 BaseDataProvider provider = DbSelector.GetDbClass();
                 string SqlStr = "select codetx from pororderh where compid = '" + SqlEscape(compid.iValue) + "' and hid = ''";
@@ -144,7 +144,7 @@ namespace PurchaseOrder
                     custid.Text = (provider1.ExecuteScalar(SqlStrcustF)).ToString();
 
                     string SqlStrexpohidF = "select hid||'('||ddate||')' as hname,hid  from porexporth where custid='" + SqlEscape(custid.iValue) + "'";
-                    exhid.DataBind(SqlStrexpohidF, true, iItemType.iOther, "0");
+                    exhid.DataBind(SqlStrexpohidF, true, iItemType.ItemIsString, "0");
 
                     provider1.Disconnect();
 
@@ -235,7 +235,7 @@ namespace PurchaseOrder
         protected void custid_OnSelectedChange(object sender, EventArgs e)
         {
             string SqlStrexpohid = "select hid||'('||ddate||')' as hname,hid  from porexporth where custid='" + SqlEscape(custid.iValue) + "'";
-            exhid.DataBind(SqlStrexpohid, true, iItemType.iOther, "");
+            exhid.DataBind(SqlStrexpohid, true, iItemType.ItemIsString, "");
         }
     }
 }
