@@ -39,7 +39,7 @@ namespace INC
 				iReport1.DataContainer="InputTable";
 				iReport1.QueryCondition="endyymm,custid,endcustid,codequo,compid,";
 				// On first load, the end month defaults to the current month.
-				endyymm.iValue =iDateFunctions.thisMonth(iDateFunctions.RegionTime.AREA_HTTP);
+				endyymm.iValue =iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
 			}
 		}
 

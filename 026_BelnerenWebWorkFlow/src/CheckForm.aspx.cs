@@ -177,11 +177,11 @@ namespace Belneren.Web.WorkFlow
             if (count > 0)//表示开启了分公司
             {
                 sql = "update apappnext set codek='" + SqlText(codek.iValue) + "',memo='" + SqlText(memo.iValue) + "',userid='"
-                        + SqlText(Belneren.Web.Business.Business.Userid) + "',ddate='" + (Belneren.Web.Utility.iDateFunctions.Today(Belneren.Web.Utility.iDateFunctions.RegionTime.Client)) + "'  where  bodyno=" + SqlNumber(bodyno.iValue);
+                        + SqlText(Belneren.Web.Business.Business.Userid) + "',ddate='" + (Belneren.Web.Utility.iDateFunctions.Today(Belneren.Web.Utility.iDateFunctions.RegionTime.CN_Region)) + "'  where  bodyno=" + SqlNumber(bodyno.iValue);
             }
             else
             {
-                sql = "update apappnext set codek='" + SqlText(codek.iValue) + "',memo='" + SqlText(memo.iValue) + "',ddate='" + (Belneren.Web.Utility.iDateFunctions.Today(Belneren.Web.Utility.iDateFunctions.RegionTime.Client)) + "'  where  bodyno=" + SqlNumber(bodyno.iValue);
+                sql = "update apappnext set codek='" + SqlText(codek.iValue) + "',memo='" + SqlText(memo.iValue) + "',ddate='" + (Belneren.Web.Utility.iDateFunctions.Today(Belneren.Web.Utility.iDateFunctions.RegionTime.CN_Region)) + "'  where  bodyno=" + SqlNumber(bodyno.iValue);
             }
 
             try

@@ -55,7 +55,7 @@ namespace SOR
 
 
                 compid.iValue = Belneren.Web.Business.Business.Compid;
-                ddate.iValue = Belneren.Web.Utility.iDateFunctions.Today(iDateFunctions.RegionTime.Local);
+                ddate.iValue = Belneren.Web.Utility.iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region);
 
                 Belneren.Web.Business.iAutoID kid = new Belneren.Web.Business.iAutoID();
                 kid.Hid = "PE";

@@ -36,7 +36,7 @@ namespace POR
         {
             btn.DataSchema="por0205f";
             compid.iValue = Business.Compid;
-            ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.TW);
+            ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.TW_Region);
 
             iAutoID ia = new iAutoID();
             ia.Hid="PA";

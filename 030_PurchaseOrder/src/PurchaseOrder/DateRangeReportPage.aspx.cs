@@ -41,8 +41,8 @@ namespace PurchaseOrder
 
                 iReport1.DataContainer = "InputTable";
                 iReport1.QueryCondition = "ddate,endddate,custid,endcustid,productid,compid,endproductid,ordid,endordid,";
-                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Taipei);
-                endddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Taipei);
+                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.TW_Region);
+                endddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.TW_Region);
                 
             }
         }

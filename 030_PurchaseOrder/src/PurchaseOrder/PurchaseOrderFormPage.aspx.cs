@@ -99,7 +99,7 @@ namespace PurchaseOrder
                 compid.iValue = Business.Compid;
 
                 //日期內定  
-                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Taipei);
+                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.TW_Region);
 
                 iAutoID AutoID = new iAutoID();
                 AutoID.Hid="PE";
