@@ -40,9 +40,9 @@ namespace INC
 				//把需要提交后台处理的控件ID放到查询条件表达式内
 				iReport1.QueryCondition = "compid,endyymm,vendid,endvendid,";
 				// Defaults are set on first load only, so later postbacks keep what the user
-				// typed. endyymm starts at iDateFunctions.thisMonth(0).
+				// typed. endyymm starts at the current month, in its CN_Region form.
 				compid.iValue=Business.Compid;
-				endyymm.iValue=iDateFunctions.thisMonth(0);
+				endyymm.iValue=iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
 			}
 		}
 
