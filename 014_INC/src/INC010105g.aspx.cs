@@ -115,7 +115,7 @@ namespace INC
                     break;
 
                 case Belneren.Web.iButtonID.ConfirmDel:
-                    btn.DeleteAction((DataGrid)Grid1, this.SqlStr);
+                    btn.DeleteAction(Grid1, this.SqlStr);
                     break;
 
             }
