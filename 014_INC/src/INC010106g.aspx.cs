@@ -120,7 +120,7 @@ namespace INC
                     break;
 
                 case Belneren.Web.iButtonID.ConfirmDel:
-                    btn.DeleteAction((DataGrid)Grid1, this.SqlStr);
+                    btn.DeleteAction(Grid1, this.SqlStr);
                     break;
 
             }
