@@ -28,7 +28,7 @@ namespace INC
 			{
 				BaseDataProvider dbClass = DbSelector.GetDbClass();
 				btn.DataSchema="inc010202g";
-				AccessRight.SetUserRight((iToolBar) btn);
+				AccessRight.SetUserRight(btn);
 				// Only the end date gets a default. The begin date starts empty.
 				endddate.iValue	=	iDateFunctions.Today();
 			}
