@@ -20,7 +20,7 @@ namespace Belneren.Web.ExReport
             hdb.Gid = this.btn.DataSchema;
             hdb.FormType = "g";
 
-            hdb.FormTable = (Table)this.InputTable;
+            hdb.FormTable = this.InputTable;
             System.Collections.Specialized.NameValueCollection values = hdb.GenerateSingleInputTable();
             if (!IsPostBack)
             {
