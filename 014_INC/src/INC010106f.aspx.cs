@@ -66,8 +66,8 @@ namespace INC
 			if (btn.PgMode == PageMode.Add && btn.ButtonID == iButtonID.Save)
 			{
 				sSql = "select count(*) from incrpth";
-				sSql = sSql + " where hid='" + Convert.ToString(hid.iValue).Replace("'", "''") + "'";
-				sSql = sSql + " and compid='" + Convert.ToString(compid.iValue).Replace("'", "''") + "'";
+				sSql = sSql + " where hid='" + hid.iValue.Replace("'", "''") + "'";
+				sSql = sSql + " and compid='" + compid.iValue.Replace("'", "''") + "'";
 				// If a row with the same hid and compid exists, the message is shown and the
 				// method returns before BtnClick, so nothing is saved. A count above 32767 makes
 				// Convert.ToInt16 throw.
