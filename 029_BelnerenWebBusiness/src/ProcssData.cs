@@ -265,7 +265,7 @@ namespace BelnerenWebBusiness
                                             }
                                             else
                                             {
-                                                o = Convert.ToInt32(0);
+                                                o = 0;
                                             }
                                             break;
                                         case "System.Byte":
@@ -278,7 +278,7 @@ namespace BelnerenWebBusiness
                                             }
                                             else
                                             {
-                                                o = Convert.ToInt32(0);
+                                                o = 0;
                                             }
                                             break;
                                     }
@@ -430,7 +430,7 @@ namespace BelnerenWebBusiness
                                             }
                                             else
                                             {
-                                                o = Convert.ToInt32(0);
+                                                o = 0;
                                             }
                                             break;
                                         case "System.Byte":
@@ -443,7 +443,7 @@ namespace BelnerenWebBusiness
                                             }
                                             else
                                             {
-                                                o = Convert.ToInt32(0);
+                                                o = 0;
                                             }
                                             break;
                                     }
