@@ -133,7 +133,7 @@ namespace SOR
             bindCol(matid.Text); //要绑定颜色gridview数据
             bindSpec(matid.Text); //要绑定规格数据
 
-            img.ImageUrl = "../updimg/" + picsrc.Value.ToString();
+            img.ImageUrl = "../updimg/" + picsrc.Value;
         }
 
         protected void bindCol(string matid)
