@@ -447,34 +447,35 @@ namespace INC
         }
 
         /// <summary>
-        /// R0 to R15 fill the columns in the order CreateDataTable declares them: sethid, setname,
-        /// codeias, codeiasname, amt, recchkid, and so on. Each call keeps the current unticked
-        /// rows, appends this row and rebinds grid2.
+        /// The parameters fill the columns in the order CreateDataTable declares them; bankname
+        /// goes into the name column. Each call keeps the current unticked rows, appends this row
+        /// and rebinds grid2.
         /// </summary>
-        private void QueryB(string R0, string R1, string R2, string R3, decimal R4, string R5,
-            string R6, string R7, string R8, string R9, string R10, string R11,
-            string R12, string R13, string R14, string R15)
+        private void QueryB(string sethid, string setname, string codeias, string codeiasname,
+            decimal amt, string recchkid, string bankid, string bankname, string coursebid,
+            string memo, string deptid, string deptname, string temphid, string tempname,
+            string codeacf, string acfname)
         {
 
             DataTable dt = CreateDataTable("incorecc");
             DataRow newRow;
             newRow = dt.NewRow();
-            newRow[0] = R0;
-            newRow[1] = R1;
-            newRow[2] = R2;
-            newRow[3] = R3;
-            newRow[4] = R4;
-            newRow[5] = R5;
-            newRow[6] = R6;
-            newRow[7] = R7;
-            newRow[8] = R8;
-            newRow[9] = R9;
-            newRow[10] = R10;
-            newRow[11] = R11;
-            newRow[12] = R12;
-            newRow[13] = R13;
-            newRow[14] = R14;
-            newRow[15] = R15;
+            newRow[0] = sethid;
+            newRow[1] = setname;
+            newRow[2] = codeias;
+            newRow[3] = codeiasname;
+            newRow[4] = amt;
+            newRow[5] = recchkid;
+            newRow[6] = bankid;
+            newRow[7] = bankname;
+            newRow[8] = coursebid;
+            newRow[9] = memo;
+            newRow[10] = deptid;
+            newRow[11] = deptname;
+            newRow[12] = temphid;
+            newRow[13] = tempname;
+            newRow[14] = codeacf;
+            newRow[15] = acfname;
             dt.Rows.Add(newRow);
            
             this.grid2.DataSource = dt;
