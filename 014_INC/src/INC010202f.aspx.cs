@@ -336,25 +336,25 @@ namespace INC
 			Page.RegisterStartupScript("Check_IsSave_IsNumericType",strScript);
 			
 		}
-		private void QueryB(string R0,string R1,string R2,string R3,decimal R4,string R5,string R6,string R7,string R8,string R9,string R10,string R11,string R12,string R13,string R14,string R15) {
+		private void QueryB(string sethid,string setname,string codeias,string codeiasname,decimal amt,string recchkid,string bankid,string bankname,string coursebid,string memo,string deptid,string deptname,string temphid,string codeacf,string tempname,string acfname) {
 			System.Data.DataTable dataTable =CreateDataTable("incorecc");
 			DataRow dataRow = dataTable.NewRow();
-			dataRow[0]=R0;
-			dataRow[1]=R1;
-			dataRow[2]=R2;
-			dataRow[3]=R3;
-			dataRow[4]=R4;
-			dataRow[5]=R5;
-			dataRow[6]=R6;
-			dataRow[7]=R7;
-			dataRow[8]=R8;
-			dataRow[9]=R9;
-			dataRow[10]=R10;
-			dataRow[11]=R11;
-			dataRow[12]=R12;
-			dataRow[13]=R13;
-			dataRow[14]=R14;
-			dataRow[15]=R15;
+			dataRow[0]=sethid;
+			dataRow[1]=setname;
+			dataRow[2]=codeias;
+			dataRow[3]=codeiasname;
+			dataRow[4]=amt;
+			dataRow[5]=recchkid;
+			dataRow[6]=bankid;
+			dataRow[7]=bankname;
+			dataRow[8]=coursebid;
+			dataRow[9]=memo;
+			dataRow[10]=deptid;
+			dataRow[11]=deptname;
+			dataRow[12]=temphid;
+			dataRow[13]=codeacf;
+			dataRow[14]=tempname;
+			dataRow[15]=acfname;
 			dataTable.Rows.Add(dataRow);
 			grid2.DataSource = dataTable;            
 			grid2.DataBind();
