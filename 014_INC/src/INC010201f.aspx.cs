@@ -638,7 +638,7 @@ namespace INC
         private void getgrid2()//讀支票
         {
             string sSQL;
-            decimal R4 = 0;
+            decimal tot = 0;
             // The grid is cleared first so that QueryB, which copies the existing rows, does not
             // carry over the previous customer's items.
             grid2.DataSource = null;
@@ -655,7 +655,7 @@ namespace INC
 
                 QueryB("1", iMessage.GetTitle("INP_inc010201f_1", "支票"), "01", iMessage.GetTitle("INP_inc010201f_2", "加項"), Convert.ToDecimal(dr.GetValue(1)),
                     Convert.ToString(dr.GetValue(0)), "", "", "", "", "", "", "", "", "", "");
-                R4 = R4 + Convert.ToDecimal(dr.GetValue(1));
+                tot = tot + Convert.ToDecimal(dr.GetValue(1));
             }
             dr.Close();
 
@@ -667,7 +667,7 @@ namespace INC
                 {
                     QueryB("5", iMessage.GetTitle("INP_inc010201f_3", "預收沖帳"), "01", iMessage.GetTitle("INP_inc010201f_2", "加項"), Convert.ToDecimal(xr.GetValue(0)),
                         "", "", "", "", "", "", "", "", "", "", "");
-                    R4 = R4 + Convert.ToDecimal(xr.GetValue(0));
+                    tot = tot + Convert.ToDecimal(xr.GetValue(0));
                 }
             }
             xr.Close();
@@ -679,12 +679,12 @@ namespace INC
                 {
                     QueryB("7", iMessage.GetTitle("INP_inc010201f_4", "保留沖帳"), "02", iMessage.GetTitle("INP_inc010201f_5", "減項"), Convert.ToDecimal(rr.GetValue(0)),
                         "", "", "", "", "", "", "", "", "", "", "");
-                    R4 = R4 - Convert.ToDecimal(rr.GetValue(0));
+                    tot = tot - Convert.ToDecimal(rr.GetValue(0));
                 }
             }
 rr.Close();
   
-            this.total.iValue = Convert.ToString(R4);
+            this.total.iValue = Convert.ToString(tot);
             // Convert.ToDecimal throws on an empty string, so an empty seltotal is set to 0 before
             // subtotal is computed.
             if (this.seltotal.Text == "")
