@@ -298,7 +298,7 @@ namespace INC
             CheckBox Checkbox1;
             iTextBox sethid, memo1, ordid1, setname, codeiasname, codeias, icbodyno, coursebid;
             iDropDownInput bankid, deptid, temphid, codeacf;
-            iTextBox memo, recchkid, inwarehid, incsethid;
+            iTextBox memo, recchkid, createdate, incsethid;
             iTextBoxNumeric amt, scredit, credit, ncredit;
 
 
@@ -370,7 +370,7 @@ namespace INC
                     icbodyno = (iTextBox)dgItem.FindControl("icbodyno");
                     incsethid = (iTextBox)dgItem.FindControl("incsethid");
                     scredit = (iTextBoxNumeric)dgItem.FindControl("scredit");
-                    inwarehid = (iTextBox)dgItem.FindControl("createdate");
+                    createdate = (iTextBox)dgItem.FindControl("createdate");
                     credit = (iTextBoxNumeric)dgItem.FindControl("credit");
                     ncredit = (iTextBoxNumeric)dgItem.FindControl("ncredit");
                     Checkbox1 = (CheckBox)dgItem.FindControl("Checkbox2");
@@ -381,7 +381,7 @@ namespace INC
                     if (Convert.ToDecimal(scredit.Text) != 0 && Checkbox1.Checked)
                     {
                         incdb.Insertincorecb(compid.iValue, hid.iValue, custid.iValue, credit.iValue, scredit.iValue, ncredit.iValue,
-                            ordid1.Text, icbodyno.Text,inwarehid.iValue, incsethid.iValue, "0");
+                            ordid1.Text, icbodyno.Text,createdate.iValue, incsethid.iValue, "0");
                     }
                 }
 
