@@ -203,8 +203,8 @@ namespace BelnerenWebBusiness
                 try
                 {
                     object o;
-                    int iok = 0;
-                    int iiok = 0;
+                    int importedCount = 0;
+                    int failureCount = 0;
                     foreach (DataRow dr in tb.Rows)
                     {
                         sqlCmd.Parameters.Clear();
@@ -310,19 +310,19 @@ namespace BelnerenWebBusiness
                             {
                                 sqlCmd.CommandText = query;
                                 sqlCmd.ExecuteNonQuery();
-                                iok++;
+                                importedCount++;
                             }
                             catch (Exception ex)
                             {
-                                iiok++;
+                                failureCount++;
                                 iMessage.WriteLog(ex.ToString());
                             }
                         }
                         ProcessMessage _ProcessMessage = new ProcessMessage();
                         _ProcessMessage.Message = "處理中...";
                         _ProcessMessage.totalCount = totalCount;
-                        _ProcessMessage.importedCount = iok;
-                        _ProcessMessage.failureCount = iiok;
+                        _ProcessMessage.importedCount = importedCount;
+                        _ProcessMessage.failureCount = failureCount;
                         _ProcessOnChanged(_ProcessMessage);
                     }
 
@@ -366,8 +366,8 @@ namespace BelnerenWebBusiness
                 try
                 {
                     object o;
-                    int iok = 0;
-                    int iiok = 0;
+                    int importedCount = 0;
+                    int failureCount = 0;
                     foreach (DataRow dr in tb.Rows)
                     {
                         sqlCmd.Parameters.Clear();
@@ -474,11 +474,11 @@ namespace BelnerenWebBusiness
                             {
                                 sqlCmd.CommandText = query;
                                 sqlCmd.ExecuteNonQuery();
-                                iok++;
+                                importedCount++;
                             }
                             catch (Exception ex)
                             {
-                                iiok++;
+                                failureCount++;
                                 iMessage.WriteLog(ex.ToString());
                             }
                         }
@@ -487,8 +487,8 @@ namespace BelnerenWebBusiness
 
                         _ProcessMessage.Message = "處理中...";
                         _ProcessMessage.totalCount = totalCount;
-                        _ProcessMessage.importedCount = iok;
-                        _ProcessMessage.failureCount = iiok;
+                        _ProcessMessage.importedCount = importedCount;
+                        _ProcessMessage.failureCount = failureCount;
                         _ProcessOnChanged(_ProcessMessage);
                     }
 
