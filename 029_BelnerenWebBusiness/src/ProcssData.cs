@@ -141,7 +141,7 @@ namespace BelnerenWebBusiness
         }
 
         // 連接字符串
-        string excelObject = "Provider=Microsoft.{0}.OLEDB.{1};Data Source={2};Extended Properties=\"Excel {3};HDR=no;IMEX=1\"";
+        string excelConnectionFormat = "Provider=Microsoft.{0}.OLEDB.{1};Data Source={2};Extended Properties=\"Excel {3};HDR=no;IMEX=1\"";
 
         public string ExcelConnectionString(string filepath)
         {
@@ -155,11 +155,11 @@ namespace BelnerenWebBusiness
 
                 if (myInfo.Extension.Equals(".xls"))
                 {
-                    return string.Format(excelObject, "Jet", "4.0", filepath, "8.0");
+                    return string.Format(excelConnectionFormat, "Jet", "4.0", filepath, "8.0");
                 }
                 else if (myInfo.Extension.Equals(".xlsx"))
                 {
-                    return string.Format(excelObject, "Ace", "12.0", filepath, "12.0");
+                    return string.Format(excelConnectionFormat, "Ace", "12.0", filepath, "12.0");
                 }
                 else
                 {
