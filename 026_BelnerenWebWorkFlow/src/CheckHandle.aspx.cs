@@ -29,26 +29,26 @@ namespace Belneren.Web.WorkFlow
                 string pid = drw["pid"].ToString();
                 string codePt = drw["codept"].ToString();
                 string codeAP = drw["codeap"].ToString();
-                string PK = "";
+                string headPage = "";
                 switch (codePt)
                 {
                     case "14"://表头
                     case "01":
                     case "20"://多文件界面
-                        PK = "checkhandle1.aspx?";
+                        headPage = "checkhandle1.aspx?";
                         break;
                     case "11":
                     case "09":
-                        PK = "checkhandle2.aspx?";
+                        headPage = "checkhandle2.aspx?";
                         break;
                     case "17":
-                        PK = "checkhandle1.aspx?";
+                        headPage = "checkhandle1.aspx?";
                         break;
                     case "12":
                         break;
                 }
 
-                srcHead = PK + Request.QueryString.ToString();
+                srcHead = headPage + Request.QueryString.ToString();
                 //赋值是转跳到checkform,审核时为了显示界面，需要转跳其他界面
                 srcCheck = "CheckForm.aspx?" + Request.QueryString.ToString();
             }
