@@ -24,17 +24,17 @@ namespace Belneren.Web.jsManager
             if (System.IO.Path.GetExtension(path).ToLower() == ".aspx")
             {
                 ap.Context.Response.AppendHeader("jq", "<script type=\"text/javascript\" src=\"~/common/jquery.js\"></script>");
-                foreach (string ax in ap.Context.Request.Headers.AllKeys)
+                foreach (string headerName in ap.Context.Request.Headers.AllKeys)
                 {
                     // Credential headers are left out of the log; header names compare without
                     // case.
-                    if (string.Equals(ax, "Cookie", StringComparison.OrdinalIgnoreCase)
-                        || string.Equals(ax, "Authorization", StringComparison.OrdinalIgnoreCase))
+                    if (string.Equals(headerName, "Cookie", StringComparison.OrdinalIgnoreCase)
+                        || string.Equals(headerName, "Authorization", StringComparison.OrdinalIgnoreCase))
                     {
                         continue;
                     }
                     // Each remaining header is logged as name_value.
-                    iMes.ErrMsgLog(ax + "_" + ap.Context.Request.Headers[ax]);
+                    iMes.ErrMsgLog(headerName + "_" + ap.Context.Request.Headers[headerName]);
                 }
             }
         }
