@@ -55,7 +55,6 @@ namespace INC
 
 		protected void Page_Load(object sender, System.EventArgs e)
 		{ 
-			iAutoID AutoID = new iAutoID();
 			compid.Text =Belneren.Web.Business.UserProfile.get_Items("compid").ToString();
 			if (!IsPostBack)
 			{
@@ -231,8 +230,6 @@ namespace INC
 		
 		
 		private void fsave() {///其實存檔
-			decimal tscredit=0;;
-			iAutoID AutoID = new iAutoID();
 			if (total.iValue.Replace(",","") != seltotal.iValue.Replace(",",""))//檢查沖帳金額和可沖帳金額是否相等
 			{
 				btn.MsgBox(Belneren.Web.Utility.iMessage.GetTitle("MSG_inc010202f_1","沖帳金額不符合!"), Belneren.Web.PageMode.Add);
