@@ -66,7 +66,6 @@ namespace INC
         /// </summary>
         protected void Page_Load(object sender, System.EventArgs e)
         {
-            iAutoID aids = new iAutoID();
             compid.Text = UserProfile.get_Items("compid").ToString();
             if (!Page.IsPostBack)
             {
