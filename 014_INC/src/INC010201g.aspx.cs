@@ -25,7 +25,6 @@ namespace INC
             {
                 //執行開啟該程式應處理設定內容
                 BaseDataProvider lSql = DbSelector.GetDbClass();
-                iDateFunctions date = new iDateFunctions();
                 btn.DataSchema = "inc010201g";
                 AccessRight.SetUserRight(btn);
                 endddate.iValue = iDateFunctions.Today();
