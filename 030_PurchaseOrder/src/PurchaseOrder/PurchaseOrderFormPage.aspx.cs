@@ -157,34 +157,34 @@ namespace PurchaseOrder
                 userid.FieldID="userid";
                 BaseDataProvider dbuser = DbSelector.GetDbClass();
                 string SQLStrUser = "select userid from pororderh where compid = '" + SqlEscape(compid.iValue) + "' and hid = ''";
-                object objAdu1 = dbuser.ExecuteScalar(SQLStrUser);
-                if (!(objAdu1 is DBNull))
+                object objUser = dbuser.ExecuteScalar(SQLStrUser);
+                if (!(objUser is DBNull))
                 {
-                    userid.iValue = (string)objAdu1;
+                    userid.iValue = (string)objUser;
                 }
-                objAdu1 = null;
+                objUser = null;
                 dbuser.Dispose();
 
                 string SQLStrcodetx = "select othername,code from apcodeb where otherid='tx'";
                 codetx.DataBind(SQLStrcodetx, false, iItemType.ItemIsString, "0");
                 BaseDataProvider dbcodetx = DbSelector.GetDbClass();
                 string SQLStrtx = "select codetx from pororderh where compid = '" + SqlEscape(compid.iValue) + "' and hid = ''";
-                object objAdu2 = dbcodetx.ExecuteScalar(SQLStrtx);
-                if (!(objAdu2 is DBNull))
+                object objCodetx = dbcodetx.ExecuteScalar(SQLStrtx);
+                if (!(objCodetx is DBNull))
                 {
-                    codetx.iValue = (string)objAdu2;
+                    codetx.iValue = (string)objCodetx;
                 }
-                objAdu2 = null;
+                objCodetx = null;
                 dbcodetx.Dispose();
 
                 BaseDataProvider dbtxrate = DbSelector.GetDbClass();
                 string SQLStrtaxrate = "select taxrad from comp where compid = '" + SqlEscape(compid.iValue) + "'";
-                object objAdu3 = dbtxrate.ExecuteScalar(SQLStrtaxrate);
-                if (!(objAdu3 is DBNull))
+                object objTaxrate = dbtxrate.ExecuteScalar(SQLStrtaxrate);
+                if (!(objTaxrate is DBNull))
                 {
-                    taxrate.iValue = System.Convert.ToDecimal(objAdu3).ToString();
+                    taxrate.iValue = System.Convert.ToDecimal(objTaxrate).ToString();
                 }
-                objAdu3 = null;
+                objTaxrate = null;
                 dbtxrate.Dispose();
                  
 
