@@ -111,10 +111,10 @@ Partial Public Class gen01model
                     Try
                         iXmlProcess.db_Insert(panel1, btn.DataSchema)
                         AddPgid()
-                        btn.MsgBox(iMessage.GetString("Save_Success"), 2)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
 
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, 1)
+                        btn.MsgBox(ex.Message, PageMode.Insert)
                     End Try
                     ' Stored even when the insert failed, so the next blank form starts under this
                     ' process.
@@ -126,9 +126,9 @@ Partial Public Class gen01model
                     Try
                         drm = iXmlProcess.db_Update(panel1, btn.DataSchema)
                         EditPgid()
-                        btn.MsgBox(iMessage.GetString("Save_Success"), 2)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, 2)
+                        btn.MsgBox(ex.Message, PageMode.Update)
                     End Try
                     ' drm stays Nothing when db_Update throws, so child rows are then left
                     ' untouched.
@@ -172,7 +172,7 @@ Partial Public Class gen01model
                     ' failure it stays on apmodelg.
                     Url = "apmodel"
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, 2)
+                    btn.MsgBox(ex.Message, PageMode.Update)
                 End Try
                 str = "<script language='javascript'>" & vbCrLf
                 str = str & "parent.frames.left.document.location.href='gen01g.aspx?npg=" & Url & "';" & vbCrLf
