@@ -12,10 +12,10 @@ Partial Class ChangeByList
 
         If Not IsPostBack Then
 
-            CType(grid1, DataGrid).Columns(0).HeaderText = iMessage.GetString("gen01fieldg_fid")
-            CType(grid1, DataGrid).Columns(1).HeaderText = iMessage.GetString("gen01fieldg_fname")
-            CType(grid1, DataGrid).Columns(2).HeaderText = iMessage.GetString("gen01fieldf_codedf")
-            CType(grid1, DataGrid).Columns(4).HeaderText = iMessage.GetString("gen01fieldg_codedf")
+            grid1.Columns(0).HeaderText = iMessage.GetString("gen01fieldg_fid")
+            grid1.Columns(1).HeaderText = iMessage.GetString("gen01fieldg_fname")
+            grid1.Columns(2).HeaderText = iMessage.GetString("gen01fieldf_codedf")
+            grid1.Columns(4).HeaderText = iMessage.GetString("gen01fieldg_codedf")
 
             NV = New NameValueCollection
             NV.Add("01", "Session")
