@@ -785,24 +785,24 @@ Partial Class gen03Form
 #End Region
 
     Private Sub MasterGridView_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles MasterGridView.RowDataBound
-        Dim DataViewRowOrRows As String = ""
+        Dim fieldQuery As String = ""
         If (codept.iValue = "19") Then
-            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & g_gid.iValue & "&fid="
+            fieldQuery = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & g_gid.iValue & "&fid="
         Else
-            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & g_gid.iValue & "&fid="
+            fieldQuery = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & g_gid.iValue & "&fid="
 
         End If
         Dim gridrows As GridViewRow = e.Row
         Select Case gridrows.RowType
             Case System.Web.UI.WebControls.DataControlRowType.DataRow
                 If gridrows.Cells(1).Text <> "" Then ''肯定是输入行
-                    DataViewRowOrRows = DataViewRowOrRows + gridrows.Cells(1).Text
+                    fieldQuery = fieldQuery + gridrows.Cells(1).Text
 
                     Dim tblcell As TableCell = gridrows.Cells(gridrows.Cells.Count - 1)
                     tblcell.Controls.Clear()
                     Dim ht As HyperLink = New HyperLink
                     ht.Text = "..."
-                    ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + DataViewRowOrRows + "');")
+                    ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + fieldQuery + "');")
                     ht.CssClass = "linkbutton"
                     tblcell.Controls.Add(ht)
 
@@ -811,14 +811,14 @@ Partial Class gen03Form
                     tblcell.Controls.Clear()
                     ht = New HyperLink
                     ht.Text = "..."
-                    ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + DataViewRowOrRows + "');")
+                    ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + fieldQuery + "');")
                     ht.CssClass = "linkbutton"
                     tblcell.Controls.Add(ht)
 
                     If (codept.iValue = "19") Then
-                        DataViewRowOrRows = DataViewRowOrRows + ("&titlekey=" + e.Row.DataItem("titlekey2") + "&pt=lan1")
+                        fieldQuery = fieldQuery + ("&titlekey=" + e.Row.DataItem("titlekey2") + "&pt=lan1")
                     Else
-                        DataViewRowOrRows = DataViewRowOrRows + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
+                        fieldQuery = fieldQuery + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
 
                     End If
 
@@ -827,7 +827,7 @@ Partial Class gen03Form
                     ht = New HyperLink
                     ht.Text = "..."
 
-                    ht.Attributes.Add("onclick", "javascript:setLanguage('" + DataViewRowOrRows + "');")
+                    ht.Attributes.Add("onclick", "javascript:setLanguage('" + fieldQuery + "');")
                     ht.CssClass = "linkbutton"
                     tblcell.Controls.Add(ht)
 
@@ -846,9 +846,9 @@ Partial Class gen03Form
 
     Private Sub MasterFormView_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles MasterFormView.RowDataBound
 
-        Dim DataViewRowOrRows As String = ""
+        Dim fieldQuery As String = ""
 
-        DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & f_gid.iValue & "&fid="
+        fieldQuery = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & f_gid.iValue & "&fid="
 
 
         Dim gridrows As GridViewRow = e.Row
@@ -856,13 +856,13 @@ Partial Class gen03Form
             Case System.Web.UI.WebControls.DataControlRowType.DataRow
                 If gridrows.Cells(1).Text <> "" Then ''肯定是输入行
                     If gridrows.Cells(gridrows.Cells.Count - 1).HasControls() Then '最后一列是button列
-                        DataViewRowOrRows = DataViewRowOrRows + gridrows.Cells(1).Text
+                        fieldQuery = fieldQuery + gridrows.Cells(1).Text
 
                         Dim tblcell As TableCell = gridrows.Cells(gridrows.Cells.Count - 1)
                         tblcell.Controls.Clear()
                         Dim ht As HyperLink = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
@@ -871,11 +871,11 @@ Partial Class gen03Form
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
-                        DataViewRowOrRows = DataViewRowOrRows + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
+                        fieldQuery = fieldQuery + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
 
 
                         tblcell = gridrows.Cells(3)
@@ -883,7 +883,7 @@ Partial Class gen03Form
                         ht = New HyperLink
                         ht.Text = "..."
 
-                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
@@ -911,7 +911,7 @@ Partial Class gen03Form
     End Sub
 
     Private Sub DetailGridView_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles DetailGridView.RowDataBound
-        Dim DataViewRowOrRows As String = ""
+        Dim fieldQuery As String = ""
 
         Dim valject As String = ""
         Dim gridrows As GridViewRow = e.Row
@@ -919,46 +919,46 @@ Partial Class gen03Form
             Case System.Web.UI.WebControls.DataControlRowType.DataRow
                 If gridrows.Cells(1).Text <> "" Then ''肯定是输入行
                     If gridrows.Cells(gridrows.Cells.Count - 1).HasControls() Then '最后一列是button列
-                        DataViewRowOrRows = DataViewRowOrRows + gridrows.Cells(1).Text
+                        fieldQuery = fieldQuery + gridrows.Cells(1).Text
 
                         Dim tblcell As TableCell = gridrows.Cells(gridrows.Cells.Count - 1)
                         tblcell.Controls.Clear()
                         Dim ht As HyperLink = New HyperLink
                         ht.Text = "..."
                         If (codept.iValue = "17") Or (codept.iValue = "12") Then '无单头多单身
-                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
+                            fieldQuery = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
                             valject = "javascript:OpenWindow('dataStyles','"
                         Else
-                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
+                            fieldQuery = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
                             valject = "javascript:OpenWindow('dataStyles','"
                         End If
-                        ht.Attributes.Add("onclick", valject + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", valject + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
                         If (codept.iValue = "17") Or (codept.iValue = "12") Then '无单头多单身
-                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
+                            fieldQuery = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
                             valject = "javascript:OpenWindow('titleStyles','"
                         Else
-                            DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
+                            fieldQuery = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
                             valject = "javascript:OpenWindow('titleStyles','"
                         End If
                         tblcell = gridrows.Cells(gridrows.Cells.Count - 2)
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", valject + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", valject + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
-                        DataViewRowOrRows = DataViewRowOrRows + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
+                        fieldQuery = fieldQuery + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
 
 
                         tblcell = gridrows.Cells(3)
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
@@ -983,8 +983,8 @@ Partial Class gen03Form
     End Sub
 
     Private Sub DetailFormView_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles DetailFormView.RowDataBound
-        Dim DataViewRowOrRows As String = ""
-        DataViewRowOrRows = "pagetype=bf&tbname=apfield&pgid=" & pgid.iValue & "&pid=" & pid.iValue & "&gid=" & bf_gid.iValue & "&fid="
+        Dim fieldQuery As String = ""
+        fieldQuery = "pagetype=bf&tbname=apfield&pgid=" & pgid.iValue & "&pid=" & pid.iValue & "&gid=" & bf_gid.iValue & "&fid="
 
 
         Dim gridrows As GridViewRow = e.Row
@@ -992,13 +992,13 @@ Partial Class gen03Form
             Case System.Web.UI.WebControls.DataControlRowType.DataRow
                 If gridrows.Cells(1).Text <> "" Then ''肯定是输入行
                     If gridrows.Cells(gridrows.Cells.Count - 1).HasControls() Then '最后一列是button列
-                        DataViewRowOrRows = DataViewRowOrRows + gridrows.Cells(1).Text
+                        fieldQuery = fieldQuery + gridrows.Cells(1).Text
 
                         Dim tblcell As TableCell = gridrows.Cells(gridrows.Cells.Count - 1)
                         tblcell.Controls.Clear()
                         Dim ht As HyperLink = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
@@ -1007,18 +1007,18 @@ Partial Class gen03Form
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
-                        DataViewRowOrRows = DataViewRowOrRows + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
+                        fieldQuery = fieldQuery + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
 
 
                         tblcell = gridrows.Cells(3)
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
                     End If
@@ -1028,8 +1028,8 @@ Partial Class gen03Form
     End Sub
 
     Private Sub BatchContentView_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles BatchContentView.RowDataBound
-        Dim DataViewRowOrRows As String = ""
-        DataViewRowOrRows = "pagetype=custom&tbname=apfield&pgid=" & pgid.iValue & "&pid=" & pid.iValue & "&gid=" & batch_gid.iValue & "&fid="
+        Dim fieldQuery As String = ""
+        fieldQuery = "pagetype=custom&tbname=apfield&pgid=" & pgid.iValue & "&pid=" & pid.iValue & "&gid=" & batch_gid.iValue & "&fid="
 
 
         Dim gridrows As GridViewRow = e.Row
@@ -1037,13 +1037,13 @@ Partial Class gen03Form
             Case System.Web.UI.WebControls.DataControlRowType.DataRow
                 If gridrows.Cells(1).Text <> "" Then ''肯定是输入行
                     If gridrows.Cells(gridrows.Cells.Count - 1).HasControls() Then '最后一列是button列
-                        DataViewRowOrRows = DataViewRowOrRows + gridrows.Cells(1).Text
+                        fieldQuery = fieldQuery + gridrows.Cells(1).Text
 
                         Dim tblcell As TableCell = gridrows.Cells(gridrows.Cells.Count - 1)
                         tblcell.Controls.Clear()
                         Dim ht As HyperLink = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
@@ -1051,18 +1051,18 @@ Partial Class gen03Form
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
-                        DataViewRowOrRows = DataViewRowOrRows + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
+                        fieldQuery = fieldQuery + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
 
 
                         tblcell = gridrows.Cells(3)
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
                     End If
@@ -1071,21 +1071,21 @@ Partial Class gen03Form
     End Sub
 
     Private Sub ReportQueryView_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles ReportQueryView.RowDataBound
-        Dim DataViewRowOrRows As String = ""
-        DataViewRowOrRows = "pagetype=" & "custom" & "&tbname=" & "apfieldquery" & "&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & report_gid.iValue & "&fid="
+        Dim fieldQuery As String = ""
+        fieldQuery = "pagetype=" & "custom" & "&tbname=" & "apfieldquery" & "&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & report_gid.iValue & "&fid="
 
         Dim gridrows As GridViewRow = e.Row
         Select Case gridrows.RowType
             Case System.Web.UI.WebControls.DataControlRowType.DataRow
                 If gridrows.Cells(1).Text <> "" Then ''肯定是输入行
                     If gridrows.Cells(gridrows.Cells.Count - 1).HasControls() Then '最后一列是button列
-                        DataViewRowOrRows = DataViewRowOrRows + gridrows.Cells(1).Text
+                        fieldQuery = fieldQuery + gridrows.Cells(1).Text
 
                         Dim tblcell As TableCell = gridrows.Cells(gridrows.Cells.Count - 1)
                         tblcell.Controls.Clear()
                         Dim ht As HyperLink = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
@@ -1093,18 +1093,18 @@ Partial Class gen03Form
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
-                        DataViewRowOrRows = DataViewRowOrRows + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan2")
+                        fieldQuery = fieldQuery + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan2")
 
 
                         tblcell = gridrows.Cells(3)
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
                     End If
@@ -1114,21 +1114,21 @@ Partial Class gen03Form
     End Sub
 
     Private Sub ReportContentView_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles ReportContentView.RowDataBound
-        Dim DataViewRowOrRows As String = ""
-        DataViewRowOrRows = "pagetype=" & "custom" & "&tbname=" & "apfield" & "&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & report_gid.iValue & "&fid="
+        Dim fieldQuery As String = ""
+        fieldQuery = "pagetype=" & "custom" & "&tbname=" & "apfield" & "&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & report_gid.iValue & "&fid="
 
         Dim gridrows As GridViewRow = e.Row
         Select Case gridrows.RowType
             Case System.Web.UI.WebControls.DataControlRowType.DataRow
                 If gridrows.Cells(1).Text <> "" Then ''肯定是输入行
                     If gridrows.Cells(gridrows.Cells.Count - 1).HasControls() Then '最后一列是button列
-                        DataViewRowOrRows = DataViewRowOrRows + gridrows.Cells(1).Text
+                        fieldQuery = fieldQuery + gridrows.Cells(1).Text
 
                         Dim tblcell As TableCell = gridrows.Cells(gridrows.Cells.Count - 1)
                         tblcell.Controls.Clear()
                         Dim ht As HyperLink = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
@@ -1136,17 +1136,17 @@ Partial Class gen03Form
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
-                        DataViewRowOrRows = DataViewRowOrRows + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
+                        fieldQuery = fieldQuery + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
 
                         tblcell = gridrows.Cells(3)
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
                     End If
@@ -1156,9 +1156,9 @@ Partial Class gen03Form
     End Sub
 
     Private Sub TjReportView_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles TjReportView.RowDataBound
-        Dim DataViewRowOrRows As String = ""
+        Dim fieldQuery As String = ""
 
-        DataViewRowOrRows = "pagetype=" & "custom" & "&tbname=" & "apfield" & "&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & pgid.iValue & "&fid="
+        fieldQuery = "pagetype=" & "custom" & "&tbname=" & "apfield" & "&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & pgid.iValue & "&fid="
 
 
         Dim gridrows As GridViewRow = e.Row
@@ -1166,13 +1166,13 @@ Partial Class gen03Form
             Case System.Web.UI.WebControls.DataControlRowType.DataRow
                 If gridrows.Cells(1).Text <> "" Then ''肯定是输入行
                     If gridrows.Cells(gridrows.Cells.Count - 1).HasControls() Then '最后一列是button列
-                        DataViewRowOrRows = DataViewRowOrRows + gridrows.Cells(1).Text
+                        fieldQuery = fieldQuery + gridrows.Cells(1).Text
 
                         Dim tblcell As TableCell = gridrows.Cells(gridrows.Cells.Count - 1)
                         tblcell.Controls.Clear()
                         Dim ht As HyperLink = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('dataStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
@@ -1180,17 +1180,17 @@ Partial Class gen03Form
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:OpenWindow('titleStyles','" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
-                        DataViewRowOrRows = DataViewRowOrRows + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
+                        fieldQuery = fieldQuery + ("&titlekey=" + e.Row.DataItem("titlekey1") + "&pt=lan1")
 
                         tblcell = gridrows.Cells(3)
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + DataViewRowOrRows + "');")
+                        ht.Attributes.Add("onclick", "javascript:setLanguage('" + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
                     End If
