@@ -913,7 +913,7 @@ Partial Class gen03Form
     Private Sub DetailGridView_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles DetailGridView.RowDataBound
         Dim fieldQuery As String = ""
 
-        Dim valject As String = ""
+        Dim openWindowScript As String = ""
         Dim gridrows As GridViewRow = e.Row
         Select Case gridrows.RowType
             Case System.Web.UI.WebControls.DataControlRowType.DataRow
@@ -927,27 +927,27 @@ Partial Class gen03Form
                         ht.Text = "..."
                         If (codept.iValue = "17") Or (codept.iValue = "12") Then '无单头多单身
                             fieldQuery = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
-                            valject = "javascript:OpenWindow('dataStyles','"
+                            openWindowScript = "javascript:OpenWindow('dataStyles','"
                         Else
                             fieldQuery = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
-                            valject = "javascript:OpenWindow('dataStyles','"
+                            openWindowScript = "javascript:OpenWindow('dataStyles','"
                         End If
-                        ht.Attributes.Add("onclick", valject + fieldQuery + "');")
+                        ht.Attributes.Add("onclick", openWindowScript + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
                         If (codept.iValue = "17") Or (codept.iValue = "12") Then '无单头多单身
                             fieldQuery = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
-                            valject = "javascript:OpenWindow('titleStyles','"
+                            openWindowScript = "javascript:OpenWindow('titleStyles','"
                         Else
                             fieldQuery = "pagetype=custom&tbname=apfield&pgid=" + pgid.iValue + "&pid=" + pid.iValue + "&gid=" & bg_gid.iValue & "&fid=" & gridrows.Cells(1).Text
-                            valject = "javascript:OpenWindow('titleStyles','"
+                            openWindowScript = "javascript:OpenWindow('titleStyles','"
                         End If
                         tblcell = gridrows.Cells(gridrows.Cells.Count - 2)
                         tblcell.Controls.Clear()
                         ht = New HyperLink
                         ht.Text = "..."
-                        ht.Attributes.Add("onclick", valject + fieldQuery + "');")
+                        ht.Attributes.Add("onclick", openWindowScript + fieldQuery + "');")
                         ht.CssClass = "linkbutton"
                         tblcell.Controls.Add(ht)
 
