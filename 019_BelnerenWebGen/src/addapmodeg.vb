@@ -217,17 +217,17 @@ Public Class addapmodeg
     End Sub
 
     Private Sub apfieldSaveKey(ByVal tbname)
-        Dim XC1 As DataColumn
+        Dim keyColumn As DataColumn
         Dim er As String
         Dim sz As Integer
         Dim OK As Boolean = True
         Dim XDataType As String
         Dim Record(43) As Object
-        Dim IDunam(1) As Object
+        Dim fieldKey(1) As Object
         Dim i As Integer = 0
         Dim dbclass As iMdb = DbSelector.GetDbClass()
         ' Schema only, no data rows. A table with no primary key yields no apfield rows.
-        Dim task1 As DataTable = dbclass.GetDataTableSchemaOnly(tbname)
+        Dim schemaTable As DataTable = dbclass.GetDataTableSchemaOnly(tbname)
         Record(0) = _pid        'pid
         Record(1) = _pgid        'pgid
         Record(3) = ""        'sqlcolumn
@@ -269,20 +269,20 @@ Public Class addapmodeg
         Record(42) = ""        '显示栏位
         ' Record is reused for every key column. Every column-dependent slot is reassigned below
         ' so nothing carries over from the previous column.
-        For Each XC1 In task1.PrimaryKey
-            IDunam(0) = XC1.ColumnName
-            IDunam(1) = _gid
+        For Each keyColumn In schemaTable.PrimaryKey
+            fieldKey(0) = keyColumn.ColumnName
+            fieldKey(1) = _gid
             ' apfield is keyed by field name plus screen id. A key column already defined for this
             ' screen is skipped.
-            Dim task2 As DataRow = iXdb.SelectSingleRecord("apfield", IDunam)
-            If task2 Is Nothing Then
-                Record(2) = XC1.ColumnName    '栏位名称
-                Record(37) = XC1.ColumnName        ' 栏位名称
+            Dim existingField As DataRow = iXdb.SelectSingleRecord("apfield", fieldKey)
+            If existingField Is Nothing Then
+                Record(2) = keyColumn.ColumnName    '栏位名称
+                Record(37) = keyColumn.ColumnName        ' 栏位名称
                 ' The sequence is zero-padded to three digits: i = 0 gives "000", 10 gives "010",
                 ' 120 gives "120". From 1000 on only the last three digits remain, so 1000 gives
                 ' "000".
                 Record(6) = Right("000" & i.ToString, 3) '栏位序号
-                XDataType = task1.Columns(XC1.ColumnName).DataType.ToString
+                XDataType = schemaTable.Columns(keyColumn.ColumnName).DataType.ToString
                 Select Case XDataType
                     Case "System.String", "System.Char", "System.Object", "System.Guid"
                         Record(36) = "string"            '栏位数据类型
@@ -320,7 +320,7 @@ Public Class addapmodeg
 
                 ' DataColumn.MaxLength is -1 for non-string columns, so those fall into the first
                 ' bucket. Example: 50 gives 3, 80 gives 5.
-                sz = task1.Columns(XC1.ColumnName).MaxLength
+                sz = schemaTable.Columns(keyColumn.ColumnName).MaxLength
                 If sz <= 30 Then
                     Record(43) = 1
                 ElseIf sz > 30 And sz <= 60 Then
@@ -334,7 +334,7 @@ Public Class addapmodeg
                 Try
                     iXdb.AddRecord("apfield", Record)
                 Catch ex As ConstraintException
-                    er = er & XC1.ColumnName & ","
+                    er = er & keyColumn.ColumnName & ","
                     OK = False
                 Catch ex As Exception
                     OK = False
@@ -344,7 +344,7 @@ Public Class addapmodeg
                 i = i + 10
             End If
         Next
-        task1.Dispose()
+        schemaTable.Dispose()
         Record = Nothing
         If OK = False Then
             Throw New Exception(er & "出现错误，没有保存成功。请确认后，再试一次。")
@@ -356,7 +356,7 @@ Public Class addapmodeg
     ''' the names that hit a ConstraintException.
     ''' </summary>
     Public Function apfieldSaveSel(ByVal pid, ByVal pgid, ByVal gid, ByVal tbname, ByVal selectedValue, ByVal tjcode) As String
-        Dim XC1 As String
+        Dim fieldName As String
         Dim S As String
         Dim sz As Integer
         Dim OK As Boolean = True
@@ -364,9 +364,9 @@ Public Class addapmodeg
         Dim Record(43) As Object
         Dim i As Integer = 0
         Dim SelectList() As String
-        Dim IDunam(1) As Object
+        Dim fieldKey(1) As Object
         Dim dbclass As iMdb = DbSelector.GetDbClass()
-        Dim task1 As DataTable = dbclass.GetDataTableSchemaOnly(tbname)
+        Dim schemaTable As DataTable = dbclass.GetDataTableSchemaOnly(tbname)
         ' gid must name an existing apmodelg row, because rform is read below without a Nothing
         ' check.
         Dim rform As DataRow = iXdb.SelectSingleRecord("apmodelg", gid)
@@ -410,15 +410,15 @@ Public Class addapmodeg
         Record(41) = ""        '外键栏位
         Record(42) = ""        '显示栏位
         ' Names are not trimmed, so "a, b" looks up " b". Each name must be a column of tbname,
-        ' since Columns(XC1) is used unchecked.
+        ' since Columns(fieldName) is used unchecked.
         SelectList = Split(selectedValue, ",")
-        For Each XC1 In SelectList
-            IDunam(0) = XC1
-            IDunam(1) = gid
-            Dim task2 As DataRow = iXdb.SelectSingleRecord("apfield", IDunam)
-            If task2 Is Nothing Then
-                Record(2) = XC1    '栏位名称
-                Record(37) = XC1        ' 栏位名称
+        For Each fieldName In SelectList
+            fieldKey(0) = fieldName
+            fieldKey(1) = gid
+            Dim existingField As DataRow = iXdb.SelectSingleRecord("apfield", fieldKey)
+            If existingField Is Nothing Then
+                Record(2) = fieldName    '栏位名称
+                Record(37) = fieldName        ' 栏位名称
                 Record(6) = Right("000" & i.ToString, 3) '栏位序号
                 Record(17) = "0"
                 Record(23) = "0"
@@ -426,7 +426,7 @@ Public Class addapmodeg
                 Record(13) = ""              '输入来源
                 Record(22) = "0"
                 Record(38) = "1"                      '字段是否处理标记
-                XDataType = task1.Columns(XC1).DataType.ToString
+                XDataType = schemaTable.Columns(fieldName).DataType.ToString
                 Select Case XDataType
                     Case "System.String", "System.Char", "System.Object", "System.Guid"
                         Record(36) = "string"            '栏位数据类型
@@ -457,8 +457,8 @@ Public Class addapmodeg
                 If rform("formtype") = "f" Or rform("formtype") = "bf" Or rform("formtype") = "g" Or rform("formtype") = "bg" Then
                     ' Key-column flags apply only when the selected name is a primary key column,
                     ' with the same rules as apfieldSaveKey.
-                    For Each XC3 As DataColumn In task1.PrimaryKey
-                        If XC1 = XC3.ColumnName Then
+                    For Each keyColumn As DataColumn In schemaTable.PrimaryKey
+                        If fieldName = keyColumn.ColumnName Then
                             If rform("formtype") = "g" Then
                                 Record(17) = "1"
                                 Record(23) = "1"
@@ -479,7 +479,7 @@ Public Class addapmodeg
                 ' For other form types Record(43) is not reassigned. It keeps the value from an
                 ' earlier column in this call, or Nothing for the first one.
                 If rform("formtype") = "f" Or rform("formtype") = "bf" Then
-                    sz = task1.Columns(XC1).MaxLength
+                    sz = schemaTable.Columns(fieldName).MaxLength
                     If sz <= 30 Then
                         Record(43) = 1
                     ElseIf sz > 30 And sz <= 60 Then
@@ -491,7 +491,7 @@ Public Class addapmodeg
                 Try
                     iXdb.AddRecord("apfield", Record)
                 Catch ex As ConstraintException
-                    S = S & XC1 & ","
+                    S = S & fieldName & ","
                     OK = False
                 Catch ex As Exception
                     OK = False
@@ -499,7 +499,7 @@ Public Class addapmodeg
                 i = i + 10
             End If
         Next
-        task1.Dispose()
+        schemaTable.Dispose()
         Record = Nothing
         ' OK turns False on any failed insert, but S only collects ConstraintException names.
         ' Other failures return the message without a name list.
