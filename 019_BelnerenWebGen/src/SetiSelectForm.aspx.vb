@@ -247,7 +247,7 @@ Partial Class SetiSelectForm
         Dim dro As IDataReader
         Dim fstr As String = ""
         If DDLConditions.iValue <> "" Then
-            Dim kun As Integer = 1
+            Dim position As Integer = 1
             For Each Item As String In Split(DDLConditions.iValue, "@@")
                 Dim fd As String
                 If Item.IndexOf("#") > -1 Then
@@ -256,7 +256,7 @@ Partial Class SetiSelectForm
                         Dim dr = dt.NewRow
                         dr("fid") = fd
                         dr("fname") = fd
-                        dr("porder") = Microsoft.VisualBasic.Right("000" & (kun * 10).ToString, 3)
+                        dr("porder") = Microsoft.VisualBasic.Right("000" & (position * 10).ToString, 3)
                         Try
                             If Not dtQuery Is Nothing Then
                                 Dim ro() As DataRow = dtQuery.Select("fid='" & fd & "'")
@@ -276,7 +276,7 @@ Partial Class SetiSelectForm
                     Else
                         fstr = fstr & "0"
                     End If
-                    kun = kun + 1
+                    position = position + 1
                 Else
                     fstr = fstr & Item
                 End If
