@@ -26,11 +26,11 @@ Public Class genw_modelg2g
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim wh As String
-        Dim osmr As DataRow()
+        Dim groupRows As DataRow()
         ' Single quotes are doubled so each value stays inside its quoted filter literal.
         wh = "pid='" + Replace(Request("pid"), "'", "''") + "' and pgid='" + Replace(Request("pgid"), "'", "''") + "'"
-        osmr = iXmlProvider.SelectRecords("apmodelg", wh, "gid asc")
-        For Each forumsMr As DataRow In osmr
+        groupRows = iXmlProvider.SelectRecords("apmodelg", wh, "gid asc")
+        For Each groupRow As DataRow In groupRows
             Dim tr As New iTableRow
             Dim td As New iTableCell
             ' The first cell is zero width; the link goes in the second cell.
@@ -38,16 +38,16 @@ Public Class genw_modelg2g
             tr.Cells.Add(td)
             td = New iTableCell
             tr.Cells.Add(td)
-            td.ID = "approcess_" + forumsMr("pid")
+            td.ID = "approcess_" + groupRow("pid")
             MenuTable.Rows.Add(tr)
             td.VerticalAlign = VerticalAlign.Middle
             td.Text += "<img src='images/s_menu.gif' style='cursor:hand'> "
             ' Each value is URL-encoded before joining, e.g. gid "a&b" becomes "a%26b", then the
             ' whole URL is attribute-encoded below.
-            Dim linkUrl As String = "gen02modelg.aspx?pid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(forumsMr("pid"))) + "&pgid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(forumsMr("pgid"))) + "&gid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(forumsMr("gid")))
+            Dim linkUrl As String = "gen02modelg.aspx?pid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(groupRow("pid"))) + "&pgid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(groupRow("pgid"))) + "&gid=" + System.Web.HttpUtility.UrlEncode(Convert.ToString(groupRow("gid")))
             ' target=rightw opens the group in the right frame.
-            td.Text += "<a href='" + System.Web.HttpUtility.HtmlAttributeEncode(linkUrl) + "' target=rightw title='" + System.Web.HttpUtility.HtmlAttributeEncode(Convert.ToString(forumsMr("gid"))) + "'>" + System.Web.HttpUtility.HtmlEncode(Convert.ToString(forumsMr("gid"))) + "</a>"
-        Next forumsMr
+            td.Text += "<a href='" + System.Web.HttpUtility.HtmlAttributeEncode(linkUrl) + "' target=rightw title='" + System.Web.HttpUtility.HtmlAttributeEncode(Convert.ToString(groupRow("gid"))) + "'>" + System.Web.HttpUtility.HtmlEncode(Convert.ToString(groupRow("gid"))) + "</a>"
+        Next groupRow
     End Sub
 
     ''' <summary>
