@@ -28,17 +28,17 @@ Public Class genw_modelg1g
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '在此处放置用户代码以初始化页面
-        Dim tbname As String
+        Dim filter As String
 
-        tbname = "pid='" & Replace(Request("pid"), "'", "''") & "' and pgid='" & Replace(Request("pgid"), "'", "''") & "'"
+        filter = "pid='" & Replace(Request("pid"), "'", "''") & "' and pgid='" & Replace(Request("pgid"), "'", "''") & "'"
 
-        Dim haveapsubgrp As DataRow()
+        Dim groupRows As DataRow()
         Dim row As DataRow
-        haveapsubgrp = iXmlProvider.SelectRecords("apmodelg", tbname, "gid desc")
+        groupRows = iXmlProvider.SelectRecords("apmodelg", filter, "gid desc")
         Dim itc As iTableCell
         Dim itr As iTableRow
 
-        For Each row In haveapsubgrp
+        For Each row In groupRows
             itr = New iTableRow
             itc = New iTableCell
             itc.Width = Unit.Pixel(0)
