@@ -251,13 +251,8 @@ Partial Public Class gen02modelg
         End If
         scriptStr = ""
         If selectedValue1.Value.Trim <> "" Then
-            Dim mszNoms As String = pid.iValue
-            Dim mszOwner As String = pgid.iValue
-            Dim mszID3 As String = gid.iValue
-            Dim mszID5 As String = tbname.iValue
-
             ' The last argument is "1" for the fid1 selection and "2" for the fid3 selection.
-            mszMsg = Business.AddApmodeg.apfieldSaveSel(mszNoms, mszOwner, mszID3, mszID5, selectedValue1.Value.Split(","c), "1")
+            mszMsg = Business.AddApmodeg.apfieldSaveSel(pid.iValue, pgid.iValue, gid.iValue, tbname.iValue, selectedValue1.Value.Split(","c), "1")
             If mszMsg <> "" Then
                 scriptStr &= "<script language=javascript>alert('" & System.Web.HttpUtility.JavaScriptStringEncode(mszMsg) & "')" & "</script>"
             Else
@@ -271,12 +266,8 @@ Partial Public Class gen02modelg
 
         If selectedValue2.Value.Trim <> "" Then
             scriptStr = ""
-            Dim mszNoms As String = pid.iValue
-            Dim mszOwner As String = pgid.iValue
-            Dim mszID3 As String = gid.iValue
-            Dim mszID5 As String = tbname.iValue
 
-            mszMsg = Business.AddApmodeg.apfieldSaveSel(mszNoms, mszOwner, mszID3, mszID5, selectedValue2.Value.Split(","c), "2")
+            mszMsg = Business.AddApmodeg.apfieldSaveSel(pid.iValue, pgid.iValue, gid.iValue, tbname.iValue, selectedValue2.Value.Split(","c), "2")
             If mszMsg <> "" Then
                 scriptStr &= "<script language=javascript>alert('" & System.Web.HttpUtility.JavaScriptStringEncode(mszMsg) & "')" & "</script>"
             Else
