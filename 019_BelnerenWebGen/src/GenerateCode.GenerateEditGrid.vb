@@ -53,8 +53,7 @@ Partial Public Class GenerateCode
 
             '目錄名
             If InStr(_line, "{Directory}") Then
-                Dim directory As String = _pid
-                _line = Replace(_line, "{Directory}", directory) + vbCrLf
+                _line = Replace(_line, "{Directory}", _pid) + vbCrLf
             End If
 
             If InStr(_line, "{Condition Table Row}") Then
