@@ -47,8 +47,7 @@ Partial Public Class GenerateCode
             End If
 
             If InStr(line, "{Directory}") Then
-                Dim directory As String = Me._pid
-                line = Replace(line, "{Directory}", directory) & vbNewLine
+                line = Replace(line, "{Directory}", Me._pid) & vbNewLine
             End If
 
             If InStr(line, "{TableName}") Then
