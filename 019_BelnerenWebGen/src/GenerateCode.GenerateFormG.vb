@@ -51,8 +51,7 @@ Partial Public Class GenerateCode
             End If
 
             If InStr(strLine, "{Directory}") Then
-                Dim page As String = _pid
-                strLine = Replace(strLine, "{Directory}", page) & vbCrLf
+                strLine = Replace(strLine, "{Directory}", _pid) & vbCrLf
             End If
 
             If InStr(strLine, "{Condition Table Row}") Then
@@ -217,8 +216,7 @@ Partial Public Class GenerateCode
             Appended = False
 
             If InStr(strLine, "{Directory}") Then
-                Dim page As String = _pid
-                strLine = Replace(strLine, "{Directory}", page) & vbCrLf
+                strLine = Replace(strLine, "{Directory}", _pid) & vbCrLf
             End If
 
             ' A line with {ProgID} is written right here, and Appended stops it from being written
@@ -258,8 +256,7 @@ Partial Public Class GenerateCode
                 strLine = Replace(strLine, "{ProgID}", _pgid) & vbCrLf
             End If
             If strLine.IndexOf("{Directory}") > -1 Then
-                Dim page As String = _pid
-                strLine = Replace(strLine, "{Directory}", page) & vbCrLf
+                strLine = Replace(strLine, "{Directory}", _pid) & vbCrLf
             End If
             sb.Append(strLine & vbCrLf)
         End While
