@@ -36,8 +36,7 @@ Partial Public Class GenerateCodeCSharp
             If InStr(LineStr, "{ProgID}") <> 0 Then LineStr = Replace(LineStr, "{ProgID}", _pgid) & vbCrLf
             If InStr(LineStr, "{TableName}") <> 0 Then LineStr = Replace(LineStr, "{TableName}", Belneren.Web.DataAccess.ModularService.GetTableName(_gid)) & vbCrLf
             If InStr(LineStr, "{Directory}") <> 0 Then
-                Dim idirectory As String = _pid
-                LineStr = Replace(LineStr, "{Directory}", idirectory) & vbCrLf
+                LineStr = Replace(LineStr, "{Directory}", _pid) & vbCrLf
             End If
             If InStr(LineStr, "{Condition Table Row}") <> 0 Then
                 Dim dtr As DataRow() = Belneren.Web.DataAccess.iXmlProvider.SelectRecords("apfield", "gid='" & _gid & "' and isquery='1'", "porder asc")
