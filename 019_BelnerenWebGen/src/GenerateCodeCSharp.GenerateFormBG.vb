@@ -46,8 +46,7 @@ Partial Public Class GenerateCodeCSharp
                 mystr = Replace(mystr, "{ProgID}", _pgid) & vbNewLine
             End If
             If InStr(mystr, "{Directory}") Then
-                Dim myDir As String = _pid
-                mystr = Replace(mystr, "{Directory}", myDir) & vbNewLine
+                mystr = Replace(mystr, "{Directory}", _pid) & vbNewLine
             End If
             If InStr(mystr, "{btn_isDisplay}") Then
                 Select Case _codept
