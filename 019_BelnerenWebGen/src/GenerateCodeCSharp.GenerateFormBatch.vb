@@ -53,8 +53,7 @@ Partial Public Class GenerateCodeCSharp
             End If
 
             If curLine.IndexOf("{Directory}") > -1 Then
-                Dim item As String = _pid
-                curLine = Replace(curLine, "{Directory}", item) & vbCrLf
+                curLine = Replace(curLine, "{Directory}", _pid) & vbCrLf
             End If
 
             If curLine.IndexOf("{QueryConditions}") > -1 Then
