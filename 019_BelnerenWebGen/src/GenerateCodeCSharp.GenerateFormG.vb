@@ -51,8 +51,7 @@ Partial Public Class GenerateCodeCSharp
             End If
 
             If InStr(tmpstr, "{Directory}") <> 0 Then
-                Dim temp0 As String = _pid
-                tmpstr = Replace(tmpstr, "{Directory}", temp0) + vbCrLf
+                tmpstr = Replace(tmpstr, "{Directory}", _pid) + vbCrLf
             End If
 
 
@@ -239,8 +238,7 @@ Partial Public Class GenerateCodeCSharp
             End If
 
             If InStr(tmpstr, "{Directory}") <> 0 Then
-                Dim tbargs As String = _pid
-                tmpstr = Replace(tmpstr, "{Directory}", tbargs) + vbCrLf
+                tmpstr = Replace(tmpstr, "{Directory}", _pid) + vbCrLf
             End If
 
             If ox = False Then
