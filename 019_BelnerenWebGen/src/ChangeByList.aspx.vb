@@ -40,8 +40,7 @@ Partial Class ChangeByList
 
 
 
-            Dim dv As DataView = iXmlProvider.GetDataView(tbname, Strwhere)
-            grid1.DataSource = dv
+            grid1.DataSource = iXmlProvider.GetDataView(tbname, Strwhere)
 
             grid1.DataBind()
         End If
