@@ -79,11 +79,11 @@ Partial Class SpecTablef
     Dim TmpFtype As String
     TmpFtype = ""
     Select Case DbSelector.DataBaseType
-      Case 2
+      Case DbSelector.DBType.MySql
         TmpFtype = "CHAR,VARCHAR,NCHAR,NVARCHAR2,NUMBER,DATE,LONG,RAW,FLOAT"
-      Case 1
+      Case DbSelector.DBType.Oracle
         TmpFtype = "CHAR,VARCHAR,NCHAR,NVARCHAR2,NUMBER,DATE,LONG,RAW,FLOAT"
-      Case 0
+      Case DbSelector.DBType.SQLServer
       TmpFtype = "nvarchar,char,nchar,varchar,int,decimal,ntext,float,datetime,image,money,numeric,real,smalldatetime,smallint,smallmoney,text,tinyint,bigint,binary,bit,"
     End Select
     Dim objItem As System.Web.UI.WebControls.ListItem
