@@ -124,7 +124,7 @@ Partial Public Class GenerateCodeCSharp
                     '--SQL法--B.
                     Dim spLogicStr As String = "+"
                     Select Case DbSelector.DataBaseType
-                        Case 1, 5
+                        Case DbSelector.DBType.Oracle, DbSelector.DBType.PgSql
                             spLogicStr = "||"
                     End Select
 
