@@ -92,13 +92,13 @@ Public Class genw_model3
 
     Private Sub GeneratePag()
         Dim gp As New GenerateCode
-        Dim tbname, s As String
+        Dim filter, s As String
 
-        tbname = "pgid='" + Replace(pgid.iValue, "'", "''") + "'"
+        filter = "pgid='" + Replace(pgid.iValue, "'", "''") + "'"
         Dim r As DataRow
         Dim fs(), gid As String
 
-        For Each r In iXmlProvider.SelectRecords("apmodelg", tbname, "gid asc")
+        For Each r In iXmlProvider.SelectRecords("apmodelg", filter, "gid asc")
             gid = r("gid")
         Next
 
