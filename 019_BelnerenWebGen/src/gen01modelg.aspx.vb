@@ -225,7 +225,7 @@ Partial Class gen01modelg
         '=== Save Select Value
         If selectedValue.Value.Trim <> "" Then
 
-            retstr = Business.AddApmodeg.apfieldSaveSel(pid.iValue, pgid.iValue, gid.iValue, tbname.iValue, selectedValue.Value.Split(CType(",", Char)), "0")
+            retstr = Business.AddApmodeg.apfieldSaveSel(pid.iValue, pgid.iValue, gid.iValue, tbname.iValue, selectedValue.Value.Split(","c), "0")
             If retstr <> "" Then Page.ClientScript.RegisterClientScriptBlock(GetType(String), "errscript", "<script>alert('" & System.Web.HttpUtility.JavaScriptStringEncode(retstr) & "')</script>")
         End If
         BindDropDownField()
