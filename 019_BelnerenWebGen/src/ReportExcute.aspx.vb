@@ -22,19 +22,19 @@ Partial Class ReportExcute
             Me.ViewState("gid") = Request.QueryString("currentgid")
             Me.ViewState("pgid") = Belneren.Web.DataAccess.ModularService.GetPgid(Me.ViewState("gid"))
             Me.ViewState("pid") = Belneren.Web.DataAccess.ModularService.GetPid(Me.ViewState("pgid"))
-            Dim eft As DataRow
+            Dim groupRow As DataRow
             Dim sqlstr As String = ""
-            eft = iXmlProvider.SelectSingleRecord("apmodelg", Me.ViewState("gid"))
-            If Not eft Is Nothing Then
+            groupRow = iXmlProvider.SelectSingleRecord("apmodelg", Me.ViewState("gid"))
+            If Not groupRow Is Nothing Then
                 If Strings.LCase(Request("fid")) = "batch_insertsql" Then
-                    sqlstr = eft("insertsql").ToString
+                    sqlstr = groupRow("insertsql").ToString
                 ElseIf Strings.LCase(Request("fid")) = "batch_deletesql" Then
-                    sqlstr = eft("deletesql").ToString
+                    sqlstr = groupRow("deletesql").ToString
                 ElseIf Strings.LCase(Request("fid")) = "report_qryfilter" Or Strings.LCase(Request("fid")) = "reportquery_qryfilter" Then
-                    sqlstr = eft("qryfilter").ToString
+                    sqlstr = groupRow("qryfilter").ToString
                 End If
             End If
-            eft = Nothing
+            groupRow = Nothing
             If sqlstr = "" Then
                 Dim jscript As String = "alert('Ex." + "\n" + "1." + iMessage.GetString("NotSettingSql") + "\n" + "2." + iMessage.GetString("NotSave") + "');window.close();"
                 Me.ClientScript.RegisterStartupScript(GetType(String), "closed", jscript, True)
@@ -77,11 +77,11 @@ Partial Class ReportExcute
 
             Dim porderg As Integer = 0
             Try
-                Dim eft As DataRow() = iXmlProvider.SelectRecords("apfieldquery", "gid='" & Me.ViewState("gid") & "'", "porderg desc")
-                If Not eft Is Nothing Then
-                    porderg = eft(0)("porderg")
+                Dim queryFields As DataRow() = iXmlProvider.SelectRecords("apfieldquery", "gid='" & Me.ViewState("gid") & "'", "porderg desc")
+                If Not queryFields Is Nothing Then
+                    porderg = queryFields(0)("porderg")
                 End If
-                eft = Nothing
+                queryFields = Nothing
             Catch ex As Exception
 
             End Try
@@ -193,7 +193,7 @@ Partial Class ReportExcute
         Const numrec As Integer = 63
         Dim fldrow(numrec) As Object
         Dim norm As Boolean = True
-        Dim eft As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", gid)
+        Dim groupRow As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", gid)
 
         fldrow(0) = pid
         fldrow(1) = pgid
@@ -296,7 +296,7 @@ Partial Class ReportExcute
         Const numrec As Integer = 63
         Dim fldrow(numrec) As Object
         Dim norm As Boolean = True
-        Dim eft As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", gid)
+        Dim groupRow As DataRow = iXmlProvider.SelectSingleRecord("apmodelg", gid)
 
         fldrow(0) = pid
         fldrow(1) = pgid
