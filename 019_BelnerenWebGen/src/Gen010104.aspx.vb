@@ -421,8 +421,8 @@ Public Class gen010104
 
                         ' Keys and table specifications follow the child rows returned for the
                         ' module, not the apmodelg rows used by the settings export.
-                        Dim chas As DataRow() = DataAccess.ModularService.GetApChildren(str)
-                        For Each ch As DataRow In chas
+                        Dim children As DataRow() = DataAccess.ModularService.GetApChildren(str)
+                        For Each ch As DataRow In children
                             drs = iXmlProvider.SelectRecords("apkey", "parentgid='" & ch("gid") & "'")
                             For Each dr In drs
                                 ApkeyTable.ImportRow(dr)
