@@ -62,7 +62,7 @@ Public Class SetNextLevelLinkSta
     End Sub
 
     Protected Sub BtnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnOK.Click
-        Dim wcl As String = "var LinkStr='';" & vbCrLf
+        Dim linkScript As String = "var LinkStr='';" & vbCrLf
         Dim LinkUrl As String = ""
         ' With no form picked, LinkStr stays '' and both opener fields are cleared.
         If gid.iValue <> "" Then
@@ -101,17 +101,17 @@ Public Class SetNextLevelLinkSta
             End If
             ' The link always ends with "&", e.g. LinkUrl "../sta/ReportForm.aspx" and gid "G1"
             ' give "../sta/ReportForm.aspx?gid=G1&".
-            wcl &= "LinkStr='" & LinkUrl & "?gid=" & gid.iValue & "&"
+            linkScript &= "LinkStr='" & LinkUrl & "?gid=" & gid.iValue & "&"
             ' RenderMode=link is added only for custom reports (codeap 01, codept 05).
-            If Apmodelg_DataTable("codept").ToString = "05" And Apmodelg_DataTable("codeap").ToString = "01" Then wcl &= "RenderMode=link&"
+            If Apmodelg_DataTable("codept").ToString = "05" And Apmodelg_DataTable("codeap").ToString = "01" Then linkScript &= "RenderMode=link&"
             Apmodelg_DataTable = Nothing
-            wcl &= "'" & vbCrLf
+            linkScript &= "'" & vbCrLf
         End If
         ' Both NextLevelLink and NextLevelLink2 must exist in the opener window, and both get the
         ' same link.
-        wcl &= "window.opener.document.getElementById('NextLevelLink').value=LinkStr;" & vbCrLf
-        wcl &= "window.opener.document.getElementById('NextLevelLink2').value=LinkStr;" & vbCrLf
-        wcl &= "window.close();" & vbCrLf
-        ScriptManager.RegisterStartupScript(Me, GetType(String), "wcl", wcl, True)
+        linkScript &= "window.opener.document.getElementById('NextLevelLink').value=LinkStr;" & vbCrLf
+        linkScript &= "window.opener.document.getElementById('NextLevelLink2').value=LinkStr;" & vbCrLf
+        linkScript &= "window.close();" & vbCrLf
+        ScriptManager.RegisterStartupScript(Me, GetType(String), "wcl", linkScript, True)
     End Sub
 End Class
