@@ -48,7 +48,7 @@ Partial Public Class gen01Form
             If Not Request.QueryString("npg") = "newload" Then
                 Dim drwCurr As DataRow, drw As DataRow
                 drwCurr = db_Query(panel1, btn.DataSchema, Request.QueryString)
-                Dim dsecs() As DataRow
+                Dim groupRows() As DataRow
                 Dim drws() As DataRow
                 Try
                     apmenucode.DataBind(GetDataView("apmenu", "pid='" & SqlLiteral(pid.iValue) & "'", "porder asc"), True, iItemType.None)
@@ -140,8 +140,8 @@ Partial Public Class gen01Form
                         formPageGid = " gid<>'" & SqlLiteral(report_gid.iValue) & "'"
                 End Select
 
-                dsecs = SelectRecords("apmodelg", "pgid='" & SqlLiteral(pgid.iValue) & "'", "gid asc")
-                For Each drw In dsecs
+                groupRows = SelectRecords("apmodelg", "pgid='" & SqlLiteral(pgid.iValue) & "'", "gid asc")
+                For Each drw In groupRows
                     ' Rows with a null formtype are skipped entirely, even if their gid matches
                     ' one of the sub-form ids.
                     If Not IsDBNull(drw("formtype")) Then
