@@ -378,9 +378,9 @@ Partial Public Class SpecForm
     End Sub
 
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
-        Dim str的 As String
+        Dim npg As String
         ' Passed as npg to SpecGrid.aspx when the left frame reloads.
-        str的 = "apmodelg"  '儲存這個畫面 返回左邊選單的 menuid
+        npg = "apmodelg"  '儲存這個畫面 返回左邊選單的 menuid
 
         Dim strJavaScript As String = ""
         Select Case btn.ButtonID
@@ -457,7 +457,7 @@ Partial Public Class SpecForm
                     End If
 
                 End If
-                strJavaScript = strJavaScript & "parent.frames.left.document.location.href='SpecGrid.aspx?npg=" & str的 & "';" & vbCrLf
+                strJavaScript = strJavaScript & "parent.frames.left.document.location.href='SpecGrid.aspx?npg=" & npg & "';" & vbCrLf
                 Page.ClientScript.RegisterStartupScript(Me.GetType(), "closed", strJavaScript, True)
                 ' A script already registered in this request under the same type and key is kept,
                 ' and this one is ignored.
@@ -469,7 +469,7 @@ Partial Public Class SpecForm
                 Catch ex As Exception
                     btn.MsgBox(ex.Message, PageMode.iEdit)
                 End Try
-                strJavaScript = strJavaScript & "parent.frames.left.document.location.href='SpecGrid.aspx?npg=" & str的 & "';" & vbCrLf
+                strJavaScript = strJavaScript & "parent.frames.left.document.location.href='SpecGrid.aspx?npg=" & npg & "';" & vbCrLf
 
                 ' The right frame reloads as a blank form even when the delete failed, since this
                 ' runs after the Catch.
