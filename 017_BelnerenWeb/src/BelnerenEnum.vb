@@ -65,10 +65,6 @@ Public Enum PageMode
     NoSet = 0 '未设定
     Add = 1 '新增
     Edit = 2 '修改/查看
-    '呼叫端所用的別名(同一個值)
-    None = NoSet : Normal = NoSet : Browse = NoSet : Browser = NoSet : Grid = NoSet : View_Mode = NoSet : PreQuery = NoSet : QueryOnly = NoSet
-    Insert = Add : Create = Add : [New] = Add : NewMode = Add : NewInsert = Add : AddMode = Add : Add_Mode = Add : AddNew = Add : Add_New = Add : iAdd = Add : Append = Add : PreAdd = Add : newload = Add
-    Update = Edit : Modify = Edit : EditMode = Edit : Edit_Mode = Edit : Edit_Modify = Edit : iEdit = Edit : Query = Edit : QueryMode = Edit : AfterQuery = Edit
 End Enum
 
 '设定时统计方式为一个枚举，包含None、Sum、Avg、Count

@@ -126,23 +126,23 @@ Partial Class GEN0201bf
 
         '工具栏按钮AddNew
         If btn.ButtonID = iButtonID.AddNew Then
-            btn.PgMode = PageMode.NEW
+            btn.PgMode = PageMode.Add
             Try
                 iXmlProcess.db_Insert(Panel1, btn.DataSchema)
                 btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.EDIT)
             Catch ex As Exception
-                btn.MsgBox(ex.Message, PageMode.NEW)
+                btn.MsgBox(ex.Message, PageMode.Add)
             End Try
         End If
 
         '工具栏按钮Save
         If btn.ButtonID = iButtonID.Save Then
-            If btn.PgMode = PageMode.NEW Then
+            If btn.PgMode = PageMode.Add Then
                 Try
                     iXmlProcess.db_Insert(Panel1, btn.DataSchema)
                     btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.EDIT)
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.NEW)
+                    btn.MsgBox(ex.Message, PageMode.Add)
                     Exit Sub
                 End Try
                 btn.PgMode = PageMode.EDIT

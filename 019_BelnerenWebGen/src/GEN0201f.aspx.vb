@@ -22,7 +22,7 @@ Public Class GEN0201f
             ' record fills Panel1 and the mode becomes Modify.
             If Request.QueryString("npg") <> "newload" Then
                 Dim dr As DataRow = iXmlProcess.db_Query(Panel1, btn.DataSchema, Request.QueryString)
-                btn.PgMode = PageMode.Modify
+                btn.PgMode = PageMode.Edit
             End If
             colct = Nothing
 
@@ -39,9 +39,9 @@ Public Class GEN0201f
 
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
         ' Save acts only in Modify mode, so a newload page saves nothing here.
-        If btn.ButtonID = iButtonID.Save And btn.PgMode = PageMode.Modify Then
+        If btn.ButtonID = iButtonID.Save And btn.PgMode = PageMode.Edit Then
             iXmlProcess.db_Update(Panel1, btn.DataSchema) '執行xml儲存，顯示儲存成功訊息
-            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Modify)
+            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
 
             ' The reload key comes from the pgid box, not the query string.
             Dim colct As New System.Collections.Specialized.NameValueCollection

@@ -83,7 +83,7 @@ Partial Public Class SpecForm
                 ' form.
                 Page.ClientScript.RegisterStartupScript(Me.GetType(), "seteb", "ParentPage_NPG='';", True)
                 QueryAction()
-                btn.PgMode = PageMode.iEdit
+                btn.PgMode = PageMode.Edit
             Else
                 ' A new record is dated today in UI region time.
                 ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.UI)
@@ -92,7 +92,7 @@ Partial Public Class SpecForm
                 pid.iValue = Session("gen01_pid")
                 apmenucode.DataBind(GetDataView("apmenu", "pid='" & FilterValue(pid.iValue) & "'", "porder asc"), True, iItemType.Text_Value)
                 Page.ClientScript.RegisterStartupScript(Me.GetType(), "seteb", "ParentPage_NPG='newload';", True)
-                btn.PgMode = PageMode.iAdd
+                btn.PgMode = PageMode.Add
             End If
         End If
 
@@ -401,23 +401,23 @@ Partial Public Class SpecForm
 
                 ' On success the toolbar moves to edit mode, and on failure it stays in add mode.
                 ' The session values and client flag below are set either way.
-                If btn.PgMode = PageMode.iAdd Then
+                If btn.PgMode = PageMode.Add Then
 
                     Try
                         db_Insert(panel1, btn.DataSchema)
                         '更新 protal_tbapmodeg
                         AddPgid()
                         QueryAction()
-                        btn.MsgBox(GetString("Save_Success"), PageMode.iEdit)
+                        btn.MsgBox(GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.iAdd)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                     End Try
 
                     Session("gen01_pid") = pid.iValue
                     Session("gen01_pgid") = pgid.iValue
                     Page.ClientScript.RegisterStartupScript(Me.GetType(), "seteb", "ParentPage_NPG='';", True)
 
-                ElseIf btn.PgMode = PageMode.iEdit Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     Dim row_temp As DataRow
                     Dim updatehr As DataRow
                     Dim DataRowitem As DataRow
@@ -430,9 +430,9 @@ Partial Public Class SpecForm
                         '更新 protal_tbapmodeg
                         EditPgid()
                         QueryAction()
-                        btn.MsgBox(GetString("Save_Success"), PageMode.iEdit)
+                        btn.MsgBox(GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.iEdit)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
 
                     '修改pid與codeap
@@ -467,7 +467,7 @@ Partial Public Class SpecForm
                 Try
                     db_Delete(panel1, btn.DataSchema)
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.iEdit)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
                 strJavaScript = strJavaScript & "parent.frames.left.document.location.href='SpecGrid.aspx?npg=" & npg & "';" & vbCrLf
 

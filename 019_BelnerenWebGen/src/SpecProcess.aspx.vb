@@ -21,10 +21,10 @@ Public Class SpecProcess
                     Session("gen01_pid") = pid.iValue
                     btn.PgMode = Web.PageMode.Edit
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, Web.PageMode.Browser)
+                    btn.MsgBox(ex.Message, Web.PageMode.NoSet)
                 End Try
             Else
-                btn.PgMode = Web.PageMode.NewInsert
+                btn.PgMode = Web.PageMode.Add
             End If
         End If
     End Sub
@@ -34,13 +34,13 @@ Public Class SpecProcess
         Dim scp As String = vbCrLf
         Select Case btn.ButtonID
             Case iButtonID.iSave
-                If btn.PgMode = PageMode.NewInsert Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         iXmlProcess.db_Insert(panel1, btn.DataSchema)
                         btn.MsgBox(iMessage.GetString("Save_Success"), Web.PageMode.Edit)
                         Session("gen01_pid") = pid.iValue
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, Web.PageMode.NewInsert)
+                        btn.MsgBox(ex.Message, Web.PageMode.Add)
                     End Try
                     scp += "parent.frames.left.document.location.href='SpecGrid.aspx?npg=newload';" & vbCrLf
                 ElseIf btn.PgMode = PageMode.Edit Then

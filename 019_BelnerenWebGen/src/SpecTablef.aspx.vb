@@ -29,11 +29,11 @@ Partial Class SpecTablef
       If Not Request.QueryString("npg") = "newload" Then
         Try
           Dim dr As DataRow = iXmlProcess.db_Query(Panel1, btn.DataSchema, Request.QueryString)
-          btn.PgMode = PageMode.QueryMode
+          btn.PgMode = PageMode.Edit
         Catch ex As Exception
           tbid.iValue = Request.QueryString("tbid")
           tbid.ReadOnly = False
-          btn.PgMode = PageMode.AddMode
+          btn.PgMode = PageMode.Add
         End Try
       End If
       BindGrid()
@@ -105,7 +105,7 @@ Partial Class SpecTablef
     Select Case btn.ButtonID
       Case iButtonID.Save
         Try
-          If btn.PgMode = PageMode.AddMode Then
+          If btn.PgMode = PageMode.Add Then
             iXmlProcess.db_Insert(Panel1, btn.DataSchema)
           Else
             iXmlProcess.db_Update(Panel1, btn.DataSchema)
@@ -123,7 +123,7 @@ Partial Class SpecTablef
               iXmlProvider.AddRecord("aptablefields", values)
             End If
           Next
-          btn.MsgBox(Utility.iMessage.GetString("Save_Success"), PageMode.QueryMode)
+          btn.MsgBox(Utility.iMessage.GetString("Save_Success"), PageMode.Edit)
         Catch ex As Exception
           btn.MsgBox(ex.Message)
         End Try

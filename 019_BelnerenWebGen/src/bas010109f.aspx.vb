@@ -22,7 +22,7 @@ Public Class bas010109f
             If Request.QueryString("npg") <> "newload" Then
                 BelnerenXmlDB.db_Query(Panel1, btn.DataSchema, Request.QueryString)
                 '信息提示
-                btn.MsgBox(Belneren.Web.Message.iMessage.GetMessage("0021", ""), PageMode.Modify, "")
+                btn.MsgBox(Belneren.Web.Message.iMessage.GetMessage("0021", ""), PageMode.Edit, "")
             End If
         Else
             ' On postback the button control reports which button was pressed. For Save, its
@@ -34,21 +34,21 @@ Public Class bas010109f
                         Try
                             BelnerenXmlDB.db_Insert(Panel1, btn.DataSchema)
                             '信息提示
-                            btn.MsgBox(Belneren.Web.Message.iMessage.GetMessage("0015", ""), PageMode.Modify, "")
+                            btn.MsgBox(Belneren.Web.Message.iMessage.GetMessage("0015", ""), PageMode.Edit, "")
                         Catch errmsg
                             ' A failed insert leaves the page in Add mode, so the next Save tries
                             ' an insert again rather than an update.
                             btn.MsgBox(errmsg.Message, PageMode.Add, "")
                         End Try
                     Else
-                        If btn.PGmode = PageMode.Modify Then
+                        If btn.PGmode = PageMode.Edit Then
                             Dim errmsg As Exception
                             Try
                                 BelnerenXmlDB.db_Update(Panel1, btn.DataSchema)
                                 '信息提示
-                                btn.MsgBox(Belneren.Web.Message.iMessage.GetMessage("0015", ""), PageMode.Modify, "")
+                                btn.MsgBox(Belneren.Web.Message.iMessage.GetMessage("0015", ""), PageMode.Edit, "")
                             Catch errmsg
-                                btn.MsgBox(errmsg.Message, PageMode.Modify, "")
+                                btn.MsgBox(errmsg.Message, PageMode.Edit, "")
                             End Try
                         End If
                     End If
@@ -63,7 +63,7 @@ Public Class bas010109f
                         ' The transfer ends the request by aborting its thread: the delete went through.
                         Throw
                     Catch errmsg
-                        btn.MsgBox(errmsg.Message, PageMode.Modify, "")
+                        btn.MsgBox(errmsg.Message, PageMode.Edit, "")
                     End Try
             End Select
         End If

@@ -257,31 +257,31 @@ Partial Public Class gen01Form
                     Exit Sub
                 End If
                 Dim NPG As String = "apmodelg"
-                If btn.PgMode = PageMode.Insert Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         ' AddPgid and QueryAction run only when the insert did not throw. On
                         ' failure the page stays in Insert mode with the error shown.
                         iXmlProcess.db_Insert(panel1, btn.DataSchema)
                         AddPgid()
                         QueryAction()
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Insert)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                     End Try
                     ' These session values are set whether or not the insert succeeded.
                     Session("gen01_pid") = pid.iValue
                     Session("gen01_pgid") = pgid.iValue
-                ElseIf btn.PgMode = PageMode.Update Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     Dim nd As DataRow
                     Try
                         nd = iXmlProcess.db_Update(panel1, btn.DataSchema)
                         EditPgid()
                         QueryAction()
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
                         ' Leaving here matters: nd would be unset below, and the frame refresh is
                         ' skipped too.
-                        btn.MsgBox(ex.Message, PageMode.Update)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                         Exit Sub
                     End Try
 
@@ -317,7 +317,7 @@ Partial Public Class gen01Form
                 Try
                     iXmlProcess.db_Delete(panel1, btn.DataSchema)
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Update)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
                 Dim scr As String = vbCrLf
                 scr &= "parent.frames['left'].document.location.href='gen01Grid.aspx?npg=" & NPG & "';" & vbCrLf

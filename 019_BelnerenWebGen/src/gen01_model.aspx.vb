@@ -107,28 +107,28 @@ Partial Public Class gen01model
         Dim dr As DataRow
         Select Case btn.ButtonID
             Case iButtonID.Save
-                If btn.PgMode = PageMode.Insert Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         iXmlProcess.db_Insert(panel1, btn.DataSchema)
                         AddPgid()
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
 
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Insert)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                     End Try
                     ' Stored even when the insert failed, so the next blank form starts under this
                     ' process.
                     Session("gen01_pid") = pid.iValue
                     Session("gen01_pgid") = pgid.iValue
                     '寫入設定
-                ElseIf btn.PgMode = PageMode.Update Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     Dim drm As DataRow
                     Try
                         drm = iXmlProcess.db_Update(panel1, btn.DataSchema)
                         EditPgid()
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Update)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                     ' drm stays Nothing when db_Update throws, so child rows are then left
                     ' untouched.
@@ -172,7 +172,7 @@ Partial Public Class gen01model
                     ' failure it stays on apmodelg.
                     Url = "apmodel"
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Update)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
                 str = "<script language='javascript'>" & vbCrLf
                 str = str & "parent.frames.left.document.location.href='gen01g.aspx?npg=" & Url & "';" & vbCrLf

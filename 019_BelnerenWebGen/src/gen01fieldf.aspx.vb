@@ -151,23 +151,23 @@ Partial Public Class gen01fieldf
             Case iButtonID.iButtonID_Save
                 ' A failed insert stays in AddMode so the entry can be saved again; only a
                 ' successful one switches to EditMode and updates the remembered selections.
-                If btn.PgMode = PageMode.AddMode Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         Belneren.Web.DataAccess.iXmlProcess.db_Insert(Me.Panel1, btn.DataSchema)
 
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.EditMode)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                         Session("gen01_pid") = Me.pid.iValue
                         Session("gen01_pgid") = Me.pgid.iValue
                         Session("gen01_gid") = Me.gid.iValue
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.AddMode)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                     End Try
-                ElseIf btn.PgMode = PageMode.EditMode Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     Try
                         Belneren.Web.DataAccess.iXmlProcess.db_Update(Me.Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.EditMode)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.EditMode)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
 
                 End If
@@ -182,7 +182,7 @@ Partial Public Class gen01fieldf
                     ' The transfer ends the request by aborting its thread: the delete went through.
                     Throw
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.EditMode)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
             Case Else
         End Select
@@ -194,9 +194,9 @@ Partial Public Class gen01fieldf
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
         Try
             Belneren.Web.DataAccess.iXmlProcess.db_Update(Me.Panel1, btn.DataSchema)
-            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.EditMode)
+            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
         Catch ex As Exception
-            btn.MsgBox(ex.Message, PageMode.EditMode)
+            btn.MsgBox(ex.Message, PageMode.Edit)
         End Try
     End Sub
 End Class

@@ -193,7 +193,7 @@ Partial Public Class gen01fieldg
 
         Select Case btn.ButtonID
             Case iButtonID.btnInsert
-                If btn.PgMode = PageMode.Insert Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
 
@@ -205,7 +205,7 @@ Partial Public Class gen01fieldg
                         Session("gen01_pgid") = pgid.iValue
                         Session("gen01_gid") = gid.iValue
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Insert)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                     End Try
                 ElseIf btn.PgMode = PageMode.Edit Then
                     Try

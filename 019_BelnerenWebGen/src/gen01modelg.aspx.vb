@@ -47,7 +47,7 @@ Partial Class gen01modelg
                     drowfg = iXmlProcess.db_Query(Panel1, btn.DataSchema, Request.QueryString)
                     Btn1.Enabled = True
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Query)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                     Exit Sub
                 End Try
                 '######################################################################################
@@ -282,7 +282,7 @@ Partial Class gen01modelg
     End Sub
     Private Sub GenerateTrg()
         If btn.PgMode <> PageMode.Edit Then
-            btn.MsgBox("叫玂" & ChrW(&HE6D9) & ChrW(&HE09E) & ChrW(&HE6A7) & "砞﹚Behavior", PageMode.Query)
+            btn.MsgBox("叫玂" & ChrW(&HE6D9) & ChrW(&HE09E) & ChrW(&HE6A7) & "砞﹚Behavior", PageMode.Edit)
             Exit Sub
         End If
         Dim traName As String = "tri_" & tbname.iValue
@@ -305,12 +305,12 @@ Partial Class gen01modelg
         If afterupdate.iValue = "1" Then strTrigerMode = strTrigerMode & "Update,"
         If afterdelete.iValue = "1" Then strTrigerMode = strTrigerMode & "Delete,"
         If strTrigerMode = "" Then
-            btn.MsgBox(ChrW(&HE790) & "ぶ璶匡拒" & ChrW(&HE5E6) & "贺Behavior", PageMode.Query)
+            btn.MsgBox(ChrW(&HE790) & "ぶ璶匡拒" & ChrW(&HE5E6) & "贺Behavior", PageMode.Edit)
             Exit Sub
         End If
         strTrigerMode = Left(strTrigerMode, Len(strTrigerMode) - 1)
         If Trim(insertsql.iValue) = "" And Trim(deletesql.iValue) = "" Then
-            btn.MsgBox("请先设定要生成的SQL语句", PageMode.Query)
+            btn.MsgBox("请先设定要生成的SQL语句", PageMode.Edit)
             Exit Sub
         End If
 
@@ -412,7 +412,7 @@ Partial Class gen01modelg
             da.ExecuteSQL(sBuliderTrg.ToString)
         Catch ex As Exception
             Dim myexp As SqlClient.SqlException = CType(ex.InnerException, SqlClient.SqlException)
-            btn.MsgBox(myexp.Message, PageMode.Query)
+            btn.MsgBox(myexp.Message, PageMode.Edit)
 
         Finally
             da.Disconnect()

@@ -20,7 +20,7 @@ Public Class gen01process
                     ' This is skipped if the query throws, so the session keeps its previous pid.
                     Session("gen01_pid") = pid.iValue
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Query)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
                 ' The sub-item button and dialog are offered only for an existing entry. A
                 ' "newload" page has nothing saved to attach them to.
@@ -49,16 +49,16 @@ Public Class gen01process
 
         Select Case btn.ButtonID
             Case iButtonID.iSave
-                If btn.PgMode = PageMode.Insert Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         DataAccess.iXmlProcess.db_Insert(panel1, btn.DataSchema)
                         ' On success the toolbar switches to Update mode, so the next save updates
                         ' this row. On failure it stays in Insert mode.
-                        btn.MsgBox(Utility.iMessage.GetString("Save_Success"), PageMode.Update)
+                        btn.MsgBox(Utility.iMessage.GetString("Save_Success"), PageMode.Edit)
                         Session("gen01_pid") = pid.iValue
                         Btn1.Enabled = True
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Insert)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                     End Try
                     ' The frame reload is outside the Try, so it is queued even when the save
                     ' failed.
@@ -68,13 +68,13 @@ Public Class gen01process
                         sScript += "parent.frames['left'].document.location.href='gen01Grid.aspx?npg=newload';" & vbNewLine
                     End If
 
-                ElseIf btn.PgMode = PageMode.Update Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     Try
                         DataAccess.iXmlProcess.db_Update(panel1, btn.DataSchema)
-                        btn.MsgBox(Utility.iMessage.GetString("Save_Success"), PageMode.Update)
+                        btn.MsgBox(Utility.iMessage.GetString("Save_Success"), PageMode.Edit)
                         Btn1.Enabled = True
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Update)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                     If Request.Item("mode") = "gen" Then
                         sScript += "parent.frames['left'].document.location.href='gen01Grid.aspx';" & vbNewLine
@@ -86,7 +86,7 @@ Public Class gen01process
                 Try
                     DataAccess.iXmlProcess.db_Delete(panel1, btn.DataSchema)
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Update)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                     Exit Sub
                 End Try
                 If Request.Item("mode") = "gen" Then

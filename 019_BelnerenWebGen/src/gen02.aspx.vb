@@ -61,13 +61,13 @@ Partial Public Class GEN02
         script = vbCrLf
         Select Case btn.ButtonID
             Case iButtonID.Save
-                If btn.PgMode = PageMode.Insert Then
+                If btn.PgMode = PageMode.Add Then
                     'Input 
                     Try
                         iXmlProcess.db_Insert(panel1, btn.DataSchema)
                         btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Insert)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                         ' Leaving early on failure skips the list refresh and keeps pgmode
                         ' unchanged.
                         Exit Sub

@@ -56,7 +56,7 @@ Public Class gen02model
             If Request.QueryString("npg") <> "newload" Then
                 Try
                     controller.db_Query(panel1, btn.DataSchema, Request.QueryString) '显示数据
-                    btn.MsgBox(iMessage.GetMessage("0021", ""), PageMode.Update, "")
+                    btn.MsgBox(iMessage.GetMessage("0021", ""), PageMode.Edit, "")
                     ' The session keeps the process so that a later newload preselects it.
                     Session("gen01_pid") = pid.iValue
                     Session("gen01_pgid") = pgid.iValue
@@ -67,7 +67,7 @@ Public Class gen02model
                         Me.tbnamem.iValue = drm("tbname")
                     Next
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Browse, "")
+                    btn.MsgBox(ex.Message, PageMode.NoSet, "")
                 End Try
                 ' Keeps the process as loaded, so an update can tell whether the user changed it.
                 Me.oPid.Value = pid.iValue
@@ -81,24 +81,24 @@ Public Class gen02model
             Dim [cstr] As String
             Select Case btn.btnid '判断哪一个按钮激活的回传
                 Case ButtionID.Save   '如果按下保存按钮 
-                    If btn.PGmode = PageMode.Addnew Then '如果是新增模式
+                    If btn.PGmode = PageMode.Add Then '如果是新增模式
                         Try
                             controller.db_Insert(panel1, btn.DataSchema) '新增记录
                             ' Runs only when the insert did not throw.
                             AddPgid()   '添加模型过程
-                            btn.MsgBox(iMessage.GetMessage("0015", ""), PageMode.Update, "")
+                            btn.MsgBox(iMessage.GetMessage("0015", ""), PageMode.Edit, "")
                         Catch ex As Exception
-                            btn.MsgBox(ex.Message, PageMode.Addnew, "")
+                            btn.MsgBox(ex.Message, PageMode.Add, "")
                         End Try
                         Session("gen01_pid") = pid.iValue
                         Session("gen01_pgid") = pgid.iValue
-                    ElseIf btn.PGmode = PageMode.Update Then
+                    ElseIf btn.PGmode = PageMode.Edit Then
                         Dim dr As DataRow
                         Try
                             dr = controller.db_Update(panel1, btn.DataSchema) '更新记录
-                            btn.MsgBox(iMessage.GetMessage("0015", ""), PageMode.Update, "")
+                            btn.MsgBox(iMessage.GetMessage("0015", ""), PageMode.Edit, "")
                         Catch ex As Exception
-                            btn.MsgBox(ex.Message, PageMode.Update, "")
+                            btn.MsgBox(ex.Message, PageMode.Edit, "")
                         End Try
                         ' dr stays Nothing when db_Update throws, which skips all passing on to
                         ' child rows.
@@ -139,7 +139,7 @@ Public Class gen02model
                         controller.db_Delete(panel1, btn.DataSchema) '删除记录
                         functionAfterName = "apmodel"
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Update, "")
+                        btn.MsgBox(ex.Message, PageMode.Edit, "")
                     End Try
                     [cstr] = "<script language='javascript'>" & vbCrLf
                     [cstr] += "parent.frames.left.document.location.href='gen01g.aspx?npg=" & functionAfterName & "';" & vbCrLf

@@ -40,7 +40,7 @@ Partial Public Class gen02modelg
                     ' the row; pgid is read from that row below.
                     lst = iXmlProcess.db_Query(Panel1, btn.DataSchema, Request.QueryString)
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Grid)
+                    btn.MsgBox(ex.Message, PageMode.NoSet)
                     Exit Sub
                 End Try
 
@@ -297,7 +297,7 @@ Partial Public Class gen02modelg
                 If btn.PgMode = PageMode.Add Then
                     Try
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
                         btn.MsgBox(ex.Message, PageMode.Add)
                         Exit Sub
@@ -307,12 +307,12 @@ Partial Public Class gen02modelg
                     Session("gen01_pid") = pid.iValue
                     Session("gen01_pgid") = pgid.iValue
                     Session("gen01_gid") = gid.iValue
-                ElseIf btn.PgMode = PageMode.Update Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     Try
                         iXmlProcess.db_Update(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Update)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                 End If
                 ' Field assignments are saved in both modes, after the model row.
@@ -325,7 +325,7 @@ Partial Public Class gen02modelg
                     ' after a successful delete; the target page reloads with npg=newload.
                     Server.Transfer(btn.DataSchema & ".aspx?npg=newload")
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Update)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
         End Select
 
@@ -347,9 +347,9 @@ Partial Public Class gen02modelg
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
         Try
             iXmlProcess.db_Update(Panel1, btn.DataSchema)
-            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
+            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
         Catch ex As Exception
-            btn.MsgBox(ex.Message, PageMode.Update)
+            btn.MsgBox(ex.Message, PageMode.Edit)
         End Try
         apfieldSave()
     End Sub

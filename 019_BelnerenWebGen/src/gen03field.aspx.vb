@@ -148,23 +148,23 @@ Public Class gen03field
             Case iButtonID.Save_Click
                 ' After a successful insert the page switches to Edit_Modify, so a second save
                 ' updates the row instead of inserting again. On failure it stays in Add_New.
-                If btn.PgMode = PageMode.Add_New Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         Call iXmlProcess.db_Insert(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit_Modify)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                         ' These are stored only after the insert succeeds.
                         Session.Item("gen01_pid") = pid.iValue
                         Session.Item("gen01_pgid") = pgid.iValue
                         Session.Item("gen01_gid") = gid.iValue
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Add_New)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                     End Try
-                ElseIf btn.PgMode = PageMode.Edit_Modify Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     Try
                         Call iXmlProcess.db_Update(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit_Modify)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Edit_Modify)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                 End If
             Case iButtonID.Delete_Click
@@ -172,7 +172,7 @@ Public Class gen03field
                     Call iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     Server.Transfer(btn.DataSchema & ".aspx?npg=newload")
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Edit_Modify)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
         End Select
     End Sub

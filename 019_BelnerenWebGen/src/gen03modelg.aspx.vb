@@ -51,7 +51,7 @@ Public Class gen03modelg
                 Try
                     drw = DataAccess.iXmlProcess.db_Query(Panel1, btn.DataSchema, Request.QueryString)
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Query)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
 
                 sFilter = "pid='" & pid.iValue & "'"

@@ -154,24 +154,24 @@ Partial Public Class gen08fieldg
                                  ByVal e As System.EventArgs) Handles btn.ToolBarClick
         Select Case btn.ButtonID
             Case iButtonID.Save
-                If btn.PgMode = PageMode.Insert Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         ' On success the page moves to Query mode and stores the selections in the
                         ' session for a later newload. On failure it stays in Insert mode.
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Query)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                         Session("gen01_pid") = pid.iValue
                         Session("gen01_pgid") = pgid.iValue
                         Session("gen01_gid") = gid.iValue
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Insert)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                     End Try
-                ElseIf btn.PgMode = PageMode.Query Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     Try
                         iXmlProcess.db_Update(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Query)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Query)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                 End If
             Case iButtonID.Delete
@@ -181,7 +181,7 @@ Partial Public Class gen08fieldg
                     ' process, model and group lists from the session values.
                     Server.Transfer("gen08fieldg.aspx?npg=newload")
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Query)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
         End Select
     End Sub
@@ -191,9 +191,9 @@ Partial Public Class gen08fieldg
         ' This always updates, whatever the toolbar's page mode.
         Try
             iXmlProcess.db_Update(Panel1, btn.DataSchema)
-            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Query)
+            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
         Catch ex As Exception
-            btn.MsgBox(ex.Message, PageMode.Query)
+            btn.MsgBox(ex.Message, PageMode.Edit)
         End Try
 
     End Sub

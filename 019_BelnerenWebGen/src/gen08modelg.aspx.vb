@@ -168,7 +168,7 @@ Partial Public Class gen08modelg
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
         Select Case btn.ButtonID
             Case iButtonID.iSave
-                If btn.PgMode = PageMode.Create Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
                         btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
@@ -176,7 +176,7 @@ Partial Public Class gen08modelg
                         Session("gen01_pgid") = pgid.iValue
                         Session("gen01_gid") = gid.iValue
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Create)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                         Exit Select
                     End Try
                 ElseIf btn.PgMode = PageMode.Edit Then

@@ -36,7 +36,7 @@ Public Class gen09fieldg
                     ' and codeft values then on the page.
                     row = iXmlProcess.db_Query(Panel1, btn.DataSchema, Request.QueryString)
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.View_Mode)
+                    btn.MsgBox(ex.Message, PageMode.NoSet)
                 End Try
                 condition = "pid=" & QuoteValue(pid.iValue)
                 pgid.DataBind(iXmlProvider.GetDataView("apmodel", condition, "porder asc"), True)
@@ -191,22 +191,22 @@ Public Class gen09fieldg
             Case iButtonID.Save ' Save Button
                 ' A successful insert moves the page to edit mode and records the selections for
                 ' later reloads.
-                If btn.PgMode = PageMode.Add_Mode Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit_Mode)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                         Session("gen01_pid") = pid.iValue
                         Session("gen01_pgid") = pgid.iValue
                         Session("gen01_gid") = gid.iValue
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Add_Mode)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                     End Try
-                ElseIf btn.PgMode = PageMode.Edit_Mode Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     Try
                         iXmlProcess.db_Update(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit_Mode)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Edit_Mode)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                 End If
 
@@ -217,7 +217,7 @@ Public Class gen09fieldg
                     ' selections.
                     Server.Transfer(btn.DataSchema & ".aspx?npg=newload")
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Edit_Mode)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
         End Select
 
@@ -228,9 +228,9 @@ Public Class gen09fieldg
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Try
             iXmlProcess.db_Update(Panel1, btn.DataSchema)
-            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit_Mode)
+            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
         Catch ex As Exception
-            btn.MsgBox(ex.Message, PageMode.Edit_Mode)
+            btn.MsgBox(ex.Message, PageMode.Edit)
         End Try
     End Sub
 End Class

@@ -250,7 +250,7 @@ Public Class gen09fieldgf
                     ' the next Save inserts again.
                     Try
                         Belneren.Web.DataAccess.iXmlProcess.db_Insert(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
 
                         ' Kept only after a successful insert so a later newload starts from the
                         ' same selections.
@@ -263,13 +263,13 @@ Public Class gen09fieldgf
                     End Try
 
 
-                ElseIf btn.PgMode = PageMode.Update Then
+                ElseIf btn.PgMode = PageMode.Edit Then
 
                     Try
                         Belneren.Web.DataAccess.iXmlProcess.db_Update(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Update)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
 
                 End If
@@ -280,7 +280,7 @@ Public Class gen09fieldgf
                     ' A successful delete leaves this page for an empty form.
                     Server.Transfer(btn.DataSchema & ".aspx?npg=newload")
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Update)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
 
         End Select
@@ -293,9 +293,9 @@ Public Class gen09fieldgf
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
         Try
             iXmlProcess.db_Update(Panel1, btn.DataSchema)
-            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Update)
+            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
         Catch ex As Exception
-            btn.MsgBox(ex.Message, PageMode.Update)
+            btn.MsgBox(ex.Message, PageMode.Edit)
         End Try
 
     End Sub

@@ -48,7 +48,7 @@ Partial Public Class genReportHead
                     row = iXmlProcess.db_Query(Panel1, btn.DataSchema, Request.QueryString)
 
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.PreQuery)
+                    btn.MsgBox(ex.Message, PageMode.NoSet)
                     Return
                 End Try
                 sFilter = "pid='" & FilterLiteral(pid.iValue) & "'"
@@ -232,24 +232,24 @@ Partial Public Class genReportHead
         Dim parentright As String
         Select Case btn.ButtonID
             Case iButtonID.Save
-                If btn.PgMode = PageMode.PreAdd Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.AfterQuery)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.PreAdd)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                         Return
                     End Try
 
                     Session("gen01_pid") = pid.iValue
                     Session("gen01_pgid") = pgid.iValue
                     Session("gen01_gid") = gid.iValue
-                ElseIf btn.PgMode = PageMode.AfterQuery Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     Try
                         iXmlProcess.db_Update(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.AfterQuery)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.AfterQuery)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
 
                     End Try
                 End If
@@ -262,7 +262,7 @@ Partial Public Class genReportHead
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     Server.Transfer("gen08modelg.aspx?npg=newload")
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.AfterQuery)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
 
 

@@ -153,27 +153,27 @@ Public Class genReportField
 
         Select Case btn.ButtonID
             Case iButtonID.Save
-                If btn.PgMode = PageMode.AddNew Then
+                If btn.PgMode = PageMode.Add Then
                     Try
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
 
                         ' After a successful insert the page switches to Modify; on failure it
                         ' stays in AddNew.
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Modify)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                         ''record search condition for save & new New
                         Session("gen01_pid") = pid.iValue
                         Session("gen01_pgid") = pgid.iValue
                         Session("gen01_gid") = gid.iValue
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.AddNew)
+                        btn.MsgBox(ex.Message, PageMode.Add)
                     End Try
 
-                ElseIf btn.PgMode = PageMode.Modify Then
+                ElseIf btn.PgMode = PageMode.Edit Then
                     Try
                         iXmlProcess.db_Update(Panel1, btn.DataSchema)
-                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Modify)
+                        btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
-                        btn.MsgBox(ex.Message, PageMode.Modify)
+                        btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                 End If
                 nextlevellink2.iValue = nextlevellink.iValue
@@ -185,7 +185,7 @@ Public Class genReportField
                     ' querying a record.
                     Server.Transfer(btn.DataSchema & ".aspx?npg=newload")
                 Catch ex As Exception
-                    btn.MsgBox(ex.Message, PageMode.Modify)
+                    btn.MsgBox(ex.Message, PageMode.Edit)
                 End Try
 
         End Select
@@ -199,9 +199,9 @@ Public Class genReportField
         Try
             iXmlProcess.db_Update(Panel1, btn.DataSchema)
 
-            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Modify)
+            btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
         Catch ex As Exception
-            btn.MsgBox(ex.Message, PageMode.Modify)
+            btn.MsgBox(ex.Message, PageMode.Edit)
         End Try
     End Sub
 End Class

@@ -195,7 +195,7 @@ Partial Public Class Hdb
                 ' missing key compares equal to "" in VB. With updatedf "0" the default always
                 ' applies. With updatedf "1" it applies only when insertdf is "1". alwaysdf
                 ' "1" overrides all of this below.
-                If (PgMode = PageMode.Insert And FieldsAndValue(fid) = "") Then '仅定义增加时的默认值
+                If (PgMode = PageMode.Add And FieldsAndValue(fid) = "") Then '仅定义增加时的默认值
                     If updatedf = "0" Then
                         isDefault = True
                     ElseIf insertdf = "1" Then '在第一次增加时有效
@@ -203,7 +203,7 @@ Partial Public Class Hdb
                     Else
                         isDefault = False
                     End If
-                ElseIf updatedf = "1" And PgMode = PageMode.Update And BtnID = ButtionID.Save Then '修改时有效，且在点击保存时有效
+                ElseIf updatedf = "1" And PgMode = PageMode.Edit And BtnID = ButtionID.Save Then '修改时有效，且在点击保存时有效
                     isDefault = True
                 End If
                 If alwaysdf = "1" Then
@@ -272,7 +272,7 @@ Partial Public Class Hdb
                 Else
                     FieldValue = FieldsAndValue(fid) '其他时候为前面的修改结果
                 End If
-            ElseIf (codedf = "dh" Or codedf = "dq") And PgMode = PageMode.Insert And BtnID = ButtionID.Save Then
+            ElseIf (codedf = "dh" Or codedf = "dq") And PgMode = PageMode.Add And BtnID = ButtionID.Save Then
                 '仅在新增保存时且为自动编号时的处理过程
                 If codedf = "dh" Then '取得自动编号
                     Dim objAutoID As New iAutoID()
@@ -286,7 +286,7 @@ Partial Public Class Hdb
                     DateControlID & " hasn't found, or position of " & DateControlID & " isn't correct!")
                     objAutoID.inDate = DateArea.iValue
                     Dim newSeed As String = iAutoID.GetAutoID(objAutoID).AutoID
-                    If _btnid = ButtionID.Save And PgMode = PageMode.Insert Then
+                    If _btnid = ButtionID.Save And PgMode = PageMode.Add Then
                         ' The only place UpddateHid is called. The number fetched just before
                         ' is also stored in _ValueChanged and FieldValue.
                         iAutoID.UpddateHid(objAutoID) '当不在页面中定义保存时，更新取得编号
@@ -494,9 +494,9 @@ Partial Public Class Hdb
                             ' isgroup is "1" or the field is a primary key. Any other PageMode
                             ' leaves the control's default. Read-only controls get TabIndex -1
                             ' so the Tab key skips them.
-                            If PgMode = PageMode.Insert Then
+                            If PgMode = PageMode.Add Then
                                 textBox.ReadOnly = isdisable = "1"
-                            ElseIf PgMode = PageMode.Update Then
+                            ElseIf PgMode = PageMode.Edit Then
                                 textBox.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                             End If
                             If textBox.ReadOnly Then textBox.TabIndex = -1
@@ -572,9 +572,9 @@ Partial Public Class Hdb
                             textBox.Width = Unit.Pixel(100)
                             If dataClassName <> "" Then textBox.CssClass = dataClassName
                             If dataStyles <> "" Then textBox.Attributes("style") = dataStyles
-                            If PgMode = PageMode.Insert Then
+                            If PgMode = PageMode.Add Then
                                 textBox.ReadOnly = isdisable = "1"
-                            ElseIf PgMode = PageMode.Update Then
+                            ElseIf PgMode = PageMode.Edit Then
                                 textBox.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                             End If
                             If textBox.ReadOnly Then textBox.TabIndex = -1
@@ -634,9 +634,9 @@ Partial Public Class Hdb
                             End If
                             If dataClassName <> "" Then textBox.CssClass = dataClassName
                             If dataStyles <> "" Then textBox.Attributes("style") = dataStyles
-                            If PgMode = PageMode.Insert Then
+                            If PgMode = PageMode.Add Then
                                 textBox.ReadOnly = isdisable = "1"
-                            ElseIf PgMode = PageMode.Update Then
+                            ElseIf PgMode = PageMode.Edit Then
                                 textBox.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                             End If
                             If textBox.ReadOnly Then textBox.TabIndex = -1
@@ -791,9 +791,9 @@ Partial Public Class Hdb
                     If CStr(FieldsAndValue("__EVENTTARGET")) = fid Then
                         AddHandler checkBox.CheckedChanged, AddressOf Me.HandlePostBack
                     End If
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         checkBox.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         checkBox.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If checkBox.ReadOnly Then checkBox.TabIndex = -1
@@ -882,9 +882,9 @@ Partial Public Class Hdb
                         End If
                     End If
                     Dropdownlist.EnableViewState = False
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         Dropdownlist.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         Dropdownlist.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If Dropdownlist.ReadOnly Then Dropdownlist.TabIndex = -1
@@ -898,9 +898,9 @@ Partial Public Class Hdb
                     If isautopb Then
                         radioButton.AutoPostBack = True
                     End If
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         radioButton.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         radioButton.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If radioButton.ReadOnly Then radioButton.TabIndex = -1
@@ -991,9 +991,9 @@ Partial Public Class Hdb
                     textMultiLine.ID = fid
                     textMultiLine.Title = fname
                     textMultiLine.AllowNull = (AllowNull = "1")
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         textMultiLine.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         textMultiLine.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If textMultiLine.ReadOnly Then textMultiLine.TabIndex = -1
@@ -1085,9 +1085,9 @@ Partial Public Class Hdb
                         checkList.DataBind(realSql, FieldValue)
                     End If
                     checkList.EnableViewState = False
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         checkList.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         checkList.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If checkList.ReadOnly Then checkList.TabIndex = -1
@@ -1106,9 +1106,9 @@ Partial Public Class Hdb
                     htmlButton.Value = fname
                     If dataClassName <> "" Then htmlButton.Attributes("class") = dataClassName
                     If dataStyles <> "" Then htmlButton.Attributes("style") = dataStyles
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         htmlButton.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         htmlButton.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If htmlButton.ReadOnly Then
@@ -1141,9 +1141,9 @@ Partial Public Class Hdb
                     If dataStyles <> "" Then
                         SelForm.cssStyle = dataStyles
                     End If
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         SelForm.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         SelForm.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If SelForm.ReadOnly Then SelForm.TabIndex = -1
@@ -1239,9 +1239,9 @@ Partial Public Class Hdb
                     Else
                         SelForm.Width = Unit.Pixel(100)
                     End If
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         SelForm.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         SelForm.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If SelForm.ReadOnly Then SelForm.TabIndex = -1
@@ -1321,9 +1321,9 @@ Partial Public Class Hdb
                     If dataStyles <> "" Then
                         imageControl.Attributes("style") = dataStyles
                     End If
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         imageControl.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         imageControl.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If imageControl.ReadOnly Then imageControl.TabIndex = -1
@@ -1358,9 +1358,9 @@ Partial Public Class Hdb
                     If dataStyles <> "" Then
                         image.Attributes("style") = dataStyles
                     End If
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         image.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         image.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If image.ReadOnly Then image.TabIndex = -1
@@ -1382,9 +1382,9 @@ Partial Public Class Hdb
                     selDate.EnableViewState = False
                     If dataClassName <> "" Then selDate.CssClass = dataClassName
                     If dataStyles <> "" Then selDate.cssStyle = dataStyles
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         selDate.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         selDate.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If selDate.ReadOnly Then selDate.TabIndex = -1
@@ -1431,9 +1431,9 @@ Partial Public Class Hdb
                     If dataStyles <> "" Then
                         im.Attributes("style") = dataStyles
                     End If
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         im.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         im.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     If im.ReadOnly Then im.TabIndex = -1
@@ -1458,9 +1458,9 @@ Partial Public Class Hdb
                     If dataStyles <> "" Then
                         tmpCell.Attributes("style") = dataStyles
                     End If
-                    If PgMode = PageMode.Insert Then
+                    If PgMode = PageMode.Add Then
                         html.ReadOnly = isdisable = "1"
-                    ElseIf PgMode = PageMode.Update Then
+                    ElseIf PgMode = PageMode.Edit Then
                         html.ReadOnly = isgroup = "1" Or ReadOnlyAdd = "1"
                     End If
                     html.iValue = FieldValue
@@ -1486,7 +1486,7 @@ Partial Public Class Hdb
             ' change the client calls CheckKey for this Gid. getElementById(fid) finds the
             ' input only when its rendered id equals fid exactly. The key fid + "_Check_Key"
             ' under type String registers the script once per page.
-            If checkkey = "1" And isDisplay = True And PgMode = PageMode.Insert Then
+            If checkkey = "1" And isDisplay = True And PgMode = PageMode.Add Then
                 Dim tmpCellliteral As New System.Web.UI.WebControls.Literal
                 tmpCellliteral.Text = "<font color='red'>*</font>"
                 tmpCell.Controls.Add(tmpCellliteral)

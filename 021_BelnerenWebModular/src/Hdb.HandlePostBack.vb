@@ -148,13 +148,13 @@ Partial Public Class Hdb
                 Case "ds"
                     addStr = GetSqlResult(DefineDF, FormTable)
                 Case "dq"
-                    If PgMode = PageMode.Query Then
+                    If PgMode = PageMode.Edit Then
                         addStr = GetSqlResult(DefineDF, FormTable)
                     Else
                         addStr = GetValueFromTable(fid)
                     End If
                 Case "dh"
-                    If PgMode = PageMode.Query Then
+                    If PgMode = PageMode.Edit Then
                         Dim objHid As New iAutoID
                         objHid.Pgid = Pgid
                         objHid.CompID = Business.Business.Compid

@@ -55,7 +55,7 @@ Partial Public Class Hdb
                 Case "dq"
                     filterValue = GetSqlResult(DefineDF, FormTable)
                 Case "dh"
-                    If PgMode = PageMode.Create Then
+                    If PgMode = PageMode.Add Then
                         Dim AutoID As New iAutoID()
                         Dim objAutoID As iAutoID
                         AutoID.Pgid = Pgid

@@ -71,7 +71,7 @@ Public Class POP010101f
                             btnhandle1.MsgBox(iMessage.GetMessage("0002"), PageMode.Edit)
                             fUpdate()
                         Catch ex As Exception
-                            btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.newload)
+                            btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.Add)
                         End Try
                     ElseIf btnhandle1.PGmode = PageMode.Edit Then 'Update Mode
                         Try
@@ -79,7 +79,7 @@ Public Class POP010101f
                             btnhandle1.MsgBox(iMessage.GetMessage("0002"), PageMode.Edit)
                             fUpdate()
                         Catch ex As Exception
-                            btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.newload)
+                            btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.Add)
                         End Try
                     End If
                     ' The role assignment is saved with the user (a refused insert leaves the existing
@@ -116,7 +116,7 @@ Public Class POP010101f
             ' page.
             popright.UpdateRolesToUser(Me.empid.iValue, Me.TextValue.Text)
         Catch ex As Exception
-            btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.newload)
+            btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.Add)
         End Try
     End Sub
     Private Sub fdel()
@@ -129,7 +129,7 @@ Public Class POP010101f
             ' The transfer ends the request by aborting its thread: no failure of the delete.
             Throw
         Catch ex As Exception
-            btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.newload)
+            btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.Add)
         End Try
     End Sub
 

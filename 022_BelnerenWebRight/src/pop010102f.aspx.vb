@@ -90,7 +90,7 @@ Public Class POP010102f
             ' page.
             popright.UpdateUsersInRole(Me.RoleID.iValue, Me.TextValue.Text)
         Catch ex As Exception
-            btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.newload)
+            btnhandle1.MsgBox(iMessage.GetMessage("0032"), PageMode.Add)
         End Try
     End Sub
     Private Sub Page_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
