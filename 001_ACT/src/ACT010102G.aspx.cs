@@ -89,7 +89,7 @@ namespace ACT
 					}
 					DB.Disconnect();
 					break;
-				case iButtonID.Delete:		//刪除按鍵
+				case iButtonID.ConfirmDel:		//刪除按鍵
 					btn.DeleteAction(Grid1,SqlStr);
 					break;
 				default:

@@ -54,7 +54,7 @@ namespace ACT
 
             switch (this.btn.ButtonID)
             {
-                case iButtonID.Process:
+                case iButtonID.Run:
                     string ActionSQL;
                     ActionSQL = "select sp_act010108('" + SqlText(compid.iValue) + "','" + SqlText(tocompid.iValue) + "');";
 

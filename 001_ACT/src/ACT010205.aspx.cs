@@ -34,7 +34,7 @@ namespace ACT
             {
                 case iButtonID.Query:
                     break;
-                case iButtonID.GotoPage:
+                case iButtonID.Run:
                     strSql = "";
                     strSql = "select sp_act010205('" + SqlText(Business.Compid) + "','" + SqlText(ddate.iValue) + "','zzzzzzzzzz')";
                     if (strSql != "")

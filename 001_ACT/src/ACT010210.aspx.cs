@@ -41,7 +41,7 @@ namespace ACT
             {
                 case iButtonID.Query:
                     break;
-                case iButtonID.GotoPage:
+                case iButtonID.Run:
                     strSql = "";
                     strSql = "update actprocessb set courseid = '" + SqlText(newcourseid.iValue) + "' where compid = '" + SqlText(Business.Compid);
                     strSql += "' and courseid='" + SqlText(oldcourseid.iValue) + "' and ddate between '" + SqlText(ddate.iValue) + "' and  '" + SqlText(endddate.iValue) + "' and (select count(*) from actcourseb b where b.compid='" + SqlText(Business.Compid) + "' and b.courseid='" + SqlText(oldcourseid.iValue) + "')=0";

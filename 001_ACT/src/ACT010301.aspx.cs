@@ -47,7 +47,7 @@ namespace ACT
 				case iButtonID.Query:		//query button
 					iReport1.QueryAction();
 					break;
-				case iButtonID.Export:		//export excel button
+				case iButtonID.ExportExcel:		//export excel button
 					iReport1.ExportAction();
 					break;
 				case iButtonID.FirstPage:		//first page button
@@ -62,7 +62,7 @@ namespace ACT
 				case iButtonID.LastPage:		//Last page button
 					iReport1.toLastPage();
 					break;
-				case iButtonID.Goto:		//Goto page button
+				case iButtonID.Run:		//Goto page button
 					iReport1.toGotoPage(btn.PageIndex);
 					break;
 				default:

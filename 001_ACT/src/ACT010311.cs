@@ -48,27 +48,27 @@ namespace ACT
                     iReport1.QueryAction();
                     break;
 
-                case iButtonID.Export:
+                case iButtonID.ExportExcel:
                     iReport1.ExportAction();
                     break;
 
-                case iButtonID.First:
+                case iButtonID.FirstPage:
                     iReport1.toFirstPage();
                     break;
 
-                case iButtonID.Previous:
+                case iButtonID.PreviousPage:
                     iReport1.toPreviousPage();
                     break;
 
-                case iButtonID.Next:
+                case iButtonID.NextPage:
                     iReport1.toNextPage();
                     break;
 
-                case iButtonID.Last:
+                case iButtonID.LastPage:
                     iReport1.toLastPage();
                     break;
 
-                case iButtonID.Process:
+                case iButtonID.Run:
                     iReport1.toGotoPage(btn.PageIndex);
                     break;
 

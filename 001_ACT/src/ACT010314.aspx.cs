@@ -42,22 +42,22 @@ namespace ACT
                     iReport1.QueryAction();
                     break;
                 
-                case iButtonID.Export:
+                case iButtonID.ExportExcel:
                     iReport1.ExportAction();
                     break;
-                case iButtonID.First_Page:
+                case iButtonID.FirstPage:
                     iReport1.toFirstPage();
                     break;
-                case iButtonID.Previous_Page:
+                case iButtonID.PreviousPage:
                     iReport1.toPreviousPage();
                     break;
-                case iButtonID.Next_Page:
+                case iButtonID.NextPage:
                     iReport1.toNextPage();
                     break;
-                case iButtonID.Last_Page:
+                case iButtonID.LastPage:
                     iReport1.toLastPage();
                     break;
-                case iButtonID.GotoPage:
+                case iButtonID.Run:
                     iReport1.toGotoPage(btn.PageIndex);
                     break;
            

@@ -117,7 +117,7 @@ namespace ACT
 					}
 					DB.Disconnect();
 					break;
-				case iButtonID.Delete:
+				case iButtonID.ConfirmDel:
 					btn.DeleteAction(Grid1,SqlStr);
 					break;
 				default:

@@ -63,7 +63,7 @@ namespace ACT
 
         protected void btn_ToolBarClick(object sender, System.EventArgs e)
         {
-            if (btn.ButtonID == iButtonID.Delete)
+            if (btn.ButtonID == iButtonID.ConfirmDel)
             {
                 btn.DeleteAction(Grid1, this.ViewState["SqlStr"].ToString());
             }

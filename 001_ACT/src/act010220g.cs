@@ -112,7 +112,7 @@ namespace ACT
                     }                    
                     bs.Disconnect();
                     break;
-                case iButtonID.Delete:
+                case iButtonID.ConfirmDel:
                     this.btn.DeleteAction(Grid1, SqlStr);
                     break;
             }

@@ -38,25 +38,25 @@ namespace Asset
             // Button IDs not listed here do nothing.
             switch (this.btn.ButtonID)
             {
-                case iButtonID.iButtonID_查询:
+                case iButtonID.Query:
                     this.iReport1.QueryAction();
                     break;
-                case iButtonID.iButtonID_报表导出:
+                case iButtonID.ExportExcel:
                     this.iReport1.ExportAction();
                     break;
-                case iButtonID.iButtonID_首页:
+                case iButtonID.FirstPage:
                     this.iReport1.toFirstPage();
                     break;
-                case iButtonID.iButtonID_上一页:
+                case iButtonID.PreviousPage:
                     this.iReport1.toPreviousPage();
                     break;
-                case iButtonID.iButtonID_下一页:
+                case iButtonID.NextPage:
                     this.iReport1.toNextPage();
                     break;
-                case iButtonID.iButtonID_末页:
+                case iButtonID.LastPage:
                     this.iReport1.toLastPage();
                     break;
-                case iButtonID.iButtonID_转页:
+                case iButtonID.Run:
                     this.iReport1.toGotoPage(this.btn.PageIndex);
                     break;
             }

@@ -54,25 +54,25 @@ namespace Asset
 		{
 			switch (btn.ButtonID)
 			{
-				case iButtonID.iQuery:
+				case iButtonID.Query:
 					iReport1.QueryAction();
 					break;
-				case iButtonID.iExport:
+				case iButtonID.ExportExcel:
 					iReport1.ExportAction();
 					break;
-				case iButtonID.iFirstPage:
+				case iButtonID.FirstPage:
 					iReport1.toFirstPage();
 					break;
-				case iButtonID.iPreviousPage:
+				case iButtonID.PreviousPage:
 					iReport1.toPreviousPage();
 					break;
-				case iButtonID.iNextPage:
+				case iButtonID.NextPage:
 					iReport1.toNextPage();
 					break;
-				case iButtonID.iLastPage:
+				case iButtonID.LastPage:
 					iReport1.toLastPage();
 					break;
-				case iButtonID.iGotoPage:
+				case iButtonID.Run:
 					iReport1.toGotoPage(btn.PageIndex);
 					break;
 			}

@@ -70,7 +70,7 @@ namespace Asset
         {
             switch (btn.ButtonID)
             {
-                case iButtonID.Delete: btn.DeleteAction(Grid1, this.ViewState["SqlStr"].ToString()); break;
+                case iButtonID.ConfirmDel: btn.DeleteAction(Grid1, this.ViewState["SqlStr"].ToString()); break;
             }
         }
     }

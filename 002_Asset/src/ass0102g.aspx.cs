@@ -146,7 +146,7 @@ namespace Asset
                     provider.Disconnect();
                     break;
 
-                case iButtonID.Delete:
+                case iButtonID.ConfirmDel:
                     btn.DeleteAction(Grid1, SqlStr);
                     break;
             }

@@ -85,7 +85,7 @@ namespace Asset
         {
             switch (btn.ButtonID)
             {
-                case iButtonID.Delete:
+                case iButtonID.ConfirmDel:
                     btn.DeleteAction(Grid1, (string)ViewState["SqlStr"]);
                     break;
             }

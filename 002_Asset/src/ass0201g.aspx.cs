@@ -143,7 +143,7 @@ namespace Asset
 
             switch (btn.ButtonID)
             {
-                case iButtonID.View_Query:
+                case iButtonID.Query:
                     BaseDataProvider Db;
                     Db = DbSelector.GetDbClass();
                     DataView dv = Db.GetDataView(SqlStr);
@@ -163,7 +163,7 @@ namespace Asset
                     }
                     Db.Disconnect();
                     break;
-                case iButtonID.Delete:
+                case iButtonID.ConfirmDel:
                     // The delete gets the same SqlStr that the query used.
                     btn.DeleteAction(Grid1,SqlStr);
                     break;

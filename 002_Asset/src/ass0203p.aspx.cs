@@ -32,7 +32,7 @@ namespace Asset
         {
             switch (btn.ButtonID)
             {
-                case iButtonID.Execute:
+                case iButtonID.Run:
 
                     string SqlStr = "";
                     SqlStr = "select * from sp_ass0203('" + Belneren.Web.Business.Business.Compid +

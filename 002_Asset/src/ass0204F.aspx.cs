@@ -217,7 +217,7 @@ namespace Asset
 		{
 			#region 是否為手動自動編號
 			//如果是新增按鈕的按下，則進行取號
-			if(btn.PgMode==PageMode.Add && btn.ButtonID ==iButtonID.btnCreate)
+			if(btn.PgMode==PageMode.Add && btn.ButtonID ==iButtonID.Save)
 			{			
 				//新增時自動取號
 				iAutoID aid = new iAutoID();

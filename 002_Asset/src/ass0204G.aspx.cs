@@ -145,7 +145,7 @@ namespace Asset
             
 			switch (btn.ButtonID)
 			{
-                case iButtonID.btnQuery://查詢
+                case iButtonID.Query://查詢
 					BaseDataProvider MyData=null;
 					MyData=DbSelector.GetDbClass();
 					DataView MyDataView=MyData.GetDataView(SqlStr);
@@ -165,7 +165,7 @@ namespace Asset
 					}//有資料
 					MyData.Disconnect();
 					break;
-                case iButtonID.btnDelete://刪除(學員可視作業需求自行修改此處)
+                case iButtonID.ConfirmDel://刪除(學員可視作業需求自行修改此處)
 					btn.DeleteAction(this.Grid1,SqlStr);	
 					break;
 			}//switch

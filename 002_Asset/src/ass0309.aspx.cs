@@ -85,22 +85,22 @@ using Belneren.Web.UI.WebControls;
 					case iButtonID.Query:
 						iReport1.QueryAction();
 						break;
-					case iButtonID.Export:
+					case iButtonID.ExportExcel:
 						iReport1.ExportAction();
 						break;
-					case iButtonID.First:
+					case iButtonID.FirstPage:
 						iReport1.toFirstPage();
 						break;
-					case iButtonID.Previous:
+					case iButtonID.PreviousPage:
 						iReport1.toPreviousPage();
 						break;
-					case iButtonID.Next:
+					case iButtonID.NextPage:
 						iReport1.toNextPage();
 						break;
-					case iButtonID.Last:
+					case iButtonID.LastPage:
 						iReport1.toLastPage();
 						break;
-					case iButtonID.Goto:
+					case iButtonID.Run:
 						iReport1.toGotoPage(btn.PageIndex);
 						break;
 				}

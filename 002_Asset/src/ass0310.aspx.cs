@@ -43,25 +43,25 @@ namespace Asset
             // Buttons not listed here do nothing on this page.
             switch (btn.ButtonID)
             {
-                case iButtonID.View_Query:
+                case iButtonID.Query:
                     iReport1.QueryAction();
                     break;
-                case iButtonID.Export_Excel:
+                case iButtonID.ExportExcel:
                     iReport1.ExportAction();
                     break;
-                case iButtonID.PageMove_First:
+                case iButtonID.FirstPage:
                     iReport1.toFirstPage();
                     break;
-                case iButtonID.PageMove_Previous:
+                case iButtonID.PreviousPage:
                     iReport1.toPreviousPage();
                     break;
-                case iButtonID.PageMove_Next:
+                case iButtonID.NextPage:
                     iReport1.toNextPage();
                     break;
-                case iButtonID.PageMove_Last:
+                case iButtonID.LastPage:
                     iReport1.toLastPage();
                     break;
-                case iButtonID.PageMove_GoPage:
+                case iButtonID.Run:
                     // Go-to-page uses the page index held by the toolbar.
                     iReport1.toGotoPage(btn.PageIndex);
                     break;

@@ -34,12 +34,12 @@ namespace Asset
             switch (btn.ButtonID)
             {
                 case iButtonID.Query: iReport1.QueryAction(); break;
-                case iButtonID.Export: iReport1.ExportAction(); break;
-                case iButtonID.First: iReport1.toFirstPage(); break;
-                case iButtonID.Pre: iReport1.toPreviousPage(); break;
-                case iButtonID.Next: iReport1.toNextPage(); break;
-                case iButtonID.Last: iReport1.toLastPage(); break;
-                case iButtonID.Refresh: iReport1.toGotoPage(btn.PageIndex); break;
+                case iButtonID.ExportExcel: iReport1.ExportAction(); break;
+                case iButtonID.FirstPage: iReport1.toFirstPage(); break;
+                case iButtonID.PreviousPage: iReport1.toPreviousPage(); break;
+                case iButtonID.NextPage: iReport1.toNextPage(); break;
+                case iButtonID.LastPage: iReport1.toLastPage(); break;
+                case iButtonID.Run: iReport1.toGotoPage(btn.PageIndex); break;
             }
         }
     }

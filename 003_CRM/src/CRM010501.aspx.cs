@@ -128,7 +128,7 @@ namespace CRM
             BaseDataProvider db = DbSelector.GetDbClass(LoginUser.DefaultConnectString);
             MessageLBL.Text = "";
 
-            if (btn.ButtonID == iButtonID.iQuery)
+            if (btn.ButtonID == iButtonID.Query)
             {
                 string sql;
                 sql = "select email from cust where coalesce(email,'')<>''";
@@ -172,7 +172,7 @@ namespace CRM
                 MessageLBL.Text = "共搜尋到" + recount+"會員,填寫完Mail内容后,按執行按鈕可提交發送！";
                 dr.Dispose();
             }
-            else if (btn.ButtonID == iButtonID.iModify)
+            else if (btn.ButtonID == iButtonID.Run)
             {
                 if (mailtitle.iValue == "")
                 {

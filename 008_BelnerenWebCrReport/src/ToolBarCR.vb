@@ -198,21 +198,21 @@ Public Class ToolBarCR
                     Case "save"
                         Return iButtonID.Save
                     Case "first"
-                        Return iButtonID.First
+                        Return iButtonID.FirstPage
                     Case "pre"
-                        Return iButtonID.Pre
+                        Return iButtonID.PreviousPage
                     Case "next"
-                        Return iButtonID.Next
+                        Return iButtonID.NextPage
                     Case "last"
-                        Return iButtonID.Last
+                        Return iButtonID.LastPage
                     Case "go"
-                        Return iButtonID.Go
+                        Return iButtonID.Run
                     Case "pdf"
-                        Return iButtonID.PDF
+                        Return iButtonID.ExportPDF
                     Case "excel"
-                        Return iButtonID.Excel
+                        Return iButtonID.ExportExcel
                     Case "word"
-                        Return iButtonID.Word
+                        Return iButtonID.ExportWord
                     Case Else
                         Return iButtonID.None
                 End Select
@@ -230,21 +230,21 @@ Public Class ToolBarCR
                 Case "save"
                     Return iButtonID.Save
                 Case "first"
-                    Return iButtonID.First
+                    Return iButtonID.FirstPage
                 Case "pre"
-                    Return iButtonID.Pre
+                    Return iButtonID.PreviousPage
                 Case "next"
-                    Return iButtonID.Next
+                    Return iButtonID.NextPage
                 Case "last"
-                    Return iButtonID.Last
+                    Return iButtonID.LastPage
                 Case "go"
-                    Return iButtonID.Go
+                    Return iButtonID.Run
                 Case "pdf"
-                    Return iButtonID.PDF
+                    Return iButtonID.ExportPDF
                 Case "excel"
-                    Return iButtonID.Excel
+                    Return iButtonID.ExportExcel
                 Case "word"
-                    Return iButtonID.Word
+                    Return iButtonID.ExportWord
                 Case Else
                     Return iButtonID.None
             End Select
@@ -323,29 +323,29 @@ Public Class ToolBarCR
                 QueryAction()
             Case iButtonID.Print
                 PrintAction()
-            Case iButtonID.First
+            Case iButtonID.FirstPage
                 GetReport()
                 l_reportviewer.ShowFirstPage()
-            Case iButtonID.Pre
+            Case iButtonID.PreviousPage
                 GetReport()
                 l_reportviewer.ShowPreviousPage()
-            Case iButtonID.Next
+            Case iButtonID.NextPage
                 GetReport()
                 l_reportviewer.ShowNextPage()
-            Case iButtonID.Last
+            Case iButtonID.LastPage
                 GetReport()
                 l_reportviewer.ShowLastPage()
-            Case iButtonID.Go
+            Case iButtonID.Run
                 Dim l_GoText As String = HttpContext.Current.Request(Me.ClientID + "_GoText")
                 If IsNumeric(l_GoText) Then
                     GetReport()
                     l_reportviewer.ShowNthPage(CInt(l_GoText))
                 End If
-            Case iButtonID.PDF
+            Case iButtonID.ExportPDF
                 ExportAction(ReportFormat.PDF)
-            Case iButtonID.Excel
+            Case iButtonID.ExportExcel
                 ExportAction(ReportFormat.Excel)
-            Case iButtonID.Word
+            Case iButtonID.ExportWord
                 ExportAction(ReportFormat.Word)
         End Select
     End Sub

@@ -101,17 +101,6 @@ Public Enum iButtonID
     ExportExcel = 13 '导出excel ImageButton->ImageButtonExportExcel
     ExportWord = 14 '导出word ImageButton->ImageButtonExportWord
 
-    '呼叫端所用的別名(同一個值); 工具列的動作鈕(批次的執行、報表的轉頁)都是 Run
-    iQuery = Query : bQuery = Query : btnQuery = Query : View = Query : View_Query = Query : SearchButton = Query : iButtonID_查询 = Query
-    iSave = Save : btnSave = Save : Save_Click = Save : Submit = Save : btnInsert = Save : InsertData = Save : btnCreate = Save : iButtonID_Save = Save
-    Execute = Run : iExecute = Run : Process = Run : iModify = Run : [Goto] = Run : GotoPage = Run : iGotoPage = Run : Go = Run : PageGo = Run : ToPage = Run : PageMove_GoPage = Run : Refresh = Run : ReLocation = Run : iButtonID_转页 = Run
-    Delete = ConfirmDel : iDelete = ConfirmDel : Del = ConfirmDel : bDelete = ConfirmDel : btnDelete = ConfirmDel : DelButton = ConfirmDel : Delete_Click = ConfirmDel : iButtonID_Delete = ConfirmDel
-    First = FirstPage : First_Page = FirstPage : iFirstPage = FirstPage : ToFisrtPage = FirstPage : MoveFirst = FirstPage : PageMove_First = FirstPage : iButtonID_首页 = FirstPage
-    Previous = PreviousPage : Pre = PreviousPage : PrevPage = PreviousPage : Previous_Page = PreviousPage : iPreviousPage = PreviousPage : ToPreviousPage = PreviousPage : MovePrevious = PreviousPage : PageMove_Previous = PreviousPage : iButtonID_上一页 = PreviousPage
-    [Next] = NextPage : Next_Page = NextPage : iNextPage = NextPage : ToNextPage = NextPage : MoveNext = NextPage : PageMove_Next = NextPage : iButtonID_下一页 = NextPage
-    Last = LastPage : Last_Page = LastPage : iLastPage = LastPage : ToLastPage = LastPage : MoveLast = LastPage : PageMove_Last = LastPage : iButtonID_末页 = LastPage
-    PDF = ExportPDF : Word = ExportWord
-    Excel = ExportExcel : Export = ExportExcel : iExport = ExportExcel : Export_Excel = ExportExcel : ExportButton = ExportExcel : XlsPreview = ExportExcel : PrintView = ExportExcel : iToPDF = ExportExcel : iButtonID_报表导出 = ExportExcel
 End Enum
 
 ''' <summary>

@@ -93,7 +93,7 @@ Public Class GEN010201
     ''' gridview查詢事件監聽函數
     ''' </summary>
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
-        If btn.ButtonID = iButtonID.iQuery Then
+        If btn.ButtonID = iButtonID.Query Then
             Dim dv As DataView = GetDataTable()
             If dv.Count > 0 Then
                 Grid1.CurrentPageIndex = 0

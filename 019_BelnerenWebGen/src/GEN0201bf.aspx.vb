@@ -113,7 +113,7 @@ Partial Class GEN0201bf
         '其中Panel1为iPanel控件，内含相应的web控件并和xml数据文件相关联
 
         '工具栏按钮Delete
-        If btn.ButtonID = iButtonID.Delete Then
+        If btn.ButtonID = iButtonID.ConfirmDel Then
             Try
                 iXmlProcess.db_Delete(Panel1, btn.DataSchema)
             Catch ex As Exception

@@ -137,7 +137,7 @@ Partial Class GEN0201bg
 #Region " 图形工具栏处理事件 "
     Private Sub btn_ToolBarClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
         '工具栏按钮Delete
-        If btn.ButtonID = iButtonID.Delete Then
+        If btn.ButtonID = iButtonID.ConfirmDel Then
             Dim delRecords As String = Request("delRecord")
             Dim records() As String = Split(delRecords, ",")
             Dim key(1) As Object

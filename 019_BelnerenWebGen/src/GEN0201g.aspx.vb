@@ -38,7 +38,7 @@ Partial Public Class GEN0201g
     End Sub
 
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
-        If btn.ButtonID = iButtonID.View Then
+        If btn.ButtonID = iButtonID.Query Then
             Grid1.CurrentPageIndex = 0
             BindGrid(pid.iValue)
         End If

@@ -117,9 +117,9 @@ Partial Public Class GEN0208
 
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
 
-        If btn.ButtonID = iButtonID.iQuery Then
+        If btn.ButtonID = iButtonID.Query Then
             BindGrid()
-        ElseIf btn.ButtonID = iButtonID.iExecute Then
+        ElseIf btn.ButtonID = iButtonID.Run Then
             ' The rows edited in the grid (one per key, one column per language) go back to aplanguageb.
             For Each row As DataRow In GridView1.GetDataTable().Rows
                 If row.RowState = DataRowState.Deleted Then

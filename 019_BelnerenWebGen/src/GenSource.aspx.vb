@@ -40,7 +40,7 @@ Public Class GenSource
         Select Case btn.ButtonID
             Case iButtonID.Query
                 BindPgid()
-            Case iButtonID.Execute
+            Case iButtonID.Run
                 GenerateSource()
         End Select
     End Sub

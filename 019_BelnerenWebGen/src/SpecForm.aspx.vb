@@ -384,7 +384,7 @@ Partial Public Class SpecForm
 
         Dim strJavaScript As String = ""
         Select Case btn.ButtonID
-            Case iButtonID.iSave
+            Case iButtonID.Save
                 '/* 工具列按下存檔按鈕，大多數時候一般畫面只需要將程式呼叫以下函式即可 */
                 '控制必輸項目
                 '主檔名稱
@@ -463,7 +463,7 @@ Partial Public Class SpecForm
                 ' and this one is ignored.
                 Page.ClientScript.RegisterStartupScript(Me.GetType(), "seteb", "ParentPage_NPG='';", True)
 
-            Case iButtonID.iDelete
+            Case iButtonID.ConfirmDel
                 Try
                     db_Delete(panel1, btn.DataSchema)
                 Catch ex As Exception

@@ -33,7 +33,7 @@ Public Class SpecProcess
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
         Dim scp As String = vbCrLf
         Select Case btn.ButtonID
-            Case iButtonID.iSave
+            Case iButtonID.Save
                 If btn.PgMode = PageMode.Add Then
                     Try
                         iXmlProcess.db_Insert(panel1, btn.DataSchema)
@@ -52,7 +52,7 @@ Public Class SpecProcess
                     End Try
                     scp += "parent.frames.left.document.location.href='SpecGrid.aspx';" & vbCrLf
                 End If
-            Case iButtonID.iDelete
+            Case iButtonID.ConfirmDel
                 Try
                     iXmlProcess.db_Delete(panel1, btn.DataSchema)
                     scp += "parent.frames.right.document.location.href='SpecProcess.aspx?npg=newload';" & vbCrLf

@@ -40,10 +40,10 @@ Partial Class SpecTableg
     End Sub
 
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
-        If Me.btn.ButtonID = iButtonID.bQuery Then
+        If Me.btn.ButtonID = iButtonID.Query Then
             Me.Grid1.CurrentPageIndex = 0
             BindGrid()
-        ElseIf Me.btn.ButtonID = iButtonID.bDelete Then
+        ElseIf Me.btn.ButtonID = iButtonID.ConfirmDel Then
             Dim vFid, delRecord As String
             delRecord = Request.Item("delRecord")
             ' delRecord is a comma-separated list of tbid values. Empty items, such as from a

@@ -128,7 +128,7 @@ Partial Class SpecTablef
           btn.MsgBox(ex.Message)
         End Try
         BindGrid()
-      Case iButtonID.Delete
+      Case iButtonID.ConfirmDel
         iXmlProcess.db_Delete(Panel1, btn.DataSchema)
         iXmlProvider.DeleteRecords("aptablefields", "tbid='" & Replace(tbid.iValue, "'", "''") & "'")
         Response.Redirect("SpecTablef.aspx?npg=newload")

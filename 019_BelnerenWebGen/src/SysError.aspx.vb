@@ -85,7 +85,7 @@ Partial Class SysError
     End Function
 
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
-        If Me.btn.ButtonID = iButtonID.bQuery Then
+        If Me.btn.ButtonID = iButtonID.Query Then
             QueryAction()
         End If
     End Sub

@@ -111,7 +111,7 @@ Partial Public Class SysSetting1
 
     Private Sub btn_ToolBarClick(sender As Object, e As EventArgs) Handles btn.ToolBarClick
         Select Case btn.ButtonID
-            Case iButtonID.Execute
+            Case iButtonID.Run
                 RunAction()
         End Select
     End Sub

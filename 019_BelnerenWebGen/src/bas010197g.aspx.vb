@@ -321,14 +321,14 @@ Partial Public Class bas010197g
         Else
             sql = "select tbid," & hpstr & ",tbname,pkey,pid from aptbl where pid='" & SqlText(pid.SelectedItem.Value) & "' and tbid like '%" & SqlText(Tbid.iValue) & "%'"
         End If
-        If btn.ButtonID = iButtonID.SearchButton Then
+        If btn.ButtonID = iButtonID.Query Then
             Grid1.CurrentPageIndex = 0
             BindGrid(sql)
         End If
-        If btn.ButtonID = iButtonID.DelButton Then
+        If btn.ButtonID = iButtonID.ConfirmDel Then
             btn.DeleteAction(Grid1, sql)
         End If
-        If btn.ButtonID = iButtonID.ExportButton Then
+        If btn.ButtonID = iButtonID.ExportExcel Then
             ExportAction()
         End If
     End Sub

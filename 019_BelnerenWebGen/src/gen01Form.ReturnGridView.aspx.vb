@@ -244,7 +244,7 @@ Partial Public Class gen01Form
 
     Private Sub btn_ToolBarClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
         Select Case btn.ButtonID
-            Case iButtonID.btnSave 'btnSave              <-- Do not modify.
+            Case iButtonID.Save 'btnSave              <-- Do not modify.
                 ' Types 11, 17, 14, 19 and 04 need a master table name. Checking here stops the
                 ' save before anything is written.
                 If (codept.iValue = "11" Or codept.iValue = "17" Or codept.iValue = "14" Or codept.iValue = "19" Or codept.iValue = "04") AndAlso tbnamem.iValue = "" Then
@@ -312,7 +312,7 @@ Partial Public Class gen01Form
                 ' Save clears ParentPage_NPG. Delete instead sets it to newload and reloads the
                 ' right frame with a blank form.
                 Page.ClientScript.RegisterStartupScript(Me.GetType, "seteb", "ParentPage_NPG='';", True)
-            Case iButtonID.btnDelete 'btnDelete            <-- Do not modify.
+            Case iButtonID.ConfirmDel 'btnDelete            <-- Do not modify.
                 Dim NPG As String = "apmodelg"
                 Try
                     iXmlProcess.db_Delete(panel1, btn.DataSchema)

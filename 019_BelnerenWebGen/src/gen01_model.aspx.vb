@@ -165,7 +165,7 @@ Partial Public Class gen01model
                 str = str & "parent.frames.left.document.location.href='gen01g.aspx?npg=" & Url & "';" & vbCrLf
                 str = str & "</script>" & vbCrLf
                 Page.ClientScript.RegisterStartupScript(GetType(String), "closed", str)
-            Case iButtonID.Delete
+            Case iButtonID.ConfirmDel
                 Try
                     iXmlProcess.db_Delete(panel1, btn.DataSchema)
                     ' Only a successful delete sends the left frame back to the model list; on

@@ -148,7 +148,7 @@ Partial Public Class gen01fieldf
 
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
         Select Case btn.ButtonID
-            Case iButtonID.iButtonID_Save
+            Case iButtonID.Save
                 ' A failed insert stays in AddMode so the entry can be saved again; only a
                 ' successful one switches to EditMode and updates the remembered selections.
                 If btn.PgMode = PageMode.Add Then
@@ -171,7 +171,7 @@ Partial Public Class gen01fieldf
                     End Try
 
                 End If
-            Case iButtonID.iButtonID_Delete
+            Case iButtonID.ConfirmDel
                 Try
                     Belneren.Web.DataAccess.iXmlProcess.db_Delete(Me.Panel1, btn.DataSchema)
                     ' Reloading with npg=newload makes the page open as a new entry with the last

@@ -192,7 +192,7 @@ Partial Public Class gen01fieldg
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
 
         Select Case btn.ButtonID
-            Case iButtonID.btnInsert
+            Case iButtonID.Save
                 If btn.PgMode = PageMode.Add Then
                     Try
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
@@ -215,7 +215,7 @@ Partial Public Class gen01fieldg
                         btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                 End If
-            Case iButtonID.btnDelete
+            Case iButtonID.ConfirmDel
                 Try
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     Server.Transfer(btn.DataSchema + ".aspx?npg=newload")

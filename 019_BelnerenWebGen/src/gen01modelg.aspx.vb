@@ -448,7 +448,7 @@ Partial Class gen01modelg
                     End Try
                 End If
                 apfieldSave()
-            Case iButtonID.Delete
+            Case iButtonID.ConfirmDel
                 Try
                     'Call Data Schema class to delete data
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)

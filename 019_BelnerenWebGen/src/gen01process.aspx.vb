@@ -48,7 +48,7 @@ Public Class gen01process
         Dim sScript As String = "<script language='javascript'>" & vbNewLine
 
         Select Case btn.ButtonID
-            Case iButtonID.iSave
+            Case iButtonID.Save
                 If btn.PgMode = PageMode.Add Then
                     Try
                         DataAccess.iXmlProcess.db_Insert(panel1, btn.DataSchema)
@@ -82,7 +82,7 @@ Public Class gen01process
                         sScript += "parent.frames['left'].document.location.href='gen01Grid.aspx';" & vbNewLine
                     End If
                 End If
-            Case iButtonID.iDelete
+            Case iButtonID.ConfirmDel
                 Try
                     DataAccess.iXmlProcess.db_Delete(panel1, btn.DataSchema)
                 Catch ex As Exception

@@ -87,7 +87,7 @@ Partial Public Class GEN02
                     End Try
                 End If
                 pgmode = ""
-            Case iButtonID.Delete
+            Case iButtonID.ConfirmDel
 
                 Try
                     iXmlProcess.db_Delete(panel1, btn.DataSchema)

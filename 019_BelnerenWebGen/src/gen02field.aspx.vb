@@ -129,7 +129,7 @@ Public Class gen02field
 
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
         Select Case btn.ButtonID
-            Case iButtonID.iSave
+            Case iButtonID.Save
                 If btn.PgMode = PageMode.Add Then
                     Try
                         DataAccess.iXmlProcess.db_Insert(Panel1, btn.DataSchema)
@@ -150,7 +150,7 @@ Public Class gen02field
                         btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                 End If
-            Case iButtonID.iDelete
+            Case iButtonID.ConfirmDel
                 Try
                     DataAccess.iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     ' The npg=newload query value sent here is what makes Page_Load restore the

@@ -318,7 +318,7 @@ Partial Public Class gen02modelg
                 ' Field assignments are saved in both modes, after the model row.
                 apfieldSave()
 
-            Case iButtonID.Delete
+            Case iButtonID.ConfirmDel
                 Try
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     ' Server.Transfer ends this request, so the scripts below are not registered

@@ -145,7 +145,7 @@ Public Class gen03field
 
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
         Select Case btn.ButtonID
-            Case iButtonID.Save_Click
+            Case iButtonID.Save
                 ' After a successful insert the page switches to Edit_Modify, so a second save
                 ' updates the row instead of inserting again. On failure it stays in Add_New.
                 If btn.PgMode = PageMode.Add Then
@@ -167,7 +167,7 @@ Public Class gen03field
                         btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                 End If
-            Case iButtonID.Delete_Click
+            Case iButtonID.ConfirmDel
                 Try
                     Call iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     Server.Transfer(btn.DataSchema & ".aspx?npg=newload")

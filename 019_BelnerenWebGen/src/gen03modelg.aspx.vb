@@ -141,7 +141,7 @@ Public Class gen03modelg
                         btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                 End If
-            Case iButtonID.Delete
+            Case iButtonID.ConfirmDel
                 Try
                     DataAccess.iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     ' Server.Transfer ends this request with a blank form of the same schema.

@@ -174,7 +174,7 @@ Partial Public Class gen08fieldg
                         btn.MsgBox(ex.Message, PageMode.Edit)
                     End Try
                 End If
-            Case iButtonID.Delete
+            Case iButtonID.ConfirmDel
                 Try
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     ' The newload flag makes Page_Load skip the record query and restore the

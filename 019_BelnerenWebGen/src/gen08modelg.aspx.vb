@@ -167,7 +167,7 @@ Partial Public Class gen08modelg
     End Sub
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick
         Select Case btn.ButtonID
-            Case iButtonID.iSave
+            Case iButtonID.Save
                 If btn.PgMode = PageMode.Add Then
                     Try
                         iXmlProcess.db_Insert(Panel1, btn.DataSchema)
@@ -189,7 +189,7 @@ Partial Public Class gen08modelg
                 End If
                 apfieldSave()
                 BindDropDownField()
-            Case iButtonID.iDelete
+            Case iButtonID.ConfirmDel
                 Try
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     Server.Transfer("gen08modelg.aspx?npg=newload")

@@ -210,7 +210,7 @@ Public Class gen09fieldg
                     End Try
                 End If
 
-            Case iButtonID.Delete
+            Case iButtonID.ConfirmDel
                 Try
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     ' After deleting, the same page reloads in newload mode with the saved

@@ -274,7 +274,7 @@ Public Class gen09fieldgf
 
                 End If
 
-            Case iButtonID.Delete
+            Case iButtonID.ConfirmDel
                 Try
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     ' A successful delete leaves this page for an empty form.

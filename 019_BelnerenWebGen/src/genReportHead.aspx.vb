@@ -257,7 +257,7 @@ Partial Public Class genReportHead
                 BindDropDownField()
 
 
-            Case iButtonID.Delete
+            Case iButtonID.ConfirmDel
                 Try
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     Server.Transfer("gen08modelg.aspx?npg=newload")

@@ -178,7 +178,7 @@ Public Class genReportField
                 End If
                 nextlevellink2.iValue = nextlevellink.iValue
 
-            Case iButtonID.Delete
+            Case iButtonID.ConfirmDel
                 Try
                     iXmlProcess.db_Delete(Panel1, btn.DataSchema)
                     ' "newload" makes the reloaded page restore the session selections instead of

@@ -52,7 +52,7 @@ namespace ASS
                 case Belneren.Web.iButtonID.Query:
                     iReport1.QueryAction();
                     break;
-                case Belneren.Web.iButtonID.Export:
+                case Belneren.Web.iButtonID.ExportExcel:
                     iReport1.ExportAction();
                     break;
                 case Belneren.Web.iButtonID.FirstPage:
@@ -67,7 +67,7 @@ namespace ASS
                 case Belneren.Web.iButtonID.LastPage:
                     iReport1.toLastPage();
                     break;
-                case Belneren.Web.iButtonID.ReLocation:
+                case Belneren.Web.iButtonID.Run:
                     iReport1.toGotoPage(btn.PageIndex);
                     break;
             }

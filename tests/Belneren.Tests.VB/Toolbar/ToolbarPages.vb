@@ -120,7 +120,7 @@ Namespace Toolbar
         Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As EventArgs) Handles btn.ToolBarClick
             Dim sql As String = "select compid, 'compid='||compid as hpstr from comp where compid like '" & Request.QueryString("prefix") & "%' order by compid"
             Select Case btn.ButtonID
-                Case iButtonID.Delete
+                Case iButtonID.ConfirmDel
                     btn.DeleteAction(Grid1, sql)
             End Select
         End Sub

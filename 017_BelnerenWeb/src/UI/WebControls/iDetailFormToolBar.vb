@@ -60,7 +60,7 @@ Namespace UI.WebControls
             Select Case ButtonID
                 Case iButtonID.Save
                     done = SaveAction()
-                Case iButtonID.Delete
+                Case iButtonID.ConfirmDel
                     done = DeleteAction()
                 Case iButtonID.AddNew
                     NewLoad()

@@ -183,7 +183,7 @@ Namespace UI.WebControls
             Select Case ButtonID
                 Case iButtonID.Save
                     SaveAction()
-                Case iButtonID.Delete
+                Case iButtonID.ConfirmDel
                     DeleteAction()
                 Case iButtonID.AddNew
                     NewLoad()

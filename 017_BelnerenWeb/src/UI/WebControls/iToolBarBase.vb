@@ -73,11 +73,11 @@ Namespace UI.WebControls
                     Case "save"
                         Return iButtonID.Save
                     Case "del", "delete"
-                        Return iButtonID.Delete
+                        Return iButtonID.ConfirmDel
                     Case "new"
                         Return iButtonID.AddNew
                     Case "execute", "run"
-                        Return iButtonID.Execute
+                        Return iButtonID.Run
                     Case "first"
                         Return iButtonID.FirstPage
                     Case "pre"
@@ -87,15 +87,15 @@ Namespace UI.WebControls
                     Case "last"
                         Return iButtonID.LastPage
                     Case "go"
-                        Return iButtonID.Goto
+                        Return iButtonID.Run
                     Case "print"
                         Return iButtonID.Print
                     Case "export", "excel"
-                        Return iButtonID.Export
+                        Return iButtonID.ExportExcel
                     Case "pdf"
-                        Return iButtonID.PDF
+                        Return iButtonID.ExportPDF
                     Case "word"
-                        Return iButtonID.Word
+                        Return iButtonID.ExportWord
                     Case "copy"
                         Return iButtonID.Copy
                     Case Else
