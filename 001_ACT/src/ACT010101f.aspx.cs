@@ -32,7 +32,7 @@ namespace ACT
                 compid.iValue = Business.Compid;
 
                 string sql = "select othername,code from apcodeb where otherid='cdit'";
-                this.cdit.DataBind(sql, false, iItemType.None, "0");
+                this.cdit.DataBind(sql, false, iItemType.ItemIsString, "0");
 
                 if (Request.QueryString["npg"] != "newload")
                 {

@@ -32,7 +32,7 @@ namespace ACT
 				AccessRight.SetUserRight(btn);
 				btn.IsDisplay=false;
 				string sql = "select shortname,compid from comp";
-				compid.DataBind(sql,true,iItemType.None,"");
+				compid.DataBind(sql,true,iItemType.ItemIsString,"");
 				compid.iValue=Business.Compid;
 			}
 		}

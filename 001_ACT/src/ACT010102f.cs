@@ -62,7 +62,7 @@ namespace ACT
                 string CodeAciSql = "select othername,code from apcodeb where otherid='aci'";
                 codeaci.DataBind(CodeAciSql, true);
                 string DeptSql = "select name,deptid from dept where compid='" + compid.iValue + "'";
-                deptid.DataBind(DeptSql, true,iItemType.NoSpanType,"");
+                deptid.DataBind(DeptSql, true,iItemType.ItemIsString,"");
 
                 string CodeAczSql = "select othername,code from apcodeb where otherid='acz'";
                 codeacz.DataBind(CodeAczSql, true);

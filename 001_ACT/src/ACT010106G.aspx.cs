@@ -37,7 +37,7 @@ namespace ACT
 				compid.iValue= Business.Compid; 
 				btn.IsDisplay=false;				
 				string sql = "select name,groupid from actgroup";
-				groupid.DataBind(sql,true,iItemType.None,"");
+				groupid.DataBind(sql,true,iItemType.ItemIsString,"");
 
 			}
 		}

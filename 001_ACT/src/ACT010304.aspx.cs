@@ -32,7 +32,7 @@ namespace ACT
                 ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Beijing);
                 endddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Beijing);
                 string strUSql = "select uname,userid from apuser where compid='" + Session["compid"].ToString().Replace("'", "''") + "'";
-                empid.DataBind(strUSql, true, iItemType.None, "0");
+                empid.DataBind(strUSql, true, iItemType.ItemIsString, "0");
                 empid.iValue = Business.Userid;
 
             }    

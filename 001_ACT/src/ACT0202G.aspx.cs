@@ -40,7 +40,7 @@ namespace ACT
 				AccessRight.SetUserRight(btn);
 				compid.iValue= Business.Compid; 
 				string sql = "select uname,userid from apuser ";
-				empid.DataBind(sql,true,iItemType.None,"");          
+				empid.DataBind(sql,true,iItemType.ItemIsString,"");          
 			}
 		}
 

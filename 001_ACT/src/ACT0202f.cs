@@ -93,7 +93,7 @@ namespace ACT
                 hid.iValue = iAutoID.GetAutoID(AutoRecord).AutoID;
 
                 string Coursebid_Sql = "select name,coursebid from actcourseb where compid='" + Business.Compid + "'";
-                coursebid_GridViewEdit.DataBind(Coursebid_Sql, true, iItemType.NoSpanType, "");
+                coursebid_GridViewEdit.DataBind(Coursebid_Sql, true, iItemType.ItemIsString, "");
 
                 string CodeaccSql = "select othername,code from apcodeb where otherid='acc'";
                 codeacc.DataBind(CodeaccSql, false);

@@ -44,15 +44,15 @@ namespace Asset
 				// Bind from the top level down. Each lower query reads iValue from the lists
 				// already bound above it.
 				string sql = "select classhname,classhid from assclassh";
-				inclasshid.DataBind(sql, true, iItemType.i_Both, "0");
+				inclasshid.DataBind(sql, true, iItemType.ItemIsString, "0");
 				sql = "select classmname,classmid from assclassm where classhid = '" + QuoteSql(inclasshid.iValue) + "'";
-				inclassmid.DataBind(sql, true, iItemType.i_Both, "0");
+				inclassmid.DataBind(sql, true, iItemType.ItemIsString, "0");
 				sql = "select classbname,classbid from assclassb where classhid = '" + QuoteSql(inclasshid.iValue) + "' and classmid = '" + QuoteSql(inclassmid.iValue) + "'";
-				inclassbid.DataBind(sql, true, iItemType.i_Both, "0");
+				inclassbid.DataBind(sql, true, iItemType.ItemIsString, "0");
 				sql = "select name,deptid from dept";
-				deptid.DataBind(sql, true, iItemType.i_Both, "0");
+				deptid.DataBind(sql, true, iItemType.ItemIsString, "0");
 				sql = "select othername,code from apcodeb where otherid='ASC'";
-				codeasc.DataBind(sql, true, iItemType.i_Both, "0");
+				codeasc.DataBind(sql, true, iItemType.ItemIsString, "0");
 
 				return;
 			}
@@ -94,9 +94,9 @@ namespace Asset
 		protected void inclasshid_SelectedIndexChanged(object sender, EventArgs e)
 		{
 			string sql = "select classmname,classmid from assclassm where classhid = '" + QuoteSql(inclasshid.iValue) + "'";
-			inclassmid.DataBind(sql, true, iItemType.i_Both, "0");
+			inclassmid.DataBind(sql, true, iItemType.ItemIsString, "0");
 			sql = "select classbname,classbid from assclassb where classhid = '" + QuoteSql(inclasshid.iValue) + "' and classmid = '" + QuoteSql(inclassmid.iValue) + "'";
-			inclassbid.DataBind(sql, true, iItemType.i_Both, "0");
+			inclassbid.DataBind(sql, true, iItemType.ItemIsString, "0");
 		}
 		/// <summary>
 		/// Only the lowest list depends on the middle selection.
@@ -104,7 +104,7 @@ namespace Asset
 		protected void inclassmid_SelectedIndexChanged(object sender, EventArgs e)
 		{
 			string sql = "select classbname,classbid from assclassb where classhid = '" + QuoteSql(inclasshid.iValue) + "' and classmid = '" + QuoteSql(inclassmid.iValue) + "'";
-			inclassbid.DataBind(sql, true, iItemType.i_Both, "0");
+			inclassbid.DataBind(sql, true, iItemType.ItemIsString, "0");
 		}
 
 		/// <summary>

@@ -52,13 +52,13 @@ namespace Asset
 				// the lowest reads both upper values, so each list must be bound before the one
 				// below it.
 				string sql = "select classhname,classhid from assclassh";
-				inclasshid.DataBind(sql, true, iItemType.i_Both, "0");
+				inclasshid.DataBind(sql, true, iItemType.ItemIsString, "0");
 				sql = "select classmname,classmid from assclassm where classhid = '" + QuoteSql(inclasshid.iValue) + "'";
-				inclassmid.DataBind(sql, true, iItemType.i_Both, "0");
+				inclassmid.DataBind(sql, true, iItemType.ItemIsString, "0");
 				sql = "select classbname,classbid from assclassb where classhid = '" + QuoteSql(inclasshid.iValue) + "' and classmid = '" + QuoteSql(inclassmid.iValue) + "'";
-				inclassbid.DataBind(sql, true, iItemType.i_Both, "0");
+				inclassbid.DataBind(sql, true, iItemType.ItemIsString, "0");
 				sql = "select name,deptid from dept order by deptid";
-				indeptid.DataBind(sql, true, iItemType.i_Both, "0");
+				indeptid.DataBind(sql, true, iItemType.ItemIsString, "0");
 
 				return;
 			}
@@ -100,9 +100,9 @@ namespace Asset
 		protected void inclasshid_SelectedIndexChanged(object sender, EventArgs e)
 		{
 			string sql = "select classmname,classmid from assclassm where classhid = '" + QuoteSql(inclasshid.iValue) + "'";
-			inclassmid.DataBind(sql, true, iItemType.i_Both, "0");
+			inclassmid.DataBind(sql, true, iItemType.ItemIsString, "0");
 			sql = "select classbname,classbid from assclassb where classhid = '" + QuoteSql(inclasshid.iValue) + "' and classmid = '" + QuoteSql(inclassmid.iValue) + "'";
-			inclassbid.DataBind(sql, true, iItemType.i_Both, "0");
+			inclassbid.DataBind(sql, true, iItemType.ItemIsString, "0");
 		}
 		/// <summary>
 		/// Only the lowest list depends on the middle selection, so the top list is left as it is.
@@ -110,7 +110,7 @@ namespace Asset
 		protected void inclassmid_SelectedIndexChanged(object sender, EventArgs e)
 		{
 			string sql = "select classbname,classbid from assclassb where classhid = '" + QuoteSql(inclasshid.iValue) + "' and classmid = '" + QuoteSql(inclassmid.iValue) + "'";
-			inclassbid.DataBind(sql, true, iItemType.i_Both, "0");
+			inclassbid.DataBind(sql, true, iItemType.ItemIsString, "0");
 		}
 
 		/// <summary>

@@ -29,7 +29,7 @@ namespace Asset
 
                 string otherSql = "select classhname,classhid from assclassh";
 
-                this.inclasshid.DataBind(otherSql, true, iItemType.ItemType_首项空, "0");
+                this.inclasshid.DataBind(otherSql, true, iItemType.ItemIsString, "0");
             }
         }
 

@@ -21,7 +21,7 @@ namespace Asset
             {
                 this.btn.DataSchema = "ass0104bf";
                 string otherSql = "select othername,code from apcodeb where otherid = 'ASI'";
-                this.codeasi.DataBind(otherSql, true, iItemType.ItemType_首项空, "0");
+                this.codeasi.DataBind(otherSql, true, iItemType.ItemIsString, "0");
                 this.codeasi.iValue = "01";
 
                 this.cumulatedis.iValue = "0";

@@ -89,7 +89,7 @@ namespace Asset
                 vendid.DataSchema = "ass0102f";
                 vendid.FieldID = "vendid";
                 sqlstr = "select othername,code from apcodeb where otherid = 'asv'";
-                codeasv.DataBind(sqlstr, true, iItemType.Code_Name, "0");
+                codeasv.DataBind(sqlstr, true, iItemType.ItemIsString, "0");
                 deptid.DataSchema = "ass0102f";
                 deptid.FieldID = "deptid";
                 codeasw.DataSchema = "ass0102f";

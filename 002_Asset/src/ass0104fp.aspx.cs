@@ -30,13 +30,13 @@ namespace Asset
 
 
                 string deptid_sql = "select name,deptid from dept where compid = '" + this.compid.iValue + "'";
-                this.deptid.DataBind(deptid_sql, true, iItemType.selectItem, "0");
+                this.deptid.DataBind(deptid_sql, true, iItemType.ItemIsString, "0");
                 string codeuni_sql = "select othername,code from apcodeb where otherid = 'UNI'";
-                this.codeuni.DataBind(codeuni_sql, true, iItemType.selectItem, "0");
+                this.codeuni.DataBind(codeuni_sql, true, iItemType.ItemIsString, "0");
                 string codeasv_sql = "select othername,code from apcodeb where otherid = 'asv'";
-                this.codeasv.DataBind(codeasv_sql, true, iItemType.selectItem, "0");
+                this.codeasv.DataBind(codeasv_sql, true, iItemType.ItemIsString, "0");
                 string codeasc_sql = "select othername,code from apcodeb where otherid = 'ASC'";
-                this.codeasc.DataBind(codeasc_sql, true, iItemType.selectItem, "0");
+                this.codeasc.DataBind(codeasc_sql, true, iItemType.ItemIsString, "0");
 
                 compid.iValue = Belneren.Web.Business.Business.Compid;
 

@@ -101,7 +101,7 @@ namespace Asset
 
                 //2.下拉選單
                 string code = "select othername,code from apcodeb where otherid = 'ASR'";
-                codeasr.DataBind(code, false, iItemType.NullItem, "0");
+                codeasr.DataBind(code, false, iItemType.ItemIsString, "0");
                 meansid.DataSchema = "ass0201f";
                 meansid.FieldID = "meansid";
                 deptid.DataSchema = "ass0201f";
@@ -116,7 +116,7 @@ namespace Asset
                 valueobj = null;
                 dc.Dispose();
                 string sql1 = "select othername,code from apcodeb where otherid = 'tx'";
-                codetx.DataBind(sql1, false, iItemType.NullItem, "0");
+                codetx.DataBind(sql1, false, iItemType.ItemIsString, "0");
 
                 //3.帶預設值 (為了保證不讓user改值而應用readonly=true欄位)
                 taxrate.iValue = "0.05";

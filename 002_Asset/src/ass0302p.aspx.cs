@@ -38,9 +38,9 @@ namespace Asset
                 inclassbid.Parameters = "&apfieldtablename=apfieldquery";
 
                 string deptid_sql = "select name,deptid from dept";
-                this.indeptid.DataBind(deptid_sql, true, iItemType.selectItem, "0");
+                this.indeptid.DataBind(deptid_sql, true, iItemType.ItemIsString, "0");
                 string incodeasc_sql = "select othername,code from apcodeb where otherid='ASC'";
-                this.incodeasc.DataBind(incodeasc_sql, true, iItemType.selectItem, "0");
+                this.incodeasc.DataBind(incodeasc_sql, true, iItemType.ItemIsString, "0");
             }
         }
 

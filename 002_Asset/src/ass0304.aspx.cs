@@ -56,15 +56,15 @@ namespace Asset
                 compid.iValue = Belneren.Web.Business.Business.Compid;
 
                 string sql = "select classhname,classhid from assclassh";
-                inclasshid.DataBind(sql, true, iItemType.Select, "0");
+                inclasshid.DataBind(sql, true, iItemType.ItemIsString, "0");
 
                 // Bound after the top list so that list's current value picks the middle classes.
                 string sql1 = "select classmname,classmid from assclassm where classhid = '" + SqlText(inclasshid.iValue) + "'";
-                inclassmid.DataBind(sql1, true, iItemType.Select, "0");
+                inclassmid.DataBind(sql1, true, iItemType.ItemIsString, "0");
 
                 // Reads both lists above, so it must come after them.
                 string sql2 = "select classbname,classbid from assclassb where classhid = '" + SqlText(inclasshid.iValue) + "' and classmid = '" + SqlText(inclassmid.iValue) + "'";
-                inclassbid.DataBind (sql2,true,iItemType.Select,"0");
+                inclassbid.DataBind (sql2,true,iItemType.ItemIsString,"0");
 
             }
         }
@@ -103,16 +103,16 @@ namespace Asset
         {
             // The middle list is rebound first because the bottom query reads its new value.
             string sql3 = "select classmname,classmid from assclassm where classhid = '" + SqlText(inclasshid.iValue) + "'";
-            inclassmid.DataBind(sql3, true, iItemType.Select, "0");
+            inclassmid.DataBind(sql3, true, iItemType.ItemIsString, "0");
 
             string sql4 = "select classbname,classbid from assclassb where classhid = '" + SqlText(inclasshid.iValue) + "' and classmid = '" + SqlText(inclassmid.iValue) + "'";
-            inclassbid.DataBind(sql4, true, iItemType.Select, "0");
+            inclassbid.DataBind(sql4, true, iItemType.ItemIsString, "0");
         }
         protected void inclassmid_SelectedIndexChanged(object sender, EventArgs e)
         {
             // Only the bottom list depends on the middle one, so the top list is left as it is.
             string sql5 = "select classbname,classbid from assclassb where classhid = '" + SqlText(inclasshid.iValue) + "' and classmid = '" + SqlText(inclassmid.iValue) + "'";
-            inclassbid.DataBind(sql5, true, iItemType.Select, "0");
+            inclassbid.DataBind(sql5, true, iItemType.ItemIsString, "0");
         }
     }
 }

@@ -44,7 +44,7 @@ using Belneren.Web.UI.WebControls;
 					compid.iValue = Belneren.Web.Business.Business.Compid;
 
 					string sql = "select classhname,classhid from assclassh";
-					inclasshid.DataBind(sql,true,iItemType.Select,"0");
+					inclasshid.DataBind(sql,true,iItemType.ItemIsString,"0");
 				}
 			}
 

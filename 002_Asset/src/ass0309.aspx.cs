@@ -58,23 +58,23 @@ using Belneren.Web.UI.WebControls;
 					compid.iValue = Belneren.Web.Business.Business.Compid;
 				
 					string sql ="select classhname,classhid from assclassh";
-					classhid.DataBind(sql,true,iItemType.Select,"0");
+					classhid.DataBind(sql,true,iItemType.ItemIsString,"0");
 
 					// Bound after the top list so that list's current value picks the middle
 					// classes.
 					string sql2 ="select classmname,classmid from assclassm where classhid = '" + SqlText(classhid.iValue) + "'";
-					classmid.DataBind(sql2,true,iItemType.Select,"0");
+					classmid.DataBind(sql2,true,iItemType.ItemIsString,"0");
 				
 					// Reads both lists above, so it must come after them.
 					string sql3 ="select classbname,classbid from assclassb where classhid = '" + SqlText(classhid.iValue) + "' and classmid = '" + SqlText(classmid.iValue) + "'";
-					classbid.DataBind (sql3,true,iItemType.Select,"0");
+					classbid.DataBind (sql3,true,iItemType.ItemIsString,"0");
 				
 					// Requires Session["compid"] to be set; a missing entry makes ToString throw.
 					string sql4 ="select name,deptid from dept where compid = '" + SqlText(Session["compid"].ToString()) + "'";
-					deptid.DataBind(sql4,true,iItemType.Select,"0");
+					deptid.DataBind(sql4,true,iItemType.ItemIsString,"0");
 
 					string sql5 ="select othername,code from apcodeb where otherid = 'ASC'";
-					codeasc.DataBind(sql5,true,iItemType.Select,"0");
+					codeasc.DataBind(sql5,true,iItemType.ItemIsString,"0");
 				}
 			}
 
@@ -109,17 +109,17 @@ using Belneren.Web.UI.WebControls;
 			{
 				// The middle list is rebound first because the bottom query reads its new value.
 				string sql6 ="select classmname,classmid from assclassm where classhid = '" + SqlText(classhid.iValue) + "'";
-				classmid.DataBind(sql6,true,iItemType.Select,"0");
+				classmid.DataBind(sql6,true,iItemType.ItemIsString,"0");
 
 				string sql7 ="select classbname,classbid from assclassb where classhid = '" + SqlText(classhid.iValue) + "' and classmid = '" + SqlText(classmid.iValue) + "'";
-				classbid.DataBind (sql7,true,iItemType.Select,"0");
+				classbid.DataBind (sql7,true,iItemType.ItemIsString,"0");
 			}
 			protected void classmid_SelectedIndexChanged(object sender, EventArgs e)
 			{
 				// Only the bottom list depends on the middle one, so the top list is left as it
 				// is.
 				string sql8 ="select classbname,classbid from assclassb where classhid = '" + SqlText(classhid.iValue) + "' and classmid = '" + SqlText(classmid.iValue) + "'";
-				classbid.DataBind (sql8,true,iItemType.Select,"0");
+				classbid.DataBind (sql8,true,iItemType.ItemIsString,"0");
 			}
 
 		}

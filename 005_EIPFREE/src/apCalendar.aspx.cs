@@ -38,7 +38,7 @@ namespace EIPFREE
                 sql = "select empid as userid,empname as uname from fn_getemp('" + Business.Userid + "','" + LoginUser.ApplicationId + "')";
                 sql = "select " + SystemSettings.UserIDField + " as userid," + SystemSettings.UserNameField + " as uname " +
                          " from  " + SystemSettings.UserTableName;
-                userid.DataBind(sql, false, Belneren.Web.iItemType.None, Business.Userid);
+                userid.DataBind(sql, false, Belneren.Web.iItemType.ItemIsString, Business.Userid);
             }
             getCanlendar("");
         }

@@ -151,61 +151,6 @@ Public Enum iItemType
     ''' </summary>
     ItemIsIntegerMoney = 5 '数值实际上是分(*100倍，1000代表10.00)
     ItemIsMonth = 6 '月份
-
-    ''' <summary>
-    ''' Other names the callers give the same data types (DropDownList.DataBind, iTextBox.ItemType,
-    ''' iTextBoxNumeric.NumericType). Each is the value of the type it names; a list bound without a
-    ''' data type is a list of strings.
-    ''' </summary>
-    None = ItemIsString
-    iNone = ItemIsString
-    Normal = ItemIsString
-    NormalItem = ItemIsString
-    Ordinary = ItemIsString
-    GeneralText = ItemIsString
-    Text = ItemIsString
-    iText = ItemIsString
-    NoSpanType = ItemIsString
-    Bind = ItemIsString
-    Drop = ItemIsString
-    ListItem = ItemIsString
-    RowControl = ItemIsString
-    iOther = ItemIsString
-    UserDefined = ItemIsString
-    NoAssign = ItemIsString
-    Empty = ItemIsString
-    EmptyItem = ItemIsString
-    NullItem = ItemIsString
-    Blank = ItemIsString
-    ItemType_首项空 = ItemIsString
-    [Select] = ItemIsString
-    selectItem = ItemIsString
-    NoticeSelect = ItemIsString
-    All = ItemIsString
-    i_Both = ItemIsString
-    Text_Value = ItemIsString
-    Code_Name = ItemIsString
-    iCode = ItemIsString
-    Value = ItemIsString
-    Numeric = ItemIsNumeric
-    DoubleType = ItemIsNumeric
-    iDecimal = ItemIsNumeric
-    iFVP = ItemIsNumeric
-    iPer = ItemIsNumeric
-    ipercentage = ItemIsNumeric
-    iDate = ItemIsDate
-    Money = ItemIsMoney
-    CurrencyType = ItemIsMoney
-    iMoney = ItemIsMoney
-    iCurrency = ItemIsMoney
-    CNYMoney = ItemIsMoney
-    Int = ItemIsInt
-    IntType = ItemIsInt
-    [Integer] = ItemIsInt
-    iInteger = ItemIsInt
-    IntMoney = ItemIsIntegerMoney
-    IntCurrencyType = ItemIsIntegerMoney
-    iMonth = ItemIsMonth
 End Enum
 
 ''' <summary>

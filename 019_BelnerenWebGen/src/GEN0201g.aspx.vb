@@ -21,7 +21,7 @@ Partial Public Class GEN0201g
             AccessRight.SetUserRight(btn)
 
             '系統程式群組選單
-            pid.DataBind(iXmlProvider.GetDataView("approcess", "pid<>'DEMO' and pid<>'gen'", "porder"), True, iItemType.NoAssign)
+            pid.DataBind(iXmlProvider.GetDataView("approcess", "pid<>'DEMO' and pid<>'gen'", "porder"), True, iItemType.ItemIsString)
         End If
     End Sub
 

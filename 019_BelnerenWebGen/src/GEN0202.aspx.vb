@@ -22,7 +22,7 @@ Public Class GEN0202
             ' porder.
             Me.pid.DataBind(iXmlProvider.GetDataView("approcess" _
                             , "pid<>'DEMO' and pid<>'pop' and pid<>'gen'" _
-                            , "porder "), True, iItemType.None)
+                            , "porder "), True, iItemType.ItemIsString)
         End If
     End Sub
 

@@ -29,7 +29,7 @@ Partial Class GEN0203
             btn.IsQuery = False
             btn.IsExecute = False
             ' The process list leaves out DEMO, pop and gen and is ordered by porder.
-            pid.DataBind(iXmlProvider.GetDataView("approcess", "pid<>'DEMO' and pid<>'pop' and pid<>'gen'", "porder "), True, iItemType.None)
+            pid.DataBind(iXmlProvider.GetDataView("approcess", "pid<>'DEMO' and pid<>'pop' and pid<>'gen'", "porder "), True, iItemType.ItemIsString)
         End If
 
     End Sub

@@ -20,7 +20,7 @@ Partial Class GEN0204
             btn.UserID = Belneren.Web.Business.Business.Userid
             btn.IsQuery = True
             btn.IsExecute = False
-            pid.DataBind(iXmlProvider.GetDataView("approcess", "pid<>'DEMO' and pid<>'pop' and pid<>'gen'", "porder "), True, iItemType.None)
+            pid.DataBind(iXmlProvider.GetDataView("approcess", "pid<>'DEMO' and pid<>'pop' and pid<>'gen'", "porder "), True, iItemType.ItemIsString)
         End If
 
     End Sub

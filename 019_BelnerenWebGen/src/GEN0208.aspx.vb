@@ -54,9 +54,9 @@ Partial Public Class GEN0208
         exportItem.AutoPostBack = True
         btn.Items.Add(exportItem)
         If Not IsPostBack Then
-            pid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder "), True, iItemType.RowControl)
-            pid_g.DataBind(iXmlProvider.GetDataView("approcess", "", "porder "), True, iItemType.RowControl)
-            Pid1.DataBind(iXmlProvider.GetDataView("approcess", "", "porder "), True, iItemType.RowControl)
+            pid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder "), True, iItemType.ItemIsString)
+            pid_g.DataBind(iXmlProvider.GetDataView("approcess", "", "porder "), True, iItemType.ItemIsString)
+            Pid1.DataBind(iXmlProvider.GetDataView("approcess", "", "porder "), True, iItemType.ItemIsString)
             btn.IsQuery = True
             btn.IsExecute = True
             btn.UserID = Belneren.Web.Business.Business.Userid
@@ -83,7 +83,7 @@ Partial Public Class GEN0208
 
                 End Try
 
-                ctrl.ItemType = iItemType.RowControl
+                ctrl.ItemType = iItemType.ItemIsString
                 GridView1.Columns.Add(ctrl)
 
                 j = j + 1

@@ -23,7 +23,7 @@ Public Class GenSource
             Me.apmodelGrid.Columns(2).HeaderText = iMessage.GetString("gen01fieldg_pgname")
             Me.apmodelGrid.Columns(3).HeaderText = iMessage.GetString("GEN01Model_codept")
             '=============權限控制完成=========================
-            Me.pid.DataBind(iXmlProvider.GetDataView("approcess", "pid<>'DEMO' and pid<>'pop' and pid<>'gen'", "porder "), True, iItemType.None)
+            Me.pid.DataBind(iXmlProvider.GetDataView("approcess", "pid<>'DEMO' and pid<>'pop' and pid<>'gen'", "porder "), True, iItemType.ItemIsString)
         End If
         Dim ml As New BelnerenLicense.iLicenseReader
         If ml.ProductVersionMain() <> BelnerenLicense.iModelVersion.DEMO Then

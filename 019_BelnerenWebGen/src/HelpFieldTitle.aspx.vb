@@ -9,11 +9,11 @@ Public Class HelpFieldTitle
         If Not IsPostBack Then
             Dim rule As String
             rule = "pid<>'GEN'"
-            pid.DataBind(iXmlProvider.GetDataView("approcess", rule, "porder asc"), True, iItemType.None)
+            pid.DataBind(iXmlProvider.GetDataView("approcess", rule, "porder asc"), True, iItemType.ItemIsString)
             If Not String.IsNullOrEmpty(Request.QueryString("pgid")) Then
                 pid.iValue = ModularService.GetPid(Request.QueryString("pgid"))
                 rule = "pid='" & pid.iValue & "'"
-                pgid.DataBind(iXmlProvider.GetDataView("apmodel", rule, "porder asc"), True, iItemType.None)
+                pgid.DataBind(iXmlProvider.GetDataView("apmodel", rule, "porder asc"), True, iItemType.ItemIsString)
                 pgid.iValue = Request.QueryString("pgid")
                 QueryBtn_Click(Nothing, Nothing)
             End If
@@ -23,7 +23,7 @@ Public Class HelpFieldTitle
     Private Sub pid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
         Dim rule As String
         rule = "pid='" & pid.iValue & "'"
-        pgid.DataBind(iXmlProvider.GetDataView("apmodel", rule, "porder asc"), True, iItemType.None)
+        pgid.DataBind(iXmlProvider.GetDataView("apmodel", rule, "porder asc"), True, iItemType.ItemIsString)
     End Sub
 
     Private Sub QueryBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles QueryBtn.Click

@@ -29,11 +29,11 @@ Partial Public Class SetNextLevelLink
                     pgidValue = DataAccess.ModularService.GetPgid(Request.QueryString("gid"))
                     pid.iValue = DataAccess.ModularService.GetPid(pgidValue)
                     SQLstr = "pid='" & Replace(pid.iValue, "'", "''") & "' and (codept='15' or codept='08' or codept='05')"
-                    pgid.DataBind(iXmlProvider.GetDataView("apmodel", SQLstr, "porder asc"), True, iItemType.Blank, pgidValue)
+                    pgid.DataBind(iXmlProvider.GetDataView("apmodel", SQLstr, "porder asc"), True, iItemType.ItemIsString, pgidValue)
                     ' This reads pgid.iValue, so it must come after pgid is bound with pgidValue
                     ' selected.
                     SQLstr = "pid='" & Replace(pid.iValue, "'", "''") & "' and pgid='" & Replace(pgid.iValue, "'", "''") & "' and formtype<>'f' and formtype<>'bf'"
-                    gid.DataBind(iXmlProvider.GetDataView("apmodelg", SQLstr, "gid desc"), True, iItemType.Blank, Request.QueryString("gid"))
+                    gid.DataBind(iXmlProvider.GetDataView("apmodelg", SQLstr, "gid desc"), True, iItemType.ItemIsString, Request.QueryString("gid"))
                 Catch ex As Exception
                 End Try
 

@@ -26,7 +26,7 @@ Partial Public Class SpecForm
             ' The GEN and POP processes are left out of the process list.
             Dim pidfilter As String = "pid<>'GEN' and pid<>'POP'"
             '--程序主檔
-            pid.DataBind(GetDataView("approcess", pidfilter, "porder asc"), True, iItemType.Text_Value)
+            pid.DataBind(GetDataView("approcess", pidfilter, "porder asc"), True, iItemType.ItemIsString)
             '--功能碼
             codept.DataBind(ModularService.ReturnCodePtDataTable.DefaultView)
 
@@ -40,7 +40,7 @@ Partial Public Class SpecForm
                 Try
                     ' A failure here, such as a DBNull apmenucode that CStr cannot convert, is
                     ' swallowed so the rest of the record still loads.
-                    apmenucode.DataBind(GetDataView("apmenu", "pid='" & FilterValue(pid.iValue) & "'", "porder asc"), True, iItemType.Text_Value)
+                    apmenucode.DataBind(GetDataView("apmenu", "pid='" & FilterValue(pid.iValue) & "'", "porder asc"), True, iItemType.ItemIsString)
                     apmenucode.iValue = CStr(row("apmenucode"))
                 Catch ex As Exception
 
@@ -90,7 +90,7 @@ Partial Public Class SpecForm
                 ' A new record starts under the process last stored in session, and the module
                 ' list is filtered by it.
                 pid.iValue = Session("gen01_pid")
-                apmenucode.DataBind(GetDataView("apmenu", "pid='" & FilterValue(pid.iValue) & "'", "porder asc"), True, iItemType.Text_Value)
+                apmenucode.DataBind(GetDataView("apmenu", "pid='" & FilterValue(pid.iValue) & "'", "porder asc"), True, iItemType.ItemIsString)
                 Page.ClientScript.RegisterStartupScript(Me.GetType(), "seteb", "ParentPage_NPG='newload';", True)
                 btn.PgMode = PageMode.Add
             End If
@@ -126,7 +126,7 @@ Partial Public Class SpecForm
     ''' </summary>
     Protected Sub pid_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
         '作業模組
-        apmenucode.DataBind(GetDataView("apmenu", "pid='" & FilterValue(pid.iValue) & "'", "porder asc"), True, iItemType.Text_Value)
+        apmenucode.DataBind(GetDataView("apmenu", "pid='" & FilterValue(pid.iValue) & "'", "porder asc"), True, iItemType.ItemIsString)
     End Sub
 
     Private Sub QueryAction()

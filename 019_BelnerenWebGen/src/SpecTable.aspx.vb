@@ -15,7 +15,7 @@ Partial Class SpecTableg
             Me.Grid1.Columns(3).HeaderText = iMessage.GetString("GEN01MODELG_PID")
 
             Me.btn.DataSchema = "SpecTableg"
-            Me.pid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True, iItemType.NoticeSelect)
+            Me.pid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True, iItemType.ItemIsString)
 
         End If
     End Sub

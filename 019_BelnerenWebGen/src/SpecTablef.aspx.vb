@@ -22,7 +22,7 @@ Partial Class SpecTablef
       GridView1.ButtonItemLayOut.AllowAddNew = False
       GridView1.ButtonItemLayOut.AllowDelete = False
       ReturnFtype()
-      pid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True, iItemType.Text)
+      pid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True, iItemType.ItemIsString)
 
       ' With npg=newload no record is loaded. Otherwise, if the query fails, the page switches to
       ' add mode with an editable tbid taken from the query string.

@@ -158,7 +158,7 @@ Public Class AboutWork
         ' Looks up the module of the entered function so both lists can point at it before the
         ' memo and image path are loaded.
         pid.iValue = ModularService.GetPid(Me.pgidedit.iValue)
-        pgid.DataBind(iXmlProvider.GetDataView("apmodel", "pid='" & FilterLiteral(pid.iValue) & "'", "porder"), True, iItemType.Value, Me.pgidedit.iValue)
+        pgid.DataBind(iXmlProvider.GetDataView("apmodel", "pid='" & FilterLiteral(pid.iValue) & "'", "porder"), True, iItemType.ItemIsString, Me.pgidedit.iValue)
         Dim drv As DataRow()
         drv = iXmlProvider.SelectRecords("aphelp", "pgid2='" & FilterLiteral(Request.QueryString("pgid")) & "' and codetype='03' and pgidbefore='" & FilterLiteral(pgidedit.iValue) & "'")
         If drv.Length > 0 Then

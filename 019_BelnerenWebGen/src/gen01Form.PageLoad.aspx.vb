@@ -42,7 +42,7 @@ Partial Public Class gen01Form
             codeap.Items.Add(litem)
 
             Dim PidWhere As String = String.Empty
-            pid.DataBind(GetDataView("approcess", PidWhere, "porder asc"), True, iItemType.None)
+            pid.DataBind(GetDataView("approcess", PidWhere, "porder asc"), True, iItemType.ItemIsString)
             ' The query string npg=newload opens a blank entry; any other value loads an existing
             ' module.
             If Not Request.QueryString("npg") = "newload" Then
@@ -51,7 +51,7 @@ Partial Public Class gen01Form
                 Dim groupRows() As DataRow
                 Dim drws() As DataRow
                 Try
-                    apmenucode.DataBind(GetDataView("apmenu", "pid='" & SqlLiteral(pid.iValue) & "'", "porder asc"), True, iItemType.None)
+                    apmenucode.DataBind(GetDataView("apmenu", "pid='" & SqlLiteral(pid.iValue) & "'", "porder asc"), True, iItemType.ItemIsString)
                     apmenucode.iValue = drwCurr("apmenucode")
                 Catch ex As Exception
 
@@ -306,7 +306,7 @@ Partial Public Class gen01Form
                 ' This is Nothing when no module was loaded earlier in the session.
                 pid.iValue = Session("gen01_pid")
 
-                apmenucode.DataBind(GetDataView("apmenu", "pid='" & SqlLiteral(pid.iValue) & "'", "porder asc"), True, iItemType.None)
+                apmenucode.DataBind(GetDataView("apmenu", "pid='" & SqlLiteral(pid.iValue) & "'", "porder asc"), True, iItemType.ItemIsString)
 
                 Me.Page.ClientScript.RegisterStartupScript(Me.GetType, "seteb", "ParentPage_NPG='newload';", True)
             End If
@@ -328,7 +328,7 @@ Partial Public Class gen01Form
     ''' </summary>
     Protected Sub pid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
         Dim Where As String = String.Empty
-        apmenucode.DataBind(GetDataView("apmenu", "pid='" & SqlLiteral(pid.iValue) & "'", "porder asc"), True, iItemType.None)
+        apmenucode.DataBind(GetDataView("apmenu", "pid='" & SqlLiteral(pid.iValue) & "'", "porder asc"), True, iItemType.ItemIsString)
         Where = "pgid='" & SqlLiteral(pgid.iValue) & "' and (formtype='g' or formtype='bg')"
         g_parentpage.DataBind(GetDataView("apmodelg", Where, "gid asc"), True)
         Where = "pgid='" & SqlLiteral(pgid.iValue) & "' and (formtype='f' or formtype='bf')"

@@ -54,12 +54,12 @@ Partial Class gen01modelg
                 ' Convert Code Begin
                 '######################################################################################
                 wherecause = "pid='" & pid.iValue & "'"
-                pgid.DataBind(iXmlProvider.GetDataView("apmodel", wherecause, "porder asc"), True, iItemType.Bind, CType(drowfg("pgid"), String))
+                pgid.DataBind(iXmlProvider.GetDataView("apmodel", wherecause, "porder asc"), True, iItemType.ItemIsString, CType(drowfg("pgid"), String))
                 pid.ReadOnly = True
                 pgid.ReadOnly = True
                 wherecause = "pgid='" & drowfg("pgid") & "' and (formtype='g' or formtype='bg')"
                 Dim dv As DataView = iXmlProvider.GetDataView("apmodelg", wherecause, "gid asc")
-                parentpage.DataBind(dv, True, iItemType.Bind, drowfg("parentpage").ToString)
+                parentpage.DataBind(dv, True, iItemType.ItemIsString, drowfg("parentpage").ToString)
 
                 wherecause = "pgid='" & pgid.iValue & "' and (formtype='f' or formtype='bf')"
                 formpage.DataBind(iXmlProvider.GetDataView("apmodelg", wherecause, "gid asc"), True)
@@ -79,7 +79,7 @@ Partial Class gen01modelg
             Else
                 pid.iValue = Session("gen01_pid")
                 wherecause = "pid='" & pid.iValue & "'"
-                pgid.DataBind(iXmlProvider.GetDataView("apmodel", wherecause, "porder asc"), True, iItemType.Bind, CType(Session("gen01_pgid"), String))
+                pgid.DataBind(iXmlProvider.GetDataView("apmodel", wherecause, "porder asc"), True, iItemType.ItemIsString, CType(Session("gen01_pgid"), String))
                 Btn1.Enabled = False
             End If
 
@@ -127,7 +127,7 @@ Partial Class gen01modelg
         Dim wherecause As String
 
         wherecause = "pid='" & pid.iValue & "'"
-        pgid.DataBind(iXmlProvider.GetDataView("apmodel", wherecause, "porder asc"), True, iItemType.Bind)
+        pgid.DataBind(iXmlProvider.GetDataView("apmodel", wherecause, "porder asc"), True, iItemType.ItemIsString)
         wherecause = "pgid='" & pgid.iValue & "' and (formtype='g' or formtype='bg')"
         parentpage.DataBind(iXmlProvider.GetDataView("apmodelg", wherecause, "gid asc"), True)
         wherecause = "pgid='" & pgid.iValue & "' and (formtype='f' or formtype='bf')"

@@ -38,7 +38,7 @@ Partial Public Class GEN02
                     ' The menu list depends on the chosen process, so it is rebound before the
                     ' saved apmenucode is set. Any failure here is swallowed and leaves the menu
                     ' as bound.
-                    apmenucode.DataBind(iXmlProvider.GetDataView("apmenu", "pid='" + Replace(pid.iValue, "'", "''") + "'", "porder asc"), True, iItemType.All)
+                    apmenucode.DataBind(iXmlProvider.GetDataView("apmenu", "pid='" + Replace(pid.iValue, "'", "''") + "'", "porder asc"), True, iItemType.ItemIsString)
                     apmenucode.iValue = drt("apmenucode")
                 Catch ex As Exception
 
@@ -52,7 +52,7 @@ Partial Public Class GEN02
     End Sub
 
     Protected Sub pid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
-        apmenucode.DataBind(iXmlProvider.GetDataView("apmenu", "pid='" + Replace(pid.iValue, "'", "''") + "'", "porder asc"), True, iItemType.All)
+        apmenucode.DataBind(iXmlProvider.GetDataView("apmenu", "pid='" + Replace(pid.iValue, "'", "''") + "'", "porder asc"), True, iItemType.ItemIsString)
     End Sub
 
     Private Sub btn_ToolBarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn.ToolBarClick

@@ -40,9 +40,9 @@ Public Class gen02field
                 condition = "pid=" & QuoteLiteral(pid.iValue)
                 ' The session value is passed as the item to select after binding, so a new record
                 ' starts under the previously used model and group.
-                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", condition, "porder asc"), True, iItemType.iNone, Session("gen01_pgid"))
+                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", condition, "porder asc"), True, iItemType.ItemIsString, Session("gen01_pgid"))
                 condition = "pgid=" & QuoteLiteral(pgid.iValue)
-                gid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodelg", condition, "gid asc"), True, iItemType.iNone, Session("gen01_gid"))
+                gid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodelg", condition, "gid asc"), True, iItemType.ItemIsString, Session("gen01_gid"))
             End If
             NextLevelLink2.iValue = NextLevelLink.iValue
         End If

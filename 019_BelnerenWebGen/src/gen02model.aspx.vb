@@ -51,7 +51,7 @@ Public Class gen02model
             '以dataview绑定进度的下拉列表框
             Dim strWhere As String = ""
             ' An empty filter lists every process, ordered by porder.
-            Me.pid.DataBind(iXdb.GetDataView("approcess", strWhere, "porder asc"), True, iItemType.None, "")
+            Me.pid.DataBind(iXdb.GetDataView("approcess", strWhere, "porder asc"), True, iItemType.ItemIsString, "")
 
             If Request.QueryString("npg") <> "newload" Then
                 Try

@@ -47,7 +47,7 @@ Partial Public Class gen02modelg
                 ' This must run after db_Query, since pid only holds the model's process once the
                 ' row is loaded.
                 criteria = "pid='" & FilterLiteral(pid.iValue) & "'"
-                pgid.DataBind(iXmlProvider.GetDataView("apmodel", criteria, "porder asc"), True, iItemType.None, CStr(lst("pgid")))
+                pgid.DataBind(iXmlProvider.GetDataView("apmodel", criteria, "porder asc"), True, iItemType.ItemIsString, CStr(lst("pgid")))
                 ' A loaded model keeps its process and group.
                 pid.ReadOnly = True
                 pgid.ReadOnly = True
@@ -64,7 +64,7 @@ Partial Public Class gen02modelg
                 ' are not bound here.
                 pid.iValue = CStr(Session("gen01_pid"))
                 criteria = "pid='" & FilterLiteral(pid.iValue) & "'"
-                pgid.DataBind(iXmlProvider.GetDataView("apmodel", criteria, "porder asc"), True, iItemType.None, CStr(Session("gen01_pgid")))
+                pgid.DataBind(iXmlProvider.GetDataView("apmodel", criteria, "porder asc"), True, iItemType.ItemIsString, CStr(Session("gen01_pgid")))
             End If
         End If
     End Sub
@@ -91,7 +91,7 @@ Partial Public Class gen02modelg
     Private Sub pid_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
         Dim criteria As String = "pid='" & FilterLiteral(pid.iValue) & "'"
         ' Changing the process rebinds the groups with nothing preselected.
-        pgid.DataBind(iXmlProvider.GetDataView("apmodel", criteria, "porder asc"), True, iItemType.None)
+        pgid.DataBind(iXmlProvider.GetDataView("apmodel", criteria, "porder asc"), True, iItemType.ItemIsString)
     End Sub
 
     ''' <summary>

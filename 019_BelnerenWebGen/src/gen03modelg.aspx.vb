@@ -59,7 +59,7 @@ Public Class gen03modelg
                 ' preselected. For example, pid P1 gives the filter pid='P1'.
                 Dim sPgid As String = ""
                 If drw IsNot Nothing Then sPgid = CStr(drw("pgid"))
-                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None, sPgid)
+                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.ItemIsString, sPgid)
                 ' Process and group cannot be changed on an existing record.
                 pid.ReadOnly = True
                 pgid.ReadOnly = True
@@ -73,7 +73,7 @@ Public Class gen03modelg
                 ' session. With no session values, CStr gives empty strings.
                 pid.iValue = CStr(Session("gen01_pid"))
                 sFilter = "pid='" & pid.iValue & "'"
-                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None, CStr(Session("gen01_pgid")))
+                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.ItemIsString, CStr(Session("gen01_pgid")))
             End If
         End If
         If btn.PgMode <> PageMode.Edit Then
@@ -110,7 +110,7 @@ Public Class gen03modelg
     Private Sub pid_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
         ' Unlike the loads in Page_Load, a changed process lists only its groups with codeap '01'.
         Dim sFilter As String = "pid='" & pid.iValue & "' and codeap = '01'"
-        pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None)
+        pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.ItemIsString)
     End Sub
 
     Private Sub Btn1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn1.Click

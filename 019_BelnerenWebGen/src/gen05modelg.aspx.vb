@@ -48,7 +48,7 @@ Public Class gen05modelg
                 sFilter = "pid='" & pid.iValue & "'"
                 ' Only the groups of the current process are listed, with the record's pgid
                 ' preselected. For example, pid P1 gives the filter pid='P1'.
-                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None, If(drw Is Nothing, "", CStr(drw("pgid"))))
+                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.ItemIsString, If(drw Is Nothing, "", CStr(drw("pgid"))))
                 ' Process and group cannot be changed on an existing record.
                 pid.ReadOnly = True
                 pgid.ReadOnly = True
@@ -62,7 +62,7 @@ Public Class gen05modelg
                 ' session. With no session values, CStr gives empty strings.
                 pid.iValue = CStr(Session("gen01_pid"))
                 sFilter = "pid='" & pid.iValue & "'"
-                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None, CStr(Session("gen01_pgid")))
+                pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.ItemIsString, CStr(Session("gen01_pgid")))
             End If
         End If
         If btn.PgMode <> PageMode.Edit Then
@@ -99,7 +99,7 @@ Public Class gen05modelg
     Private Sub pid_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pid.SelectedIndexChanged
         ' A changed process lists all of its groups, with no further filter.
         Dim sFilter As String = "pid='" & pid.iValue & "'"
-        pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None)
+        pgid.DataBind(DataAccess.iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.ItemIsString)
     End Sub
 
     Private Sub Btn1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)

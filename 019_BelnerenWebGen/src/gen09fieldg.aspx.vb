@@ -47,11 +47,11 @@ Public Class gen09fieldg
                 dtexp = GetDisplayTypeData(codeft.iValue)
                 ' The stored displaytype is preselected from the loaded row. The choices depend on
                 ' the codeft value.
-                displaytype.DataBind(dtexp.DefaultView, False, iItemType.Drop, If(row Is Nothing, Nothing, row.Item("displaytype")))
+                displaytype.DataBind(dtexp.DefaultView, False, iItemType.ItemIsString, If(row Is Nothing, Nothing, row.Item("displaytype")))
                 dtexp.Dispose()
 
                 dtexp = GetDisplayTypeData(codeftg.iValue)
-                displaytypeg.DataBind(dtexp.DefaultView, False, iItemType.Drop, If(row Is Nothing, Nothing, row.Item("displaytypeg")))
+                displaytypeg.DataBind(dtexp.DefaultView, False, iItemType.ItemIsString, If(row Is Nothing, Nothing, row.Item("displaytypeg")))
                 dtexp.Dispose()
 
                 ' These keys let the newload branch and a later request restore the same process,
@@ -68,9 +68,9 @@ Public Class gen09fieldg
                 condition = "pid=" & QuoteValue(pid.iValue)
                 ' The saved pgid is preselected. The gid list is then filtered by pgid alone and
                 ' sorted ascending.
-                pgid.DataBind(iXmlProvider.GetDataView("apmodel", condition, "porder asc"), True, iItemType.Drop, Session("gen01_pgid"))
+                pgid.DataBind(iXmlProvider.GetDataView("apmodel", condition, "porder asc"), True, iItemType.ItemIsString, Session("gen01_pgid"))
                 condition = "pgid=" & QuoteValue(pgid.iValue)
-                gid.DataBind(iXmlProvider.GetDataView("apmodelg", condition, "gid asc"), True, iItemType.Drop, Session("gen01_gid"))
+                gid.DataBind(iXmlProvider.GetDataView("apmodelg", condition, "gid asc"), True, iItemType.ItemIsString, Session("gen01_gid"))
             End If
 
             ' On page type 12 the IsPrint box toggles tree view display instead of export, so its

@@ -52,7 +52,7 @@ Partial Public Class genReportHead
                     Return
                 End Try
                 sFilter = "pid='" & FilterLiteral(pid.iValue) & "'"
-                pgid.DataBind(iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None, row("pgid"))
+                pgid.DataBind(iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.ItemIsString, row("pgid"))
                 pid.ReadOnly = True
                 pgid.ReadOnly = True
 
@@ -64,7 +64,7 @@ Partial Public Class genReportHead
             Else
                 pid.iValue = Session("gen01_pid")
                 sFilter = "pid='" & FilterLiteral(pid.iValue) & "'"
-                pgid.DataBind(iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None, Session("gen01_pgid"))
+                pgid.DataBind(iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.ItemIsString, Session("gen01_pgid"))
             End If
             maintitle2.iValue = maintitle.iValue
         End If
@@ -92,7 +92,7 @@ Partial Public Class genReportHead
     Private Sub pid_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles pid.SelectedIndexChanged
         Dim sFilter As String
         sFilter = "pid='" & FilterLiteral(pid.iValue) & "'"
-        pgid.DataBind(iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.None)
+        pgid.DataBind(iXmlProvider.GetDataView("apmodel", sFilter, "porder asc"), True, iItemType.ItemIsString)
     End Sub
     Private Sub BindDropDownField()
         Try

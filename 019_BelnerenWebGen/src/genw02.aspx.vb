@@ -26,7 +26,7 @@ Public Class genw02
     Protected Sub page_Load(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not IsPostBack Then
             Dim wh As String = "pid<>'GEN'"
-            opid.DataBind(iXmlProvider.GetDataView("approcess", wh, "porder asc"), True, iItemType.None, "")
+            opid.DataBind(iXmlProvider.GetDataView("approcess", wh, "porder asc"), True, iItemType.ItemIsString, "")
         End If
     End Sub
 
@@ -43,7 +43,7 @@ Public Class genw02
                     Label1.Text = "存档成功！"
                     ' Rebinds without the GEN filter, so the new code is an item before it is
                     ' selected below.
-                    opid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True, iItemType.None, "")
+                    opid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True, iItemType.ItemIsString, "")
                     opid.iValue = pid.iValue
                     Response.Redirect("genw_model2.aspx?pid=" + opid.iValue)
                 Catch oEx As Exception

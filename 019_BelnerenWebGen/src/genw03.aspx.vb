@@ -36,7 +36,7 @@ Public Class genw03
         If Not IsPostBack Then
             ' Leaves the record whose pid is GEN out of the picker.
             Dim wh As String = "pid<>'GEN'"
-            opid.DataBind(iXmlProvider.GetDataView("approcess", wh, "porder asc"), True, iItemType.None, "")
+            opid.DataBind(iXmlProvider.GetDataView("approcess", wh, "porder asc"), True, iItemType.ItemIsString, "")
 
             ' Checked on first load only; the button's Enabled state is kept in view state across
             ' postbacks.
@@ -62,7 +62,7 @@ Public Class genw03
                     Label1.Text = "存档成功！"
                     ' Rebinds without the GEN filter, so the new code is an item before it is
                     ' selected below.
-                    opid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True, iItemType.None, "")
+                    opid.DataBind(iXmlProvider.GetDataView("approcess", "", "porder asc"), True, iItemType.ItemIsString, "")
                     opid.iValue = pid.iValue
                     Response.Redirect("genw_model3.aspx?pid=" + opid.iValue)
                 Catch oEx As Exception

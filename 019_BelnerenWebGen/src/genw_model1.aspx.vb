@@ -32,8 +32,8 @@ Public Class genw_model1
             Else
                 sqlstr = "select table_name as name from user_tables  order by table_name"
             End If
-            tbnamem.DataBind(sqlstr, True, iItemType.All, "")
-            tbnames.DataBind(sqlstr, True, iItemType.All, "")
+            tbnamem.DataBind(sqlstr, True, iItemType.ItemIsString, "")
+            tbnames.DataBind(sqlstr, True, iItemType.ItemIsString, "")
 
             pid.iValue = Request("pid")
             recpc = iXmlProvider.SelectSingleRecord("approcess", Request("pid"))

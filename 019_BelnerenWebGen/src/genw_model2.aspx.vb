@@ -40,7 +40,7 @@ Public Class genw_model2
                 sSql = "select table_name as name from user_tables union Select view_name from user_views"
             End If
 
-            tbnamem.DataBind(sSql, True, iItemType.Empty, "")
+            tbnamem.DataBind(sSql, True, iItemType.ItemIsString, "")
 
             pid.iValue = Request("pid")
 

@@ -41,8 +41,8 @@ Public Class genw_model3
                 sSql = "select table_name as name from user_tables order by table_name"
             End If
 
-            tbnamem.DataBind(sSql, True, iItemType.Empty, "")
-            tbnames.DataBind(sSql, True, iItemType.Empty, "")
+            tbnamem.DataBind(sSql, True, iItemType.ItemIsString, "")
+            tbnames.DataBind(sSql, True, iItemType.ItemIsString, "")
 
             pid.iValue = Request("pid")
 

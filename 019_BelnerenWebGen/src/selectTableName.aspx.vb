@@ -25,7 +25,7 @@ Public Class selectTableName
                 Case Else
                     sql = "select name as tname,name as tid from SysObjects where xtype='u' and name like '%" & qname & "%' order by name"
             End Select
-            tableName.DataBind(sql, False, iItemType.None, "")
+            tableName.DataBind(sql, False, iItemType.ItemIsString, "")
         End If
     End Sub
 
@@ -47,6 +47,6 @@ Public Class selectTableName
             Case Else
                 sql = "select name as tname,name as tid from SysObjects where xtype='u' and name like '%" & qname & "%' order by name"
         End Select
-        tableName.DataBind(sql, False, iItemType.None, "")
+        tableName.DataBind(sql, False, iItemType.ItemIsString, "")
     End Sub
 End Class

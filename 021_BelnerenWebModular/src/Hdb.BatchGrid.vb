@@ -231,7 +231,7 @@ Partial Public Class Hdb
                             Else
                                 If tmpisdisplay = "1" And tmpisdisable = "0" Then
                                     Dim Operatext As New iTextBox
-                                    Operatext.ItemType = iItemType.Normal
+                                    Operatext.ItemType = iItemType.ItemIsString
                                     Operatext.ID = tmpfield & "_GridViewEdit"
                                     Operatext.Title = tmpfname
                                     If tmpClassName <> "" Then Operatext.CssClass = tmpClassName
@@ -266,7 +266,7 @@ Partial Public Class Hdb
                         Case "05"
                             If tmpisdisplay = "1" And tmpisdisable = "0" Then
                                 Dim OperaMemo As New iTextBox
-                                OperaMemo.ItemType = iItemType.Normal
+                                OperaMemo.ItemType = iItemType.ItemIsString
                                 OperaMemo.TextMode = TextBoxMode.MultiLine
                                 OperaMemo.Width = New Unit(100)
                                 OperaMemo.Height = New Unit(100)

@@ -360,7 +360,7 @@ Partial Public Class Hdb
                         Else
                             If strPageType = "1" And strIsDisable = "0" Then
                                 Dim iTextBox1 As iTextBox = New iTextBox
-                                iTextBox1.ItemType = iItemType.Ordinary
+                                iTextBox1.ItemType = iItemType.ItemIsString
                                 iTextBox1.ID = strControlID
                                 iTextBox1.Attributes.Add("griddataschema", Gid)
                                 iTextBox1.Title = strTitleString
@@ -431,7 +431,7 @@ Partial Public Class Hdb
                     Case "05"    '如果不可见就不添加控件
                         If strPageType = "1" And strIsDisable = "0" Then
                             Dim iTextBox1 As iTextBox = New iTextBox
-                            iTextBox1.ItemType = iItemType.Ordinary
+                            iTextBox1.ItemType = iItemType.ItemIsString
                             iTextBox1.TextMode = TextBoxMode.MultiLine
                             iTextBox1.Width = New Unit(100)
                             iTextBox1.Height = New Unit(100)
@@ -547,7 +547,7 @@ Partial Public Class Hdb
                 End If
                 If blnIsParentKeyBody Then
                     Dim ParentObject1 As iTextBox = New iTextBox
-                    ParentObject1.ItemType = iItemType.Ordinary
+                    ParentObject1.ItemType = iItemType.ItemIsString
                     ParentObject1.ID = String.Format("{0}_{1}_ParentKey", Gid, strBodyKey)
                     ParentObject1.Attributes.Add("iField", strBodyKey)
                     ParentObject1.Attributes.Add("iParentField", strKeyBodyKey)

@@ -621,13 +621,13 @@ Partial Public Class Hdb
 
                                 Select Case fieldtype
                                     Case "numeric"
-                                        iTB.NumericType = iItemType.Numeric
+                                        iTB.NumericType = iItemType.ItemIsNumeric
                                     Case "int", "idy"
-                                        iTB.NumericType = iItemType.Integer
+                                        iTB.NumericType = iItemType.ItemIsInt
                                     Case "money"
-                                        iTB.NumericType = iItemType.Money
+                                        iTB.NumericType = iItemType.ItemIsMoney
                                     Case "intmoney"
-                                        iTB.NumericType = iItemType.CNYMoney
+                                        iTB.NumericType = iItemType.ItemIsMoney
                                 End Select
 
 

@@ -256,7 +256,7 @@ Partial Public Class Hdb
                     WhereCondition1 = WhereCondition1 & " and fid<>'" & fid & "'"
 
                     Dim amText As iTextBox = New iTextBox
-                    amText.ItemType = iItemType.GeneralText
+                    amText.ItemType = iItemType.ItemIsString
                     amText.Width = Unit.Pixel(100)
                     amText.ID = fid
                     amText.Title = Fname

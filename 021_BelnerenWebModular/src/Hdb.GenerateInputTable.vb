@@ -254,10 +254,10 @@ Partial Public Class Hdb
                             ' Plain text blocks quote, percent, ampersand, hash, backslash and
                             ' double-quote characters.
                             Select Case lvTextBox.ItemType
-                                Case iItemType.iCurrency, iItemType.iDecimal, iItemType.iFVP, iItemType.iPer
+                                Case iItemType.ItemIsMoney, iItemType.ItemIsNumeric, iItemType.ItemIsNumeric, iItemType.ItemIsNumeric
                                     lvTextBox.Precision = lvPrecision
                                     lvTextBox.HasSeparator = (lvSeparator = "1")
-                                Case iItemType.iText
+                                Case iItemType.ItemIsString
                                     lvTextBox.ExcludeCharType = ExcludeType.Customer
                                     lvTextBox.ExcludeChars = "'%&#\"""
                             End Select
@@ -296,13 +296,13 @@ Partial Public Class Hdb
 
                             ' A range label is prefixed with the localised "Titile_Between" text.
                             lvlabel.Text = iMessage.GetString("Titile_Between") & lvtitelString & ":"
-                            If GetFieldType(lvFieldtype) = iItemType.iDate Then
+                            If GetFieldType(lvFieldtype) = iItemType.ItemIsDate Then
                                 lvTextBoxleft_td.ID = lvTableName & "_tc_title"
                                 ' The title cell gets a fixed "_tc_title" ID so the startup script
                                 ' can find it. The script also receives the start and end control
                                 ' IDs. Only date and month fields get the ID and the script.
                                 oRow.Page.ClientScript.RegisterStartupScript(GetType(String), "x_" & lvTableName, "iDateBehavior(""" & lvTableName & "_tc_title"",""" & lvTableName & """,""end" & lvTableName & """).initial();" & vbCrLf, True)
-                            ElseIf GetFieldType(lvFieldtype) = iItemType.iMonth Then
+                            ElseIf GetFieldType(lvFieldtype) = iItemType.ItemIsMonth Then
                                 lvTextBoxleft_td.ID = lvTableName & "_tc_title"
                                 oRow.Page.ClientScript.RegisterStartupScript(GetType(String), "x_" & lvTableName, "iMonthBehavior(""" & lvTableName & "_tc_title"",""" & lvTableName & """,""end" & lvTableName & """).initial();" & vbCrLf, True)
                             End If

@@ -201,12 +201,12 @@ Partial Public Class Hdb
                         cl.ID = sControlID & "_tc_title"
 
                         If Not String.IsNullOrEmpty(sMsgVal) Then
-                            If GetFieldType(sFieldtype) = iItemType.iDate Then
+                            If GetFieldType(sFieldtype) = iItemType.ItemIsDate Then
                                 ' The script key is the field ID plus "_tc_tx", so one behaviour
                                 ' script is registered per field. Only date and month fields get
                                 ' one.
                                 Me.FormTable.Page.ClientScript.RegisterStartupScript(GetType(String), sControlID & "_tc_tx", "iDateBehavior(""" & sControlID & "_tc_title"",""" & sControlID & """,""" & sMsgVal & """).initial();", True)
-                            ElseIf GetFieldType(sFieldtype) = iItemType.iMonth Then
+                            ElseIf GetFieldType(sFieldtype) = iItemType.ItemIsMonth Then
                                 Me.FormTable.Page.ClientScript.RegisterStartupScript(GetType(String), sControlID & "_tc_tx", "iMonthBehavior(""" & sControlID & "_tc_title"",""" & sControlID & """,""" & sMsgVal & """).initial();", True)
                             End If
                         End If
@@ -243,7 +243,7 @@ Partial Public Class Hdb
                         Select Case tb.ItemType
                             ' Precision and separator apply only to numeric types; separator "1"
                             ' turns grouping on.
-                            Case iItemType.iInteger, iItemType.iDecimal, iItemType.iMoney, iItemType.ipercentage
+                            Case iItemType.ItemIsInt, iItemType.ItemIsNumeric, iItemType.ItemIsMoney, iItemType.ItemIsNumeric
                                 tb.Precision = sPrecision
                                 tb.HasSeparator = (sSeparator = "1")
                         End Select

@@ -335,13 +335,13 @@ Public Class PgSqlAnlayzer
                                     End If
                                     Select Case ftype
                                         Case "numeric"
-                                            ci.NumericType = iItemType.DoubleType
+                                            ci.NumericType = iItemType.ItemIsNumeric
                                         Case "money"
-                                            ci.NumericType = iItemType.CurrencyType
+                                            ci.NumericType = iItemType.ItemIsMoney
                                         Case "intmoney"
-                                            ci.NumericType = iItemType.IntCurrencyType
+                                            ci.NumericType = iItemType.ItemIsIntegerMoney
                                         Case "int", "idy"
-                                            ci.NumericType = iItemType.IntType
+                                            ci.NumericType = iItemType.ItemIsInt
                                     End Select
                                     If allownull = "0" Then '控制只能非空，不允许置空
                                         ci.AllowNull = False
@@ -432,13 +432,13 @@ Public Class PgSqlAnlayzer
                                     End If
                                     Select Case ftype
                                         Case "numeric"
-                                            ci.NumericType = iItemType.DoubleType
+                                            ci.NumericType = iItemType.ItemIsNumeric
                                         Case "money"
-                                            ci.NumericType = iItemType.CurrencyType
+                                            ci.NumericType = iItemType.ItemIsMoney
                                         Case "intmoney"
-                                            ci.NumericType = iItemType.IntCurrencyType
+                                            ci.NumericType = iItemType.ItemIsIntegerMoney
                                         Case "int", "idy"
-                                            ci.NumericType = iItemType.IntType
+                                            ci.NumericType = iItemType.ItemIsInt
                                     End Select
                                     If allownull = "0" Then
                                         ci.AllowNull = False
@@ -509,13 +509,13 @@ Public Class PgSqlAnlayzer
                                     Dim ci As New iTextBoxNumeric '文本数字
                                     Select Case ftype
                                         Case "numeric"
-                                            ci.NumericType = iItemType.DoubleType
+                                            ci.NumericType = iItemType.ItemIsNumeric
                                         Case "money"
-                                            ci.NumericType = iItemType.CurrencyType
+                                            ci.NumericType = iItemType.ItemIsMoney
                                         Case "intmoney"
-                                            ci.NumericType = iItemType.IntCurrencyType
+                                            ci.NumericType = iItemType.ItemIsIntegerMoney
                                         Case "int", "idy"
-                                            ci.NumericType = iItemType.IntType
+                                            ci.NumericType = iItemType.ItemIsInt
                                     End Select
                                     ci.ID = "end" & fid
                                     If autopb Then

@@ -338,13 +338,13 @@ Public Class SqlAnalyzer
                                     End If
                                     Select Case fieldtype
                                         Case "numeric"
-                                            Numeric.NumericType = iItemType.Numeric
+                                            Numeric.NumericType = iItemType.ItemIsNumeric
                                         Case "money"
-                                            Numeric.NumericType = iItemType.Money
+                                            Numeric.NumericType = iItemType.ItemIsMoney
                                         Case "intmoney"
-                                            Numeric.NumericType = iItemType.IntMoney
+                                            Numeric.NumericType = iItemType.ItemIsIntegerMoney
                                         Case "int", "idy"
-                                            Numeric.NumericType = iItemType.Int
+                                            Numeric.NumericType = iItemType.ItemIsInt
                                     End Select
                                     If AllownULL = "0" Then
                                         Numeric.AllowNull = False
@@ -439,13 +439,13 @@ Public Class SqlAnalyzer
 
                                     Select Case fieldtype
                                         Case "numeric"
-                                            Numeric.NumericType = iItemType.Numeric
+                                            Numeric.NumericType = iItemType.ItemIsNumeric
                                         Case "money"
-                                            Numeric.NumericType = iItemType.Money
+                                            Numeric.NumericType = iItemType.ItemIsMoney
                                         Case "intmoney"
-                                            Numeric.NumericType = iItemType.IntMoney
+                                            Numeric.NumericType = iItemType.ItemIsIntegerMoney
                                         Case "int", "idy"
-                                            Numeric.NumericType = iItemType.Int
+                                            Numeric.NumericType = iItemType.ItemIsInt
                                     End Select
                                     If AllownULL = "0" Then
                                         Numeric.AllowNull = False
@@ -520,13 +520,13 @@ Public Class SqlAnalyzer
                                     Dim Numeric As New iTextBoxNumeric
                                     Select Case fieldtype
                                         Case "numeric"
-                                            Numeric.NumericType = iItemType.Numeric
+                                            Numeric.NumericType = iItemType.ItemIsNumeric
                                         Case "money"
-                                            Numeric.NumericType = iItemType.Money
+                                            Numeric.NumericType = iItemType.ItemIsMoney
                                         Case "intmoney"
-                                            Numeric.NumericType = iItemType.IntMoney
+                                            Numeric.NumericType = iItemType.ItemIsIntegerMoney
                                         Case "int", "idy"
-                                            Numeric.NumericType = iItemType.Int
+                                            Numeric.NumericType = iItemType.ItemIsInt
                                     End Select
                                     Numeric.ID = "end" + _fid
                                     'exist the back-data event

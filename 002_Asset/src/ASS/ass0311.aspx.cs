@@ -24,23 +24,23 @@ namespace ASS
                 compid.iValue = Belneren.Web.Business.Business.Compid;
 
                 string queryString1 = "select classhname,classhid from assclassh";
-                classhid.DataBind(queryString1, true, Belneren.Web.iItemType.ListItem, "0");
+                classhid.DataBind(queryString1, true, Belneren.Web.iItemType.ItemIsString, "0");
 
                 // The middle list is filtered by the top list's value right after that list is
                 // bound, so the top level must be bound first.
                 string queryString2 = "select classmname,classmid from assclassm where classhid = '" + SqlQuote(classhid.iValue) + "'";
-                classmid.DataBind(queryString2, true, Belneren.Web.iItemType.ListItem, "0");
+                classmid.DataBind(queryString2, true, Belneren.Web.iItemType.ItemIsString, "0");
 
                 // Needs both upper values, so it must run after the middle list is bound.
                 string queryString3 = "select classbname,classbid from assclassb where classhid = '" + SqlQuote(classhid.iValue) + "' and classmid = '" + SqlQuote(classmid.iValue) + "'";
-                classbid.DataBind(queryString3, true, Belneren.Web.iItemType.ListItem, "0");
+                classbid.DataBind(queryString3, true, Belneren.Web.iItemType.ItemIsString, "0");
 
                 // Session["compid"] must already be set, or ToString throws.
                 string queryString4 = "select name,deptid from dept where compid = '" + SqlQuote(Session["compid"].ToString()) + "'";
-                deptid.DataBind(queryString4, true, Belneren.Web.iItemType.ListItem, "0");
+                deptid.DataBind(queryString4, true, Belneren.Web.iItemType.ItemIsString, "0");
 
                 string queryString6 = "select othername,code from apcodeb where otherid = 'ASC'";
-                codeasc.DataBind(queryString6, true, Belneren.Web.iItemType.ListItem, "0");
+                codeasc.DataBind(queryString6, true, Belneren.Web.iItemType.ItemIsString, "0");
 
             }
         }
@@ -75,20 +75,20 @@ namespace ASS
         protected void classhid_SelectedIndexChanged(object sender, EventArgs e)
         {
             string queryString2 = "select classmname,classmid from assclassm where classhid = '" + SqlQuote(classhid.iValue) + "'";
-            classmid.DataBind(queryString2, true, Belneren.Web.iItemType.ListItem, "0");
+            classmid.DataBind(queryString2, true, Belneren.Web.iItemType.ItemIsString, "0");
 
             // Built only after the middle list is rebound, so the bottom list follows the new
             // middle value, not the old one.
             string queryString3 = "select classbname,classbid from assclassb where classhid = '" + SqlQuote(classhid.iValue) + "' and classmid = '" + SqlQuote(classmid.iValue) + "'";
 
-            classbid.DataBind(queryString3, true, Belneren.Web.iItemType.ListItem, "0");
+            classbid.DataBind(queryString3, true, Belneren.Web.iItemType.ItemIsString, "0");
         }
 
         protected void classmid_SelectedIndexChanged(object sender, EventArgs e)
         {
             string queryString3 = "select classbname,classbid from assclassb where classhid = '" + SqlQuote(classhid.iValue) + "' and classmid = '" + SqlQuote(classmid.iValue) + "'";
 
-            classbid.DataBind(queryString3, true, Belneren.Web.iItemType.ListItem, "0");
+            classbid.DataBind(queryString3, true, Belneren.Web.iItemType.ItemIsString, "0");
         }
 
         private static string SqlQuote(string value)

@@ -52,9 +52,9 @@ Namespace UI
             If Not IsPostBack Then
                 compid.iValue = "01"
                 Const codes As String = "select name, code from (values ('Cash','01'),('Bank','02')) t(name, code) order by code"
-                kind.DataBind(codes, True, iItemType.Select, "02")
+                kind.DataBind(codes, True, iItemType.ItemIsString, "02")
                 buydate.DataBind("select d, k from (values (date '2024-01-05', 'a')) t(d, k)", False, iItemType.ItemIsDate)
-                kinds.DataBind(codes, False, iItemType.None, "")
+                kinds.DataBind(codes, False, iItemType.ItemIsString, "")
                 pay.DataBind(codes, "")
             End If
             MyBase.OnLoad(e)
