@@ -34,15 +34,6 @@ Public Enum PageType
     ReportNormal = 5 '普通报表 
     ReportCR = 15 '水晶报表
     TreeView = 12 '008-设备树形结构
-
-    '021 Hdb所用的名稱(同一個值),依GetPgHandle的容器分組:pghandle9(13,16,18)上表下單、pghandle7(11,12,14,17,20,21)左表右單
-    TSGridSOT = DoubleConvert_C : TSGridMOT = DoubleConvert_D
-    MGridSOT1 = DoubleLeftRight_C : MGridSOT2 = DoubleLeftRight_D
-    MGridSOE1 = SingleLeftRight_B : MGridSOE2 = TreeView
-    TMGridMOT = TabpeFormMul : TMGridSOT = TabpeFormSgl
-    SGridNQ1 = SingleConvert_B : SGridNQ2 = DoubleConvert_B
-    '019 GEN0202(規格書)所用的名稱:表身為編輯表格(17,只有g/f/bg)、主檔為編輯表格(19,只有g)
-    MultDetailPage = DoubleLeftRight_D : MultMasterPage = SingleEditGrid
 End Enum
 
 ''' <summary>

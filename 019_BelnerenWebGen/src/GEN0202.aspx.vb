@@ -136,8 +136,8 @@ Public Class GEN0202
             ' "g"; a "bg" group counts only on a multi-detail page and a "g" group only on a
             ' multi-master page.
             If groupRow("formtype") <> "bg" And groupRow("formtype") <> "g" Or _
-               (ModularService.ReturnPageType(groupRow("pgid"), "") = PageType.MultDetailPage And groupRow("formtype") = "bg") Or _
-               (ModularService.ReturnPageType(groupRow("pgid"), "") = PageType.MultMasterPage And groupRow("formtype") = "g") Then
+               (ModularService.ReturnPageType(groupRow("pgid"), "") = PageType.DoubleLeftRight_D And groupRow("formtype") = "bg") Or _
+               (ModularService.ReturnPageType(groupRow("pgid"), "") = PageType.SingleEditGrid And groupRow("formtype") = "g") Then
                 Dim fieldView As DataView = iXmlProvider.GetDataView("apfield", "gid='" & groupRow("gid") & "'")
                 Dim tdatarows As DataRowView
                 For Each tdatarows In fieldView

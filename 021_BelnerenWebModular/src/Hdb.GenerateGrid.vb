@@ -147,19 +147,19 @@ Partial Public Class Hdb
                             '超链接链接地址
                             If FormType = "g" Then
                                 Select Case enumpType
-                                    Case PageType.TSGridSOT, PageType.TSGridMOT
+                                    Case PageType.DoubleConvert_C, PageType.DoubleConvert_D
                                         workurl = "Nheadform"
                                         target = "headform"
-                                    Case PageType.MGridSOT1, PageType.MGridSOT2
+                                    Case PageType.DoubleLeftRight_C, PageType.DoubleLeftRight_D
                                         workurl = "Nheadform"
                                         target = "formframe"
-                                    Case PageType.MGridSOE1, PageType.MGridSOE2
+                                    Case PageType.SingleLeftRight_B, PageType.TreeView
                                         workurl = "NEditform"
                                         target = "formframe"
-                                    Case PageType.TMGridMOT
+                                    Case PageType.TabpeFormMul
                                         workurl = "NTabPageFormMul"
                                         target = "formframe"
-                                    Case PageType.TMGridSOT
+                                    Case PageType.TabpeFormSgl
                                         workurl = "NTabPageFormSgl"
                                         target = "formframe"
                                     Case Else
@@ -168,10 +168,10 @@ Partial Public Class Hdb
                                 End Select
                             Else
                                 Select Case enumpType
-                                    Case PageType.SGridNQ1, PageType.SGridNQ2
+                                    Case PageType.SingleConvert_B, PageType.DoubleConvert_B
                                         workurl = "bodyform3"
                                         target = "bodyform"
-                                    Case PageType.TSGridSOT, PageType.TSGridMOT
+                                    Case PageType.DoubleConvert_C, PageType.DoubleConvert_D
                                         workurl = "Nbodyform3"
                                         target = "bodyform"
                                     Case Else
