@@ -117,14 +117,6 @@ Public Enum iControlType
     iSelectDate = 11 '时间范围
     ScriptButton = 12 '脚本输入按钮
     Hidden = 13 '隐藏控件
-
-    '021 Hdb(编辑表格、批处理表格)所用的名稱(同一個值)
-    Text = TextBox : Memo = TextBox : TextArea = TextBox
-    Numeric = TextBoxNumeric : TextBoxNumered = TextBoxNumeric
-    [Date] = TextBoxDate : Month = TextBoxMonth
-    SelectForm = iSelectForm : SelectDate = iSelectDate
-    BindRecord = DropDownList '绑定记录集
-    none = Label : NoBind = Label '不编辑
 End Enum
 
 ''' <summary>

@@ -203,7 +203,7 @@ Partial Public Class Hdb
                                     If tmpStyles <> "" Then Operanum.Attributes("Style") = tmpStyles
                                     HiddenPanel.Controls.Add(Operanum)
                                 End If
-                                Newbf.ControlType = iControlType.Numeric
+                                Newbf.ControlType = iControlType.TextBoxNumeric
                             ElseIf tmpfieldtype = "date" Then
                                 If tmpisdisplay = "1" And tmpisdisable = "0" Then
                                     Dim OperaDate As New iTextBoxDate
@@ -216,7 +216,7 @@ Partial Public Class Hdb
                                     If tmpStyles <> "" Then OperaDate.Attributes("Style") = tmpStyles
                                     HiddenPanel.Controls.Add(OperaDate)
                                 End If
-                                Newbf.ControlType = iControlType.Date
+                                Newbf.ControlType = iControlType.TextBoxDate
                             ElseIf tmpfieldtype = "month" Then
                                 If tmpisdisplay = "1" And tmpisdisable = "0" Then
                                     Dim OperaMonth As New iTextBoxMonth
@@ -227,7 +227,7 @@ Partial Public Class Hdb
                                     If tmpStyles <> "" Then OperaMonth.Attributes("Style") = tmpStyles
                                     HiddenPanel.Controls.Add(OperaMonth)
                                 End If
-                                Newbf.ControlType = iControlType.Month
+                                Newbf.ControlType = iControlType.TextBoxMonth
                             Else
                                 If tmpisdisplay = "1" And tmpisdisable = "0" Then
                                     Dim Operatext As New iTextBox
@@ -238,7 +238,7 @@ Partial Public Class Hdb
                                     If tmpStyles <> "" Then Operatext.Attributes("Style") = tmpStyles
                                     HiddenPanel.Controls.Add(Operatext)
                                 End If
-                                Newbf.ControlType = iControlType.Text
+                                Newbf.ControlType = iControlType.TextBox
                             End If
 
                         Case "02"
@@ -276,7 +276,7 @@ Partial Public Class Hdb
                                 If tmpStyles <> "" Then OperaMemo.Attributes("Style") = tmpStyles
                                 HiddenPanel.Controls.Add(OperaMemo)
                             End If
-                            Newbf.ControlType = iControlType.TextArea
+                            Newbf.ControlType = iControlType.TextBox
                         Case "12"
                             If tmpisdisplay = "1" And tmpisdisable = "0" Then
                                 Dim operastatus As New iDropDownInput
@@ -314,11 +314,11 @@ Partial Public Class Hdb
                                 If tmpStyles <> "" Then oDate.cssStyle = tmpStyles
                                 HiddenPanel.Controls.Add(oDate)
                             End If
-                            Newbf.ControlType = iControlType.SelectDate
+                            Newbf.ControlType = iControlType.iSelectDate
                         Case Else
                             ' This covers "08" (disabled and identity fields) and any unknown
                             ' code; such columns get no editor.
-                            Newbf.ControlType = iControlType.none
+                            Newbf.ControlType = iControlType.Label
                     End Select
 
                     If Not _IsPostBack Then GridView.Columns.Add(Newbf)
@@ -332,7 +332,7 @@ Partial Public Class Hdb
                     Newbf.ReadOnly = True
                     Newbf.isDisplay = False
                     Newbf.isPrimaryKey = False
-                    Newbf.ControlType = iControlType.none
+                    Newbf.ControlType = iControlType.Label
                     If Not _IsPostBack Then GridView.Columns.Add(Newbf)
                 End If
             Next

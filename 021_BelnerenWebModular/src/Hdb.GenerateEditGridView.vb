@@ -323,7 +323,7 @@ Partial Public Class Hdb
                                 End If
                                 HiddenPanel.Controls.Add(iTextBoxNumeric1)
                             End If
-                            bf.ControlType = iControlType.TextBoxNumered
+                            bf.ControlType = iControlType.TextBoxNumeric
                         ElseIf strfieldtype = "date" Then
                             If strPageType = "1" And strIsDisable = "0" Then
                                 Dim iTextBoxDate1 As iTextBoxDate = New iTextBoxDate
@@ -447,7 +447,7 @@ Partial Public Class Hdb
                             HiddenPanel.Controls.Add(iTextBox1)
                         End If
 
-                        bf.ControlType = iControlType.Memo
+                        bf.ControlType = iControlType.TextBox
                     Case "11"    '如果不可见就不添加控件
                         If strPageType = "1" And strIsDisable = "0" Then
                             Dim iSelectForm1 As iSelectForm = New iSelectForm
@@ -475,7 +475,7 @@ Partial Public Class Hdb
                             HiddenPanel.Controls.Add(iSelectForm1)
                         End If
                         bf.ValueType = strDisplayType
-                        bf.ControlType = iControlType.SelectForm
+                        bf.ControlType = iControlType.iSelectForm
                     Case "12"    '如果不可见就不添加控件
                         If strPageType = "1" And strIsDisable = "0" Then
                             Dim iDropDownInput1 As iDropDownInput = New iDropDownInput
@@ -519,12 +519,12 @@ Partial Public Class Hdb
                             End If
                             HiddenPanel.Controls.Add(iSelectDate1)
                         End If
-                        bf.ControlType = iControlType.SelectDate
+                        bf.ControlType = iControlType.iSelectDate
                     Case "10" '绑定记录集
-                        bf.ControlType = iControlType.BindRecord
+                        bf.ControlType = iControlType.DropDownList
                         bf.ValueType = strDisplayType
                     Case Else
-                        bf.ControlType = iControlType.NoBind
+                        bf.ControlType = iControlType.Label
                 End Select
 
                 If Not IsValue Then
@@ -562,7 +562,7 @@ Partial Public Class Hdb
                         bf2.ReadOnly = True
                         bf2.isDisplay = False
                         bf2.isPrimaryKey = False
-                        bf2.ControlType = iControlType.NoBind
+                        bf2.ControlType = iControlType.Label
                         bf2.DefaultFrom = strDefaultFrom
                         bf2.DefaultValue = strParentField
                         EditControl.Columns.Add(bf2)
