@@ -143,16 +143,6 @@ End Enum
 Public Enum iDateType
     ItemIsMonth = 0 '设定为月份
     ItemIsDate = 1 '设定为日期
-
-    'Other names the callers give the same two settings
-    Month = ItemIsMonth
-    MonthType = ItemIsMonth
-    YearMonth = ItemIsMonth
-    [Date] = ItemIsDate
-    DateType = ItemIsDate
-    DefaultType = ItemIsDate
-    full = ItemIsDate
-    Normal = ItemIsDate
 End Enum
 
 ''' <summary>

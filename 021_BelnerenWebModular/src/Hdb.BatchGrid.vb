@@ -207,7 +207,7 @@ Partial Public Class Hdb
                             ElseIf tmpfieldtype = "date" Then
                                 If tmpisdisplay = "1" And tmpisdisable = "0" Then
                                     Dim OperaDate As New iTextBoxDate
-                                    OperaDate.iItemType = iDateType.Normal
+                                    OperaDate.iItemType = iDateType.ItemIsDate
                                     OperaDate.Title = tmpfname
                                     ' Ten characters fits the "yyyy/MM/dd" display format.
                                     OperaDate.MaxLength = 10

@@ -327,7 +327,7 @@ Partial Public Class Hdb
                         ElseIf strfieldtype = "date" Then
                             If strPageType = "1" And strIsDisable = "0" Then
                                 Dim iTextBoxDate1 As iTextBoxDate = New iTextBoxDate
-                                iTextBoxDate1.iItemType = iDateType.Date
+                                iTextBoxDate1.iItemType = iDateType.ItemIsDate
                                 iTextBoxDate1.Title = strTitleString
                                 iTextBoxDate1.MaxLength = 10
                                 iTextBoxDate1.ID = strControlID

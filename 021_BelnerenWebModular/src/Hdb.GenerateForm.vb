@@ -547,10 +547,10 @@ Partial Public Class Hdb
                                     .Width = 100
                                     If fieldtype = "month" Then
                                         .MaxLength = 7
-                                        .iItemType = iDateType.Month
+                                        .iItemType = iDateType.ItemIsMonth
                                     Else
                                         .MaxLength = 10
-                                        .iItemType = iDateType.DateType
+                                        .iItemType = iDateType.ItemIsDate
                                     End If
                                     If Not dataClassName = "" Then .CssClass = dataClassName
                                     If Not dataStyles = "" Then .Attributes("style") = dataStyles

@@ -481,10 +481,10 @@ Partial Public Class Hdb
                             Select Case fieldtype
                                 Case "month"
                                     textBox.MaxLength = 7
-                                    textBox.iItemType = iDateType.YearMonth
+                                    textBox.iItemType = iDateType.ItemIsMonth
                                 Case Else
                                     textBox.MaxLength = 10
-                                    textBox.iItemType = iDateType.full
+                                    textBox.iItemType = iDateType.ItemIsDate
                             End Select
                             If dataClassName <> "" Then textBox.CssClass = dataClassName
                             If dataStyles <> "" Then textBox.Attributes("style") = dataStyles

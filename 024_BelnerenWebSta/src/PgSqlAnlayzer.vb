@@ -302,11 +302,11 @@ Public Class PgSqlAnlayzer
                                     End If
                                     Dim strMaxValue As String
                                     If ftype = "month" Then
-                                        txtDate.iItemType = iDateType.MonthType
+                                        txtDate.iItemType = iDateType.ItemIsMonth
                                         strMaxValue = "9999/01"
                                         txtDate.MaxLength = 7
                                     Else
-                                        txtDate.iItemType = iDateType.DefaultType
+                                        txtDate.iItemType = iDateType.ItemIsDate
                                         strMaxValue = "9999/01/01"
                                         txtDate.MaxLength = 10
                                     End If
@@ -400,11 +400,11 @@ Public Class PgSqlAnlayzer
                                     End If
                                     Dim strMaxValue As String
                                     If ftype = "month" Then
-                                        txtDate.iItemType = iDateType.MonthType
+                                        txtDate.iItemType = iDateType.ItemIsMonth
                                         strMaxValue = "9999/01"
                                         txtDate.MaxLength = 7
                                     Else
-                                        txtDate.iItemType = iDateType.DefaultType
+                                        txtDate.iItemType = iDateType.ItemIsDate
                                         strMaxValue = "9999/01/01"
                                         txtDate.MaxLength = 10
                                     End If
@@ -483,11 +483,11 @@ Public Class PgSqlAnlayzer
                                     End If
                                     Dim strMaxValue As String
                                     If ftype = "month" Then
-                                        txtDate.iItemType = iDateType.MonthType
+                                        txtDate.iItemType = iDateType.ItemIsMonth
                                         strMaxValue = "9999/01"
                                         txtDate.MaxLength = 7
                                     Else
-                                        txtDate.iItemType = iDateType.DefaultType
+                                        txtDate.iItemType = iDateType.ItemIsDate
                                         strMaxValue = "9999/01/01"
                                         txtDate.MaxLength = 10
                                     End If

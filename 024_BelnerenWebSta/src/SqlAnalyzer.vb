@@ -304,11 +304,11 @@ Public Class SqlAnalyzer
                                     End If
                                     Dim maxStr As String
                                     If fieldtype = "month" Then
-                                        datebox1.iItemType = iDateType.Month
+                                        datebox1.iItemType = iDateType.ItemIsMonth
                                         maxStr = "9999/01"
                                         datebox1.MaxLength = 7
                                     Else
-                                        datebox1.iItemType = iDateType.Date
+                                        datebox1.iItemType = iDateType.ItemIsDate
                                         maxStr = "9999/01/01"
                                         datebox1.MaxLength = 10
                                     End If
@@ -405,11 +405,11 @@ Public Class SqlAnalyzer
                                     End If
                                     Dim maxStr As String
                                     If fieldtype = "month" Then
-                                        datebox1.iItemType = iDateType.Month
+                                        datebox1.iItemType = iDateType.ItemIsMonth
                                         maxStr = "9999/01"
                                         datebox1.MaxLength = 7
                                     Else
-                                        datebox1.iItemType = iDateType.Date
+                                        datebox1.iItemType = iDateType.ItemIsDate
                                         maxStr = "9999/01/01"
                                         datebox1.MaxLength = 10
                                     End If
@@ -493,11 +493,11 @@ Public Class SqlAnalyzer
                                     End If
                                     Dim maxStr As String
                                     If fieldtype = "month" Then
-                                        datebox2.iItemType = iDateType.Month
+                                        datebox2.iItemType = iDateType.ItemIsMonth
                                         maxStr = "9999/01"
                                         datebox2.MaxLength = 7
                                     Else
-                                        datebox2.iItemType = iDateType.Date
+                                        datebox2.iItemType = iDateType.ItemIsDate
                                         maxStr = "9999/01/01"
                                         datebox2.MaxLength = 10
                                     End If
