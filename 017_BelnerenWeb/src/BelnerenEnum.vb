@@ -159,12 +159,6 @@ Public Enum iDisplayType
     OnlyText = 0 '显示文本 
     OnlyValue = 1 '显示值
     TextAndValue = 2 '显示文本和值
-
-    'Other names the callers give the same settings
-    OnlyInputChangeByInputName = OnlyValue
-    InputAndTextShowInText = TextAndValue
-    TextValueCombin = TextAndValue
-    TextWithValue = TextAndValue
 End Enum
 
 ''' <summary>

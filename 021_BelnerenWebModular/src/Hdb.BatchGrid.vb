@@ -296,7 +296,7 @@ Partial Public Class Hdb
                                 ElseIf tmpDisplayType = "onlyvalue" Then
                                     operastatus.DisplayType = iDisplayType.OnlyValue
                                 Else
-                                    operastatus.DisplayType = iDisplayType.TextWithValue
+                                    operastatus.DisplayType = iDisplayType.TextAndValue
                                 End If
                                 ' The client ID of the grid is passed so the input can address the
                                 ' grid in the browser.

@@ -469,7 +469,7 @@ Partial Public Class Hdb
                             ElseIf strDisplayType = "onlyvalue" Then
                                 iSelectForm1.DisplayType = iDisplayType.OnlyValue
                             Else
-                                iSelectForm1.DisplayType = iDisplayType.TextValueCombin
+                                iSelectForm1.DisplayType = iDisplayType.TextAndValue
 
                             End If
                             HiddenPanel.Controls.Add(iSelectForm1)
@@ -498,7 +498,7 @@ Partial Public Class Hdb
                             ElseIf strDisplayType = "onlyvalue" Then
                                 iDropDownInput1.DisplayType = iDisplayType.OnlyValue
                             Else
-                                iDropDownInput1.DisplayType = iDisplayType.TextValueCombin
+                                iDropDownInput1.DisplayType = iDisplayType.TextAndValue
                             End If
                             iDropDownInput1.GridViewId = GridView.ClientID
                             HiddenPanel.Controls.Add(iDropDownInput1)

@@ -645,9 +645,9 @@ Partial Public Class Hdb
                             End If
                             Select Case lvDisplayType.ToUpper
                                 Case "ONLYVALUE"
-                                    lvDropDownInput.DisplayType = iDisplayType.OnlyInputChangeByInputName
+                                    lvDropDownInput.DisplayType = iDisplayType.OnlyValue
                                 Case "TEXTANDVALUE"
-                                    lvDropDownInput.DisplayType = iDisplayType.InputAndTextShowInText
+                                    lvDropDownInput.DisplayType = iDisplayType.TextAndValue
                                 Case Else
                                     lvDropDownInput.DisplayType = iDisplayType.OnlyText
                             End Select
@@ -742,9 +742,9 @@ Partial Public Class Hdb
                             End If
                             Select Case lvDisplayType.ToUpper
                                 Case "ONLYVALUE"
-                                    lvDropDownInput.DisplayType = iDisplayType.OnlyInputChangeByInputName
+                                    lvDropDownInput.DisplayType = iDisplayType.OnlyValue
                                 Case "TEXTANDVALUE"
-                                    lvDropDownInput.DisplayType = iDisplayType.InputAndTextShowInText
+                                    lvDropDownInput.DisplayType = iDisplayType.TextAndValue
                                 Case Else
                                     lvDropDownInput.DisplayType = iDisplayType.OnlyText
                             End Select
@@ -817,9 +817,9 @@ Partial Public Class Hdb
                             End If
                             Select Case lvDisplayType.ToUpper
                                 Case "ONLYVALUE"
-                                    lvDropDownInput.DisplayType = iDisplayType.OnlyInputChangeByInputName
+                                    lvDropDownInput.DisplayType = iDisplayType.OnlyValue
                                 Case "TEXTANDVALUE"
-                                    lvDropDownInput.DisplayType = iDisplayType.InputAndTextShowInText
+                                    lvDropDownInput.DisplayType = iDisplayType.TextAndValue
                                 Case Else
                                     lvDropDownInput.DisplayType = iDisplayType.OnlyText
                             End Select
