@@ -195,19 +195,6 @@ Public Enum iValueType
     OnOff = 3 'On和Off
     TrueFalse = 4 'True和False
     OpenClose = 5 'Open和Close
-
-    'Other names the callers give the same formats
-    Digit = l0
-    Binary = l0
-    OneZero = l0
-    Num = l0
-    Normal = l0
-    YesOrNo = YesNo
-    TF = TrueFalse
-    TrueAndFalse = TrueFalse
-    OpenColse = OpenClose
-    OpenORClose = OpenClose
-    STATE = OpenClose
 End Enum
 
 ''' <summary>

@@ -780,7 +780,7 @@ Partial Public Class Hdb
                                 End If
 
                             Case "YESNO"
-                                iCheckboxlist.ValueType = iValueType.YesOrNo
+                                iCheckboxlist.ValueType = iValueType.YesNo
                                 If Not NewLoad Then
                                     If tempValue = "on" Then
                                         tempValue = "YES"
@@ -804,7 +804,7 @@ Partial Public Class Hdb
                                 End If
 
                             Case "OPENCLOSE" '开关
-                                iCheckboxlist.ValueType = iValueType.OpenORClose
+                                iCheckboxlist.ValueType = iValueType.OpenClose
                                 If Not NewLoad Then
                                     If tempValue = "on" Then
                                         tempValue = "OPEN"
@@ -816,7 +816,7 @@ Partial Public Class Hdb
                                 End If
 
                             Case "TF" 'True or False
-                                iCheckboxlist.ValueType = iValueType.TF
+                                iCheckboxlist.ValueType = iValueType.TrueFalse
                                 If Not NewLoad Then
                                     If tempValue = "on" Then
                                         tempValue = "TRUE"
@@ -828,7 +828,7 @@ Partial Public Class Hdb
                                 End If
 
                             Case Else
-                                iCheckboxlist.ValueType = iValueType.Binary
+                                iCheckboxlist.ValueType = iValueType.l0
                                 If Not NewLoad Then
                                     If tempValue = "on" Then
                                         tempValue = "1"

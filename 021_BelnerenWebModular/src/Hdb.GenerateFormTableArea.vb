@@ -735,7 +735,7 @@ Partial Public Class Hdb
                                 If FieldValue <> "ON" Then FieldValue = "OFF"
                             End If
                         Case "OPENCLOSE"
-                            checkBox.ValueType = iValueType.STATE
+                            checkBox.ValueType = iValueType.OpenClose
                             If Not NewLoad Then
                                 If FieldValue = "on" Then
                                     FieldValue = "OPEN"
@@ -746,7 +746,7 @@ Partial Public Class Hdb
                                 If FieldValue <> "OPEN" Then FieldValue = "CLOSE"
                             End If
                         Case "TF"
-                            checkBox.ValueType = iValueType.TrueAndFalse
+                            checkBox.ValueType = iValueType.TrueFalse
                             If Not NewLoad Then
                                 If FieldValue = "on" Then
                                     FieldValue = "TRUE"
@@ -758,7 +758,7 @@ Partial Public Class Hdb
                             End If
                         ' Any other displayType, including empty, stores "1" and "0".
                         Case Else
-                            checkBox.ValueType = iValueType.Digit
+                            checkBox.ValueType = iValueType.l0
                             If Not NewLoad Then
                                 If FieldValue = "on" Then
                                     FieldValue = "1"

@@ -450,7 +450,7 @@ Partial Public Class Hdb
                                     RequestValue(lvTableName) = "OFF"
                                 End If
                             Case Else
-                                lvCheckBox.ValueType = iValueType.Num
+                                lvCheckBox.ValueType = iValueType.l0
                                 If LCase(RequestValue(lvTableName)) = "on" Or LCase(RequestValue(lvTableName)) = "true" _
                                 Or RequestValue(lvTableName) = "1" Then
                                     RequestValue(lvTableName) = "1"

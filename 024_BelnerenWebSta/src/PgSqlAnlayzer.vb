@@ -578,9 +578,9 @@ Public Class PgSqlAnlayzer
                             Case "OPENCLOSE"
                                 chk.ValueType = iValueType.OpenClose
                             Case "TF"
-                                chk.ValueType = iValueType.TF
+                                chk.ValueType = iValueType.TrueFalse
                             Case Else
-                                chk.ValueType = iValueType.OneZero
+                                chk.ValueType = iValueType.l0
                         End Select
                         chk.iValue = PBValue
                         td.Controls.Add(chk)

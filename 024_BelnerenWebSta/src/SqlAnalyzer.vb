@@ -587,11 +587,11 @@ Public Class SqlAnalyzer
                             Case "ONOFF"
                                 _checkBox.ValueType = iValueType.OnOff
                             Case "OPENCLOSE"
-                                _checkBox.ValueType = iValueType.OpenColse
+                                _checkBox.ValueType = iValueType.OpenClose
                             Case "TF"
-                                _checkBox.ValueType = iValueType.TF
+                                _checkBox.ValueType = iValueType.TrueFalse
                             Case Else
-                                _checkBox.ValueType = iValueType.Normal
+                                _checkBox.ValueType = iValueType.l0
                         End Select
                         _checkBox.iValue = VALUE
 
