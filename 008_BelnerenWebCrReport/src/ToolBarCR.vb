@@ -175,7 +175,7 @@ Public Class ToolBarCR
     Public Property RenderMode() As iRenderMode
         Get
             If ViewState("_RenderMode") Is Nothing Then
-                Return iRenderMode.Default
+                Return iRenderMode.Report
             Else
                 Return ViewState("_RenderMode")
             End If
@@ -396,19 +396,19 @@ Public Class ToolBarCR
         mItems.Add(ButtonClass.GetImageButton(Me, "Close", Utility.iMessage.GetString("btn_Close"), True, False, True))
         Try
             If HttpContext.Current.Request.QueryString("RenderMode").ToLower = "export" Then
-                RenderMode = iRenderMode.ExportPage
+                RenderMode = iRenderMode.Export
             ElseIf HttpContext.Current.Request.QueryString("RenderMode").ToLower = "link" Then
-                RenderMode = iRenderMode.InnerLink
+                RenderMode = iRenderMode.Link
 
             ElseIf HttpContext.Current.Request.QueryString("RenderMode").ToLower = "print" Then
-                RenderMode = iRenderMode.PrintPage
+                RenderMode = iRenderMode.Print
             ElseIf HttpContext.Current.Request.QueryString("RenderMode").ToLower = "easyui" Then
                 RenderMode = iRenderMode.EasyUI
             Else
-                RenderMode = iRenderMode.Default
+                RenderMode = iRenderMode.Report
             End If
         Catch ex As Exception
-            RenderMode = iRenderMode.Default
+            RenderMode = iRenderMode.Report
         End Try
 
     End Sub

@@ -208,8 +208,6 @@ Public Enum iRenderMode
     Print = 3 '输出为打印模式，仅适用于部分cell中定义为超文本，这样输出时即便是输出到Excel一样可以点击
     View = 4 '输出为仅仅查看，所有cell均显示为label
     EasyUI = 5 '条件由网址传入(不显示条件表)
-    '呼叫端所用的別名(同一個值)
-    [Default] = Report : ExportPage = Export : InnerLink = Link : PrintPage = Print
 
 End Enum
 
