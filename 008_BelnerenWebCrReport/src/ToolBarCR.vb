@@ -373,7 +373,7 @@ Public Class ToolBarCR
         mItems.Add(ButtonClass.GetImageButton(Me, "Print", Utility.iMessage.GetString("btn_Print"), IsPrint, False, True))
         Dim l_export As iToolBarItem
         l_export = ButtonClass.GetImageButton(Me, "Export", Utility.iMessage.GetString("btn_Export"), IsExport, False, True)
-        l_export.ItemType = ToolBarItemType.DropDownButton
+        l_export.ItemType = ToolBarItemType.DropDown
         Dim item As New iToolBarDropDownItem("PDF", True)
         l_export.DropDownItems.Add(item)
         item = New iToolBarDropDownItem("Excel", True)
@@ -387,7 +387,7 @@ Public Class ToolBarCR
         mItems.Add(ButtonClass.GetImageButton(Me, "Last", Utility.iMessage.GetString("btn_Last"), IsQuery, False, True))
         mItems.Add(ButtonClass.GetImageButton(Me, "Go", Utility.iMessage.GetString("btn_Go"), IsQuery, False, True))
         Dim l_gosearch As New iToolBarItem
-        l_gosearch.ItemType = ToolBarItemType.SearchBox
+        l_gosearch.ItemType = ToolBarItemType.TextBox
         l_gosearch.Width = New System.Web.UI.WebControls.Unit(20)
         l_gosearch.Enabled = IsQuery
         l_gosearch.Tag = "GoText"

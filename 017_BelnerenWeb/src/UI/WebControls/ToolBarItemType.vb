@@ -14,9 +14,6 @@ Namespace UI.WebControls
         DropDown = 5
         ImageTitle = 6
         HtmlButton = 7
-        ' 呼叫端所用的別名(同一個值): 設計工具的 eToolBar*, iToolBarItem 的 Splitbutton(20px 空格)/Line(分隔線), 008 的 DropDownButton/SearchBox
-        eToolBarImage = Image : eToolBarButton = Button : eToolBarSeparator = Separator : eToolBarSpace = Space : eToolBarTextBox = TextBox : eToolBarDDL = DropDown
-        Splitbutton = Space : Line = Separator : DropDownButton = DropDown : SearchBox = TextBox
     End Enum
 
 End Namespace

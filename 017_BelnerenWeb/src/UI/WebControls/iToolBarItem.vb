@@ -156,7 +156,7 @@ Namespace UI.WebControls
 								TD.Width = .Width '按钮的宽度
 								TD.Style.Add("cursor", "pointer")
 								TD.Controls.Add(Button)
-							Case ToolBarItemType.Splitbutton
+							Case ToolBarItemType.Space
 								' A split button renders as an empty cell 20 pixels wide.
 								TD.Width = New System.Web.UI.WebControls.Unit(20)
 							Case ToolBarItemType.TextBox
@@ -251,7 +251,7 @@ Namespace UI.WebControls
 
 								TD.Controls.Add(DropTable)
 
-							Case ToolBarItemType.Line
+							Case ToolBarItemType.Separator
 								' A Line item is a 1-pixel cell with an inset border that
 								' separates neighbouring items.
 								TD.Style.Add("border", "1px inset")
@@ -311,7 +311,7 @@ Namespace UI.WebControls
 								Cell.Width = .Width '按钮的宽度
 								Cell.Style.Add("cursor", "pointer")
 								Cell.Controls.Add(Button)
-							Case ToolBarItemType.Splitbutton
+							Case ToolBarItemType.Space
 								Cell.Width = New System.Web.UI.WebControls.Unit(20)
 							Case ToolBarItemType.TextBox
 								Dim TextBox As New iTextBox
@@ -384,7 +384,7 @@ Namespace UI.WebControls
 
 								Cell.Controls.Add(Table)
 
-							Case ToolBarItemType.Line
+							Case ToolBarItemType.Separator
 
 								Cell.Style.Add("border", "1px inset")
 								Cell.Width = New System.Web.UI.WebControls.Unit(1)

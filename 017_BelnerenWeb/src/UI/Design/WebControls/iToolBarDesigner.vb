@@ -63,7 +63,7 @@ Namespace UI.Design.WebControls
                     cell2 = New TableCell()
                     cell2.HorizontalAlign = HorizontalAlign.Center
                     Select Case TL.ItemType
-                        Case ToolBarItemType.eToolBarImage
+                        Case ToolBarItemType.Image
                             image1 = New System.Web.UI.HtmlControls.HtmlImage()
                             If TL.Enabled = True Then
                                 image1.Src = TL.BackImageUrl
@@ -86,7 +86,7 @@ Namespace UI.Design.WebControls
                                 image1.Height = TL.Height.Value
                             End If
                             cell2.Controls.Add(image1)
-                        Case ToolBarItemType.eToolBarButton
+                        Case ToolBarItemType.Button
                             button1 = New System.Web.UI.HtmlControls.HtmlInputButton()
                             button1.ID = TL.Tag
                             ' In title mode the button shows TL.Title. Without titles it shows
@@ -109,14 +109,14 @@ Namespace UI.Design.WebControls
                             cell2.Width = TL.Width
                             cell2.Style.Add("cursor", "pointer")
                             cell2.Controls.Add(button1)
-                        Case ToolBarItemType.eToolBarSpace
+                        Case ToolBarItemType.Space
                             cell2.Width = Unit.Pixel(20)
-                        Case ToolBarItemType.eToolBarTextBox
+                        Case ToolBarItemType.TextBox
                             text1 = New iTextBox()
                             text1.ID = TL.Tag & "_TextBox"
                             text1.Width = TL.Width
                             cell2.Controls.Add(text1)
-                        Case ToolBarItemType.eToolBarDDL
+                        Case ToolBarItemType.DropDown
                             img1 = New System.Web.UI.HtmlControls.HtmlImage()
                             If TL.Enabled = True Then
                                 img1.Src = TL.BackImageUrl
@@ -140,7 +140,7 @@ Namespace UI.Design.WebControls
                             img1 = New System.Web.UI.HtmlControls.HtmlImage()
                             img1.Src = "../common/images/sub2/but-ddl.gif"
                             cell2.Controls.Add(img1)
-                        Case ToolBarItemType.eToolBarSeparator
+                        Case ToolBarItemType.Separator
                             ' The separator styles the outer cell rather than the inner one, so
                             ' the border wraps the whole title table.
                             cell1.Style.Add("border", "1px inset")
@@ -161,7 +161,7 @@ Namespace UI.Design.WebControls
                     cell1.Controls.Add(table1)
                 Else
                     Select Case TL.ItemType
-                        Case ToolBarItemType.eToolBarImage
+                        Case ToolBarItemType.Image
                             ' Without titles the image always uses BackImageUrl. Here Enabled only
                             ' affects the cell, and no down or disabled image is used.
                             img = New System.Web.UI.HtmlControls.HtmlImage()
@@ -174,7 +174,7 @@ Namespace UI.Design.WebControls
                                 img.Height = TL.Height.Value
                             End If
                             cell1.Controls.Add(img)
-                        Case ToolBarItemType.eToolBarButton
+                        Case ToolBarItemType.Button
                             inputbutton = New System.Web.UI.HtmlControls.HtmlInputButton()
                             inputbutton.ID = TL.Tag
                             inputbutton.Attributes("value") = TL.Tag
@@ -190,12 +190,12 @@ Namespace UI.Design.WebControls
                             End If
                             cell1.Width = TL.Width
                             cell1.Controls.Add(inputbutton)
-                        Case ToolBarItemType.eToolBarTextBox
+                        Case ToolBarItemType.TextBox
                             textbox = New iTextBox()
                             textbox.ID = TL.Tag & "_TextBox"
                             textbox.Width = TL.Width
                             cell1.Controls.Add(textbox)
-                        Case ToolBarItemType.eToolBarDDL
+                        Case ToolBarItemType.DropDown
                             imageDDL = New System.Web.UI.HtmlControls.HtmlImage()
                             If TL.Enabled = True Then
                                 imageDDL.Src = TL.BackImageUrl
@@ -217,11 +217,11 @@ Namespace UI.Design.WebControls
                             imageDDL = New System.Web.UI.HtmlControls.HtmlImage()
                             imageDDL.Src = "../common/images/sub2/but-ddl.gif"
                             cell1.Controls.Add(imageDDL)
-                        Case ToolBarItemType.eToolBarSpace
+                        Case ToolBarItemType.Space
                             ' Spacers are a fixed 20 pixels wide in both layouts; the item's own
                             ' Width is not used.
                             cell1.Width = Unit.Pixel(20)
-                        Case ToolBarItemType.eToolBarSeparator
+                        Case ToolBarItemType.Separator
                             cell1.Style.Add("border", "1px inset")
                             cell1.BackColor = Drawing.Color.LightGray
                     End Select
