@@ -24,7 +24,7 @@ namespace ACT
             if (!Page.IsPostBack)
             {
                 btn.DataSchema = "ACT010205";
-                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Beijing);
+                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region);
             }
         }
         protected void btn_ToolBarClick(object sender, System.EventArgs e)

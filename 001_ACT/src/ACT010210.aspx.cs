@@ -23,8 +23,8 @@ namespace ACT
             if (!Page.IsPostBack)
             {
                 btn.DataSchema = "ACT010210";
-                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Beijing);
-                endddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Beijing);
+                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region);
+                endddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region);
 
                 newcourseid.DataSchema = "ACT010210";
                 newcourseid.FieldID = "newcourseid";

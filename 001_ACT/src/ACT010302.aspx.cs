@@ -28,7 +28,7 @@ namespace ACT
                 AccessRight.SetUserRight(btn);
                 iReport1.DataContainer = "InputTable";
                 iReport1.QueryCondition = "costcompid,begddate,endddate,beghid,endhid,compid,";
-                endddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Beijing);
+                endddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region);
                 compid.iValue = Business.Compid;
 
             }    

@@ -28,8 +28,8 @@ namespace ACT
                 iReport1.DataContainer = "InputTable";
                 iReport1.QueryCondition = "compid,yymmdd,endyymmdd,";
                 compid.iValue = Business.Compid;
-                yymmdd.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Beijing);
-                endyymmdd.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Beijing);
+                yymmdd.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region);
+                endyymmdd.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region);
 
             }    
             

@@ -29,8 +29,8 @@ namespace ACT
                 iReport1.DataContainer = "InputTable";
                 iReport1.QueryCondition = "compid,hid,endhid,sort,ddate,endddate,empid,";
                 compid.iValue = Business.Compid;
-                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Beijing);
-                endddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.Beijing);
+                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region);
+                endddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region);
                 string strUSql = "select uname,userid from apuser where compid='" + Session["compid"].ToString().Replace("'", "''") + "'";
                 empid.DataBind(strUSql, true, iItemType.ItemIsString, "0");
                 empid.iValue = Business.Userid;

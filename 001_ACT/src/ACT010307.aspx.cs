@@ -29,7 +29,7 @@ namespace ACT
                 iReport1.DataContainer = "InputTable";
                 iReport1.QueryCondition = "compid,yymm,";
                 compid.iValue = Business.Compid;
-                yymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.Beijing);
+                yymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
 
             }    
             

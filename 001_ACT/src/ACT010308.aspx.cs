@@ -32,8 +32,8 @@ namespace ACT
                 this.deptid.DataSchema = "ACT010308";
                 this.deptid.FieldID = "deptid";
                 this.deptid.Parameters = "&apfieldtablename=apfieldquery";
-                yymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.Beijing);
-                endyymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.Beijing);
+                yymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
+                endyymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
 
             }    
             

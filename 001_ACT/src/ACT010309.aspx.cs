@@ -28,8 +28,8 @@ namespace ACT
                 iReport1.DataContainer = "InputTable";
                 iReport1.QueryCondition = "compid,yymm,endyymm,";
                 compid.iValue = Business.Compid;
-                yymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.Beijing);
-                endyymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.Beijing);
+                yymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
+                endyymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
 
             }    
             

@@ -35,7 +35,7 @@ namespace ACT
                 this.iReport1.QueryCondition = "compid,endyymm,";
 
                 compid.iValue = Business.Compid;
-                endyymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.DDate);
+                endyymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
             }
 
         }

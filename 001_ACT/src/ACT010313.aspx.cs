@@ -29,7 +29,7 @@ namespace ACT
                 iReport1.DataContainer = "InputTable";
                 iReport1.QueryCondition = "compid,yymm,deptid,";
                 compid.iValue = Business.Compid;
-                yymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.Beijing);
+                yymm.iValue = iDateFunctions.thisMonth(iDateFunctions.RegionTime.CN_Region);
                 this.deptid.DataSchema = "ACT010313";
                 this.deptid.FieldID = "deptid";
                 this.deptid.Parameters = "&apfieldtablename=apfieldquery";

@@ -83,7 +83,7 @@ namespace ACT
 
                 // 初始化
                 compid.iValue = Business.Compid;
-                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.DDate);
+                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region);
 
                 iAutoID AutoRecord = new iAutoID();
                 AutoRecord.Hid = "TR";  

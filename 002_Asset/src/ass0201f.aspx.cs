@@ -86,7 +86,7 @@ namespace Asset
                 //* 繫結後才做帶值的工作
 
                 //1.由於畫面的日期格式有可能被 "使用者偏好"的設定  轉成所設定的格式，
-                //故只能以當地的日期 iDateFunctions.RegionTime.Local，永遠不會被轉換
+                //故只能以當地的日期 iDateFunctions.RegionTime.CN_Region，永遠不會被轉換
                 ddate.iValue = iDateFunctions.Today();//製單日期
 
                 //新增時自動取號

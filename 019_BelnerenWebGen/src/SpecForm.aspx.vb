@@ -86,7 +86,7 @@ Partial Public Class SpecForm
                 btn.PgMode = PageMode.Edit
             Else
                 ' A new record is dated today in UI region time.
-                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.UI)
+                ddate.iValue = iDateFunctions.Today(iDateFunctions.RegionTime.CN_Region)
                 ' A new record starts under the process last stored in session, and the module
                 ' list is filtered by it.
                 pid.iValue = Session("gen01_pid")

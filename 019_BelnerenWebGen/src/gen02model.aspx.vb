@@ -73,7 +73,7 @@ Public Class gen02model
                 Me.oPid.Value = pid.iValue
             Else
                 Dim td As New iDateFunctions
-                Me.ddate.iValue = td.Today(iDateFunctions.RegionTime.Local)
+                Me.ddate.iValue = td.Today(iDateFunctions.RegionTime.CN_Region)
                 Me.pid.iValue = Session("gen01_pid")
             End If
         Else '如果是回传

@@ -40,7 +40,7 @@ Public Class genw_model1
             processname.Text = recpc("name")
             ioDateFunctions = New iDateFunctions
             'make new record ,default values
-            ddate.iValue = ioDateFunctions.Today(iDateFunctions.RegionTime.Local)
+            ddate.iValue = ioDateFunctions.Today(iDateFunctions.RegionTime.CN_Region)
 
         End If
     End Sub

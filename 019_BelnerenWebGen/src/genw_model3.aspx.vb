@@ -49,7 +49,7 @@ Public Class genw_model3
             Dim approcess As DataRow = iXmlProvider.SelectSingleRecord("approcess", Request("pid"))
             processname.Text = approcess("name")
             Dim x As New iDateFunctions
-            ddate.iValue = x.Today(iDateFunctions.RegionTime.Local)
+            ddate.iValue = x.Today(iDateFunctions.RegionTime.CN_Region)
         End If
     End Sub
     Private Sub AddPgid()

@@ -8,7 +8,6 @@ Namespace Functions
         Public Enum RegionTime
             CN_Region = 0
             TW_Region = 1
-            Local = CN_Region '呼叫端所用的別名(同一個值)
         End Enum
 
         ''' <summary>

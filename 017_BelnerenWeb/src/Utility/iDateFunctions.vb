@@ -4,9 +4,6 @@ Namespace Utility
     Public Enum RegionTime
         CN_Region  '中國大陸區
         TW_Region '台灣區
-        Beijing = CN_Region : DDate = CN_Region : AREA_HTTP = CN_Region : Client = CN_Region '呼叫端所用的別名(同一個值)
-        TW = TW_Region : Taipei = TW_Region : Local = CN_Region '呼叫端所用的別名(同一個值)
-        UI = CN_Region '呼叫端所用的別名(同一個值)
     End Enum
     Public Shared Function Today(Optional ByVal datetype As RegionTime = RegionTime.CN_Region) As String
         Dim rts As String
