@@ -291,16 +291,16 @@ Partial Public Class Hdb
                     bf.DataFormatString = "{0:yyyy/MM/dd}"
                 End If
                 If strExcludeType = "1" Then
-                    bf.ExcludeCharType = ExcludeType.Char_You_Bo_Tong_Gui
+                    bf.ExcludeCharType = ExcludeType.ExcludeWords
                 ElseIf strExcludeType = "2" Then
-                    bf.ExcludeCharType = ExcludeType.Char_Zhun_Wei
+                    bf.ExcludeCharType = ExcludeType.ExcludeChinese
                 ElseIf strExcludeType = "3" Then
-                    bf.ExcludeCharType = ExcludeType.Char_Shang_XCheng
+                    bf.ExcludeCharType = ExcludeType.ExcludeChinesePunctuation
                 ElseIf strExcludeType = "4" Then
-                    bf.ExcludeCharType = ExcludeType.Sing_Char
+                    bf.ExcludeCharType = ExcludeType.ExcludeChar
                     bf.ExcludeChars = strExcludeChars
                 ElseIf strExcludeType = "5" Then
-                    bf.ExcludeCharType = ExcludeType.Multi_Chars
+                    bf.ExcludeCharType = ExcludeType.ExcludeCharList
                     bf.ExcludeChars = strExcludeChars
                 End If
 
@@ -377,16 +377,16 @@ Partial Public Class Hdb
                                     End If
                                 End If
                                 If strExcludeType = "1" Then
-                                    iTextBox1.ExcludeCharType = Belneren.Web.UI.WebControls.ExcludeType.Char_You_Bo_Tong_Gui
+                                    iTextBox1.ExcludeCharType = Belneren.Web.UI.WebControls.ExcludeType.ExcludeWords
                                 ElseIf strExcludeType = "2" Then
-                                    iTextBox1.ExcludeCharType = Belneren.Web.UI.WebControls.ExcludeType.Char_Zhun_Wei
+                                    iTextBox1.ExcludeCharType = Belneren.Web.UI.WebControls.ExcludeType.ExcludeChinese
                                 ElseIf strExcludeType = "3" Then
-                                    iTextBox1.ExcludeCharType = Belneren.Web.UI.WebControls.ExcludeType.Char_Shang_XCheng
+                                    iTextBox1.ExcludeCharType = Belneren.Web.UI.WebControls.ExcludeType.ExcludeChinesePunctuation
                                 ElseIf strExcludeType = "4" Then
-                                    iTextBox1.ExcludeCharType = Belneren.Web.UI.WebControls.ExcludeType.Sing_Char
+                                    iTextBox1.ExcludeCharType = Belneren.Web.UI.WebControls.ExcludeType.ExcludeChar
                                     iTextBox1.ExcludeChars = strExcludeChars
                                 ElseIf strExcludeType = "5" Then
-                                    iTextBox1.ExcludeCharType = Belneren.Web.UI.WebControls.ExcludeType.Multi_Chars
+                                    iTextBox1.ExcludeCharType = Belneren.Web.UI.WebControls.ExcludeType.ExcludeCharList
                                     iTextBox1.ExcludeChars = strExcludeChars
                                 End If
                                 HiddenPanel.Controls.Add(iTextBox1)

@@ -644,16 +644,16 @@ Partial Public Class Hdb
                             ' use the excludechars list, and any other value leaves the
                             ' control default.
                             If xcludetype = "1" Then
-                                textBox.ExcludeCharType = iWebControls.ExcludeType.charNUM
+                                textBox.ExcludeCharType = iWebControls.ExcludeType.ExcludeWords
                             ElseIf xcludetype = "2" Then
-                                textBox.ExcludeCharType = iWebControls.ExcludeType.chinese
+                                textBox.ExcludeCharType = iWebControls.ExcludeType.ExcludeChinese
                             ElseIf xcludetype = "3" Then
-                                textBox.ExcludeCharType = iWebControls.ExcludeType.chinesepunctuation
+                                textBox.ExcludeCharType = iWebControls.ExcludeType.ExcludeChinesePunctuation
                             ElseIf xcludetype = "4" Then
-                                textBox.ExcludeCharType = iWebControls.ExcludeType.[char]
+                                textBox.ExcludeCharType = iWebControls.ExcludeType.ExcludeChar
                                 textBox.ExcludeChars = xcludeChars
                             ElseIf xcludetype = "5" Then
-                                textBox.ExcludeCharType = iWebControls.ExcludeType.includeChar
+                                textBox.ExcludeCharType = iWebControls.ExcludeType.ExcludeCharList
                                 textBox.ExcludeChars = xcludeChars
                             End If
                             ' The string box allows empty only for allownull exactly "1". The

@@ -258,7 +258,7 @@ Partial Public Class Hdb
                                     lvTextBox.Precision = lvPrecision
                                     lvTextBox.HasSeparator = (lvSeparator = "1")
                                 Case iItemType.ItemIsString
-                                    lvTextBox.ExcludeCharType = ExcludeType.Customer
+                                    lvTextBox.ExcludeCharType = ExcludeType.ExcludeCharList
                                     lvTextBox.ExcludeChars = "'%&#\"""
                             End Select
                             lvTextBox.ID = lvTableName

@@ -18,19 +18,6 @@ Namespace UI.WebControls
         ExcludeCharList = 5 '不允许ExcludeChars中的多个字符
         OnlyNumeric = 6 'OnlyNumeric 只允许数字
         OnlyNormal = 7 'OnlyNormal 只能输入数字和文字
-
-        'Other names the callers give the same settings
-        charNUM = ExcludeWords
-        Char_You_Bo_Tong_Gui = ExcludeWords
-        chinese = ExcludeChinese
-        Char_Zhun_Wei = ExcludeChinese
-        chinesepunctuation = ExcludeChinesePunctuation
-        Char_Shang_XCheng = ExcludeChinesePunctuation
-        [char] = ExcludeChar
-        Sing_Char = ExcludeChar
-        includeChar = ExcludeCharList
-        Multi_Chars = ExcludeCharList
-        Customer = ExcludeCharList
     End Enum
 
 End Namespace
