@@ -511,7 +511,7 @@ Public Class iBoundField
             ' Booleans are sent as "1"/"0", but ReadOnly goes out as Boolean.ToString, that is
             ' "True"/"False", so scripts must accept both forms.
             _ColumnJasonString &= "isPrimaryKey:""" & IIf(Me.isPrimaryKey, "1", "0") & """,AutoPostBack:""" & IIf(Me.AutoPostBack, "1", "0") & """,ReadOnly:""" & Me.ReadOnly.ToString & ""","
-            _ColumnJasonString &= "ItemType:""" & iScriptQueue.EnumName(Me.ItemType) & """,AllowEmpty:""" & IIf(Me.AllowEmpty, "1", "0") & """,TitleName:""" & Me.HeaderText & ""","
+            _ColumnJasonString &= "ItemType:""" & Me.ItemType.ToString & """,AllowEmpty:""" & IIf(Me.AllowEmpty, "1", "0") & """,TitleName:""" & Me.HeaderText & ""","
             _ColumnJasonString &= "ChangeByField:""" & Me.ChangeByField & """,ValueType:""" & Me.ValueType & """,Precision:""" & Me.Precision.ToString & ""","
             _ColumnJasonString &= "HasSeparator:""" & IIf(Me.HasSeparator, "1", "0") & """,DefaultFrom:""" & Me.DefaultFrom & ""","
             ' DefaultValue is sent only when DefaultFrom is exactly "fq" or "rw" (case-sensitive).
@@ -527,7 +527,7 @@ Public Class iBoundField
             ' Exclusion rules are sent only for TextBox columns. Every other control type gets
             ' both keys with empty strings, so the key set stays the same.
             If ControlType = iControlType.TextBox Then
-                _ColumnJasonString &= "ExcludeType:""" & iScriptQueue.EnumName(Me.ExcludeCharType) & """,ExcludeChars:""" & Me.ExcludeChars & """"
+                _ColumnJasonString &= "ExcludeType:""" & Me.ExcludeCharType.ToString & """,ExcludeChars:""" & Me.ExcludeChars & """"
             Else
                 _ColumnJasonString &= "ExcludeType:"""",ExcludeChars:"""""
             End If

@@ -99,17 +99,6 @@ Namespace UI.WebControls
             End If
         End Sub
 
-        ''' <summary>
-        ''' The first name an enum declares for the value: the enums give some values other names
-        ''' the callers use, and ToString may return any of them.
-        ''' </summary>
-        Public Shared Function EnumName(ByVal Value As [Enum]) As String
-            For Each f As Reflection.FieldInfo In Value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
-                If f.GetValue(Nothing).Equals(Value) Then Return f.Name
-            Next
-            Return Value.ToString
-        End Function
-
         Public Shared Function JsText(ByVal s As String) As String
             If s Is Nothing Then Return ""
             Return s.Replace("\", "\\").Replace("""", "\""").Replace("'", "\'").Replace(vbCr, "").Replace(vbLf, "\n")
