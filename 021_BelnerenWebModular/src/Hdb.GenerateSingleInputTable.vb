@@ -725,7 +725,7 @@ Partial Public Class Hdb
                             Case "TABLE"
                                 cbl.LayOutMode = iCheckBoxList.iLayOutMode.Table
                             Case "DROPDOWN"
-                                cbl.LayOutMode = iCheckBoxList.iLayOutMode.DropDownList
+                                cbl.LayOutMode = iCheckBoxList.iLayOutMode.DropDown
                         End Select
                         cbl.ID = sControlID
                         cbl.DataTextField = sdatatextd

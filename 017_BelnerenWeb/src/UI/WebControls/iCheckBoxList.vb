@@ -438,7 +438,6 @@ Public Class iCheckBoxList
     Public Enum iLayOutMode
         Table = 0
         DropDown = 1
-        DropDownList = DropDown
     End Enum
 
 End Class
