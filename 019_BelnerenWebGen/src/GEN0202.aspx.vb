@@ -198,7 +198,7 @@ Public Class GEN0202
         QueryAction()
         ' The export runs only when at least one selected program produced a report row.
         If DataRportHeader.Items.Count > 0 Then
-            ExportData.ExportToData(DataRportHeader, "AP", ExportFormat.xls)
+            ExportData.ExportToData(DataRportHeader, "AP", ExportFormat.Excel)
         End If
     End Sub
 End Class

@@ -26,9 +26,5 @@ Namespace Utility
         ''' </summary>
         ''' <remarks></remarks>
         Html
-        ''' <summary>
-        ''' Excel, by its file extension (019 GEN0202)
-        ''' </summary>
-        xls = Excel
     End Enum
 End Namespace
