@@ -196,13 +196,13 @@ Public Class UploadHttpModule
                     Directory.CreateDirectory(HttpContext.Current.Server.MapPath("TempUpload/" + ufiFileInfo.strFileGuid + "/"))
                 End If
 
-                Dim tempFileInfo As New FileInfo(HttpContext.Current.Server.MapPath("TempUpload/" + ufiFileInfo.strFileGuid + "/" + iFileIndex.ToString() + "." + ufiFileInfo.strExtensionName))
+                Dim tempFileInfo As New FileInfo(HttpContext.Current.Server.MapPath("TempUpload/" + ufiFileInfo.strFileGuid + "/" + iFileIndex.ToString()))
 
                 Dim fileStream As FileStream
                 If Not tempFileInfo.Exists Then
-                    fileStream = File.Create(HttpContext.Current.Server.MapPath("TempUpload/" + ufiFileInfo.strFileGuid + "/" + iFileIndex.ToString() + "." + ufiFileInfo.strExtensionName))
+                    fileStream = File.Create(HttpContext.Current.Server.MapPath("TempUpload/" + ufiFileInfo.strFileGuid + "/" + iFileIndex.ToString()))
                 Else
-                    fileStream = New FileStream(HttpContext.Current.Server.MapPath("TempUpload/" + ufiFileInfo.strFileGuid + "/" + iFileIndex.ToString() + "." + ufiFileInfo.strExtensionName), FileMode.Open, FileAccess.Write)
+                    fileStream = New FileStream(HttpContext.Current.Server.MapPath("TempUpload/" + ufiFileInfo.strFileGuid + "/" + iFileIndex.ToString()), FileMode.Open, FileAccess.Write)
                 End If
 
                 Dim iBoundaryIndex As Integer = 0
@@ -239,7 +239,7 @@ Public Class UploadHttpModule
                 Dim iBoundaryIndex As Integer = 0
                 bFileByte = UnionByte(bFileByte, temp)
                 Try
-                    Using appendStream As New FileStream(HttpContext.Current.Server.MapPath("TempUpload/" + ufiFileInfo.strFileGuid + "/" + iFileIndex.ToString() + "." + ufiFileInfo.strExtensionName), FileMode.Append, FileAccess.Write)
+                    Using appendStream As New FileStream(HttpContext.Current.Server.MapPath("TempUpload/" + ufiFileInfo.strFileGuid + "/" + iFileIndex.ToString()), FileMode.Append, FileAccess.Write)
 
                     iBoundaryIndex = DestTag(bFileByte, bboundary, ufiFileInfo.ICurrentIndex, bFileByte.Length)
                     If iBoundaryIndex < 0 Then

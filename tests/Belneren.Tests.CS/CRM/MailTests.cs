@@ -156,17 +156,22 @@ namespace Belneren.Tests.CRM
             return Get("/CRM/UploadFile.aspx?tablename=crmmailsfile&sessionid=" + guid);
         }
 
-        // Posts the upload form back with a file of the given text as the browser does; returns the
-        // stored name and number the page hands back.
-        Match Upload(string guid, string form, string text)
+        // Posts the upload form back with a file of the given name and text as the browser does.
+        EipFreePortalTests.Reply PostFile(string guid, string form, string name, string text)
         {
             string boundary = "----" + run;
             var body = new StringBuilder();
             foreach (Match m in Regex.Matches(form, "<input type=\"hidden\" name=\"(\\w+)\" id=\"\\w+\" value=\"([^\"]*)\""))
                 body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"" + m.Groups[1].Value + "\"\r\n\r\n" + HttpUtility.HtmlDecode(m.Groups[2].Value) + "\r\n");
             body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"UpBtn\"\r\n\r\nx\r\n");
-            body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"m_file\"; filename=\"a.txt\"\r\nContent-Type: text/plain\r\n\r\n" + text + "\r\n--" + boundary + "--\r\n");
-            EipFreePortalTests.Reply r = EipFreePortalTests.Send("POST", "/CRM/UploadFile.aspx?tablename=crmmailsfile&sessionid=" + guid, body.ToString(), cookies, false, "multipart/form-data; boundary=" + boundary);
+            body.Append("--" + boundary + "\r\nContent-Disposition: form-data; name=\"m_file\"; filename=\"" + name + "\"\r\nContent-Type: text/plain\r\n\r\n" + text + "\r\n--" + boundary + "--\r\n");
+            return EipFreePortalTests.Send("POST", "/CRM/UploadFile.aspx?tablename=crmmailsfile&sessionid=" + guid, body.ToString(), cookies, false, "multipart/form-data; boundary=" + boundary);
+        }
+
+        // Uploads a file of the given text; returns the stored name and number the page hands back.
+        Match Upload(string guid, string form, string text)
+        {
+            EipFreePortalTests.Reply r = PostFile(guid, form, "a.txt", text);
             Match back = Regex.Match(r.Body, "\"returnValue\",\"([^\"]+)__@@__(\\d+)\"");
             Assert.True(back.Success, r.Body);
             return back;
@@ -195,6 +200,21 @@ namespace Belneren.Tests.CRM
             Match a = Upload(guid, first, "first " + run), b = Upload(guid, second, "second " + run);
             Assert.Equal("first " + run, Get("/CRM/DownFile.aspx?sessionid=" + guid + "&bodyno=" + a.Groups[2].Value));
             Assert.Equal("second " + run, Get("/CRM/DownFile.aspx?sessionid=" + guid + "&bodyno=" + b.Groups[2].Value));
+        }
+
+        // A file of a kind the page refuses (a settings file) is not kept in the site's folder under its
+        // own kind: what the upload keeps meanwhile (TempUpload/<UploadID>/) is named by the upload.
+        [Fact]
+        public void ARefusedAttachmentIsNotKeptUnderItsOwnKind()
+        {
+            string guid = Guid.NewGuid().ToString(), form = UploadForm(guid);
+            string id = Regex.Match(form, "name=\"UploadID\" id=\"UploadID\" value=\"([^\"]*)\"").Groups[1].Value;
+            Assert.Equal("上傳失敗！", Message(PostFile(guid, form, "settings.config", "file " + run).Body));
+            string dir = AppDomain.CurrentDomain.BaseDirectory;
+            while (!System.IO.File.Exists(System.IO.Path.Combine(dir, "Belneren.sln"))) dir = System.IO.Path.GetDirectoryName(dir.TrimEnd('/', '\\'));
+            dir = System.IO.Path.Combine(dir, "out", "site", "CRM", "TempUpload", id);
+            Assert.True(System.IO.Directory.Exists(dir), dir);
+            Assert.Empty(System.IO.Directory.GetFiles(dir, "*.config"));
         }
 
         // A received mail made a business opportunity (商機) on the reader is kept as a document of kind SJ
