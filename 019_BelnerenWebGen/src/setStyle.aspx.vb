@@ -18,6 +18,7 @@ Partial Public Class setStyle
                               ByVal fieldName As String, _
                               ByVal tbName As String) As String
         Dim dr As DataRow = iXmlProvider.SelectSingleRecordRunTime(tbName, ModularService.GetPgid(gid), New Object() {fid, gid})
+        If dr Is Nothing Then Return ""
         Dim styleStr As String = IIf(IsDBNull(dr(fieldName)), "", dr(fieldName))
         dr = Nothing
         Return styleStr

@@ -311,6 +311,15 @@ Namespace Gen019
             Assert.Contains(shown, New SitePage("/gen/" & url, LoggedIn()).Html)
         End Sub
 
+        ' setStyle's page method gives a setting of a field from the metadata; a field that is not there
+        ' (one not saved yet) gives an empty one.
+        <Fact>
+        Public Sub SetStyleGivesAFieldsSettingAndEmptyForAFieldNotThere()
+            Dim cookies As CookieContainer = LoggedIn()
+            Assert.Equal("{""d"":""Name""}", PageMethod("/gen/setStyle.aspx/getValue", "{""gid"":""SAMPLEf"",""fid"":""name"",""fieldName"":""fname"",""tbName"":""apfield""}", cookies))
+            Assert.Equal("{""d"":""""}", PageMethod("/gen/setStyle.aspx/getValue", "{""gid"":""SAMPLEf"",""fid"":""extra"",""fieldName"":""fname"",""tbName"":""apfield""}", cookies))
+        End Sub
+
         ' ReportExcute runs the SQL of a group's report or batch: with that field empty it says so with
         ' its own message (NotSettingSql, NotSave) and closes.
         <Fact>
