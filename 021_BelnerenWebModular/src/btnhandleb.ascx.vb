@@ -331,7 +331,11 @@ Public MustInherit Class btnhandleb
 
         For Each filedv As String In Request.QueryString.Keys
             If LCase(filedv) <> "gid" Then
-                WhereString = WhereString & filedv & "=" & Request.QueryString(filedv) & " and "
+                'a field must be a plain column name; the value (given in quotes or not) becomes a quoted literal
+                If Not System.Text.RegularExpressions.Regex.IsMatch(filedv, "^\w+$") Then Throw New Exception(filedv)
+                Dim keyvalue As String = Request.QueryString(filedv)
+                If keyvalue.StartsWith("'") And keyvalue.EndsWith("'") And keyvalue.Length > 1 Then keyvalue = keyvalue.Substring(1, keyvalue.Length - 2)
+                WhereString = WhereString & filedv & "='" & Replace(keyvalue, "'", "''") & "' and "
             End If
         Next
         If WhereString = "" Then Return Nothing

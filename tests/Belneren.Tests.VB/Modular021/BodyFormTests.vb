@@ -43,6 +43,25 @@ Namespace Modular021
             End Try
         End Sub
 
+        ' Opened with a key whose value holds an apostrophe (O'Neil), the detail form shows that row, and a
+        ' confirmed delete (btnyes) removes that row alone.
+        <Fact>
+        Public Sub KeyWithAnApostropheOpensAndDeletesItsRowAlone()
+            Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
+            ' Rows writes its values as SQL literals: O''Neil is stored as O'Neil
+            Dim run As String = MenuProgram.Rows(New String() {"O''Neil", "apostrophe row", "1"}, New String() {"O", "other row", "1"})
+            Dim db As Belneren.Web.DataAccess.BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass()
+            Try
+                Dim form As New SitePage("/common/bodyform.aspx?gid=SAMPLEf&code=" & WebUtility.UrlEncode("'" & run & "O'Neil'"), cookies)
+                Assert.Matches("value=""apostrophe row""[^>]*name=""name""|name=""name""[^>]*value=""apostrophe row""", form.Html)
+                form.PostBack("btnhandle1$buttonclick", "yes", "btnhandle1$btnyes.x", "1", "btnhandle1$btnyes.y", "1")
+                Assert.Equal("other row", Convert.ToString(db.ExecuteScalar("select string_agg(name, ',') from sample where code like '" & run & "%'")))
+            Finally
+                db.ExecuteSQL("delete from sample where code like '" & run & "%'")
+                db.Dispose()
+            End Try
+        End Sub
+
         Private Shared Function Message(ByVal html As String) As String
             Return WebUtility.HtmlDecode(Regex.Match(html, "id=""btnhandle1_msg1""[^>]*>([^<]*)<").Groups(1).Value)
         End Function
