@@ -231,15 +231,21 @@ Public MustInherit Class btnhandleh
         Dim arg_value As Collections.Specialized.NameValueCollection = New Collections.Specialized.NameValueCollection
         Dim fieldvalue As String
         Dim key As String
-        Dim sqlwhere As String
+        Dim sqlwhere, keysgiven As String
         For Each key In Request.QueryString
             If Not LCase(key) = "gid" Then
-                sqlwhere += key & "=" & Request.QueryString(key) & " and "
+                'a field must be a plain column name; the value (given in quotes or not) becomes a quoted literal
+                If Not System.Text.RegularExpressions.Regex.IsMatch(key, "^\w+$") Then Throw New Exception(key)
+                fieldvalue = Request.QueryString(key)
+                keysgiven += key & "=" & fieldvalue & " and "
+                If fieldvalue.StartsWith("'") And fieldvalue.EndsWith("'") And fieldvalue.Length > 1 Then fieldvalue = fieldvalue.Substring(1, fieldvalue.Length - 2)
+                sqlwhere += key & "='" & Replace(fieldvalue, "'", "''") & "' and "
             End If
         Next
         If Len(sqlwhere) = 0 Then Return Nothing
         sqlwhere = Left(sqlwhere, Len(sqlwhere) - 5)
-        head2body = sqlwhere
+        'the body frames are opened with the keys as the address gave them
+        head2body = Left(keysgiven, Len(keysgiven) - 5)
         Dim tablename As String
         tablename = ModularService.GetTableName(gid)
 
