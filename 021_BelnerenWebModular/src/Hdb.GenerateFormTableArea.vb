@@ -1041,6 +1041,8 @@ Partial Public Class Hdb
                     End If
                     tmpCell.Controls.Add(GetUpdatePanel(fid, changeby, textLabel, ""))
                     textLabel.Text = FieldValue
+                    ' shown as text: Text keeps the value as it is saved
+                    textLabel.Controls.Add(New LiteralControl(System.Web.HttpUtility.HtmlEncode(FieldValue)))
                 Case "09" '分类字段1为下拉框，2为checkboxlist
                     Dim checkList As New iWebControls.iCheckBoxList
                     checkList.ID = fid

@@ -62,6 +62,25 @@ Namespace Modular021
             End Try
         End Sub
 
+        ' A display-only field (type 08, set on SAMPLEf's name in the designer) shows a stored value that
+        ' holds an ampersand (Tom & Jerry) as text.
+        <Fact>
+        Public Sub DisplayOnlyFieldShowsItsStoredValueAsText()
+            Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
+            Const field As String = "/gen/gen01fieldf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=name"
+            Dim run As String = MenuProgram.Rows(New String() {"1", "Tom & Jerry", "1"})
+            Try
+                Gen019.BrowserForm.Submit(New SitePage(field, cookies), "codeft", "08", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save")
+                Dim form As New SitePage("/common/bodyform.aspx?gid=SAMPLEf&code=" & WebUtility.UrlEncode("'" & run & "1'"), cookies)
+                Assert.Matches("<span id=""name""[^>]*>Tom &amp; Jerry</span>", form.Html)
+            Finally
+                Gen019.BrowserForm.Submit(New SitePage(field, cookies), "codeft", "01", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save")
+                Dim db As Belneren.Web.DataAccess.BaseDataProvider = Belneren.Web.DataAccess.DbSelector.GetDbClass()
+                db.ExecuteSQL("delete from sample where code like '" & run & "%'")
+                db.Dispose()
+            End Try
+        End Sub
+
         Private Shared Function Message(ByVal html As String) As String
             Return WebUtility.HtmlDecode(Regex.Match(html, "id=""btnhandle1_msg1""[^>]*>([^<]*)<").Groups(1).Value)
         End Function
