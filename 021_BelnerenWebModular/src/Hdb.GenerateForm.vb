@@ -1142,6 +1142,8 @@ Partial Public Class Hdb
 
                         td2.Controls.Add(GetUpdatePanel(fid, changeby, iL, ""))
                         iL.Text = tempValue
+                        ' shown as text: Text keeps the value as it is saved
+                        iL.Controls.Add(New LiteralControl(System.Web.HttpUtility.HtmlEncode(tempValue)))
 
                     Case "09" '' Listbox
                         Dim iLB As New iListBox
