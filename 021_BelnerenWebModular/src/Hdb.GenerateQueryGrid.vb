@@ -251,14 +251,14 @@ Partial Public Class Hdb
                 ElseIf Trim(condStr).EndsWith("#r") Then
                     'expression#r
                     Dim Code As String = Split(condStr, "#r")(0)
-                    UserFilter = UserFilter & RequestValue.Item(Code)
+                    UserFilter = UserFilter & Replace(RequestValue.Item(Code), "'", "''")
                 ElseIf Trim(condStr).EndsWith("#e") Then
                     'expression#e
                     Dim Code As String = Split(condStr, "#e")(0)
                     If RequestValue.Item(Code) = "" Or RequestValue.Item(Code) Is Nothing Then
                         UserFilter = UserFilter & "zzzzzzzzzzzzzzzzzzzzzzz"
                     Else
-                        UserFilter = UserFilter & RequestValue.Item(Code)
+                        UserFilter = UserFilter & Replace(RequestValue.Item(Code), "'", "''")
                     End If
                 ElseIf Trim(condStr).EndsWith("#s") Then
                     'expression#s
