@@ -648,7 +648,7 @@ Partial Public Class Hdb
                             Dim strDDL As String = " select " + DDLVFCollection.Item(strParameter) + " from (" + GetRealSQL(qryStr, False, Nothing, RequestValue) + ") ddl_" + strParameter
                             dynaSql = dynaSql & "(" & strWordWhere(1) & "." & strParameter & " in ( " & strDDL & " )" & " or " & strWordWhere(1) & "." & strParameter & "='')"
                         Else
-                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & "='" & RequestValue(strParameter) & "'"
+                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & "='" & Replace(RequestValue(strParameter), "'", "''") & "'"
                         End If
                     Else
                         If RequestValue(strParameter) = "" Then
@@ -656,9 +656,9 @@ Partial Public Class Hdb
                         Else
                             Dim strCode As String = "="
                             If strWordWhere(2) = "str" Then
-                                dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & strCode & "'" & RequestValue(strParameter) & "'"
+                                dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & strCode & "'" & Replace(RequestValue(strParameter), "'", "''") & "'"
                             Else
-                                dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & strCode & RequestValue(strParameter)
+                                dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & strCode & SqlNumberOrText(RequestValue(strParameter))
                             End If
                         End If
                     End If
@@ -668,11 +668,11 @@ Partial Public Class Hdb
                     strParameter = Trim(strWordWhere(0))
                     If strWordWhere(2) = "str" Then
                         If Trim(RequestValue(strParameter)) = "" And Trim(RequestValue("end" & strParameter)) <> "" Then
-                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & "<='" & RequestValue("end" & strParameter) & "'"
+                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & "<='" & Replace(RequestValue("end" & strParameter), "'", "''") & "'"
                         ElseIf Trim(RequestValue(strParameter)) <> "" And Trim(RequestValue("end" & strParameter)) = "" Then
-                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & ">='" & RequestValue(strParameter) & "'"
+                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & ">='" & Replace(RequestValue(strParameter), "'", "''") & "'"
                         ElseIf Trim(RequestValue(strParameter)) <> "" And Trim(RequestValue("end" & strParameter)) <> "" Then
-                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " between  '" & Trim(RequestValue(strParameter)) & "' and '" & Trim(RequestValue("end" & strParameter)) & "'"
+                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " between  '" & Replace(Trim(RequestValue(strParameter)), "'", "''") & "' and '" & Replace(Trim(RequestValue("end" & strParameter)), "'", "''") & "'"
                         Else
                             dynaSql = dynaSql & " '1'='1' "
                         End If
@@ -684,11 +684,11 @@ Partial Public Class Hdb
                             tmpParameterValue = RequestValue(strParameter)
                         End If
                         If Trim(RequestValue(strParameter)) = "" And Trim(RequestValue("end" & strParameter)) <> "" Then
-                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & "<=" & RequestValue("end" & strParameter) & " "
+                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & "<=" & SqlNumberOrText(RequestValue("end" & strParameter)) & " "
                         ElseIf Trim(RequestValue(strParameter)) <> "" And Trim(RequestValue("end" & strParameter)) = "" Then
-                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & ">=" & RequestValue(strParameter) & " "
+                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & ">=" & SqlNumberOrText(RequestValue(strParameter)) & " "
                         ElseIf Trim(RequestValue(strParameter)) <> "" And Trim(RequestValue("end" & strParameter)) <> "" Then
-                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " between  " & Trim(RequestValue(strParameter)) & " and " & Trim(RequestValue("end" & strParameter)) & " "
+                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " between  " & SqlNumberOrText(Trim(RequestValue(strParameter))) & " and " & SqlNumberOrText(Trim(RequestValue("end" & strParameter))) & " "
                         Else
                             dynaSql = dynaSql & " '1'='1' "
                         End If
@@ -700,9 +700,9 @@ Partial Public Class Hdb
                     strWordWhere = Split(strWord, "#")
                     strParameter = Trim(strWordWhere(0))
                     If strWordWhere(2) = "str" Then
-                        dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " like '%" & RequestValue(strParameter) & "%'"
+                        dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " like '%" & Replace(RequestValue(strParameter), "'", "''") & "%'"
                     Else
-                        dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " like %" & RequestValue(strParameter) & "%"
+                        dynaSql = dynaSql & IIf(DbSelector.DataBaseType = DbSelector.DBType.PgSql, "cast(" & strWordWhere(1) & "." & strParameter & " as varchar)", strWordWhere(1) & "." & strParameter) & " like '%" & Replace(RequestValue(strParameter), "'", "''") & "%'"
                     End If
 
                 ElseIf Trim(strWord).EndsWith("#more") Then
@@ -711,9 +711,9 @@ Partial Public Class Hdb
                     strParameter = Trim(strWordWhere(0))
                     If RequestValue(strParameter) <> "" Then '查询的时候
                         If strWordWhere(2) = "str" Then
-                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " >= '" & RequestValue(strParameter) & "'"
+                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " >= '" & Replace(RequestValue(strParameter), "'", "''") & "'"
                         Else
-                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " >= " & RequestValue(strParameter) & ""
+                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " >= " & SqlNumberOrText(RequestValue(strParameter)) & ""
                         End If
                     Else
                         dynaSql = dynaSql & "1=1"
@@ -725,9 +725,9 @@ Partial Public Class Hdb
                     strParameter = Trim(strWordWhere(0))
                     If RequestValue(strParameter) <> "" Then
                         If strWordWhere(2) = "str" Then
-                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " <= '" & RequestValue(strParameter) & "'"
+                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " <= '" & Replace(RequestValue(strParameter), "'", "''") & "'"
                         Else
-                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " <= " & RequestValue(strParameter) & ""
+                            dynaSql = dynaSql & strWordWhere(1) & "." & strParameter & " <= " & SqlNumberOrText(RequestValue(strParameter)) & ""
                         End If
                     Else
                         dynaSql = dynaSql & "1=1"
@@ -737,13 +737,13 @@ Partial Public Class Hdb
                 ElseIf Trim(strWord).EndsWith("#r") Then
 
                     strParameter = Split(strWord, "#r")(0)
-                    dynaSql = dynaSql & RequestValue(strParameter)
+                    dynaSql = dynaSql & Replace(RequestValue(strParameter), "'", "''")
                 ElseIf Trim(strWord).EndsWith("#e") Then
                     strParameter = Split(strWord, "#e")(0)
                     If RequestValue(strParameter) = "" Or RequestValue(strParameter) Is Nothing Then
                         dynaSql = dynaSql & "zzzzzzzzzzzzzzzzzzzzzzz"
                     Else
-                        dynaSql = dynaSql & RequestValue(strParameter)
+                        dynaSql = dynaSql & Replace(RequestValue(strParameter), "'", "''")
                     End If
                 ElseIf Trim(strWord).EndsWith("#s") Then
                     strParameter = Split(strWord, "#s")(0)
