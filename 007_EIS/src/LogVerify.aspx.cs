@@ -24,6 +24,12 @@ namespace EIS
                 iMessage.MsgBox(this, "受IP訪問限制，連接商家失敗！", "window.close();");
                 return;
             }
+            string compid = "", groupid = "", dbtype = "";
+            if (!LoginUser.LogVerify(ref id, passward, UserLg, ConnectString, "", storeid, ref compid, ref groupid, ref dbtype, singlelogin=="1"))
+            {
+                iMessage.MsgBox(this, iMessage.GetString("Default_LoginError"), "window.close();");
+                return;
+            }
             if (LoginUser.LoginRedirect(id,UserLg,ConnectString,storeid, singlelogin=="1"))
             {
                 string iscript = "document.location.href='MainOpen.aspx'";

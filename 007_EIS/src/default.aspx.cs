@@ -91,6 +91,12 @@ namespace EIS
                 iMessage.MsgBox(this, "受IP訪問限制，連接商家失敗！", "window.close();");
                 return;
             }
+            string _Compid = "", _Groupid = "", _DBType = "";
+            if (!LoginUser.LogVerify(ref _Userid, _Passsward, _Lg, connectString, "", _StoreId, ref _Compid, ref _Groupid, ref _DBType, _Single == "1"))
+            {
+                iMessage.MsgBox(this, errorPassward, "window.close();");
+                return;
+            }
             if (LoginUser.LoginRedirect(_Userid, _Lg, connectString, _StoreId, _Single == "1"))
             {
                 EisShare.WriteLoginLog(_Userid, "A", true, connectString);

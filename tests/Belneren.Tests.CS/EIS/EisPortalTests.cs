@@ -94,9 +94,24 @@ namespace Belneren.Tests.EIS
             var cookies = new CookieContainer();
             try
             {
-                Reply r = Send("POST", "/EIS/LogVerify.aspx", "storeid=01&userid=admin&passward=", cookies, false, "application/x-www-form-urlencoded");
+                Reply r = Send("POST", "/EIS/LogVerify.aspx", "storeid=01&userid=admin&passward=admin", cookies, false, "application/x-www-form-urlencoded");
                 Assert.Contains("document.location.href='MainOpen.aspx'", r.Body);
                 Assert.Contains("id=\"username\">Administrator<", Send("GET", "/EIS/MainMenu.aspx", null, cookies, false).Body);
+            }
+            finally { Send("GET", "/EIS/logout.aspx", null, cookies, false); }
+        }
+
+        // The hand-offs of LogVerify.aspx and of the store's login page take the user's password.
+        [Fact]
+        public void HandOffWithAWrongPasswordDoesNotLogIn()
+        {
+            var cookies = new CookieContainer();
+            try
+            {
+                Reply r = Send("POST", "/EIS/LogVerify.aspx", "storeid=01&userid=admin&passward=not-the-password", cookies, false, "application/x-www-form-urlencoded");
+                Assert.Contains(Resource("Default_LoginError"), Regex.Unescape(r.Body));
+                Send("POST", "/EIS/default.aspx?StoreID=01", "storeid=01&userid=admin&passward=not-the-password", cookies, false, "application/x-www-form-urlencoded");
+                Assert.DoesNotContain("id=\"username\">Administrator<", Send("GET", "/EIS/MainMenu.aspx", null, cookies, false).Body);
             }
             finally { Send("GET", "/EIS/logout.aspx", null, cookies, false); }
         }
