@@ -33,7 +33,7 @@ namespace EIS
             {
                 SaveBtn.Text = iMessage.GetTitle("EIS_save");
                 string Sql = "select title,memo from apsalecalendar where empid = '"
-                    + SqlText(Request["userid"]) + "' and ddate = '" + SqlText(Request.QueryString["DDate"]) + "'";                               
+                    + SqlText(Belneren.Web.Business.Business.Userid) + "' and ddate = '" + SqlText(Request.QueryString["DDate"]) + "'";                               
 
                 BaseDataProvider dbd = DbSelector.GetDbClass();
                 IDataReader dbw = dbd.GetDataReader(Sql);
@@ -62,13 +62,13 @@ namespace EIS
             if (ViewState["PgMode"].ToString() == "PageMode.Add")
             {
                 Sql = "insert into apsalecalendar(empid,ddate,title,memo) values('"
-                                + SqlText(Request["userid"]) + "','" + SqlText(Sql) + "','" + SqlText(RLTitle.iValue)
+                                + SqlText(Belneren.Web.Business.Business.Userid) + "','" + SqlText(Sql) + "','" + SqlText(RLTitle.iValue)
                                 + "','" + SqlText(Memo.iValue) + "')";
             }
             else
             {
                 Sql = "update apsalecalendar set title = '" + SqlText(RLTitle.iValue) + "',memo = '" + SqlText(Memo.iValue)
-                    + "' where empid = '" + SqlText(Request["userid"]) + "' and ddate = '" + SqlText(Sql) + "'";                                
+                    + "' where empid = '" + SqlText(Belneren.Web.Business.Business.Userid) + "' and ddate = '" + SqlText(Sql) + "'";                                
             }
             Res = "window.returnValue='';window.close();";
             try

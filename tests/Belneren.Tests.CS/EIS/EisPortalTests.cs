@@ -116,6 +116,21 @@ namespace Belneren.Tests.EIS
             finally { Send("GET", "/EIS/logout.aspx", null, cookies, false); }
         }
 
+        // A day's entry of the desk's calendar (EisHandle.aspx?HD=RiCheng) is the logged-in user's.
+        [Fact]
+        public void CalendarEntryIsSavedForTheUser()
+        {
+            string title = "T" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            EisLoggedIn(cookies =>
+            {
+                const string page = "/EIS/RiCheng.aspx?HD=RiCheng&DDate=2030/01/01";
+                Reply r = PostForm(page, Send("GET", page, null, cookies, false).Body, "RLTitle=" + title + "&Memo=m&SaveBtn=x", cookies);
+                Assert.Contains(Resource("Save_Success"), r.Body);
+                Assert.Equal(title, Belneren.Tests.WorkFlow.ApprovalTests.Sql("select title from apsalecalendar where empid='admin' and ddate='2030/01/01'"));
+                Assert.Contains(title, Send("GET", page, null, cookies, false).Body);
+            });
+        }
+
         [Fact]
         public void LogoutEndsTheLogin()
         {
