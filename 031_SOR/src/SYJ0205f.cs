@@ -188,12 +188,14 @@ namespace SOR
 
 		protected void btnDelCol_Click(object sender, System.EventArgs e)
 		{
-			//按下,删除gridview数据后要重新绑定
-			if(execStr.Text != "")
+			//按下,按键值(带参数)删除gridview中标为删除的颜色后要重新绑定
+			BaseDataProcess cp=DbSelector.GetDbProcess();
+			foreach(DataRow row in colGridView.GetDataTable().Rows)
 			{
-				BaseDataProvider cp=DbSelector.GetDbClass();
-				cp.ExecuteSQL(execStr.Text);
-				cp.Disconnect();
+				if(row.RowState != DataRowState.Deleted) continue;
+				System.Collections.Specialized.NameValueCollection where = new System.Collections.Specialized.NameValueCollection();
+				where["compid"] = Business.Compid; where["matid"] = matid.Text; where["codecol"] = row["codecol", DataRowVersion.Original].ToString();
+				cp.NV_Delete(where, "materialcol");
 			}
 			bindCol(matid.Text); //绑定颜色gridview数据
 		}

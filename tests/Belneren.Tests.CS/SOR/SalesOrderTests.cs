@@ -35,6 +35,29 @@ namespace Belneren.Tests.SOR
             html = Click(grid, Get(grid), "Query", "matid", "", "endmatid", "", "matname", run);
             Assert.Contains("SYJ0205f.aspx?compid=01&amp;matid=" + mat + "\"", html);
         }
+        // SYJ0205: the colours (and specs) ticked and deleted in the grid are gone after the page's delete button,
+        // the others stay; a material number with an apostrophe.
+        [Fact]
+        public void SalesMaterialColoursAndSpecsAreDeletedByTheirDeleteButtons()
+        {
+            string mat = "O'" + run;
+            string form = "/SOR/SYJ0205f.aspx?npg=newload";
+            string cols = "[{\"RowState\":\"RowState.Add\",\"Values\":{\"compid\":\"01\",\"matid\":\"" + mat + "\",\"codecol\":\"BK\"}}," +
+                          "{\"RowState\":\"RowState.Add\",\"Values\":{\"compid\":\"01\",\"matid\":\"" + mat + "\",\"codecol\":\"WH\"}}]";
+            string specs = "[{\"RowState\":\"RowState.Add\",\"Values\":{\"compid\":\"01\",\"matid\":\"" + mat + "\",\"spec\":\"L\"}}," +
+                           "{\"RowState\":\"RowState.Add\",\"Values\":{\"compid\":\"01\",\"matid\":\"" + mat + "\",\"spec\":\"XL\"}}]";
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(Click(form, Get(form), "Save", "compid", "01", "codebsi", "s",
+                "matid", mat, "matname", "Cloth " + run, "codequo", "01", "safeqty", "5", "memo", "", "colGridView_Data", cols, "specGridView_Data", specs)));
+
+            form = "/SOR/SYJ0205f.aspx?compid=01&matid=" + HttpUtility.UrlEncode(mat);
+            string html = Post(form, Get(form), "", "", "matid", mat, "btnDelCol", "",
+                "colGridView_Data", "[{\"RowState\":\"RowState.Delete\",\"Values\":{\"compid\":\"01\",\"matid\":\"" + mat + "\",\"codecol\":\"BK\"}}]");
+            Assert.DoesNotContain("iValue=\"BK\"", html);
+            Assert.Contains("iValue=\"WH\"", html);
+            html = Get(form);
+            Assert.DoesNotContain("iValue=\"BK\"", html);
+            Assert.Contains("iValue=\"WH\"", html);
+        }
             // SYJ0102: a product saved with a sales material in its bill of materials opens again with the
         // material's line, and the grid finds it by a part of its name.
         [Fact]
