@@ -45,7 +45,7 @@ namespace SOR
 		protected Belneren.Web.UI.WebControls.iDropDownInput spec; //规格标记
 
 		protected Belneren.Web.UI.WebControls.iPanel iEditGridView_ParentRequest;//当要刷新父窗口(或上一窗口)时设此容器Visible为True
-		protected System.Web.UI.WebControls.TextBox execStr; //用于执行SQL语句
+		protected System.Web.UI.WebControls.TextBox execStr; //原用于执行SQL语句,删除已不再执行它
 		protected System.Web.UI.WebControls.Button btnDelCol; //用于颜色删除按钮事件
 		protected System.Web.UI.WebControls.Button btnDelSpec;//用于规格删除按钮事件
 		protected System.Web.UI.WebControls.Button btnColQuery;//用于重新查询按钮事件
@@ -202,12 +202,14 @@ namespace SOR
 
 		protected void btnDelSpec_Click(object sender, System.EventArgs e)
 		{
-			//按下,删除gridview数据后要重新绑定
-			if(execStr.Text != "")
+			//按下,按键值(带参数)删除gridview中标为删除的规格后要重新绑定
+			BaseDataProcess cp=DbSelector.GetDbProcess();
+			foreach(DataRow row in specGridView.GetDataTable().Rows)
 			{
-				BaseDataProvider cp=DbSelector.GetDbClass();
-				cp.ExecuteSQL(execStr.Text);
-				cp.Disconnect();
+				if(row.RowState != DataRowState.Deleted) continue;
+				System.Collections.Specialized.NameValueCollection where = new System.Collections.Specialized.NameValueCollection();
+				where["compid"] = Business.Compid; where["matid"] = matid.Text; where["spec"] = row["spec", DataRowVersion.Original].ToString();
+				cp.NV_Delete(where, "materialspec");
 			}
 			bindSpec(matid.Text); //绑定规格gridview数据
 		}

@@ -54,9 +54,15 @@ namespace Belneren.Tests.SOR
                 "colGridView_Data", "[{\"RowState\":\"RowState.Delete\",\"Values\":{\"compid\":\"01\",\"matid\":\"" + mat + "\",\"codecol\":\"BK\"}}]");
             Assert.DoesNotContain("iValue=\"BK\"", html);
             Assert.Contains("iValue=\"WH\"", html);
+            html = Post(form, html, "", "", "matid", mat, "btnDelSpec", "",
+                "specGridView_Data", "[{\"RowState\":\"RowState.Delete\",\"Values\":{\"compid\":\"01\",\"matid\":\"" + mat + "\",\"spec\":\"L\"}}]");
+            Assert.DoesNotContain("iValue=\"L\"", html);
+            Assert.Contains("iValue=\"XL\"", html);
             html = Get(form);
             Assert.DoesNotContain("iValue=\"BK\"", html);
             Assert.Contains("iValue=\"WH\"", html);
+            Assert.DoesNotContain("iValue=\"L\"", html);
+            Assert.Contains("iValue=\"XL\"", html);
         }
             // SYJ0102: a product saved with a sales material in its bill of materials opens again with the
         // material's line, and the grid finds it by a part of its name.
