@@ -141,17 +141,16 @@ namespace SOR
         protected void btnDelAs_Click(object sender, EventArgs e)
         {
 
-            if (execStr.Text != "")
+            // 表体中标为删除的行按键值(带参数)删除, 再显示表体
+            Belneren.Web.DataAccess.BaseDataProcess dbProc = Belneren.Web.DataAccess.DbSelector.GetDbProcess();
+            foreach (DataRow row in asGridView.GetDataTable().Rows)
             {
-                
-                Belneren.Web.DataAccess.BaseDataProvider dbClass = Belneren.Web.DataAccess.DbSelector.GetDbClass();
-                dbClass.ExecuteSQL(execStr.Text);
-                dbClass.Disconnect();
-                
-                bindAs(productid.Text);
-               
-
+                if (row.RowState != DataRowState.Deleted) continue;
+                System.Collections.Specialized.NameValueCollection where = new System.Collections.Specialized.NameValueCollection();
+                where["compid"] = Belneren.Web.Business.Business.Compid; where["productid"] = productid.Text; where["matid"] = row["matid", DataRowVersion.Original].ToString();
+                dbProc.NV_Delete(where, "syj_productas");
             }
+            bindAs(productid.Text);
         }
         protected void btnAsQuery_Click(object sender, EventArgs e)
         {

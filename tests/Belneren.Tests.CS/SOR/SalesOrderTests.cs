@@ -87,6 +87,39 @@ namespace Belneren.Tests.SOR
             html = Click(grid, Get(grid), "Query", "productid", "", "endproductid", "", "productname", "Chair " + run);
             Assert.Contains("SYJ0102f.aspx?productid=" + product + "&amp;compid=01\"", html);
         }
+        // SYJ0102 (and SOR0203): a line of a bill of materials ticked and deleted in the grid is gone after the
+        // page's delete button, the other line stays; a product number with an apostrophe.
+        [Fact]
+        public void BillOfMaterialsLinesAreDeletedByTheDeleteButton()
+        {
+            string product = "S'" + run;
+            string[] mats = { "A" + run, "B" + run };
+            var lines = new StringBuilder();
+            foreach (string mat in mats)
+            {
+                string f = "/SOR/SYJ0205f.aspx?npg=newload";
+                Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(Click(f, Get(f), "Save", "compid", "01", "codebsi", "s",
+                    "matid", mat, "matname", "Part " + mat, "codequo", "01", "safeqty", "0", "memo", "", "colGridView_Data", "[]", "specGridView_Data", "[]")));
+                lines.Append((lines.Length == 0 ? "[" : ",") + Line("RowState.Add", product, mat));
+            }
+            string form = "/SOR/SYJ0102f.aspx?npg=newload";
+            Assert.Equal(EipFreePortalTests.Resource("Save_Success"), Alert(Click(form, Get(form), "Save", "compid", "01", "productid", product,
+                "productname", "Table " + run, "band", "B", "codequo", "01", "descriptionpublic", "", "catset", "", "imgsrc", "", "asGridView_Data", lines + "]")));
+
+            form = "/SOR/SYJ0102f.aspx?productid=" + HttpUtility.UrlEncode(product) + "&compid=01";
+            string html = Post(form, Get(form), "", "", "productid", product, "btnDelAs", "", "asGridView_Data", "[" + Line("RowState.Delete", product, mats[0]) + "]");
+            Assert.DoesNotContain("Part " + mats[0], html);
+            Assert.Contains("Part " + mats[1], html);
+            html = Get(form);
+            Assert.DoesNotContain("Part " + mats[0], html);
+            Assert.Contains("Part " + mats[1], html);
+        }
+
+        private static string Line(string state, string product, string mat)
+        {
+            return "{\"RowState\":\"" + state + "\",\"Values\":{\"compid\":\"01\",\"productid\":\"" + product + "\",\"matid\":\"" + mat + "\",\"qty\":\"1\",\"codeas\":\"01\"}}";
+        }
+
         // SOR0203: a shipment saved with a line takes the number of the PE series of its date that follows
         // the shipment POR0203 saved in the same month (both number porexporth in one series), opens again
         // with its line and is listed by the grid of its date and customer. (A month of this run's own.)
