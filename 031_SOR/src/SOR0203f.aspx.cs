@@ -253,13 +253,14 @@ namespace SOR
         protected void btnDelAs_Click(object sender, EventArgs e)
         {
 
-            if (execStr.Text != "")
+            // 标为删除的行按键值(带参数)删除
+            Belneren.Web.DataAccess.BaseDataProcess dbProc = Belneren.Web.DataAccess.DbSelector.GetDbProcess();
+            foreach (DataRow row in asGridView.GetDataTable().Rows)
             {
-
-                Belneren.Web.DataAccess.BaseDataProvider dbClass = Belneren.Web.DataAccess.DbSelector.GetDbClass();
-                dbClass.ExecuteSQL(execStr.Text);
-                dbClass.Disconnect();
-
+                if (row.RowState != DataRowState.Deleted) continue;
+                System.Collections.Specialized.NameValueCollection where = new System.Collections.Specialized.NameValueCollection();
+                where["compid"] = Belneren.Web.Business.Business.Compid; where["productid"] = row["productid", DataRowVersion.Original].ToString(); where["matid"] = row["matid", DataRowVersion.Original].ToString();
+                dbProc.NV_Delete(where, "syj_productas");
             }
         }
         protected void btnAsQuery_Click(object sender, EventArgs e)

@@ -113,6 +113,10 @@ namespace Belneren.Tests.SOR
             html = Get(form);
             Assert.DoesNotContain("Part " + mats[0], html);
             Assert.Contains("Part " + mats[1], html);
+
+            string sor = "/SOR/SOR0203f.aspx?npg=newload";
+            Post(sor, Get(sor), "", "", "btnDelAs", "", "asGridView_Data", "[" + Line("RowState.Delete", product, mats[1]) + "]");
+            Assert.DoesNotContain("Part " + mats[1], Get(form));
         }
 
         private static string Line(string state, string product, string mat)
