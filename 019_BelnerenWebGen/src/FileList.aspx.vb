@@ -36,7 +36,7 @@ Partial Class FileList
         End If
 
         '设置一个局部变量用于其它页面注册开始运行的文件变量
-        dPath = pathFromServer
+        dPath = InSite(pathFromServer)  '目录须在网站目录之内
 
         dirPath.Value = pathFromServer  '要选 设置传递的目录路径
 
@@ -50,8 +50,8 @@ Partial Class FileList
                 sPath = copefile.Value
                 filename = System.IO.Path.GetFileName(sPath)
                 Select Case control.Value
-                    Case "delete" : System.IO.File.Delete(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value))  '这些参数保尔变量是必须得到调动服务器按
-                    Case "rename" : System.IO.File.Move(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value), _Path & "\" & System.IO.Path.GetFileName(Me.Request.Form("rename")))
+                    Case "delete" : System.IO.File.Delete(InSite(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value)))  '这些参数保尔变量是必须得到调动服务器按
+                    Case "rename" : System.IO.File.Move(InSite(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value)), InSite(_Path & "\" & System.IO.Path.GetFileName(Me.Request.Form("rename"))))
                     Case "paste" :
                         '如果文件不存在的判断文件存在时进下一步操作；
                         Do While (System.IO.File.Exists(_Path & "\" & filename))  ''判断文件是否存在？
@@ -64,10 +64,10 @@ Partial Class FileList
             End If
             If controlType.Value = "dir" Then
                 Select Case control.Value
-                    Case "delete" : System.IO.Directory.Delete(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value), True)
-                    Case "rename" : System.IO.Directory.Move(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value), _Path & "\" & System.IO.Path.GetFileName(Me.Request.Form("rename")))
+                    Case "delete" : System.IO.Directory.Delete(InSite(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value)), True)
+                    Case "rename" : System.IO.Directory.Move(InSite(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value)), InSite(_Path & "\" & System.IO.Path.GetFileName(Me.Request.Form("rename"))))
                     Case "paste" : copefile.Value = ""
-                    Case "create" : System.IO.Directory.CreateDirectory(_Path & "\" & Me.filename.Value)
+                    Case "create" : System.IO.Directory.CreateDirectory(InSite(_Path & "\" & Me.filename.Value))
                 End Select
                 treeviewRefresh(_Path)
             End If
@@ -210,6 +210,14 @@ Partial Class FileList
             Return path
         End If
         Return path
+    End Function
+
+    '文件管理只管网站目录(FileTree 的根):目录之外的路径拒绝
+    Private Function InSite(ByVal sPath As String) As String
+        Dim root As String = Path.GetFullPath(Request.PhysicalApplicationPath).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
+        Dim full As String = Path.GetFullPath(sPath.Replace("\"c, Path.DirectorySeparatorChar)).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
+        If Not full.StartsWith(root, StringComparison.OrdinalIgnoreCase) Then Throw New System.Web.HttpException(403, "Forbidden")
+        Return sPath
     End Function
 
     Private Sub FileDownLoad(ByVal fileName As String)
