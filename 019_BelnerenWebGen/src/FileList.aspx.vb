@@ -57,9 +57,9 @@ Partial Class FileList
                         Do While (System.IO.File.Exists(_Path & "\" & filename))  ''判断文件是否存在？
                             filename = "Copy " & filename
                         Loop
-                        System.IO.File.Copy(sPath, _Path & "\" & filename)
+                        System.IO.File.Copy(InSite(sPath), _Path & "\" & filename)
                         copefile.Value = ""
-                    Case "download" : FileDownLoad(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value))
+                    Case "download" : FileDownLoad(InSite(_Path & "\" & System.IO.Path.GetFileName(Me.filename.Value)))
                 End Select
             End If
             If controlType.Value = "dir" Then

@@ -87,6 +87,32 @@ Namespace Gen019
             Assert.Contains("file manager text", opened.Html)
         End Sub
 
+        ' The file manager keeps to the site's folder, the one its tree shows: a file of the folder is copied
+        ' (paste) within it, while a folder of the machine outside it is not listed and a file there is not
+        ' taken as the copy's source.
+        <Fact>
+        Public Sub FileListKeepsToTheSiteFolder()
+            Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
+            Dim dir As String = SiteFolder(cookies) & "common/tmp"
+            Dim name As String = "copied-" & DateTime.Now.Ticks.ToString & ".txt"
+            Upload(cookies, dir, name, "copied text")
+            Dim list As New SitePage("/gen/FileList.aspx?dir=" & Uri.EscapeDataString(dir), cookies)
+            list.PostBack("control", "paste", "controlType", "file", "filename", "", "copefile", dir & "/" & name)
+            Assert.Contains(">Copy " & name & "</a>", list.Html)
+
+            Dim outside As String = IO.Path.GetTempFileName()
+            Try
+                Dim refused As WebException = Assert.Throws(Of WebException)(Function() New SitePage("/gen/FileList.aspx?dir=" & Uri.EscapeDataString(IO.Path.GetDirectoryName(outside)), cookies))
+                Assert.Contains("Forbidden", New IO.StreamReader(refused.Response.GetResponseStream()).ReadToEnd())
+                list = New SitePage("/gen/FileList.aspx?dir=" & Uri.EscapeDataString(dir), cookies)
+                refused = Assert.Throws(Of WebException)(Function() list.PostBack("control", "paste", "controlType", "file", "filename", "", "copefile", outside))
+                Assert.Contains("Forbidden", New IO.StreamReader(refused.Response.GetResponseStream()).ReadToEnd())
+                Assert.DoesNotContain(">" & IO.Path.GetFileName(outside) & "</a>", New SitePage("/gen/FileList.aspx?dir=" & Uri.EscapeDataString(dir), cookies).Html)
+            Finally
+                IO.File.Delete(outside)
+            End Try
+        End Sub
+
         ' The site's folder, as the file manager's tree shows it.
         Private Shared Function SiteFolder(ByVal cookies As CookieContainer) As String
             Return DesignerSite.Text(New SitePage("/gen/FileTree.aspx", cookies).Html, "VirDirectory")
