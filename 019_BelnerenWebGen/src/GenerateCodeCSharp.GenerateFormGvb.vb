@@ -136,38 +136,38 @@ Partial Public Class GenerateCodeCSharp
                                         If row("fieldtype") = "string" Or row("fieldtype") = "date" Then
                                             wheresql += "        //根據" & row("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                             wheresql += "        if(" & row("fid") & ".iValue!=""""){" & vbCrLf
-                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & "='""" & " + " & row("fid") & ".iValue" & " + " & """' and "";" & vbCrLf
+                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & "='""" & " + " & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """' and "";" & vbCrLf
                                             wheresql += "        }" & vbCrLf
                                             wheresql += "              "
                                         Else
                                             wheresql += "        //根據" & row("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                             wheresql += "        if(" & row("fid") & ".iValue!=""""){" & vbCrLf
-                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & "=""" & " + " & row("fid") & ".iValue " & " + " & """ and "";" & vbCrLf
+                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & "='""" & " + " & row("fid") & ".iValue.Replace(""'"", ""''"") " & " + " & """' and "";" & vbCrLf
                                             wheresql += "        }" & vbCrLf
                                         End If
                                     Case "02" 'between 
                                         If row("fieldtype") = "string" Or row("fieldtype") = "date" Then
                                             wheresql += "        //根據" & row("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                             wheresql += "        if(end" & row("fid") & ".iValue" & "!=""""" & " && " & row("fid") & ".iValue" & "==""""){" & vbCrLf
-                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " <= '""" & " + " & "end" & row("fid") & ".iValue" & " + " & """' and "";" & vbCrLf
+                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " <= '""" & " + " & "end" & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """' and "";" & vbCrLf
 
                                             wheresql += "        } else if(end" & row("fid") & ".iValue" & "==""""" & " && " & row("fid") & ".iValue" & "!=""""){ " & vbCrLf
-                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " >= '""" & " + " & row("fid") & ".iValue" & " + " & """' and "";" & vbCrLf
+                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " >= '""" & " + " & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """' and "";" & vbCrLf
 
                                             wheresql += "        } else if(end" & row("fid") & ".iValue" & "!=""""" & " && " & row("fid") & ".iValue" & "!=""""){ " & vbCrLf
-                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " between '""" & " + " & row("fid") & ".iValue" & " + " & """' and '""" & " + " & "end" & row("fid") & ".iValue" & " + " & """' and "";" & vbCrLf
+                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " between '""" & " + " & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """' and '""" & " + " & "end" & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """' and "";" & vbCrLf
 
                                             wheresql += "        } " & vbCrLf & vbCrLf
                                         Else
                                             wheresql += "        //根據" & row("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                             wheresql += "        if(end" & row("fid") & ".iValue" & "!=""""" & " && " & row("fid") & ".iValue" & "==""""){ " & vbCrLf
-                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " <= """ & " + " & "end" & row("fid") & ".iValue" & " + " & """ and "";" & vbCrLf
+                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " <= '""" & " + " & "end" & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """' and "";" & vbCrLf
 
                                             wheresql += "        } else if(end" & row("fid") & ".iValue" & "==""""" & " && " & row("fid") & ".iValue" & "!=""""){ " & vbCrLf
-                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " >= """ & " + " & row("fid") & ".iValue" & " + " & """ and "";" & vbCrLf
+                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " >= '""" & " + " & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """' and "";" & vbCrLf
 
                                             wheresql += "        } else if(end" & row("fid") & ".iValue" & "!=""""" & " && " & row("fid") & ".iValue" & "!=""""){ " & vbCrLf
-                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " between """ & " + " & row("fid") & ".iValue" & " + " & """ and """ & " + " & "end" & row("fid") & ".iValue" & " + " & """ and "";" & vbCrLf
+                                            wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " between '""" & " + " & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """' and '""" & " + " & "end" & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """' and "";" & vbCrLf
 
                                             wheresql += "        }" & vbCrLf
 
@@ -175,7 +175,7 @@ Partial Public Class GenerateCodeCSharp
                                     Case "08"
                                         wheresql += "        //根據" & row("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                         wheresql += "        if(" & row("fid") & ".iValue!=""""){ " & vbCrLf
-                                        wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " like '%""" & " + " & row("fid") & ".iValue" & " + " & """%' and "";" & vbCrLf
+                                        wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & " like '%""" & " + " & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """%' and "";" & vbCrLf
 
                                         wheresql += "         }" & vbCrLf
                                         wheresql += "         WhereCondition+=WhereCondition;" & vbCrLf
@@ -189,12 +189,12 @@ Partial Public Class GenerateCodeCSharp
                                 wheresql += "        //根據" & row("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                 If row("fieldtype") = "string" Or row("fieldtype") = "date" Then
                                     wheresql += "        if(" & row("fid") & ".iValue!=""""){" & vbCrLf
-                                    wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & "='""" & " + " & row("fid") & ".iValue" & " + " & """' and "";" & vbCrLf
+                                    wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & "='""" & " + " & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """' and "";" & vbCrLf
 
                                     wheresql += "        }" & vbCrLf
                                 Else
                                     wheresql += "        if(" & row("fid") & ".iValue!=""""){" & vbCrLf
-                                    wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & "=""" & " + " & row("fid") & ".iValue " & " + " & """ and "";" & vbCrLf
+                                    wheresql += "               WhereCondition+=""" & tbname & "." & row("fid") & "='""" & " + " & row("fid") & ".iValue.Replace(""'"", ""''"") " & " + " & """' and "";" & vbCrLf
 
                                     wheresql += "        }" & vbCrLf
                                 End If
@@ -253,7 +253,7 @@ Partial Public Class GenerateCodeCSharp
                         End Select
                         wherestr2 += "//給隱藏控件" + row("fid") + "賦值" + vbCrLf
                         wherestr2 += code + vbCrLf
-                        wheresql2 += "        HideCondition+=""" & tbname & "." & row("fid") & "='""" & " + " & row("fid") & ".iValue" & " + " & """' and "";" & vbCrLf
+                        wheresql2 += "        HideCondition+=""" & tbname & "." & row("fid") & "='""" & " + " & row("fid") & ".iValue.Replace(""'"", ""''"")" & " + " & """' and "";" & vbCrLf
                     End If
                 Next
                 Dim wherestrqr As String = ""
