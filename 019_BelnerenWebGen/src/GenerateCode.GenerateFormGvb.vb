@@ -129,7 +129,7 @@ Partial Public Class GenerateCode
                                                     QueryPageInit += "        '根據" & ParamTable("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                                     QueryPageInit += "        If " & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " then " & vbCrLf
 
-                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += "         Else " & vbCrLf
                                                     QueryPageInit += "               WhereCondition+=""""" & vbCrLf
@@ -137,7 +137,7 @@ Partial Public Class GenerateCode
                                                 Else
                                                     QueryPageInit += "        '根據" & ParamTable("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                                     QueryPageInit += "        if " & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " then " & vbCrLf
-                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & Chr(34) & " & " & ParamTable("fid") & ".iValue " & " & " & Chr(34) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & Chr(39) & Chr(34) & " & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"") " & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += "         else " & vbCrLf
                                                     QueryPageInit += "               WhereCondition+=""""" & vbCrLf
@@ -148,16 +148,16 @@ Partial Public Class GenerateCode
                                                     QueryPageInit += "        '根據" & ParamTable("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                                     QueryPageInit += "        if end" & ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " and " & _
                                                                                              ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " then " & vbCrLf
-                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " <= " & Chr(39) & Chr(34) & " & " & "end" & ParamTable("fid") & ".iValue" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " <= " & Chr(39) & Chr(34) & " & Replace(" & "end" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
                                                     QueryPageInit += "        elseif end" & ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " and " & _
                                                                                     ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " then " & vbCrLf
-                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " >= " & Chr(39) & Chr(34) & " & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " >= " & Chr(39) & Chr(34) & " & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += "        elseif end" & ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " and " & _
                                                                                     ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " then " & vbCrLf
-                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " between " & Chr(39) & """ & " & _
-                                                                                        ParamTable("fid") & ".iValue" & " & " & Chr(34) & Chr(39) & " and " & _
-                                                                                        Chr(39) & Chr(34) & " & " & "end" & ParamTable("fid") & ".iValue" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " between " & Chr(39) & """ & Replace(" & _
+                                                                                        ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & _
+                                                                                        Chr(39) & Chr(34) & " & Replace(" & "end" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += "        elseif  end" & ParamTable("fid") & ".IValue" & "=""""" & " and " & _
                                                                                      ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " then " & vbCrLf
@@ -168,16 +168,16 @@ Partial Public Class GenerateCode
                                                     QueryPageInit += "        '根據" & ParamTable("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                                     QueryPageInit += "        if end" & ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " and " & _
                                                                                             ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " then " & vbCrLf
-                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " <= " & Chr(34) & " & " & "end" & ParamTable("fid") & ".iValue" & " & " & Chr(34) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " <= " & Chr(39) & Chr(34) & " & Replace(" & "end" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
                                                     QueryPageInit += "        elseif end" & ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " and " & _
                                                                                      ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " then " & vbCrLf
-                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " >= " & Chr(34) & " & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " >= " & Chr(39) & Chr(34) & " & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += "        elseif end" & ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " and " & _
                                                                                     ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " then " & vbCrLf
-                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " between " & Chr(34) & " & " & _
-                                                                                        ParamTable("fid") & ".iValue" & " & " & Chr(34) & " and " & _
-                                                                                        Chr(34) & " & " & "end" & ParamTable("fid") & ".iValue" & " & " & Chr(34) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " between " & Chr(39) & Chr(34) & " & Replace(" & _
+                                                                                        ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & _
+                                                                                        Chr(39) & Chr(34) & " & Replace(" & "end" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += "        elseif  end" & ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " and " & _
                                                                                      ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " then " & vbCrLf
@@ -187,7 +187,7 @@ Partial Public Class GenerateCode
                                             Case "08" 'like
                                                 QueryPageInit += "        '根據" & ParamTable("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                                 QueryPageInit += "        if " & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " then " & vbCrLf
-                                                QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " like " & Chr(39) & "%" & Chr(34) & " & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & "%" & Chr(39) & " and " & Chr(34) & vbCrLf
+                                                QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & " like " & Chr(39) & "%" & Chr(34) & " & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & "%" & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                 QueryPageInit += "         else " & vbCrLf
                                                 QueryPageInit += "               WhereCondition+=""""" & vbCrLf
@@ -199,13 +199,13 @@ Partial Public Class GenerateCode
                                             ParamTable("fieldtype") = "date" Then
 
                                             QueryPageInit += "        if " & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " then " & vbCrLf
-                                            QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
+                                            QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
                                             QueryPageInit += "         else " & vbCrLf
                                             QueryPageInit += "               WhereCondition+=""""" & vbCrLf
                                             QueryPageInit += "         end if" & vbCrLf
                                         Else
                                             QueryPageInit += "        if " & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " then " & vbCrLf
-                                            QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & Chr(34) & " & " & ParamTable("fid") & ".iValue " & " & " & Chr(34) & " and " & Chr(34) & vbCrLf
+                                            QueryPageInit += "               WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & Chr(39) & Chr(34) & " & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"") " & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
                                             QueryPageInit += "         else " & vbCrLf
                                             QueryPageInit += "               WhereCondition+=""""" & vbCrLf
                                             QueryPageInit += "         end if" & vbCrLf
@@ -266,7 +266,7 @@ Partial Public Class GenerateCode
                                 pageinit_sql1 += "'給隱藏控件" & ParamTable("fid") & "賦值" & vbCrLf
 
                                 pageinit_sql1 += QueryEvent & vbCrLf
-                                pageinit_sql2 += "HideCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
+                                pageinit_sql2 += "HideCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
 
 
                             End If
@@ -366,7 +366,7 @@ Partial Public Class GenerateCode
                                                     QueryPageInit += "'根據" & ParamTable("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                                     QueryPageInit += "if " & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " then " & vbCrLf
 
-                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += " else " & vbCrLf
                                                     QueryPageInit += " WhereCondition+=""""" & vbCrLf
@@ -374,7 +374,7 @@ Partial Public Class GenerateCode
                                                 Else
                                                     QueryPageInit += "'根據" & ParamTable("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                                     QueryPageInit += "if " & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " then " & vbCrLf
-                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & Chr(34) & " & " & ParamTable("fid") & ".iValue " & " & " & Chr(34) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & Chr(39) & Chr(34) & " & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"") " & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
                                                     QueryPageInit += " else " & vbCrLf
                                                     QueryPageInit += " WhereCondition+=""""" & vbCrLf
                                                     QueryPageInit += " end if" & vbCrLf
@@ -385,19 +385,19 @@ Partial Public Class GenerateCode
                                                     QueryPageInit += "if end" & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " and " & _
                                                                               ParamTable("fid") & ".IValue=" & Chr(34) & Chr(34) & " then " & vbCrLf
 
-                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " <= " & Chr(39) & """ & " & "end" & ParamTable("fid") & ".iValue" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " <= " & Chr(39) & """ & Replace(" & "end" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += "elseif end" & ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " and " & _
                                                                                     ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " then " & vbCrLf
 
-                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " >= " & Chr(39) & """ & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " >= " & Chr(39) & """ & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += "elseif end" & ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " and " & _
                                                                                     ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " then " & vbCrLf
 
-                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " between " & Chr(39) & """ & " & _
-                                                                                     ParamTable("fid") & ".iValue" & " & " & Chr(34) & Chr(39) & " and " & _
-                                                                                     Chr(39) & Chr(34) & " & " & "end" & ParamTable("fid") & ".iValue" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " between " & Chr(39) & """ & Replace(" & _
+                                                                                     ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & _
+                                                                                     Chr(39) & Chr(34) & " & Replace(" & "end" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += "elseif  end" & ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " and " & _
                                                                                     ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " then " & vbCrLf
@@ -409,18 +409,18 @@ Partial Public Class GenerateCode
                                                     QueryPageInit += "if end" & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " and " & _
                                                                               ParamTable("fid") & ".IValue=" & Chr(34) & Chr(34) & " then " & vbCrLf
 
-                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " <= " & Chr(34) & " & " & "end" & ParamTable("fid") & ".iValue" & " & " & Chr(34) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " <= " & Chr(39) & Chr(34) & " & Replace(" & "end" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
                                                     QueryPageInit += "elseif end" & ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " and " & _
                                                                                     ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " then " & vbCrLf
 
-                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " >= " & Chr(34) & " & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " >= " & Chr(39) & Chr(34) & " & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += "elseif end" & ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " and " & _
                                                                                     ParamTable("fid") & ".IValue" & "<>" & Chr(34) & Chr(34) & " then " & vbCrLf
 
-                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " between " & Chr(34) & " & " & _
-                                                                                    ParamTable("fid") & ".iValue" & " & " & Chr(34) & " and " & _
-                                                                                    Chr(34) & " & " & "end" & ParamTable("fid") & ".iValue" & " & " & Chr(34) & " and " & Chr(34) & vbCrLf
+                                                    QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " between " & Chr(39) & Chr(34) & " & Replace(" & _
+                                                                                    ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & _
+                                                                                    Chr(39) & Chr(34) & " & Replace(" & "end" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                     QueryPageInit += "elseif  end" & ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " and " & _
                                                                                     ParamTable("fid") & ".IValue" & "=" & Chr(34) & Chr(34) & " then " & vbCrLf
@@ -431,7 +431,7 @@ Partial Public Class GenerateCode
                                                 QueryPageInit += "'根據" & ParamTable("fid") & ".iValue的值寫不同的條件" & vbCrLf
                                                 QueryPageInit += "if " & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " then " & vbCrLf
 
-                                                QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " like " & Chr(39) & "%" & Chr(34) & " & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & "%" & Chr(39) & " and " & Chr(34) & vbCrLf
+                                                QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & " like " & Chr(39) & "%" & Chr(34) & " & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & "%" & Chr(39) & " and " & Chr(34) & vbCrLf
 
                                                 QueryPageInit += " else " & vbCrLf
                                                 QueryPageInit += " WhereCondition+=""""" & vbCrLf
@@ -443,7 +443,7 @@ Partial Public Class GenerateCode
                                             ParamTable("fieldtype") = "date" Then
                                             QueryPageInit += "if " & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " then " & vbCrLf
 
-                                            QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
+                                            QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
 
                                             QueryPageInit += " else " & vbCrLf
                                             QueryPageInit += " WhereCondition+=""""" & vbCrLf
@@ -451,7 +451,7 @@ Partial Public Class GenerateCode
                                         Else
                                             QueryPageInit += "if " & ParamTable("fid") & ".IValue<>" & Chr(34) & Chr(34) & " then " & vbCrLf
 
-                                            QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & Chr(34) & " & " & ParamTable("fid") & ".iValue " & " & " & Chr(34) & " and " & Chr(34) & vbCrLf
+                                            QueryPageInit += " WhereCondition+=""" & stbName & "." & ParamTable("fid") & "=" & Chr(39) & Chr(34) & " & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"") " & " & " & Chr(34) & Chr(39) & " and " & Chr(34) & vbCrLf
                                             QueryPageInit += " else " & vbCrLf
                                             QueryPageInit += " WhereCondition+=""""" & vbCrLf
                                             QueryPageInit += " end if" & vbCrLf
@@ -514,7 +514,7 @@ Partial Public Class GenerateCode
                                 pageinit_sql1 += "'給隱藏控件" & ParamTable("fid") & "賦值" & vbCrLf
 
                                 pageinit_sql1 += pageinit_sql2 & vbCrLf
-                                QueryEvent += "HideCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & " & ParamTable("fid") & ".iValue" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
+                                QueryEvent += "HideCondition+=""" & stbName & "." & ParamTable("fid") & "=" & "'" & """ & Replace(" & ParamTable("fid") & ".iValue, ""'"", ""''"")" & " & " & Chr(34) & "' and " & Chr(34) & vbCrLf
 
 
                             End If

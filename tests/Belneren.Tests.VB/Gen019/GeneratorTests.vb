@@ -109,14 +109,15 @@ Namespace Gen019
             Assert.Matches("(?s)Else\s+Wherecondition=""1=1""\s+End if\s+SqlStr =""[^\r\n]* Where "" \+Wherecondition", code)
         End Sub
 
-        ' The C# grid page's query takes the typed value as an SQL text, its quotes doubled, so that a
+        ' The grid page's query takes the typed value as an SQL text, its quotes doubled, so that a
         ' value with an apostrophe (O'Brien) is still one text.
-        <Fact>
-        Public Sub GeneratedCsGridPageQuotesTheQueryValue()
-            Dim pgid As String = "GTqc"
-            Dim message As String = GridSite.Host.Request(GetType(GeneratorQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=cs&pgid=" & pgid & "&codept=01&table=apcodeb", Nothing)
+        <Theory>
+        <InlineData("cs", "GTqc", ".aspx.cs", "apcodeb.othername like '%"" + othername.iValue.Replace(""'"", ""''"") + ""%'")>
+        <InlineData("vb", "GTqv", ".aspx.vb", "apcodeb.othername like '%"" & Replace(othername.iValue, ""'"", ""''"") & ""%'")>
+        Public Sub GeneratedGridPageQuotesTheQueryValue(ByVal lang As String, ByVal pgid As String, ByVal code As String, ByVal condition As String)
+            Dim message As String = GridSite.Host.Request(GetType(GeneratorQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb", Nothing)
             Assert.Contains("產生(" & pgid & "g.aspx", message)
-            Assert.Contains("apcodeb.othername like '%"" + othername.iValue.Replace(""'"", ""''"") + ""%'", Generated(pgid & "g.aspx.cs"))
+            Assert.Contains(condition, Generated(pgid & "g" & code))
         End Sub
 
         ' GenSource is gated on the site: unlicensed, its query and execute buttons and its process
