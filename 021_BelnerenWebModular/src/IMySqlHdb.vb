@@ -91,7 +91,7 @@ Public Class iMySqlHdb
             End If
             If extbname <> "" And (isdisplay = "1" Or isPrint = "1") And datatextl <> "" Then
                 codeft = extbname
-                Rows += "," & codeft & "." & datatextl & " as " & codeft & "_" & datatextl & " "
+                Rows += codeft & "." & datatextl & " as " & codeft & "_" & datatextl & ","
                 SQLLinks += " " + JoinConditions
 
             End If
@@ -180,7 +180,7 @@ Public Class iMySqlHdb
             _SQLWhere += s_mCode
         End If
         If returnString <> "" Then
-            returnString = ",concat('" & Right(returnString, Len(returnString) - 3) & ") as hpstr"
+            returnString = "concat('" & Right(returnString, Len(returnString) - 3) & ") as hpstr"
         Else
             Throw New Exception(tableName & "")
         End If

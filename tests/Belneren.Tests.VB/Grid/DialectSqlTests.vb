@@ -1,0 +1,70 @@
+Imports System.IO
+Imports System.Web
+Imports System.Web.Hosting
+Imports System.Web.Security
+Imports Belneren.Web.Modular
+Imports Xunit
+
+Namespace Grid
+    ''' <summary>
+    ''' Runs in an application domain of the test site (GridSite.Root, whose web.config says pgsql): the
+    ''' SQL text that one of 021's other database dialects builds for a group, for admin logged in.
+    ''' </summary>
+    Public Class DialectHost
+        Inherits MarshalByRefObject
+
+        Public Overrides Function InitializeLifetimeService() As Object
+            Return Nothing
+        End Function
+
+        Private _Ticket As FormsAuthenticationTicket
+
+        Private Sub LoggedIn()
+            Dim ctx As New HttpContext(New FormWorkerRequest("EIPFREE/Login.aspx", Nothing, New StringWriter))
+            HttpContext.Current = ctx
+            If _Ticket Is Nothing AndAlso Belneren.Web.Business.LoginUser.Login("admin", "admin", "zh-tw", False) Then
+                _Ticket = FormsAuthentication.Decrypt(ctx.Response.Cookies(FormsAuthentication.FormsCookieName).Value)
+            End If
+            ctx.User = New System.Security.Principal.GenericPrincipal(New FormsIdentity(_Ticket), New String() {})
+        End Sub
+
+        Public Function GridSql(ByVal dialect As String, ByVal gid As String) As String
+            LoggedIn()
+            Try
+                Return CType(Activator.CreateInstance(Type.GetType(dialect, True)), iProvider).GenerateGridSQL(gid)
+            Finally
+                HttpContext.Current = Nothing
+            End Try
+        End Function
+
+        Public Function TreeSql(ByVal dialect As String, ByVal gid As String) As String
+            Dim f As iProvider = CType(Activator.CreateInstance(Type.GetType(dialect, True)), iProvider)
+            f.Gid = gid
+            Return f.GetTreeViewSql()
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' The SQL text 021's MySQL and AS400 dialects build for SAMPLE's grid group (SAMPLEg: code, the key,
+    ''' ordered; name; qty, numeric; all displayed and printed), from the store's metadata and the sample
+    ''' table's schema read on PostgreSQL. Only the text is checked: no MySQL or AS400 server runs here.
+    ''' </summary>
+    <Collection("GridSite")>
+    Public Class DialectSqlTests
+        Private Shared _Host As DialectHost
+
+        Private Shared Function Host() As DialectHost
+            If _Host Is Nothing Then
+                Dim site As GridHost = GridSite.Host
+                _Host = CType(ApplicationHost.CreateApplicationHost(GetType(DialectHost), "/", GridSite.Root), DialectHost)
+            End If
+            Return _Host
+        End Function
+
+        <Fact>
+        Public Sub MySqlGridSelectListHasNoEmptyItem()
+            Assert.DoesNotMatch(",\s*,", Host().GridSql(GetType(iMySqlHdb).AssemblyQualifiedName, "SAMPLEg"))
+        End Sub
+
+    End Class
+End Namespace
