@@ -425,7 +425,7 @@ Public Class iMySqlHdb
                     End If
                 End If
             End If
-            If extbname <> "" And (isprint = "1" Or 1 = 1) And datatextl <> "" Then
+            If extbname = "" Or isprint <> "1" Or datatextl = "" Then
                 fieldTable = tableName
                 fieldname = FieldNameQueryHtml
             Else

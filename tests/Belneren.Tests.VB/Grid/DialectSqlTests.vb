@@ -66,5 +66,10 @@ Namespace Grid
             Assert.DoesNotMatch(",\s*,", Host().GridSql(GetType(iMySqlHdb).AssemblyQualifiedName, "SAMPLEg"))
         End Sub
 
+        <Fact>
+        Public Sub MySqlTreeIsOrderedByTheMarkedColumn()
+            Assert.Contains(" order by sample.code asc", Host().TreeSql(GetType(iMySqlHdb).AssemblyQualifiedName, "SAMPLEg"))
+        End Sub
+
     End Class
 End Namespace
