@@ -116,7 +116,7 @@ Public Class iAs400Hdb
                 IsGetColumn = True
             End If
             If IsGetColumn Then
-                selectSQL = selectSQL & tablename & "." & fname & ","
+                selectSQL = selectSQL & "," & tablename & "." & fname
             End If
 
             If Not bname = "" And (oName = "1" Or jc = "1") And Not cname = "" Then

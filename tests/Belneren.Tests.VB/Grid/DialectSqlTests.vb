@@ -71,5 +71,12 @@ Namespace Grid
             Assert.Contains(" order by sample.code asc", Host().TreeSql(GetType(iMySqlHdb).AssemblyQualifiedName, "SAMPLEg"))
         End Sub
 
+        <Fact>
+        Public Sub As400GridSelectListSeparatesEveryItem()
+            Dim sql As String = Host().GridSql(GetType(iAs400Hdb).AssemblyQualifiedName, "SAMPLEg")
+            Assert.Contains("sample.*,sample.code", sql)
+            Assert.DoesNotMatch(",\s*,", sql)
+        End Sub
+
     End Class
 End Namespace
