@@ -303,7 +303,7 @@ Public Class iAs400Hdb
                     If coltype = "string" Or coltype = "date" Or coltype = "month" Then
                         CountFieldList &= "IFNULL(" & tablename & "." & fname & ",''),'/',"
                     Else
-                        CountFieldList &= "CAST(ISNULL(" & tablename & "." & fname & ",0) as char),'/',"
+                        CountFieldList &= "CAST(IFNULL(" & tablename & "." & fname & ",0) as char),'/',"
                     End If
                 End If
             End If

@@ -78,5 +78,10 @@ Namespace Grid
             Assert.DoesNotMatch(",\s*,", sql)
         End Sub
 
+        <Fact>
+        Public Sub As400TreeTakesIfnullForANumericField()
+            Assert.Contains("CAST(IFNULL(sample.qty,0) as char)", Host().TreeSql(GetType(iAs400Hdb).AssemblyQualifiedName, "SAMPLEg"))
+        End Sub
+
     End Class
 End Namespace
