@@ -350,7 +350,7 @@ Public Class iOracleHdb
                         TableAlias = tb
                     End If
                     'add dispaly-fields
-                    HpFieldList = HpFieldList + "," + TableAlias + "." + tbl & "||'/'||"
+                    HpFieldList = HpFieldList + TableAlias + "." + tbl & "||'/'||"
 
                     AppendStr = ""
                     aryStr = Split(SqlJoin, "@@")
