@@ -268,7 +268,7 @@ Public Class iMySqlHdb
                     End If
                 End If
             End If
-            If extbname <> "" And datatextl <> "" Then
+            If extbname <> "" And isdisplay = "1" And datatextl <> "" Then
                 fieldTable = extbname
                 fieldname = datatextl
             Else
