@@ -110,5 +110,12 @@ Namespace Grid
                 host.Execute("delete from apuser where userid='" & user & "'")
             End Try
         End Sub
+
+        <Fact>
+        Public Sub AColumnTitleWithADoubleQuoteStaysOneStringInTheColumnScript()
+            Dim f As New iBoundField
+            f.HeaderText = "Size 5"" \ 6"
+            Assert.Contains("TitleName:""Size 5\"" \\ 6"",", f.ColumnJasonString)
+        End Sub
     End Class
 End Namespace

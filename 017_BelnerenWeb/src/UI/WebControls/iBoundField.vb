@@ -505,19 +505,19 @@ Public Class iBoundField
     <Category("Belneren")> _
     Public ReadOnly Property ColumnJasonString() As String
         Get
-            ' Builds a one-line object literal for page scripts. Values are inserted as they
-            ' stand, between double quotes.
+            ' Builds a one-line object literal for page scripts. Values are inserted between
+            ' double quotes; the free-text ones (title, default, excluded characters) escaped.
             _ColumnJasonString = "{ColumnName:""" & Me.ColumnName & """,ControlType:""" & Me.ControlType.ToString & """,ControlID:""" & Me.ControlID & ""","
             ' Booleans are sent as "1"/"0", but ReadOnly goes out as Boolean.ToString, that is
             ' "True"/"False", so scripts must accept both forms.
             _ColumnJasonString &= "isPrimaryKey:""" & IIf(Me.isPrimaryKey, "1", "0") & """,AutoPostBack:""" & IIf(Me.AutoPostBack, "1", "0") & """,ReadOnly:""" & Me.ReadOnly.ToString & ""","
-            _ColumnJasonString &= "ItemType:""" & Me.ItemType.ToString & """,AllowEmpty:""" & IIf(Me.AllowEmpty, "1", "0") & """,TitleName:""" & Me.HeaderText & ""","
+            _ColumnJasonString &= "ItemType:""" & Me.ItemType.ToString & """,AllowEmpty:""" & IIf(Me.AllowEmpty, "1", "0") & """,TitleName:""" & iScriptQueue.JsText(Me.HeaderText) & ""","
             _ColumnJasonString &= "ChangeByField:""" & Me.ChangeByField & """,ValueType:""" & Me.ValueType & """,Precision:""" & Me.Precision.ToString & ""","
             _ColumnJasonString &= "HasSeparator:""" & IIf(Me.HasSeparator, "1", "0") & """,DefaultFrom:""" & Me.DefaultFrom & ""","
             ' DefaultValue is sent only when DefaultFrom is exactly "fq" or "rw" (case-sensitive).
             ' Any other source sends an empty DefaultValue.
             If Me.DefaultFrom = "fq" Or Me.DefaultFrom = "rw" Then
-                _ColumnJasonString &= "DefaultValue:""" & Me.DefaultValue & ""","
+                _ColumnJasonString &= "DefaultValue:""" & iScriptQueue.JsText(Me.DefaultValue) & ""","
             Else
                 _ColumnJasonString &= "DefaultValue:"""","
             End If
@@ -527,7 +527,7 @@ Public Class iBoundField
             ' Exclusion rules are sent only for TextBox columns. Every other control type gets
             ' both keys with empty strings, so the key set stays the same.
             If ControlType = iControlType.TextBox Then
-                _ColumnJasonString &= "ExcludeType:""" & Me.ExcludeCharType.ToString & """,ExcludeChars:""" & Me.ExcludeChars & """"
+                _ColumnJasonString &= "ExcludeType:""" & Me.ExcludeCharType.ToString & """,ExcludeChars:""" & iScriptQueue.JsText(Me.ExcludeChars) & """"
             Else
                 _ColumnJasonString &= "ExcludeType:"""",ExcludeChars:"""""
             End If
