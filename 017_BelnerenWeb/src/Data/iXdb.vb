@@ -337,6 +337,9 @@ Public Class iXdb
 
                             ' A DataTable can belong to only one DataSet, so a copy goes into the
                             ' temporary set. The set is cleared after each table.
+                            ' The writers' table lock is held from the copy to AcceptChanges, so a change made
+                            ' meanwhile is neither left out of the file nor marked as saved.
+                            SyncLock (dbaTab)
                             newtab = dbaTab.Copy
                             newds.Tables.Add(newtab)
                             ' The DataSet name becomes the XML root element, so each file's root
@@ -364,6 +367,7 @@ Public Class iXdb
                                 ' There are at most five write attempts per table.
                                 i = i + 1
                             Loop Until ret = True Or i = 5
+                            End SyncLock
 
                         End If
                         newds.Tables.Clear()
