@@ -291,7 +291,7 @@ Partial Public Class GenerateCode
                         '进行字段的拼
                         selectList = "    SqlStr =" & Chr(34) & selectList & hpstr & " from " & stbName & fromJoin & " " & """+Wherecondition"
 
-                        sqlStr = QryDefine & QueryPageInit & hideCondiDef & pageinit_sql2 & joinSql & selectList & vbCrLf
+                        sqlStr = QryDefine & QueryPageInit & hideCondiDef & pageinit_sql1 & pageinit_sql2 & joinSql & selectList & vbCrLf
 
                     Case DBType.Oracle, DBType.PgSql '同為 || 連接字串, from 表,外表 where 連接條件
                         Dim fromJoin As String
