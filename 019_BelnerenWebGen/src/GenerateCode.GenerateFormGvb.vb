@@ -554,7 +554,7 @@ Partial Public Class GenerateCode
 
                         selectList = "    SqlStr =" & Chr(34) & selectList & hpstr & " from " & stbName & tablelist & fromJoin & " " & jsons & """ +Wherecondition" & vbCrLf
 
-                        sqlStr = QryDefine & QueryPageInit & hideCondiDef & QueryEvent & joinSql & selectList & vbCrLf
+                        sqlStr = QryDefine & QueryPageInit & hideCondiDef & pageinit_sql1 & QueryEvent & joinSql & selectList & vbCrLf
 
                 End Select
 

@@ -271,7 +271,7 @@ Partial Public Class GenerateCodeCSharp
                 End If
 
                 selstr = "         SqlStr =""" & selstr & histr & " from " & tbname & joinstr & " ""+WhereCondition;"
-                code2 = wherestr3 + wheresql + wherestr4 + wheresql2 + wherestrqr + selstr + vbCrLf
+                code2 = wherestr3 + wheresql + wherestr4 + wherestr2 + wheresql2 + wherestrqr + selstr + vbCrLf
 
 
                 '生成語句：

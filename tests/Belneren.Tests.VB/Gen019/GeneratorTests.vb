@@ -62,6 +62,27 @@ Namespace Gen019
     End Class
 
     ''' <summary>
+    ''' GeneratorPage on a program whose head grid has a hidden query field: othername, not shown in
+    ''' the query box (isdisplayqr 0), with the default of kind codedf and its definedf.
+    ''' </summary>
+    Public Class GeneratorHiddenQueryPage
+        Inherits GeneratorPage
+
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            Dim pgid As String = Request("pgid")
+            If iXmlProvider.SelectSingleRecord("apmodel", pgid) Is Nothing Then
+                iXmlProvider.AddRecord("apmodel", New Object() {pgid, "GT", "generated " & pgid, "", Request("codept"), "01", "", "1", "1"})
+                Business.AddApmodeg.AddPgid("GT", pgid, Request("table"), "", "01", Request("codept"))
+                Business.AddApmodeg.apfieldSaveSel("GT", pgid, pgid & "g", Request("table"), New String() {"othername"}, "0")
+                Dim field As System.Data.DataRow = iXmlProvider.SelectSingleRecord("apfield", New Object() {"othername", pgid & "g"})
+                field("isquery") = "1" : field("isdisplayqr") = "0" : field("codeft") = "01" : field("codeqr") = "01"
+                field("codedf") = Request("codedf") : field("definedf") = Request("definedf")
+            End If
+            MyBase.OnLoad(e)
+        End Sub
+    End Class
+
+    ''' <summary>
     ''' The page generator (019 GenerateCode, GenerateCodeCSharp) on a codept 01 program of table
     ''' apcodeb: the form and grid pages of its groups &lt;pgid&gt;f and &lt;pgid&gt;g, written into
     ''' the test's own copy of the site (GT/), whose gen/VBM and gen/CSM hold the templates.
@@ -118,6 +139,17 @@ Namespace Gen019
             Dim message As String = GridSite.Host.Request(GetType(GeneratorQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb", Nothing)
             Assert.Contains("產生(" & pgid & "g.aspx", message)
             Assert.Contains(condition, Generated(pgid & "g" & code))
+        End Sub
+
+        ' The grid page gives its hidden query field its default (here this month) before the
+        ' hidden condition reads the field's value.
+        <Theory>
+        <InlineData("cs", "GThc", ".aspx.cs")>
+        <InlineData("vb", "GThv", ".aspx.vb")>
+        Public Sub GeneratedGridPageGivesTheHiddenQueryFieldItsDefault(ByVal lang As String, ByVal pgid As String, ByVal code As String)
+            Dim message As String = GridSite.Host.Request(GetType(GeneratorHiddenQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb&codedf=04&definedf=", Nothing)
+            Assert.Contains("產生(" & pgid & "g.aspx", message)
+            Assert.Matches("othername\.iValue =\w+\.thisMonth\(\);?\s+HideCondition\+=", Generated(pgid & "g" & code))
         End Sub
 
         ' GenSource is gated on the site: unlicensed, its query and execute buttons and its process
