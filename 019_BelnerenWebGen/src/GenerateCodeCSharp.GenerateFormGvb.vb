@@ -230,11 +230,11 @@ Partial Public Class GenerateCodeCSharp
                                 code = "        String " & codesvalue & "DefineSQL;" + vbCrLf
                                 code += "        BaseDataProvider " & codesvalue & "DB =DbSelector.GetDbClass();" + vbCrLf
                                 code += "        " & codesvalue & "DefineSQL = """ & TrueSqlString(CStr(row("definedf"))) & """;" + vbCrLf
-                                code += "        iDataReader " & codesvalue & "Reader =" & codesvalue & "DB.GetDataReader(" & codesvalue & "DefineSQL);" + vbCrLf
-                                code += "        if(" & codesvalue & "Reader.read()){ " + vbCrLf
-                                code += "             " & codesvalue & ".iValue = " & codesvalue & "reader(0);" + vbCrLf
+                                code += "        IDataReader " & codesvalue & "Reader =" & codesvalue & "DB.GetDataReader(" & codesvalue & "DefineSQL);" + vbCrLf
+                                code += "        if(" & codesvalue & "Reader.Read()){ " + vbCrLf
+                                code += "             " & codesvalue & ".iValue = Convert.ToString(" & codesvalue & "Reader[0]);" + vbCrLf
                                 code += "         }" + vbCrLf
-                                code += "        " & codesvalue & "reader.close();" & vbCrLf & codesvalue & "        DB.disconnect();" & vbCrLf
+                                code += "        " & codesvalue & "Reader.Close();" & vbCrLf & "        " & codesvalue & "DB.Disconnect();" & vbCrLf
                             Case "dh"
                                 code = " iAutoID " & codesvalue & "_Autoid = new iAutoID();" & vbCrLf
                                 code += "				" & codesvalue & "_Autoid.Hid=""" & Split(row("definedf"), ",")(0) & """;" + vbCrLf

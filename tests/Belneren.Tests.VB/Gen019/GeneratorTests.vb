@@ -152,6 +152,16 @@ Namespace Gen019
             Assert.Matches("othername\.iValue =\w+\.thisMonth\(\);?\s+HideCondition\+=", Generated(pgid & "g" & code))
         End Sub
 
+        ' A hidden query field whose default comes from an SQL query reads it through the site's
+        ' provider, in code that compiles.
+        <Theory>
+        <InlineData("cs", "GTdc", ".aspx.cs", "othername\.iValue = Convert\.ToString\(othernameReader\[0\]\);\s+\}\s+othernameReader\.Close\(\);\s+othernameDB\.Disconnect\(\);")>
+        Public Sub GeneratedGridPageReadsTheHiddenFieldsSqlDefault(ByVal lang As String, ByVal pgid As String, ByVal code As String, ByVal reading As String)
+            Dim message As String = GridSite.Host.Request(GetType(GeneratorHiddenQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb&codedf=ds&definedf=select%20max(code)%20from%20apcodeb", Nothing)
+            Assert.Contains("產生(" & pgid & "g.aspx", message)
+            Assert.Matches(reading, Generated(pgid & "g" & code))
+        End Sub
+
         ' GenSource is gated on the site: unlicensed, its query and execute buttons and its process
         ' list are disabled, so no page can be generated from it.
         <Fact>
