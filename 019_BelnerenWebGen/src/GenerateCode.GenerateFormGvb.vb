@@ -494,9 +494,9 @@ Partial Public Class GenerateCode
 
                                     Case "ds"
                                         pageinit_sql2 = "Dim " & HiddenFieldName & "DefineSQL as String" & vbCrLf
-                                        pageinit_sql2 += "Dim " & HiddenFieldName & "DB as new DataAccess.BaseDataProvider()" & vbCrLf
+                                        pageinit_sql2 += "Dim " & HiddenFieldName & "DB as DataAccess.BaseDataProvider=dbSelector.GetDbClass()" & vbCrLf
                                         pageinit_sql2 += HiddenFieldName & "DefineSQL = " & Chr(34) & TrueSqlString(ParamTable("definedf")) & Chr(34) & vbCrLf
-                                        pageinit_sql2 += "Dim " & HiddenFieldName & "Reader as SqlDataReader=" & HiddenFieldName & "DB.GetDataReader(" & HiddenFieldName & "DefineSQL)" & vbCrLf
+                                        pageinit_sql2 += "Dim " & HiddenFieldName & "Reader as IDataReader=" & HiddenFieldName & "DB.GetDataReader(" & HiddenFieldName & "DefineSQL)" & vbCrLf
                                         pageinit_sql2 += " if " & HiddenFieldName & "Reader.read() then " & vbCrLf
                                         pageinit_sql2 += HiddenFieldName & ".iValue = " & HiddenFieldName & "reader(0)" & vbCrLf
                                         pageinit_sql2 += " end if " & vbCrLf

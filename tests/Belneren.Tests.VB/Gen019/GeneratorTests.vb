@@ -156,6 +156,7 @@ Namespace Gen019
         ' provider, in code that compiles.
         <Theory>
         <InlineData("cs", "GTdc", ".aspx.cs", "othername\.iValue = Convert\.ToString\(othernameReader\[0\]\);\s+\}\s+othernameReader\.Close\(\);\s+othernameDB\.Disconnect\(\);")>
+        <InlineData("vb", "GTdv", ".aspx.vb", "Dim othernameDB as DataAccess\.BaseDataProvider=dbSelector\.GetDbClass\(\)\s+othernameDefineSQL = ""select max\(code\) from apcodeb""\s+Dim othernameReader as IDataReader=")>
         Public Sub GeneratedGridPageReadsTheHiddenFieldsSqlDefault(ByVal lang As String, ByVal pgid As String, ByVal code As String, ByVal reading As String)
             Dim message As String = GridSite.Host.Request(GetType(GeneratorHiddenQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb&codedf=ds&definedf=select%20max(code)%20from%20apcodeb", Nothing)
             Assert.Contains("產生(" & pgid & "g.aspx", message)
