@@ -156,7 +156,7 @@ Partial Public Class GenerateCode
                                         _d = _d & "Protected WithEvents " & _str_1 & "  As Global.Belneren.Web.UI.WebControls.iTextBoxNumeric" & vbCrLf
 
                                         If _formtype = "g" And row("isquery") = "1" And row("codeqr") = "02" Then
-                                            _d = _d & "      Protected WithEvents end" & _str_1 & "  As Global.Belneren.Web.UI.WebControls.iTextNumeric" & vbCrLf
+                                            _d = _d & "      Protected WithEvents end" & _str_1 & "  As Global.Belneren.Web.UI.WebControls.iTextBoxNumeric" & vbCrLf
                                         End If
 
                                     Case "date"
@@ -263,7 +263,7 @@ Partial Public Class GenerateCode
                                         _d = _d & "Protected WithEvents " & _str & "  As Global.Belneren.Web.UI.WebControls.iTextBoxNumeric" & vbCrLf
 
                                         If _formtype = "g" And row("isquery") = "1" And row("codeqr") = "02" Then
-                                            _d = _d & "      Protected WithEvents end" & _str_1 & "  As Global.Belneren.Web.UI.WebControls.iTextNumeric" & vbCrLf
+                                            _d = _d & "      Protected WithEvents end" & _str_1 & "  As Global.Belneren.Web.UI.WebControls.iTextBoxNumeric" & vbCrLf
                                         End If
 
                                     Case "date"

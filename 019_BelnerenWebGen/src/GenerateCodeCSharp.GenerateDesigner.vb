@@ -130,7 +130,7 @@ Partial Public Class GenerateCodeCSharp
 
                                         _code += "protected  global::Belneren.Web.UI.WebControls.iTextBoxNumeric " & _fid & ";" & vbCrLf
                                         If _formtype = "g" And dr("isquery") = "1" And dr("codeqr") = "02" Then
-                                            _code += "      protected  global::Belneren.Web.UI.WebControls.iTextNumeric end" & _fid & ";" & vbCrLf
+                                            _code += "      protected  global::Belneren.Web.UI.WebControls.iTextBoxNumeric end" & _fid & ";" & vbCrLf
                                         End If
 
                                     Case "date"
@@ -245,7 +245,7 @@ Partial Public Class GenerateCodeCSharp
                                     Case "numeric", "int", "money", "intmoney"
                                         _code += "protected global::Belneren.Web.UI.WebControls.iTextBoxNumeric " & _fid & ";" & vbCrLf
                                         If _formtype = "g" And dr("isquery") = "1" And dr("codeqr") = "02" Then
-                                            _code += "      protected global::Belneren.Web.UI.WebControls.iTextNumeric end" & _fid & ";" & vbCrLf
+                                            _code += "      protected global::Belneren.Web.UI.WebControls.iTextBoxNumeric end" & _fid & ";" & vbCrLf
                                         End If
 
                                     Case "date"

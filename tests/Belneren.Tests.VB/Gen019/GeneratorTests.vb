@@ -83,6 +83,26 @@ Namespace Gen019
     End Class
 
     ''' <summary>
+    ''' GeneratorPage on a program whose head grid queries a number by range: othername, taken as
+    ''' a numeric field queried from-to (codeft 01, codeqr 02), so it has a second box endothername.
+    ''' </summary>
+    Public Class GeneratorRangeQueryPage
+        Inherits GeneratorPage
+
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            Dim pgid As String = Request("pgid")
+            If iXmlProvider.SelectSingleRecord("apmodel", pgid) Is Nothing Then
+                iXmlProvider.AddRecord("apmodel", New Object() {pgid, "GT", "generated " & pgid, "", Request("codept"), "01", "", "1", "1"})
+                Business.AddApmodeg.AddPgid("GT", pgid, Request("table"), "", "01", Request("codept"))
+                Business.AddApmodeg.apfieldSaveSel("GT", pgid, pgid & "g", Request("table"), New String() {"othername"}, "0")
+                Dim field As System.Data.DataRow = iXmlProvider.SelectSingleRecord("apfield", New Object() {"othername", pgid & "g"})
+                field("isquery") = "1" : field("isdisplayqr") = "1" : field("codeft") = "01" : field("codeqr") = "02" : field("fieldtype") = "numeric"
+            End If
+            MyBase.OnLoad(e)
+        End Sub
+    End Class
+
+    ''' <summary>
     ''' The page generator (019 GenerateCode, GenerateCodeCSharp) on a codept 01 program of table
     ''' apcodeb: the form and grid pages of its groups &lt;pgid&gt;f and &lt;pgid&gt;g, written into
     ''' the test's own copy of the site (GT/), whose gen/VBM and gen/CSM hold the templates.
@@ -161,6 +181,16 @@ Namespace Gen019
             Dim message As String = GridSite.Host.Request(GetType(GeneratorHiddenQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb&codedf=ds&definedf=select%20max(code)%20from%20apcodeb", Nothing)
             Assert.Contains("產生(" & pgid & "g.aspx", message)
             Assert.Matches(reading, Generated(pgid & "g" & code))
+        End Sub
+
+        ' A number queried from-to gets its second box declared as a numeric box, as the first.
+        <Theory>
+        <InlineData("cs", "GTrc", ".aspx.designer.cs", "iTextBoxNumeric endothername;")>
+        <InlineData("vb", "GTrv", ".aspx.designer.vb", "endothername  As Global.Belneren.Web.UI.WebControls.iTextBoxNumeric")>
+        Public Sub GeneratedDesignerDeclaresTheRangeEndOfANumber(ByVal lang As String, ByVal pgid As String, ByVal designer As String, ByVal declaration As String)
+            Dim message As String = GridSite.Host.Request(GetType(GeneratorRangeQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb", Nothing)
+            Assert.Contains("產生(" & pgid & "g.aspx", message)
+            Assert.Contains(declaration, Generated(pgid & "g" & designer))
         End Sub
 
         ' GenSource is gated on the site: unlicensed, its query and execute buttons and its process
