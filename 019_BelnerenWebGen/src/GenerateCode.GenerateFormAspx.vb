@@ -132,6 +132,8 @@ Partial Public Class GenerateCode
                 rows = iXmlProvider.SelectRecords("apfield", "gid='" & ModularService.GetGid(Me._pgid, "bg") & "'", "porder asc")
                 Dim pfields As String = ""
                 For Each pfield As DataRow In rows
+                    len = 1
+                    If dtAccess.Columns.Contains(pfield("fid")) Then len = dtAccess.Columns.Item(pfield("fid")).maxlength
                     pfields &= CtrlStr(pfield) & vbNewLine
                 Next
                 line = Replace(line, "{hidden_panel}", pfields) & vbNewLine

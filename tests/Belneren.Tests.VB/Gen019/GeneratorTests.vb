@@ -103,6 +103,24 @@ Namespace Gen019
     End Class
 
     ''' <summary>
+    ''' GeneratorPage on a codept 17 program whose head and body are both of the table: the head
+    ''' form also shows othername (varchar 100) after the keys (varchar 20).
+    ''' </summary>
+    Public Class GeneratorHeadBodyPage
+        Inherits GeneratorPage
+
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            Dim pgid As String = Request("pgid")
+            If iXmlProvider.SelectSingleRecord("apmodel", pgid) Is Nothing Then
+                iXmlProvider.AddRecord("apmodel", New Object() {pgid, "GT", "generated " & pgid, "", Request("codept"), "01", "", "1", "1"})
+                Business.AddApmodeg.AddPgid("GT", pgid, Request("table"), Request("table"), "01", Request("codept"))
+                Business.AddApmodeg.apfieldSaveSel("GT", pgid, pgid & "f", Request("table"), New String() {"othername"}, "0")
+            End If
+            MyBase.OnLoad(e)
+        End Sub
+    End Class
+
+    ''' <summary>
     ''' The page generator (019 GenerateCode, GenerateCodeCSharp) on a codept 01 program of table
     ''' apcodeb: the form and grid pages of its groups &lt;pgid&gt;f and &lt;pgid&gt;g, written into
     ''' the test's own copy of the site (GT/), whose gen/VBM and gen/CSM hold the templates.
@@ -191,6 +209,15 @@ Namespace Gen019
             Dim message As String = GridSite.Host.Request(GetType(GeneratorRangeQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb", Nothing)
             Assert.Contains("產生(" & pgid & "g.aspx", message)
             Assert.Contains(declaration, Generated(pgid & "g" & designer))
+        End Sub
+
+        ' The body's edit boxes in the head form's hidden panel take their own columns' lengths.
+        <Fact>
+        Public Sub GeneratedHeadFormGivesTheBodyBoxesTheirOwnLength()
+            Dim pgid As String = "GTb"
+            Dim message As String = GridSite.Host.Request(GetType(GeneratorHeadBodyPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=vb&pgid=" & pgid & "&codept=17&table=apcodeb", Nothing)
+            Assert.Contains("產生(" & pgid & "f.aspx", message)
+            Assert.Matches("id=""code_GridViewEdit""[^>]*MaxLength='20'", Generated(pgid & "f.aspx"))
         End Sub
 
         ' GenSource is gated on the site: unlicensed, its query and execute buttons and its process
