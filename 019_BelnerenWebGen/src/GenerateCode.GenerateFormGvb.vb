@@ -233,7 +233,7 @@ Partial Public Class GenerateCode
                                         QueryEvent = HiddenFieldName & ".iValue" & "=" & ParamTable("definedf") & ".iValue" & vbCrLf
 
                                     Case "03"
-                                        QueryEvent = HiddenFieldName & ".iValue =" & "iDateFunctions.thisDay()" & vbCrLf
+                                        QueryEvent = HiddenFieldName & ".iValue =" & "iDateFunctions.Today()" & vbCrLf
 
                                     Case "04"
                                         QueryEvent = HiddenFieldName & ".iValue =" & "iDateFunctions.thisMonth()" & vbCrLf
@@ -479,7 +479,7 @@ Partial Public Class GenerateCode
 
                                     Case "03"
                                         pageinit_sql2 = " Dim " & HiddenFieldName & "Date As New iDateFunctions()" & vbCrLf
-                                        pageinit_sql2 += HiddenFieldName & ".iValue =" & HiddenFieldName & "Date.thisDay()" & vbCrLf
+                                        pageinit_sql2 += HiddenFieldName & ".iValue =" & HiddenFieldName & "Date.Today()" & vbCrLf
 
                                     Case "04"
                                         pageinit_sql2 = " Dim " & HiddenFieldName & "Date As New iDateFunctions()" & vbCrLf

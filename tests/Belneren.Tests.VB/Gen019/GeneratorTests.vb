@@ -179,15 +179,16 @@ Namespace Gen019
             Assert.Contains(condition, Generated(pgid & "g" & code))
         End Sub
 
-        ' The grid page gives its hidden query field its default (here this month) before the
-        ' hidden condition reads the field's value.
+        ' The grid page gives its hidden query field its default (this month 04, today 03) before
+        ' the hidden condition reads the field's value.
         <Theory>
-        <InlineData("cs", "GThc", ".aspx.cs")>
-        <InlineData("vb", "GThv", ".aspx.vb")>
-        Public Sub GeneratedGridPageGivesTheHiddenQueryFieldItsDefault(ByVal lang As String, ByVal pgid As String, ByVal code As String)
-            Dim message As String = GridSite.Host.Request(GetType(GeneratorHiddenQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb&codedf=04&definedf=", Nothing)
+        <InlineData("cs", "GThc", ".aspx.cs", "04", "thisMonth")>
+        <InlineData("vb", "GThv", ".aspx.vb", "04", "thisMonth")>
+        <InlineData("vb", "GTtv", ".aspx.vb", "03", "Today")>
+        Public Sub GeneratedGridPageGivesTheHiddenQueryFieldItsDefault(ByVal lang As String, ByVal pgid As String, ByVal code As String, ByVal codedf As String, ByVal dateFunction As String)
+            Dim message As String = GridSite.Host.Request(GetType(GeneratorHiddenQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb&codedf=" & codedf & "&definedf=", Nothing)
             Assert.Contains("產生(" & pgid & "g.aspx", message)
-            Assert.Matches("othername\.iValue =\w+\.thisMonth\(\);?\s+HideCondition\+=", Generated(pgid & "g" & code))
+            Assert.Matches("othername\.iValue =\w+\." & dateFunction & "\(\);?\s+HideCondition\+=", Generated(pgid & "g" & code))
         End Sub
 
         ' A hidden query field whose default comes from an SQL query reads it through the site's
