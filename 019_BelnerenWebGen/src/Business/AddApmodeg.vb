@@ -4,18 +4,18 @@ Imports Belneren.Web.Utility
 Namespace Business
 Public Class AddApmodeg
     ''' <summary>
-    ''' These fields are shared by every caller and keep their values between calls. Each Add method
-    ''' and apfieldSaveKey read them, so AddPgid or EditPgid must set them before any Add method
-    ''' runs.
+    ''' These fields are kept per thread, so two requests that run at once each keep their own, and
+    ''' they keep their values between calls on the same thread. Each Add method and apfieldSaveKey
+    ''' read them, so AddPgid or EditPgid must set them before any Add method runs.
     ''' </summary>
-    Public Shared _pid As String
-    Public Shared _pgid As String
-    Public Shared _gid As String
-    Public Shared _tbnamem As String
-    Public Shared _tbnames As String
-    Public Shared _formtype As String
-    Public Shared _codept As String
-    Public Shared _codeap As String
+    <ThreadStatic()> Public Shared _pid As String
+    <ThreadStatic()> Public Shared _pgid As String
+    <ThreadStatic()> Public Shared _gid As String
+    <ThreadStatic()> Public Shared _tbnamem As String
+    <ThreadStatic()> Public Shared _tbnames As String
+    <ThreadStatic()> Public Shared _formtype As String
+    <ThreadStatic()> Public Shared _codept As String
+    <ThreadStatic()> Public Shared _codeap As String
     ''' <summary>
     ''' Creates the apmodelg records for a page from its type code: header and body grid and form
     ''' records, or a single report or batch record. Unknown codes create nothing. Header parts use

@@ -44,6 +44,18 @@ Namespace Gen019
             Assert.Contains("function SaveProcess(tag) { if (typeof (BelnerenScript) == 'undefined' || BelnerenScript.WebControls.OnSubmit()) __doPostBack('btn', tag); }", html)
         End Sub
 
+        ' AddApmodeg keeps the page it works on per request: another request's AddPgid, on a thread of its
+        ' own, leaves this one's page and table in place (a code that adds no group: nothing is stored).
+        <Fact>
+        Public Sub AddPgidOfAnotherRequestLeavesThePageOfThisOne()
+            Belneren.Web.Gen.Business.AddApmodeg.AddPgid("P1", "PAGE1", "comp", "", "01", "")
+            Dim other As New Threading.Thread(Sub() Belneren.Web.Gen.Business.AddApmodeg.AddPgid("P2", "PAGE2", "apuser", "", "01", ""))
+            other.Start()
+            other.Join()
+            Assert.Equal("PAGE1", Belneren.Web.Gen.Business.AddApmodeg._pgid)
+            Assert.Equal("comp", Belneren.Web.Gen.Business.AddApmodeg._tbnamem)
+        End Sub
+
         ' codept 01 on an existing table: a grid and a form group with the table's key as their field;
         ' the program is in the tree, in the portal's menu under its process and opens in its container.
         <Fact>
