@@ -138,6 +138,7 @@ Namespace Gen019
         <InlineData("gen02modelg.aspx?gid=NOSUCH")>
         <InlineData("gen03modelg.aspx?gid=NOSUCHf")>
         <InlineData("gen05modelg.aspx?gid=NOSUCHf")>
+        <InlineData("gen01modelg.aspx?gid=NOSUCHf")>
         Public Sub PageOfAMissingRecordShowsTheQueryError(ByVal url As String)
             Assert.Contains("find the record", Designer.Alert(d.Open("/gen/" & url).Html))
         End Sub
