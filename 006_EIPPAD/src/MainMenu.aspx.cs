@@ -299,7 +299,9 @@ namespace EIPPAD
         public static string getMenus(string pid, string tbName)
         {
             // The lists are loaded on the first call and not rescanned while ProgramImgs holds
-            // entries, so icons added later are not picked up.
+            // entries, so icons added later are not picked up. The lock keeps a concurrent first
+            // call from reading them half loaded.
+            lock (ProgramImgs)
             if (ProgramImgs.Count == 0)
                 setProgramImgs();
 
@@ -337,7 +339,8 @@ namespace EIPPAD
                 foreach (DataRow drQry in dtMenu.Rows)
                 {
                     // imgIndex is advanced before use and wrapped. With 3 random images,
-                    // successive items use 1, 2, 0, 1.
+                    // successive items use 1, 2, 0, 1. It is read modulo the count, as a parallel
+                    // request may advance it past the end before it wraps.
                     imgIndex++;
                     num2++;
 
@@ -345,7 +348,7 @@ namespace EIPPAD
                         imgIndex = 0;
 
                     int index = ProgramImgs.IndexOf(drQry["pid"].ToString()+".png");
-                    string img1 = "images/" + ((index == -1) ? "random/" + RandomImgs[imgIndex] : "program/" + ProgramImgs[index]);
+                    string img1 = "images/" + ((index == -1) ? "random/" + RandomImgs[imgIndex % maxImgIndex] : "program/" + ProgramImgs[index]);
 
                     // Breadcrumb for loadpg: wizard title, ">>", then the program title.
                     string scLink = iMessage.GetString("wizard_pid");
@@ -404,7 +407,7 @@ namespace EIPPAD
                             imgIndex = 0;
 
                         int index = ProgramImgs.IndexOf(row["pgid"].ToString()+".png");
-                        string img1 = "images/" + ((index == -1) ? "random/" + RandomImgs[imgIndex] : "program/" + ProgramImgs[index]);
+                        string img1 = "images/" + ((index == -1) ? "random/" + RandomImgs[imgIndex % maxImgIndex] : "program/" + ProgramImgs[index]);
 
                         // The breadcrumb starts with the parent process title from approcess.
                         DataRow drapmodel = iXmlProvider.SelectSingleRecordRunTime("approcess", "", row["pid"].ToString());
