@@ -142,7 +142,7 @@ Public Class FTPClient
             bytes = s.Read(buffer, 0, buffer.Length) '接收数据
             _msg += textEncoding.GetString(buffer, 0, bytes) '转换数据类型，并追加到字符串上
 
-        Loop While (bytes >= buffer.Length) '此循环可以检测文件传输是否完成，若没有结完，就一直接收数据
+        Loop While (bytes > 0) '此循环可以检测文件传输是否完成，若没有结完，就一直接收数据
 
         '本段代码可以过滤掉一些空的文件夹和文件名字 
         Dim fileIndex As Integer = 2
