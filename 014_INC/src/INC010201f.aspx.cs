@@ -176,6 +176,7 @@ namespace INC
                 this.precheck.iValue = UserProfile.get_Items("userid").ToString();
             }
             dr.Close();
+            o.Dispose();
         }
 
 
