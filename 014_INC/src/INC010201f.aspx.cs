@@ -341,12 +341,15 @@ namespace INC
                      {
                          msg = iMessage.GetTitle("MSG_inc010201f_2", "支票" + recchkid.iValue + "超過未沖帳金額!");
                          this.btn.MsgBox(msg, PageMode.Edit);
+                         dr.Close();
+                         baseDataProvider.Dispose();
                          return;
                      }
                  }
                  dr.Close();
 
              }//判斷最大需沖額
+            baseDataProvider.Dispose();
 
             try
             {

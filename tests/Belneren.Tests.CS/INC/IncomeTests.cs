@@ -122,6 +122,23 @@ namespace Belneren.Tests.INC
             return Value(html, "hid");
         }
 
+        // A save whose cheque item is over the cheque's remaining value is refused, and each refused save
+        // gives its connection back: at most the pooled one that ran it last still shows the cheque's query.
+        [Fact]
+        public void ReceiptOverTheChequesRemainderIsRefusedAndGivesItsConnectionBack()
+        {
+            ApprovalTests.Sql("insert into cust (compid, custid, shortname, empid) values ('01', 'C" + run + "', '客戶 " + run + "', 'admin')");
+            ApprovalTests.Sql("insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'K" + run + "', 'C" + run + "', 1000, 0)");
+            ApprovalTests.Sql("insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed) values ('01', 'E" + run + "', '2026/11/05', 'C" + run + "', 1500, 1500, 0, 1500, '0')");
+            const string form = "/INC/INC010201f.aspx?npg=newload";
+            string html = Get(form);
+            html = Post(form, html, "custid", "", Inputs(html, "custid", "C" + run, "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
+            html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
+            for (int i = 0; i < 3; i++)
+                Assert.Equal("支票K" + run + "超過未沖帳金額!", Alert(Click(form, html, "Save", Inputs(html, "grid2$ctl02$amt", "1500"))));
+            Assert.InRange(Convert.ToInt64(ApprovalTests.Sql("select count(*) from pg_stat_activity where pid <> pg_backend_pid() and query like '%recchkid=''K" + run + "''%'")), 0, 1);
+        }
+
         // A receipt offset is saved under a new OC number, listed, opened read-only with its lines and
         // items, and deleted with them.
         [Fact]
