@@ -75,7 +75,8 @@ Public Class bodyform
                 ' copied, so the click handler works on the posted values.
                 btnhandle1.btnclick()
             End If
-            genf.Dispose()
+            ' Disposed at unload: the fields' change events run HandlePostBack after Load.
+            AddHandler Unload, Sub() genf.Dispose()
         End With
     End Sub
 

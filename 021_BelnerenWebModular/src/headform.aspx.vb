@@ -52,7 +52,7 @@ Public Class headform
             gen.Page = Me
             gen.FormTable = FormTable
             gen.GenerateFormTable(values, PGmode, Not IsPostBack, btnid)
-            gen.Dispose()
+            AddHandler Unload, Sub() gen.Dispose()
             If Not IsPostBack And PGmode = PageMode.Edit Then LoadBody(values)
         Catch ex As Exception
             msg.Text = HttpUtility.HtmlEncode(ex.Message)

@@ -81,6 +81,25 @@ Namespace Modular021
             End Try
         End Sub
 
+        ' A select-form field (type 11, set on SAMPLEf's name in the designer) that posts back on its own
+        ' change runs HandlePostBack: qty, changed by name with the value of name (codedf 02), takes it.
+        <Fact>
+        Public Sub SelectFormFieldPostBackFillsTheFieldItChanges()
+            Dim cookies As CookieContainer = ProgramContainerTests.LoggedIn()
+            Const name As String = "/gen/gen01fieldf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=name"
+            Const qty As String = "/gen/gen01fieldf.aspx?pid=POP&pgid=SAMPLE&gid=SAMPLEf&fid=qty"
+            Try
+                Gen019.BrowserForm.Submit(New SitePage(name, cookies), "codeft", "11", "msgval", "", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save")
+                Gen019.BrowserForm.Submit(New SitePage(qty, cookies), "changeby", "name,", "codedf", "02", "definedf", "name", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save")
+                Dim form As New SitePage("/common/bodyform.aspx?gid=SAMPLEf", cookies)
+                form.PostBack("__EVENTTARGET", "name", "__EVENTARGUMENT", "", "code", "", "name", "7", "qty", "")
+                Assert.Equal("7.00", Gen019.BrowserForm.Value(form.Html, "qty"))
+            Finally
+                Gen019.BrowserForm.Submit(New SitePage(qty, cookies), "changeby", "", "codedf", "", "definedf", "", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save")
+                Gen019.BrowserForm.Submit(New SitePage(name, cookies), "codeft", "01", "msgval", "", "__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save")
+            End Try
+        End Sub
+
         Private Shared Function Message(ByVal html As String) As String
             Return WebUtility.HtmlDecode(Regex.Match(html, "id=""btnhandle1_msg1""[^>]*>([^<]*)<").Groups(1).Value)
         End Function
