@@ -43,7 +43,8 @@ Namespace Gen019
 
     ''' <summary>
     ''' GeneratorPage on a program whose head grid also has a query box: othername, a text box
-    ''' queried with like (codeft 01, codeqr 08), added as gen01modelg adds a picked field.
+    ''' queried with like (codeft 01, codeqr 08), added as gen01modelg adds a picked field. The request
+    ''' may give it another codeqr and fieldtype, or hide it (isdisplayqr 0) with a default codedf/definedf.
     ''' </summary>
     Public Class GeneratorQueryPage
         Inherits GeneratorPage
@@ -55,48 +56,9 @@ Namespace Gen019
                 Business.AddApmodeg.AddPgid("GT", pgid, Request("table"), "", "01", Request("codept"))
                 Business.AddApmodeg.apfieldSaveSel("GT", pgid, pgid & "g", Request("table"), New String() {"othername"}, "0")
                 Dim field As System.Data.DataRow = iXmlProvider.SelectSingleRecord("apfield", New Object() {"othername", pgid & "g"})
-                field("isquery") = "1" : field("isdisplayqr") = "1" : field("codeft") = "01" : field("codeqr") = "08"
-            End If
-            MyBase.OnLoad(e)
-        End Sub
-    End Class
-
-    ''' <summary>
-    ''' GeneratorPage on a program whose head grid has a hidden query field: othername, not shown in
-    ''' the query box (isdisplayqr 0), with the default of kind codedf and its definedf.
-    ''' </summary>
-    Public Class GeneratorHiddenQueryPage
-        Inherits GeneratorPage
-
-        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
-            Dim pgid As String = Request("pgid")
-            If iXmlProvider.SelectSingleRecord("apmodel", pgid) Is Nothing Then
-                iXmlProvider.AddRecord("apmodel", New Object() {pgid, "GT", "generated " & pgid, "", Request("codept"), "01", "", "1", "1"})
-                Business.AddApmodeg.AddPgid("GT", pgid, Request("table"), "", "01", Request("codept"))
-                Business.AddApmodeg.apfieldSaveSel("GT", pgid, pgid & "g", Request("table"), New String() {"othername"}, "0")
-                Dim field As System.Data.DataRow = iXmlProvider.SelectSingleRecord("apfield", New Object() {"othername", pgid & "g"})
-                field("isquery") = "1" : field("isdisplayqr") = "0" : field("codeft") = "01" : field("codeqr") = "01"
-                field("codedf") = Request("codedf") : field("definedf") = Request("definedf")
-            End If
-            MyBase.OnLoad(e)
-        End Sub
-    End Class
-
-    ''' <summary>
-    ''' GeneratorPage on a program whose head grid queries a number by range: othername, taken as
-    ''' a numeric field queried from-to (codeft 01, codeqr 02), so it has a second box endothername.
-    ''' </summary>
-    Public Class GeneratorRangeQueryPage
-        Inherits GeneratorPage
-
-        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
-            Dim pgid As String = Request("pgid")
-            If iXmlProvider.SelectSingleRecord("apmodel", pgid) Is Nothing Then
-                iXmlProvider.AddRecord("apmodel", New Object() {pgid, "GT", "generated " & pgid, "", Request("codept"), "01", "", "1", "1"})
-                Business.AddApmodeg.AddPgid("GT", pgid, Request("table"), "", "01", Request("codept"))
-                Business.AddApmodeg.apfieldSaveSel("GT", pgid, pgid & "g", Request("table"), New String() {"othername"}, "0")
-                Dim field As System.Data.DataRow = iXmlProvider.SelectSingleRecord("apfield", New Object() {"othername", pgid & "g"})
-                field("isquery") = "1" : field("isdisplayqr") = "1" : field("codeft") = "01" : field("codeqr") = "02" : field("fieldtype") = "numeric"
+                field("isquery") = "1" : field("isdisplayqr") = If(Request("isdisplayqr"), "1") : field("codeft") = "01" : field("codeqr") = If(Request("codeqr"), "08")
+                If Request("codedf") IsNot Nothing Then field("codedf") = Request("codedf") : field("definedf") = Request("definedf")
+                If Request("fieldtype") IsNot Nothing Then field("fieldtype") = Request("fieldtype")
             End If
             MyBase.OnLoad(e)
         End Sub
@@ -186,7 +148,7 @@ Namespace Gen019
         <InlineData("vb", "GThv", ".aspx.vb", "04", "thisMonth")>
         <InlineData("vb", "GTtv", ".aspx.vb", "03", "Today")>
         Public Sub GeneratedGridPageGivesTheHiddenQueryFieldItsDefault(ByVal lang As String, ByVal pgid As String, ByVal code As String, ByVal codedf As String, ByVal dateFunction As String)
-            Dim message As String = GridSite.Host.Request(GetType(GeneratorHiddenQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb&codedf=" & codedf & "&definedf=", Nothing)
+            Dim message As String = GridSite.Host.Request(GetType(GeneratorQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb&isdisplayqr=0&codeqr=01&codedf=" & codedf & "&definedf=", Nothing)
             Assert.Contains("產生(" & pgid & "g.aspx", message)
             Assert.Matches("othername\.iValue =\w+\." & dateFunction & "\(\);?\s+HideCondition\+=", Generated(pgid & "g" & code))
         End Sub
@@ -197,7 +159,7 @@ Namespace Gen019
         <InlineData("cs", "GTdc", ".aspx.cs", "othername\.iValue = Convert\.ToString\(othernameReader\[0\]\);\s+\}\s+othernameReader\.Close\(\);\s+othernameDB\.Disconnect\(\);")>
         <InlineData("vb", "GTdv", ".aspx.vb", "Dim othernameDB as DataAccess\.BaseDataProvider=dbSelector\.GetDbClass\(\)\s+othernameDefineSQL = ""select max\(code\) from apcodeb""\s+Dim othernameReader as IDataReader=")>
         Public Sub GeneratedGridPageReadsTheHiddenFieldsSqlDefault(ByVal lang As String, ByVal pgid As String, ByVal code As String, ByVal reading As String)
-            Dim message As String = GridSite.Host.Request(GetType(GeneratorHiddenQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb&codedf=ds&definedf=select%20max(code)%20from%20apcodeb", Nothing)
+            Dim message As String = GridSite.Host.Request(GetType(GeneratorQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb&isdisplayqr=0&codeqr=01&codedf=ds&definedf=select%20max(code)%20from%20apcodeb", Nothing)
             Assert.Contains("產生(" & pgid & "g.aspx", message)
             Assert.Matches(reading, Generated(pgid & "g" & code))
         End Sub
@@ -207,7 +169,7 @@ Namespace Gen019
         <InlineData("cs", "GTrc", ".aspx.designer.cs", "iTextBoxNumeric endothername;")>
         <InlineData("vb", "GTrv", ".aspx.designer.vb", "endothername  As Global.Belneren.Web.UI.WebControls.iTextBoxNumeric")>
         Public Sub GeneratedDesignerDeclaresTheRangeEndOfANumber(ByVal lang As String, ByVal pgid As String, ByVal designer As String, ByVal declaration As String)
-            Dim message As String = GridSite.Host.Request(GetType(GeneratorRangeQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb", Nothing)
+            Dim message As String = GridSite.Host.Request(GetType(GeneratorQueryPage).AssemblyQualifiedName, "gen/GenSource.aspx?lang=" & lang & "&pgid=" & pgid & "&codept=01&table=apcodeb&codeqr=02&fieldtype=numeric", Nothing)
             Assert.Contains("產生(" & pgid & "g.aspx", message)
             Assert.Contains(declaration, Generated(pgid & "g" & designer))
         End Sub
