@@ -186,31 +186,30 @@ namespace SOR
             this.specGridView.RegisterScript();
         }
 
-		protected void btnDelCol_Click(object sender, System.EventArgs e)
+		//删除本物料在表 table 中、gridview 里标为删除的行(按 key 列的原值, 带参数)
+		private void deleteMarked(iEditGridView grid, string table, string key)
 		{
-			//按下,按键值(带参数)删除gridview中标为删除的颜色后要重新绑定
 			BaseDataProcess cp=DbSelector.GetDbProcess();
-			foreach(DataRow row in colGridView.GetDataTable().Rows)
+			foreach(DataRow row in grid.GetDataTable().Rows)
 			{
 				if(row.RowState != DataRowState.Deleted) continue;
 				System.Collections.Specialized.NameValueCollection where = new System.Collections.Specialized.NameValueCollection();
-				where["compid"] = Business.Compid; where["matid"] = matid.Text; where["codecol"] = row["codecol", DataRowVersion.Original].ToString();
-				cp.NV_Delete(where, "materialcol");
+				where["compid"] = Business.Compid; where["matid"] = matid.Text; where[key] = row[key, DataRowVersion.Original].ToString();
+				cp.NV_Delete(where, table);
 			}
+		}
+
+		protected void btnDelCol_Click(object sender, System.EventArgs e)
+		{
+			//按下,按键值(带参数)删除gridview中标为删除的颜色后要重新绑定
+			deleteMarked(colGridView, "materialcol", "codecol");
 			bindCol(matid.Text); //绑定颜色gridview数据
 		}
 
 		protected void btnDelSpec_Click(object sender, System.EventArgs e)
 		{
 			//按下,按键值(带参数)删除gridview中标为删除的规格后要重新绑定
-			BaseDataProcess cp=DbSelector.GetDbProcess();
-			foreach(DataRow row in specGridView.GetDataTable().Rows)
-			{
-				if(row.RowState != DataRowState.Deleted) continue;
-				System.Collections.Specialized.NameValueCollection where = new System.Collections.Specialized.NameValueCollection();
-				where["compid"] = Business.Compid; where["matid"] = matid.Text; where["spec"] = row["spec", DataRowVersion.Original].ToString();
-				cp.NV_Delete(where, "materialspec");
-			}
+			deleteMarked(specGridView, "materialspec", "spec");
 			bindSpec(matid.Text); //绑定规格gridview数据
 		}
 
