@@ -591,7 +591,7 @@ Public Class FTPClient
                 Throw New IOException(_replyMsg.Substring(4))
             End If
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub

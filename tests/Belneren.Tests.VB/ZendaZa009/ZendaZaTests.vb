@@ -68,6 +68,31 @@ Namespace ZendaZa009
             End Try
         End Sub
 
+        ' A client of the FTP server that scripts/start.sh starts, in its root folder.
+        Private Shared Function NewFtpClient() As FTPClient
+            Dim ftp As New FTPClient()
+            ftp.RemoteHost = "127.0.0.1"
+            ftp.RemotePort = 2121
+            ftp.RemoteUser = "belneren"
+            ftp.RemotePass = "belneren"
+            ftp.RemotePath = "/"
+            Return ftp
+        End Function
+
+        ' A download of a file that the server refuses (it is not there) fails with the server's answer.
+        <Fact>
+        Public Sub FtpClientDownloadOfAMissingFileFails()
+            Dim local As String = Path.Combine(Path.GetTempPath(), "t009-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(local)
+            Try
+                Dim ftp As FTPClient = NewFtpClient()
+                Assert.Throws(Of IOException)(Sub() ftp.Download("t009-missing.txt", local & "/", "", False))
+                ftp.Quit()
+            Finally
+                Directory.Delete(local, True)
+            End Try
+        End Sub
+
         ' A product added to the product list is saved to aplist.xml and read back by a new
         ' DataSchema.
         <Fact>
