@@ -481,7 +481,7 @@ Public Class FTPClient
             End If
             UpDir()
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -634,7 +634,7 @@ Public Class FTPClient
 
             UpDir()
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 

@@ -93,6 +93,27 @@ Namespace ZendaZa009
             End Try
         End Sub
 
+        ' A folder download fails when a file of its sub-folder cannot be downloaded (the server may not
+        ' read it), instead of going on in the sub-folder as if it were the folder.
+        <Fact>
+        Public Sub FtpClientFolderDownloadFailsWhenASubFolderFileFails()
+            Dim remote As String = "/tmp/belneren-ftp/root/t009u"
+            Directory.CreateDirectory(Path.Combine(remote, "sub"))
+            File.WriteAllText(Path.Combine(remote, "sub/b.txt"), "world")
+            File.WriteAllText(Path.Combine(remote, "z.txt"), "last")
+            Process.Start("chmod", "000 " & Path.Combine(remote, "sub/b.txt")).WaitForExit()
+            Dim local As String = Path.Combine(Path.GetTempPath(), "t009-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(local)
+            Try
+                Dim ftp As FTPClient = NewFtpClient()
+                Assert.Throws(Of IOException)(Sub() ftp.Download("t009u", local & "/"))
+                ftp.Quit()
+            Finally
+                Directory.Delete(local, True)
+                Directory.Delete(remote, True)
+            End Try
+        End Sub
+
         ' A product added to the product list is saved to aplist.xml and read back by a new
         ' DataSchema.
         <Fact>
