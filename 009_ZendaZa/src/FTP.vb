@@ -543,6 +543,7 @@ Public Class FTPClient
                 ' OR 125 Data connection already open; Transfer starting.
                 Throw New IOException(_replyMsg.Substring(4))
             End If
+            If file_size = 0 Then output.SetLength(0)
 
             '解析返回的消息，例如：150 Opening ASCII mode data connection for tesg.exe (60312 bytes)
 

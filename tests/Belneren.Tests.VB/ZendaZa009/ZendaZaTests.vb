@@ -114,6 +114,27 @@ Namespace ZendaZa009
             End Try
         End Sub
 
+        ' A download that does not resume replaces a longer local file of the same name by the server's file.
+        <Fact>
+        Public Sub FtpClientDownloadReplacesALongerLocalFile()
+            Dim remote As String = "/tmp/belneren-ftp/root/t009r"
+            Directory.CreateDirectory(remote)
+            File.WriteAllText(Path.Combine(remote, "a.txt"), "new")
+            Dim local As String = Path.Combine(Path.GetTempPath(), "t009-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(local)
+            File.WriteAllText(Path.Combine(local, "a.txt"), "the old and longer copy")
+            Try
+                Dim ftp As FTPClient = NewFtpClient()
+                ftp.RemotePath = "/t009r"
+                ftp.Download("a.txt", local & "/", "", False)
+                ftp.Quit()
+                Assert.Equal("new", File.ReadAllText(Path.Combine(local, "a.txt")))
+            Finally
+                Directory.Delete(local, True)
+                Directory.Delete(remote, True)
+            End Try
+        End Sub
+
         ' A product added to the product list is saved to aplist.xml and read back by a new
         ' DataSchema.
         <Fact>
