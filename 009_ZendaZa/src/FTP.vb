@@ -498,7 +498,8 @@ Public Class FTPClient
     End Function
 
     Public Sub Download(ByVal P_remoteFileName As String, ByVal P_localPath As String, ByVal P_localFileName As String, ByVal P_isResume As Boolean)
-        Dim s As NetworkStream
+        Dim s As NetworkStream = Nothing
+        Dim output As FileStream = Nothing
 
         Try
             If Not _isLogin Then
@@ -514,7 +515,7 @@ Public Class FTPClient
                 Dim st As Stream = File.Create((P_localPath + P_localFileName))
                 st.Close()
             End If
-            Dim output As New FileStream(P_localPath + P_localFileName, FileMode.Open)
+            output = New FileStream(P_localPath + P_localFileName, FileMode.Open)
 
 
             s = createDataConnect()
@@ -592,6 +593,8 @@ Public Class FTPClient
                 Throw New IOException(_replyMsg.Substring(4))
             End If
         Catch ex As Exception
+            If output IsNot Nothing Then output.Close()
+            If s IsNot Nothing Then s.Close()
             Throw
         End Try
 

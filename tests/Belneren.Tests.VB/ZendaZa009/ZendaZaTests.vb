@@ -135,6 +135,22 @@ Namespace ZendaZa009
             End Try
         End Sub
 
+        ' A download that the server refuses leaves the local file free for the next writer.
+        <Fact>
+        Public Sub FtpClientRefusedDownloadReleasesTheLocalFile()
+            Dim local As String = Path.Combine(Path.GetTempPath(), "t009-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(local)
+            Try
+                Dim ftp As FTPClient = NewFtpClient()
+                Assert.Throws(Of IOException)(Sub() ftp.Download("t009-missing.txt", local & "/", "", False))
+                ftp.Quit()
+                File.WriteAllText(Path.Combine(local, "t009-missing.txt"), "mine")
+                Assert.Equal("mine", File.ReadAllText(Path.Combine(local, "t009-missing.txt")))
+            Finally
+                Directory.Delete(local, True)
+            End Try
+        End Sub
+
         ' A product added to the product list is saved to aplist.xml and read back by a new
         ' DataSchema.
         <Fact>
