@@ -218,6 +218,7 @@ Public Class FTPClient
             UpDir()
             Return Dirs
         Catch ex As Exception
+            Throw
         End Try
 
         Return Nothing
@@ -434,6 +435,7 @@ Public Class FTPClient
 
             Return Dirs
         Catch ex As Exception
+            Throw
         End Try
 
         Return Nothing

@@ -151,6 +151,15 @@ Namespace ZendaZa009
             End Try
         End Sub
 
+        ' Listing the files or folders of a folder that the server refuses fails with the server's answer.
+        <Fact>
+        Public Sub FtpClientListingOfAMissingFolderFails()
+            Dim ftp As FTPClient = NewFtpClient()
+            Assert.Throws(Of IOException)(Function() ftp.GetFiles("t009-missing"))
+            Assert.Throws(Of IOException)(Function() ftp.GetDirs("t009-missing"))
+            ftp.Quit()
+        End Sub
+
         ' A product added to the product list is saved to aplist.xml and read back by a new
         ' DataSchema.
         <Fact>
