@@ -603,7 +603,7 @@ Public Class FTPClient
     End Sub
 
 
-    Public Sub Sum_File(ByVal P_remoteFolder As String, ByVal File_Sum As Object)
+    Public Sub Sum_File(ByVal P_remoteFolder As String, ByRef File_Sum As Object)
         Try
             If Not _isLogin Then
                 Login()
@@ -629,7 +629,7 @@ Public Class FTPClient
                     If (strall(0).Substring(0, 1).ToUpper() = "D") Then
                         Sum_File(strpath, File_Sum)
                     Else
-                        _Sum_File = _Sum_File + 1
+                        _Sum_File = File_Sum + 1
                         File_Sum = _Sum_File
 
                     End If

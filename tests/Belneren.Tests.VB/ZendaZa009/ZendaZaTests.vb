@@ -160,6 +160,28 @@ Namespace ZendaZa009
             ftp.Quit()
         End Sub
 
+        ' Sum_File counts the files of a folder and its sub-folders into its argument, each time anew.
+        <Fact>
+        Public Sub FtpClientCountsTheFilesOfAFolder()
+            Dim remote As String = "/tmp/belneren-ftp/root/t009c"
+            Directory.CreateDirectory(Path.Combine(remote, "sub"))
+            File.WriteAllText(Path.Combine(remote, "a.txt"), "a")
+            File.WriteAllText(Path.Combine(remote, "sub/b.txt"), "b")
+            File.WriteAllText(Path.Combine(remote, "sub/c.txt"), "c")
+            Try
+                Dim ftp As FTPClient = NewFtpClient()
+                Dim first As Object = 0
+                ftp.Sum_File("t009c", first)
+                Dim second As Object = 0
+                ftp.Sum_File("t009c", second)
+                ftp.Quit()
+                Assert.Equal(3L, CLng(first))
+                Assert.Equal(3L, CLng(second))
+            Finally
+                Directory.Delete(remote, True)
+            End Try
+        End Sub
+
         ' A product added to the product list is saved to aplist.xml and read back by a new
         ' DataSchema.
         <Fact>
