@@ -147,7 +147,7 @@ Public Class FTPClient
         '本段代码可以过滤掉一些空的文件夹和文件名字 
         Dim fileIndex As Integer = 2
         Dim mes As String() = Nothing
-        If _msg.IndexOf("total") >= 0 Then '目录的开头一行有可能是"Total: "开头，有可能不是
+        If _msg.IndexOf("total") = 0 Then '目录的开头一行有可能是"Total: "开头，有可能不是
             fileIndex = 3
         End If
 

@@ -182,6 +182,27 @@ Namespace ZendaZa009
             End Try
         End Sub
 
+        ' A folder download takes every file, also when a file's name holds the word "total".
+        <Fact>
+        Public Sub FtpClientFolderDownloadKeepsEveryFileBesideASubtotalFile()
+            Dim remote As String = "/tmp/belneren-ftp/root/t009t"
+            Directory.CreateDirectory(remote)
+            File.WriteAllText(Path.Combine(remote, "a.txt"), "first")
+            File.WriteAllText(Path.Combine(remote, "subtotal.txt"), "sum")
+            Dim local As String = Path.Combine(Path.GetTempPath(), "t009-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(local)
+            Try
+                Dim ftp As FTPClient = NewFtpClient()
+                ftp.Download("t009t", local & "/")
+                ftp.Quit()
+                Assert.True(File.Exists(Path.Combine(local, "t009t/a.txt")))
+                Assert.Equal("sum", File.ReadAllText(Path.Combine(local, "t009t/subtotal.txt")))
+            Finally
+                Directory.Delete(local, True)
+                Directory.Delete(remote, True)
+            End Try
+        End Sub
+
         ' A product added to the product list is saved to aplist.xml and read back by a new
         ' DataSchema.
         <Fact>
