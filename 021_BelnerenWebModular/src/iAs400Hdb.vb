@@ -334,7 +334,7 @@ Public Class iAs400Hdb
                         Else
                             whereSQL = whereSQL & tablename & "." & fname & ">= '" & SqlText(RequestValue(fname)) & "' and "
                         End If
-                    Else
+                    ElseIf RequestValue(fname).ToString <> "" Then
                         If RequestValue("end" & fname).ToString <> "" Then
                             whereSQL = whereSQL & tablename & "." & fname & " between " & SqlNumber(RequestValue(fname).ToString) & " and " & SqlNumber(RequestValue("end" & fname).ToString) & " and "
                         Else
@@ -347,13 +347,13 @@ Public Class iAs400Hdb
                     Else
                         whereSQL = whereSQL & tablename & "." & fname & " like '%" & SqlNumber(RequestValue(fname).ToString) & "%' and "
                     End If
-                ElseIf qr = "03" Then
+                ElseIf qr = "03" And RequestValue(fname) <> "" Then
                     If coltype = "string" Or coltype = "date" Or coltype = "month" Then
                         whereSQL = whereSQL & tablename & "." & fname & " >= '" & SqlText(RequestValue(fname)) & "' and "
                     Else
                         whereSQL = whereSQL & tablename & "." & fname & " >=" & SqlNumber(RequestValue(fname).ToString) & " and "
                     End If
-                ElseIf qr = "04" Then
+                ElseIf qr = "04" And RequestValue(fname) <> "" Then
                     If coltype = "string" Or coltype = "date" Or coltype = "month" Then
                         whereSQL = whereSQL & tablename & "." & fname & " <= '" & SqlText(RequestValue(fname)) & "' and "
                     Else

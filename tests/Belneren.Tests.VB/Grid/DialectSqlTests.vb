@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Web
 Imports System.Web.Hosting
 Imports System.Web.Security
+Imports Belneren.Web.DataAccess
 Imports Belneren.Web.Modular
 Imports Xunit
 
@@ -42,6 +43,29 @@ Namespace Grid
             f.Gid = gid
             Return f.GetTreeViewSql()
         End Function
+
+        ''' <summary>
+        ''' The grid (or tree) SQL of SAMPLEg while one field's metadata has the given values (in this
+        ''' domain's store, put back after), searched with the given query string.
+        ''' </summary>
+        Public Function SqlWith(ByVal dialect As String, ByVal tree As Boolean, ByVal fid As String, ByVal values As String(,), ByVal query As String) As String
+            Dim row As DataRow = iXmlProvider.SelectRecordsRunTime("apfield", "SAMPLE", "gid='SAMPLEg' and fid='" & fid & "'")(0)
+            Dim saved As Object() = row.ItemArray
+            LoggedIn()
+            Try
+                For i As Integer = 0 To values.GetUpperBound(0)
+                    row(values(i, 0)) = values(i, 1)
+                Next
+                Dim f As iProvider = CType(Activator.CreateInstance(Type.GetType(dialect, True)), iProvider)
+                f.RequestValue = HttpUtility.ParseQueryString(query)
+                If Not tree Then Return f.GenerateGridSQL("SAMPLEg")
+                f.Gid = "SAMPLEg"
+                Return f.GetTreeViewSql()
+            Finally
+                row.ItemArray = saved
+                HttpContext.Current = Nothing
+            End Try
+        End Function
     End Class
 
     ''' <summary>
@@ -81,6 +105,16 @@ Namespace Grid
         <Fact>
         Public Sub As400TreeTakesIfnullForANumericField()
             Assert.Contains("CAST(IFNULL(sample.qty,0) as char)", Host().TreeSql(GetType(iAs400Hdb).AssemblyQualifiedName, "SAMPLEg"))
+        End Sub
+
+        <Theory>
+        <InlineData("iAs400Hdb", "qty", "02")>
+        <InlineData("iAs400Hdb", "qty", "03")>
+        <InlineData("iAs400Hdb", "qty", "04")>
+        <InlineData("iAs400Hdb", "name", "04")>
+        Public Sub TreeLeavesOutAnEmptySearchBound(ByVal dialect As String, ByVal fid As String, ByVal codeqr As String)
+            Dim sql As String = Host().SqlWith(GetType(iProvider).AssemblyQualifiedName.Replace("iProvider", dialect), True, fid, New String(,) {{"isquery", "1"}, {"codeqr", codeqr}}, "code=&name=&endname=&qty=&endqty=")
+            Assert.DoesNotMatch("sample\." & fid & "\s*(<=|>=|between)", sql)
         End Sub
 
     End Class
