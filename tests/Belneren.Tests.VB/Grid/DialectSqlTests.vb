@@ -107,6 +107,13 @@ Namespace Grid
             Assert.Contains("CAST(IFNULL(sample.qty,0) as char)", Host().TreeSql(GetType(iAs400Hdb).AssemblyQualifiedName, "SAMPLEg"))
         End Sub
 
+        Private Shared ReadOnly Aliased As String(,) = {{"extbname", "sample s2"}, {"datatextl", "name"}, {"joinconditions", "left join sample s2 on s2.code=sample.code"}, {"isorder", "1"}}
+
+        <Fact>
+        Public Sub OracleGridOrdersAnAliasedLookUpByItsAlias()
+            Assert.Contains(",s2.name asc", Host().SqlWith(GetType(iOracleHdb).AssemblyQualifiedName, False, "name", Aliased, ""))
+        End Sub
+
         <Theory>
         <InlineData("iAs400Hdb", "qty", "02")>
         <InlineData("iAs400Hdb", "qty", "03")>
