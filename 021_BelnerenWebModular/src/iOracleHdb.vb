@@ -444,6 +444,7 @@ Public Class iOracleHdb
 
                 If tb <> "" And IsDisplay = "1" And tbl <> "" Then
                     OrderAlias = tb
+                    If InStr(tb, " ") Then OrderAlias = Split(tb)(1)
                     tableOrder = tbl
                 Else
                     OrderAlias = TableName

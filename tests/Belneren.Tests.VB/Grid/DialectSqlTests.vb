@@ -114,6 +114,11 @@ Namespace Grid
             Assert.Contains(",s2.name asc", Host().SqlWith(GetType(iOracleHdb).AssemblyQualifiedName, False, "name", Aliased, ""))
         End Sub
 
+        <Fact>
+        Public Sub OracleTreeOrdersAnAliasedLookUpByItsAlias()
+            Assert.Contains(",s2.name asc", Host().SqlWith(GetType(iOracleHdb).AssemblyQualifiedName, True, "name", Aliased, ""))
+        End Sub
+
         <Theory>
         <InlineData("iAs400Hdb", "qty", "02")>
         <InlineData("iAs400Hdb", "qty", "03")>
