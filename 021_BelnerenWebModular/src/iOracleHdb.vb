@@ -410,13 +410,13 @@ Public Class iOracleHdb
                         If tl = "string" Or tl = "date" Or tl = "month" Then
                             If RequestValue("end" & fid) <> "" Then
                                 RequestField1 = RequestField1 & TableName & "." & fid & " between '" & Replace(RequestValue(fid), "'", "''") & "' and '" & Replace(RequestValue("end" & fid), "'", "''") & "' and "
-                            Else
+                            ElseIf RequestValue(fid) <> "" Then
                                 RequestField1 = RequestField1 & TableName & "." & fid & ">= '" & Replace(RequestValue(fid), "'", "''") & "' and "
                             End If
                         Else
                             If CStr(RequestValue("end" & fid)) <> "" Then
                                 RequestField1 = RequestField1 & TableName & "." & fid & " between " & NumericLiteral(RequestValue(fid)) & " and " & NumericLiteral(RequestValue("end" & fid)) & " and "
-                            Else
+                            ElseIf CStr(RequestValue(fid)) <> "" Then
                                 RequestField1 = RequestField1 & TableName & "." & fid & ">= " & NumericLiteral(RequestValue(fid)) & " and "
                             End If
                         End If
@@ -426,13 +426,13 @@ Public Class iOracleHdb
                         Else
                             RequestField1 = RequestField1 & TableName & "." & fid & " like '%" & Replace(CStr(RequestValue(fid)), "'", "''") & "%' and "
                         End If
-                    ElseIf CodeQr = "03" Then
+                    ElseIf CodeQr = "03" And RequestValue(fid) <> "" Then
                         If tl = "string" Or tl = "date" Or tl = "month" Then
                             RequestField1 = RequestField1 & TableName & "." & fid & " >= '" & Replace(RequestValue(fid), "'", "''") & "' and "
                         Else
                             RequestField1 = RequestField1 & TableName & "." & fid & " >=" & NumericLiteral(RequestValue(fid)) & " and "
                         End If
-                    ElseIf CodeQr = "04" Then
+                    ElseIf CodeQr = "04" And RequestValue(fid) <> "" Then
                         If tl = "string" Or tl = "date" Or tl = "month" Then
                             RequestField1 = RequestField1 & TableName & "." & fid & " <= '" & Replace(RequestValue(fid), "'", "''") & "' and "
                         Else

@@ -124,6 +124,10 @@ Namespace Grid
         <InlineData("iAs400Hdb", "qty", "03")>
         <InlineData("iAs400Hdb", "qty", "04")>
         <InlineData("iAs400Hdb", "name", "04")>
+        <InlineData("iOracleHdb", "qty", "02")>
+        <InlineData("iOracleHdb", "qty", "04")>
+        <InlineData("iOracleHdb", "name", "02")>
+        <InlineData("iOracleHdb", "name", "04")>
         Public Sub TreeLeavesOutAnEmptySearchBound(ByVal dialect As String, ByVal fid As String, ByVal codeqr As String)
             Dim sql As String = Host().SqlWith(GetType(iProvider).AssemblyQualifiedName.Replace("iProvider", dialect), True, fid, New String(,) {{"isquery", "1"}, {"codeqr", codeqr}}, "code=&name=&endname=&qty=&endqty=")
             Assert.DoesNotMatch("sample\." & fid & "\s*(<=|>=|between)", sql)
