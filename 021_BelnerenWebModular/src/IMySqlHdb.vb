@@ -411,13 +411,13 @@ Public Class iMySqlHdb
                     Else
                         SQLWhere += tableName & "." & FieldNameQueryHtml & " like '%" & SqlText(RequestValue.Item(FieldNameQueryHtml).ToString) & "%' and "
                     End If
-                ElseIf strCodeQR = "03" Then
+                ElseIf strCodeQR = "03" And RequestValue.Item(FieldNameQueryHtml) <> "" Then
                     If FieldTypeQueryU = "string" Or FieldTypeQueryU = "date" Or FieldTypeQueryU = "month" Then
                         SQLWhere += tableName & "." & FieldNameQueryHtml & " >= '" & SqlText(RequestValue.Item(FieldNameQueryHtml)) & "' and "
                     Else
                         SQLWhere += tableName & "." & FieldNameQueryHtml & " >=" & SqlNumber(RequestValue.Item(FieldNameQueryHtml).ToString) & " and "
                     End If
-                ElseIf strCodeQR = "04" Then
+                ElseIf strCodeQR = "04" And RequestValue.Item(FieldNameQueryHtml) <> "" Then
                     If FieldTypeQueryU = "string" Or FieldTypeQueryU = "date" Or FieldTypeQueryU = "month" Then
                         SQLWhere += tableName & "." & FieldNameQueryHtml & " <= '" & SqlText(RequestValue.Item(FieldNameQueryHtml)) & "' and "
                     Else

@@ -128,6 +128,8 @@ Namespace Grid
         <InlineData("iOracleHdb", "qty", "04")>
         <InlineData("iOracleHdb", "name", "02")>
         <InlineData("iOracleHdb", "name", "04")>
+        <InlineData("iMySqlHdb", "qty", "03")>
+        <InlineData("iMySqlHdb", "name", "04")>
         Public Sub TreeLeavesOutAnEmptySearchBound(ByVal dialect As String, ByVal fid As String, ByVal codeqr As String)
             Dim sql As String = Host().SqlWith(GetType(iProvider).AssemblyQualifiedName.Replace("iProvider", dialect), True, fid, New String(,) {{"isquery", "1"}, {"codeqr", codeqr}}, "code=&name=&endname=&qty=&endqty=")
             Assert.DoesNotMatch("sample\." & fid & "\s*(<=|>=|between)", sql)
