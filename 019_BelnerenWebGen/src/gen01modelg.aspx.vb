@@ -445,6 +445,7 @@ Partial Class gen01modelg
                         btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
                         btn.MsgBox(ex.Message, PageMode.Edit)
+                        Exit Select
                     End Try
                 End If
                 apfieldSave()

@@ -86,6 +86,18 @@ Namespace Gen019
             Assert.Matches("<input [^>]*name=""longname""", form)
         End Sub
 
+        ' A form group deleted in another window and then saved here: the update fails, the page says so
+        ' and saves no fields picked on it for that group.
+        <Fact>
+        Public Sub GroupDeletedElsewhereTakesNoFieldsOnSave()
+            Dim pgid As String = d.Program("01")
+            Dim url As String = "/gen/gen01modelg.aspx?pgid=" & pgid & "&pig=" & d.Run & "&gid=" & pgid & "f"
+            Dim group As SitePage = d.Open(url)
+            d.Open(url).PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Del")
+            group.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "numonpage", "2", "selectedValue", "shortname")
+            Assert.Contains("original record", Designer.Alert(group.Html))
+        End Sub
+
         ' gen01.asmx hands the tree the children of a node: the menus of a process, the groups of a
         ' program with its page type.
         <Fact>
