@@ -80,6 +80,7 @@ Partial Class gen01modelg
                 pid.iValue = Session("gen01_pid")
                 wherecause = "pid='" & pid.iValue & "'"
                 pgid.DataBind(iXmlProvider.GetDataView("apmodel", wherecause, "porder asc"), True, iItemType.ItemIsString, CType(Session("gen01_pgid"), String))
+                pgid_SelectedIndexChanged(pgid, e)
                 Btn1.Enabled = False
             End If
 

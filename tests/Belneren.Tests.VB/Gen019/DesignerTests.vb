@@ -86,6 +86,17 @@ Namespace Gen019
             Assert.Matches("<input [^>]*name=""longname""", form)
         End Sub
 
+        ' A new group (npg=newload) under the program opened last: its parent and form page lists hold
+        ' the groups of that program.
+        <Fact>
+        Public Sub NewGroupListsTheGroupsOfItsProgram()
+            Dim pgid As String = d.Program("01")
+            d.Open("/gen/gen01modelg.aspx?pgid=" & pgid & "&pig=" & d.Run & "&gid=" & pgid & "g")
+            Dim html As String = d.Open("/gen/gen01modelg.aspx?npg=newload").Html
+            Assert.Equal(pgid & "g;", Designer.Options(html, "parentpage"))
+            Assert.Equal(pgid & "f;", Designer.Options(html, "formpage"))
+        End Sub
+
         ' A form group deleted in another window and then saved here: the update fails, the page says so
         ' and saves no fields picked on it for that group.
         <Fact>
