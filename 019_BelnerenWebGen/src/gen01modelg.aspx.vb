@@ -334,7 +334,7 @@ Partial Class gen01modelg
                     Case "System.Single"
                         codeType = "float"
                     Case "System.Double"
-                        codeType = "decimal(" & codeFieldLenth.ToString & ",2)"
+                        codeType = "float"
                     Case "System.Decimal"
                         codeType = "decimal(15,4)"
                     Case "System.DateTime"
