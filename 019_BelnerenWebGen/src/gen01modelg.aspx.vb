@@ -342,7 +342,7 @@ Partial Class gen01modelg
                     Case "System.Char"
                         codeType = "char(" & codeFieldLenth.ToString & ")"
                     Case Else
-                        If codeFieldLenth = Int32.MaxValue Then
+                        If codeFieldLenth = Int32.MaxValue Or codeFieldLenth < 0 Then
                             codeType = "nvarchar(255)"
                         Else
                             codeType = "nvarchar(" & codeFieldLenth.ToString & ")"
