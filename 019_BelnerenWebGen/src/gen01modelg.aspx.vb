@@ -412,7 +412,7 @@ Partial Class gen01modelg
         Try
             da.ExecuteSQL(sBuliderTrg.ToString)
         Catch ex As Exception
-            Dim myexp As SqlClient.SqlException = CType(ex.InnerException, SqlClient.SqlException)
+            Dim myexp As Exception = If(ex.InnerException, ex)
             btn.MsgBox(myexp.Message, PageMode.Edit)
 
         Finally
