@@ -313,9 +313,10 @@ Partial Public Class gen02modelg
                         btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
                         btn.MsgBox(ex.Message, PageMode.Edit)
+                        Exit Sub
                     End Try
                 End If
-                ' Field assignments are saved in both modes, after the model row.
+                ' Field assignments are saved in both modes, after the model row has been saved.
                 apfieldSave()
 
             Case iButtonID.ConfirmDel

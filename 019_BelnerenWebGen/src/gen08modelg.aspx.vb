@@ -185,6 +185,7 @@ Partial Public Class gen08modelg
                         btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
                         btn.MsgBox(ex.Message, PageMode.Edit)
+                        Exit Select
                     End Try
                 End If
                 apfieldSave()

@@ -250,6 +250,7 @@ Partial Public Class genReportHead
                         btn.MsgBox(iMessage.GetString("Save_Success"), PageMode.Edit)
                     Catch ex As Exception
                         btn.MsgBox(ex.Message, PageMode.Edit)
+                        Return
 
                     End Try
                 End If

@@ -97,15 +97,17 @@ Namespace Gen019
             Assert.Equal(pgid & "f;", Designer.Options(html, "formpage"))
         End Sub
 
-        ' A form group deleted in another window and then saved here: the update fails, the page says so
+        ' A group deleted in another window and then saved here: the update fails, the page says so
         ' and saves no fields picked on it for that group.
-        <Fact>
-        Public Sub GroupDeletedElsewhereTakesNoFieldsOnSave()
-            Dim pgid As String = d.Program("01")
-            Dim url As String = "/gen/gen01modelg.aspx?pgid=" & pgid & "&pig=" & d.Run & "&gid=" & pgid & "f"
+        <Theory>
+        <InlineData("gen01modelg", "01", "f", "selectedValue")>
+        <InlineData("gen02modelg", "04", "", "selectedValue1")>
+        Public Sub GroupDeletedElsewhereTakesNoFieldsOnSave(ByVal page As String, ByVal codept As String, ByVal formtype As String, ByVal picked As String)
+            Dim pgid As String = d.Program(codept)
+            Dim url As String = "/gen/" & page & ".aspx?pgid=" & pgid & "&pig=" & d.Run & "&gid=" & pgid & formtype
             Dim group As SitePage = d.Open(url)
             d.Open(url).PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Del")
-            group.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "numonpage", "2", "selectedValue", "shortname")
+            group.PostBack("__EVENTTARGET", "btn", "__EVENTARGUMENT", "Save", "numonpage", "2", picked, "shortname")
             Assert.Contains("original record", Designer.Alert(group.Html))
         End Sub
 
