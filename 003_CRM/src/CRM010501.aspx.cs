@@ -220,7 +220,7 @@ namespace CRM
                 cmd.Parameters.AddWithValue("@addid", Business.Userid);           
                 cmd.Parameters.AddWithValue("@adddate", DateTime.Now.ToString("yyyy-MM-dd").Replace("-", "/"));           
                 cmd.Parameters.AddWithValue("@addtime", DateTime.Now.ToString("HH:mm:ss"));
-                cmd.Parameters.AddWithValue("@addname",ViewState["uname"].ToString());
+                cmd.Parameters.AddWithValue("@addname",Convert.ToString(ViewState["uname"]));
                 cmd.Parameters.AddWithValue("@status", status);
                 cmd.Parameters.AddWithValue("@mailmemo", mailmemo.iValue);
                 cmd.Parameters.AddWithValue("@sessionid", GUIDTxt.iValue);

@@ -13,7 +13,7 @@ namespace Belneren.Tests.CRM
     // (crmdms) under the next CRM010503 number.
     public class MailingTests
     {
-        readonly CookieContainer cookies = EipFreePortalTests.LoggedIn();
+        CookieContainer cookies = EipFreePortalTests.LoggedIn();
         readonly string run = Guid.NewGuid().ToString("N").Substring(0, 8);
         const string Page = "/CRM/CRM010501.aspx";
 
@@ -62,6 +62,18 @@ namespace Belneren.Tests.CRM
             Assert.Equal("郵件主旨不能為空！", Message(Click(html, "Execute", "mailto", mailto, "mail", "admin@example.test", "mailtitle", "")));
             Assert.Equal("提交成功!", Message(Click(html, "Execute", "mailto", mailto, "mail", "admin@example.test", "mailtitle", "News " + run, "mailmemo", "hello")));
             Assert.Equal(mailto, Belneren.Tests.WorkFlow.ApprovalTests.Sql("select mailto from crmdms where mailtitle='News " + run + "'"));
+        }
+
+        // A user without a name (apuser.uname null) keeps a request too.
+        [Fact]
+        public void AUserWithoutANameKeepsTheMailing()
+        {
+            Belneren.Tests.WorkFlow.ApprovalTests.Sql("insert into apuser (userid, uname, userpwd, loginuser, compid, groupid) values ('n" + run + "', null, 'TpgPkzTKt8Y=', '1', '01', '01')");
+            Belneren.Tests.WorkFlow.ApprovalTests.Sql("insert into apuserrole (userid, roleid) values ('n" + run + "', 'ADMIN')");
+            cookies = new CookieContainer();
+            Assert.Equal("{\"d\":true}", EipFreePortalTests.Send("POST", "/EIPFREE/Login.aspx/LoginInSystem", "{\"Userid\":\"n" + run + "\",\"userpwd\":\"admin\",\"LicenseKey\":\"\",\"LgType\":\"zh-tw\",\"VerifyCode\":\"\",\"_StoreId\":\"\"}", cookies, false).Body);
+            Assert.Equal("提交成功!", Message(Click(Get(), "Execute", "mailto", "a" + run + "@example.test,", "mail", "admin@example.test", "mailtitle", "Nameless " + run)));
+            Assert.Equal("n" + run, Belneren.Tests.WorkFlow.ApprovalTests.Sql("select addid from crmdms where mailtitle='Nameless " + run + "'"));
         }
     }
 }
