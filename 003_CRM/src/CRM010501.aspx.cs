@@ -149,11 +149,11 @@ namespace CRM
                     sql = sql + " and codear = any(@codear)";
                     qcmd.Parameters.AddWithValue("@codear", codeAR.iValue.Split(',').Select(c => c.Trim().Trim('\'')).ToArray());
                 }
-                sql = sql + " and shortname like '%'||@shortname||'%'";
+                sql = sql + " and coalesce(shortname,'') like '%'||@shortname||'%'";
                 qcmd.Parameters.AddWithValue("@shortname", shortname.iValue ?? "");
                 sql = sql + " and email like '%'||@email||'%'";
                 qcmd.Parameters.AddWithValue("@email", email.iValue ?? "");
-                sql = sql + " and postid like '%'||@postid||'%'";
+                sql = sql + " and coalesce(postid,'') like '%'||@postid||'%'";
                 qcmd.Parameters.AddWithValue("@postid", begpostid.iValue ?? "");
                 qcmd.CommandText = sql;
                 

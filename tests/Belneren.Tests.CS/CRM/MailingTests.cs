@@ -75,5 +75,13 @@ namespace Belneren.Tests.CRM
             Assert.Equal("提交成功!", Message(Click(Get(), "Execute", "mailto", "a" + run + "@example.test,", "mail", "admin@example.test", "mailtitle", "Nameless " + run)));
             Assert.Equal("n" + run, Belneren.Tests.WorkFlow.ApprovalTests.Sql("select addid from crmdms where mailtitle='Nameless " + run + "'"));
         }
+
+        // A customer without a short name or postal code is found when those fields are left empty.
+        [Fact]
+        public void ACustomerWithoutShortNameOrPostalCodeIsFound()
+        {
+            Belneren.Tests.WorkFlow.ApprovalTests.Sql("insert into cust(compid,custid,email,codec,codesx,codear) values('01','E" + run + "','e" + run + "@example.test','A','01','01')");
+            Assert.Contains("共搜尋到1會員", Click(Get(), "Query", "crlevel", "A", "codesx", "", "email", run));
+        }
     }
 }
