@@ -75,7 +75,7 @@ namespace EIS
                 }
                 DateTime t = System.DateTime.Now;
                 string strDateTime = t.ToString("yyyyMMddHHmmss");
-                if (Array.IndexOf(new string[] { "jpg", "jpeg", "gif", "png", "bmp" }, (uFileInfo.strExtensionName ?? "").ToLowerInvariant()) < 0)
+                if (uFileInfo == null || Array.IndexOf(new string[] { "jpg", "jpeg", "gif", "png", "bmp" }, (uFileInfo.strExtensionName ?? "").ToLowerInvariant()) < 0)
                 {
                     iMessage.MsgBox(this, "請選擇一個你要上傳的文件!");
                     return;

@@ -190,5 +190,19 @@ namespace Belneren.Tests.EIS
                 Assert.DoesNotContain("value=\"" + roleid + "\"", deleted.Body);
             });
         }
+
+        // An upload whose UploadID the site does not know (e.g. a page older than the site's start)
+        // answers the page's message.
+        [Fact]
+        public void UploadWithAnUnknownUploadIDAsksForTheFile()
+        {
+            EisLoggedIn(cookies =>
+            {
+                const string page = "/EIS/EisUploadFile.aspx?storeid=01";
+                Reply r = PostForm(page, Send("GET", page, null, cookies, false).Body, "UploadID=" + Guid.NewGuid() + "&UpBtn=Upload", cookies);
+                Assert.Equal(200, r.Status);
+                Assert.Contains("請選擇一個你要上傳的文件!", r.Body);
+            });
+        }
     }
 }
