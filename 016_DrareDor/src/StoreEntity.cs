@@ -316,12 +316,12 @@ namespace DrareDor
             if (string.Format("{0},{1},{2},{3}", Name, Category, Owner, Source) == ",,,")
                 return new AppSettingCollection();
             string Condition = "";
-            // The first condition opens with WHERE and later ones with AND. A null value that gets
-            // past the check above is still not equal to "", so it filters on ''.
-            if (Name != "") Condition += string.Format(" {0} Name = '{1}'", (Condition == "") ? "WHERE" : "AND", QuoteSql(Name));
-            if (Category != "") Condition += string.Format(" {0} Category = '{1}'", (Condition == "") ? "WHERE" : "AND", QuoteSql(Category));
-            if (Owner != "") Condition += string.Format(" {0} Owner = '{1}'", (Condition == "") ? "WHERE" : "AND", QuoteSql(Owner));
-            if (Source != "") Condition += string.Format(" {0} Source = '{1}'", (Condition == "") ? "WHERE" : "AND", QuoteSql(Source));
+            // The first condition opens with WHERE and later ones with AND. A null value, like "",
+            // adds no condition.
+            if (!string.IsNullOrEmpty(Name)) Condition += string.Format(" {0} Name = '{1}'", (Condition == "") ? "WHERE" : "AND", QuoteSql(Name));
+            if (!string.IsNullOrEmpty(Category)) Condition += string.Format(" {0} Category = '{1}'", (Condition == "") ? "WHERE" : "AND", QuoteSql(Category));
+            if (!string.IsNullOrEmpty(Owner)) Condition += string.Format(" {0} Owner = '{1}'", (Condition == "") ? "WHERE" : "AND", QuoteSql(Owner));
+            if (!string.IsNullOrEmpty(Source)) Condition += string.Format(" {0} Source = '{1}'", (Condition == "") ? "WHERE" : "AND", QuoteSql(Source));
             AppSettingManager Manager = new AppSettingManager(_LocalDatabase, _UserName);
             return Manager.Query(Condition, OrderBy); 
         }
