@@ -24,9 +24,9 @@ Public Class AccessDbSelector
             Return sqlstr
         End If
         CodeStr = String.Format("where {0} = '{1}' and ", ConfigurationManager.AppSettings("UserCompField").Trim, SqlValue(LoginUser.ApplicationId))
-        ' Replace is case-sensitive and hits every lowercase "where", so subqueries get the filter
-        ' too. "WHERE" in capitals gets no filter.
-        Return sqlstr.Replace("where", CodeStr)
+        ' The match is case-sensitive and hits every lowercase word "where" outside quoted literals,
+        ' so subqueries get the filter too. "WHERE" in capitals gets no filter.
+        Return System.Text.RegularExpressions.Regex.Replace(sqlstr, "'[^']*'|\bwhere\b", Function(m As System.Text.RegularExpressions.Match) If(m.Value = "where", CodeStr, m.Value))
     End Function
     Public Shared Function FormatInsertSql(ByVal sqlstr As String) As String
         Dim UserCompField As String

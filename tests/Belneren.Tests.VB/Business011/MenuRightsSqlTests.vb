@@ -1,4 +1,5 @@
 Imports System.Configuration
+Imports System.IO
 Imports Belneren.Web.Business
 Imports Belneren.Web.DataAccess
 Imports Xunit
@@ -39,6 +40,32 @@ Namespace Business011
         Public Sub SubMenuSqlKeepsOnlyTheGrantedCandidates()
             Dim ids As List(Of String) = PgIds(Business.getSubMenuSql("'pop010101','notgranted01'", "admin"))
             Assert.Equal(New String() {"pop010101"}, ids.ToArray())
+        End Sub
+
+        ' Formats SQL in an application domain whose settings also give UserCompField (compid).
+        Public Class CompanyFilter
+            Inherits MarshalByRefObject
+
+            Public Function FormatSql(ByVal sql As String) As String
+                Return AccessDbSelector.FormatSql(sql)
+            End Function
+        End Class
+
+        ' With UserCompField set, only the query's where clause gets the company filter: a column and
+        ' a literal that hold the letters "where" stay as they are.
+        <Fact>
+        Public Sub CompanyFilterLeavesWhereInNamesAndLiteralsAlone()
+            Dim config As String = Path.GetTempFileName()
+            File.WriteAllText(config, File.ReadAllText(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile).Replace("<appSettings>", "<appSettings><add key=""UserCompField"" value=""compid"" />"))
+            Dim domain As AppDomain = AppDomain.CreateDomain("compfield", Nothing, New AppDomainSetup With {.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory, .ConfigurationFile = config})
+            Try
+                Dim filter As CompanyFilter = CType(domain.CreateInstanceAndUnwrap(GetType(CompanyFilter).Assembly.FullName, GetType(CompanyFilter).FullName), CompanyFilter)
+                Dim ids As List(Of String) = PgIds(filter.FormatSql("select pgid from (select 'nowhere' as pgid, '' as compid, 1 as elsewhere) v where elsewhere = 1 and pgid = 'nowhere'"))
+                Assert.Equal(New String() {"nowhere"}, ids.ToArray())
+            Finally
+                AppDomain.Unload(domain)
+                File.Delete(config)
+            End Try
         End Sub
 
     End Class
