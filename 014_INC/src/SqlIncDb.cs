@@ -105,11 +105,11 @@ namespace INC
 			// id and a label "id(name)". This branch keeps only orders with ncredit above zero.
 			SqlStr = "select distinct(v.ordid) as hid,v.ordid || '(' || coalesce(v.engname,'') || ')' as engname from v_inc010301 v" ;
 			SqlStr += " where v.compid = '" + Quote(compid) + "' and v.custid = '" + Quote(custid)+ "' and v.ncredit > 0";
-			SqlStr += "union all ";
+			SqlStr += " union all ";
 			// Open purchase orders that have no export record yet.
 			SqlStr += "select hid,hid || '(' || engname || ')' as engname from pororderh where closed = '0' and custid = '"+Quote(custid)+"' and " + 
 				"(select count(*) from porexporth where compid = pororderh.compid and ordid = pororderh.hid) = 0";
-			SqlStr += "union all ";
+			SqlStr += " union all ";
 			// Open sales orders that have no shipment yet.
 			SqlStr += "select hid,hid || '(' || ordh12 || ')' as engname from ordh where closed = '0' and " + 
 				" custid = '"+Quote(custid)+"' and (select count(*) from shiph where compid = ordh.compid and ordid = ordh.hid) = 0";
