@@ -351,6 +351,8 @@ namespace INC
              }//判斷最大需沖額
             baseDataProvider.Dispose();
 
+            // Set once the header is stored: a save that fails after it deletes what it stored.
+            bool stored = false;
             try
             {
                 // Takes the first seven characters of ddate, so a yyyy/MM/dd date gives yyyy/MM. A
@@ -365,6 +367,7 @@ namespace INC
                 this.hid.Text = iAutoID.GetAutoID(aIDs).AutoID;
                 iAutoID.UpddateHid(aIDs);
                 incdb.Insertincorech(Panel1, "inc010201f");
+                stored = true;
 
                 for (int i = 0; i < Grid1.Items.Count; i++)
                 {
@@ -416,6 +419,8 @@ namespace INC
             }
             catch (Exception erc)
             {
+                if (stored)
+                    incdb.Delincorech(hid.iValue, compid.iValue);
                 this.btn.MsgBox(iMessage.GetTitle("MSG_inc010201f_4", "資料輸入有誤"), PageMode.Edit);
                 this.btn.MsgBox(erc.Message, PageMode.Edit);
             }

@@ -139,6 +139,21 @@ namespace Belneren.Tests.INC
             Assert.InRange(Convert.ToInt64(ApprovalTests.Sql("select count(*) from pg_stat_activity where pid <> pg_backend_pid() and query like '%recchkid=''K" + run + "''%'")), 0, 1);
         }
 
+        // A save whose ticked line has a blank offset amount is refused and leaves no part of the receipt stored.
+        [Fact]
+        public void ReceiptWithABlankLineAmountIsRefusedAndStoresNothing()
+        {
+            ApprovalTests.Sql("insert into cust (compid, custid, shortname, empid) values ('01', 'C" + run + "', '客戶 " + run + "', 'admin')");
+            ApprovalTests.Sql("insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'K" + run + "', 'C" + run + "', 1000, 0)");
+            ApprovalTests.Sql("insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed) values ('01', 'E" + run + "', '2026/11/05', 'C" + run + "', 1500, 1500, 0, 1500, '0')");
+            const string form = "/INC/INC010201f.aspx?npg=newload";
+            string html = Get(form);
+            html = Post(form, html, "custid", "", Inputs(html, "custid", "C" + run, "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
+            html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
+            Assert.Equal("資料輸入有誤", Alert(Click(form, html, "Save", Inputs(html, "Grid1$ctl01$scredit", ""))));
+            Assert.Equal(0L, Convert.ToInt64(ApprovalTests.Sql("select count(*) from incorech where compid = '01' and custid = 'C" + run + "'")));
+        }
+
         // A receipt offset is saved under a new OC number, listed, opened read-only with its lines and
         // items, and deleted with them.
         [Fact]
