@@ -236,6 +236,8 @@ namespace INC
 				return;
 			}
 			
+		// Set once the header is stored: a save that fails after it deletes what it stored.
+		bool stored = false;
 		try{	
 			
 			
@@ -250,6 +252,7 @@ namespace INC
 			
 			////存表頭檔;
 			incdb.Insertincorech(Panel1,"INC010202f");
+			stored = true;
 			//////存po付款進明細檔///
 			
 			for(int i=0;i<Grid1.Items.Count;i++){
@@ -309,6 +312,8 @@ namespace INC
 
 			catch(Exception exce)
 			{
+			if (stored)
+				incdb.Delincpayh(hid.Text,compid.iValue);
 			btn.MsgBox(exce.Message); //執行失敗：顯示異常信息
 			}
 		}

@@ -208,6 +208,22 @@ namespace Belneren.Tests.INC
             Assert.Matches(">" + vend + "<(.|\\n)*>廠商一<", Click(sums, Get(sums), "Query", "vendid", vend, "endvendid", vend, "endyymm", "9999/12"));
         }
 
+        // A payment whose ticked line has a blank offset amount is refused and leaves no part of it stored.
+        [Fact]
+        public void PaymentWithABlankLineAmountIsRefusedAndStoresNothing()
+        {
+            string vend = "V" + run;
+            ApprovalTests.Sql("insert into vend (compid, vendid, shortname) values ('01', '" + vend + "', '廠商一')");
+            ApprovalTests.Sql("insert into astpaychk (compid, paychkid, vendid, chkval, scredit) values ('01', 'P" + run + "', '" + vend + "', 800, 0)");
+            ApprovalTests.Sql("insert into assmeans (compid, meansid, meansname, qty, purchasedate, vendid, purchaseamt) values ('01', 'M" + run + "', '影印機', 1, '2026/11/10', '" + vend + "', 800)");
+            const string form = "/INC/INC010202f.aspx?npg=newload";
+            string html = Get(form);
+            html = Post(form, html, "vendid", "", Inputs(html, "vendid", vend, "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
+            html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
+            Assert.NotEqual("沖帳完成!", Alert(Click(form, html, "Save", Inputs(html, "Grid1$ctl01$scredit", ""))));
+            Assert.Equal(0L, Convert.ToInt64(ApprovalTests.Sql("select count(*) from incpayh where compid = '01' and vendid = '" + vend + "'")));
+        }
+
         // The reports of the receipts list a saved offset of this run's customer (criteria left empty are open).
         [Theory]
         [InlineData("inc010301a", "custid", "endcustid")]
