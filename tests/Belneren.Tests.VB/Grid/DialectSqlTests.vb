@@ -109,14 +109,12 @@ Namespace Grid
 
         Private Shared ReadOnly Aliased As String(,) = {{"extbname", "sample s2"}, {"datatextl", "name"}, {"joinconditions", "left join sample s2 on s2.code=sample.code"}, {"isorder", "1"}}
 
-        <Fact>
-        Public Sub OracleGridOrdersAnAliasedLookUpByItsAlias()
-            Assert.Contains(",s2.name asc", Host().SqlWith(GetType(iOracleHdb).AssemblyQualifiedName, False, "name", Aliased, ""))
-        End Sub
-
-        <Fact>
-        Public Sub OracleTreeOrdersAnAliasedLookUpByItsAlias()
-            Assert.Contains(",s2.name asc", Host().SqlWith(GetType(iOracleHdb).AssemblyQualifiedName, True, "name", Aliased, ""))
+        ' The grid (False) and the tree (True) order an aliased look-up field by its alias.
+        <Theory>
+        <InlineData(False)>
+        <InlineData(True)>
+        Public Sub OracleOrdersAnAliasedLookUpByItsAlias(ByVal tree As Boolean)
+            Assert.Contains(",s2.name asc", Host().SqlWith(GetType(iOracleHdb).AssemblyQualifiedName, tree, "name", Aliased, ""))
         End Sub
 
         <Theory>

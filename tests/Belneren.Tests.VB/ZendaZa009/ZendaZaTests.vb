@@ -52,12 +52,7 @@ Namespace ZendaZa009
             Dim local As String = Path.Combine(Path.GetTempPath(), "t009-" & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(local)
             Try
-                Dim ftp As New FTPClient()
-                ftp.RemoteHost = "127.0.0.1"
-                ftp.RemotePort = 2121
-                ftp.RemoteUser = "belneren"
-                ftp.RemotePass = "belneren"
-                ftp.RemotePath = "/"
+                Dim ftp As FTPClient = NewFtpClient()
                 ftp.Download("t009", local & "/")
                 ftp.Quit()
                 Assert.Equal("hello", File.ReadAllText(Path.Combine(local, "t009/a.txt")))
@@ -78,20 +73,6 @@ Namespace ZendaZa009
             ftp.RemotePath = "/"
             Return ftp
         End Function
-
-        ' A download of a file that the server refuses (it is not there) fails with the server's answer.
-        <Fact>
-        Public Sub FtpClientDownloadOfAMissingFileFails()
-            Dim local As String = Path.Combine(Path.GetTempPath(), "t009-" & Guid.NewGuid().ToString("N"))
-            Directory.CreateDirectory(local)
-            Try
-                Dim ftp As FTPClient = NewFtpClient()
-                Assert.Throws(Of IOException)(Sub() ftp.Download("t009-missing.txt", local & "/", "", False))
-                ftp.Quit()
-            Finally
-                Directory.Delete(local, True)
-            End Try
-        End Sub
 
         ' A folder download fails when a file of its sub-folder cannot be downloaded (the server may not
         ' read it), instead of going on in the sub-folder as if it were the folder.
@@ -135,9 +116,10 @@ Namespace ZendaZa009
             End Try
         End Sub
 
-        ' A download that the server refuses leaves the local file free for the next writer.
+        ' A download of a file that the server refuses (it is not there) fails with the server's answer
+        ' and leaves the local file free for the next writer.
         <Fact>
-        Public Sub FtpClientRefusedDownloadReleasesTheLocalFile()
+        Public Sub FtpClientRefusedDownloadFailsAndReleasesTheLocalFile()
             Dim local As String = Path.Combine(Path.GetTempPath(), "t009-" & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(local)
             Try
