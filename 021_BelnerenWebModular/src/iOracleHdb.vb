@@ -106,6 +106,7 @@ Public Class iOracleHdb
             Dim IsOrder As String
             Dim IsPrint As String
             Dim OrderAlias As String
+            Dim TableAlias As String
             Dim tableOrder As String
 
             fid = Dr.Item("fid")
@@ -131,7 +132,6 @@ Public Class iOracleHdb
             End If
             If tb <> "" And (IsDisplay = "1" Or IsPrint = "1") And tbl <> "" Then
                 tb = Trim(tb)
-                Dim TableAlias As String
                 If InStr(tb, " ") Then
                     TableAlias = Split(tb)(1)
                 Else
@@ -209,8 +209,7 @@ Public Class iOracleHdb
             End If
 
             If tb <> "" And (IsDisplay = "1" Or IsPrint = "1") And tbl <> "" Then
-                OrderAlias = tb
-                If InStr(tb, " ") Then OrderAlias = Split(tb)(1)
+                OrderAlias = TableAlias
                 tableOrder = tbl
             Else
                 OrderAlias = TableName
@@ -327,6 +326,7 @@ Public Class iOracleHdb
                 Dim IsDisplay As String
                 Dim IsOrder As String
                 Dim OrderAlias As String
+                Dim TableAlias As String
                 Dim tableOrder As String
 
                 fid = ParentDr.Item("fid")
@@ -344,7 +344,6 @@ Public Class iOracleHdb
 
                 If tb <> "" And IsDisplay = "1" And tbl <> "" Then
                     tb = Trim(tb)
-                    Dim TableAlias As String
                     If InStr(tb, " ") Then
                         TableAlias = Split(tb)(1)
                     Else
@@ -443,8 +442,7 @@ Public Class iOracleHdb
                 'END QUER PARAMETERS
 
                 If tb <> "" And IsDisplay = "1" And tbl <> "" Then
-                    OrderAlias = tb
-                    If InStr(tb, " ") Then OrderAlias = Split(tb)(1)
+                    OrderAlias = TableAlias
                     tableOrder = tbl
                 Else
                     OrderAlias = TableName
