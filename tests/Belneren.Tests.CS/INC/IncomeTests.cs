@@ -122,18 +122,25 @@ namespace Belneren.Tests.INC
             return Value(html, "hid");
         }
 
+        // The receipt form with SaveReceipt's cheque and export order of this run's customer C<run>, both
+        // offset by the auto button, not yet saved.
+        string OffsetReceipt(string form)
+        {
+            ApprovalTests.Sql("insert into cust (compid, custid, shortname, empid) values ('01', 'C" + run + "', '客戶 " + run + "', 'admin')");
+            ApprovalTests.Sql("insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'K" + run + "', 'C" + run + "', 1000, 0)");
+            ApprovalTests.Sql("insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed) values ('01', 'E" + run + "', '2026/11/05', 'C" + run + "', 1500, 1500, 0, 1500, '0')");
+            string html = Get(form);
+            html = Post(form, html, "custid", "", Inputs(html, "custid", "C" + run, "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
+            return Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
+        }
+
         // A save whose cheque item is over the cheque's remaining value is refused, and each refused save
         // gives its connection back: at most the pooled one that ran it last still shows the cheque's query.
         [Fact]
         public void ReceiptOverTheChequesRemainderIsRefusedAndGivesItsConnectionBack()
         {
-            ApprovalTests.Sql("insert into cust (compid, custid, shortname, empid) values ('01', 'C" + run + "', '客戶 " + run + "', 'admin')");
-            ApprovalTests.Sql("insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'K" + run + "', 'C" + run + "', 1000, 0)");
-            ApprovalTests.Sql("insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed) values ('01', 'E" + run + "', '2026/11/05', 'C" + run + "', 1500, 1500, 0, 1500, '0')");
             const string form = "/INC/INC010201f.aspx?npg=newload";
-            string html = Get(form);
-            html = Post(form, html, "custid", "", Inputs(html, "custid", "C" + run, "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
-            html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
+            string html = OffsetReceipt(form);
             for (int i = 0; i < 3; i++)
                 Assert.Equal("支票K" + run + "超過未沖帳金額!", Alert(Click(form, html, "Save", Inputs(html, "grid2$ctl02$amt", "1500"))));
             Assert.InRange(Convert.ToInt64(ApprovalTests.Sql("select count(*) from pg_stat_activity where pid <> pg_backend_pid() and query like '%recchkid=''K" + run + "''%'")), 0, 1);
@@ -143,13 +150,8 @@ namespace Belneren.Tests.INC
         [Fact]
         public void ReceiptWithABlankLineAmountIsRefusedAndStoresNothing()
         {
-            ApprovalTests.Sql("insert into cust (compid, custid, shortname, empid) values ('01', 'C" + run + "', '客戶 " + run + "', 'admin')");
-            ApprovalTests.Sql("insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'K" + run + "', 'C" + run + "', 1000, 0)");
-            ApprovalTests.Sql("insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed) values ('01', 'E" + run + "', '2026/11/05', 'C" + run + "', 1500, 1500, 0, 1500, '0')");
             const string form = "/INC/INC010201f.aspx?npg=newload";
-            string html = Get(form);
-            html = Post(form, html, "custid", "", Inputs(html, "custid", "C" + run, "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
-            html = Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
+            string html = OffsetReceipt(form);
             Assert.Equal("資料輸入有誤", Alert(Click(form, html, "Save", Inputs(html, "Grid1$ctl01$scredit", ""))));
             Assert.Equal(0L, Convert.ToInt64(ApprovalTests.Sql("select count(*) from incorech where compid = '01' and custid = 'C" + run + "'")));
         }
