@@ -155,7 +155,7 @@ if command -v pure-ftpd >/dev/null; then
   printf 'belneren\nbelneren\n' | pure-pw useradd belneren -u nobody -g nogroup -d "$FTP/root" -f "$FTP/passwd" >/dev/null
   pure-pw mkdb "$FTP/passwd.pdb" -f "$FTP/passwd"
   echo "== ftp 127.0.0.1:2121"
-  nohup pure-ftpd -l puredb:"$FTP/passwd.pdb" -S 127.0.0.1,2121 -D -p 30000:30050 >/dev/null 2>&1 </dev/null &
+  nohup pure-ftpd -l puredb:"$FTP/passwd.pdb" -S 127.0.0.1,2121 -p 30000:30050 >/dev/null 2>&1 </dev/null &
   echo $! > "$FTP/pure-ftpd.pid"
 fi
 

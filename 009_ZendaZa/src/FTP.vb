@@ -145,10 +145,10 @@ Public Class FTPClient
         Loop While (bytes > 0) '此循环可以检测文件传输是否完成，若没有结完，就一直接收数据
 
         '本段代码可以过滤掉一些空的文件夹和文件名字 
-        Dim fileIndex As Integer = 2
+        Dim fileIndex As Integer = 0
         Dim mes As String() = Nothing
         If _msg.IndexOf("total") = 0 Then '目录的开头一行有可能是"Total: "开头，有可能不是
-            fileIndex = 3
+            fileIndex = 1
         End If
 
         mes = _msg.Split(New [Char]() {ControlChars.Lf})
@@ -167,7 +167,9 @@ Public Class FTPClient
         Dim n As Integer = mes.Length
 
         For i As Integer = fileIndex To n - 2 '最后一行文件必须从总行数-2开始，因为最后1行是1个空行
-            pathList.Add(mes(i).TrimEnd(New [Char]() {ControlChars.Cr}))
+            Dim line As String = mes(i).TrimEnd(New [Char]() {ControlChars.Cr})
+            If line.EndsWith(" .") OrElse line.EndsWith(" ..") Then Continue For '有的服务器会列出 . 与 ..
+            pathList.Add(line)
         Next
 
         Return pathList
