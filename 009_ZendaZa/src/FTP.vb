@@ -408,6 +408,7 @@ Public Class FTPClient
             End If
             SetTransferMode(True)
 
+            Dim curDir As String = _remotePath
             ChDir(P_remoteFolder)
 
             Dim path As ArrayList = GetDir()
@@ -435,6 +436,7 @@ Public Class FTPClient
                 Next
             End If
 
+            ChDir(curDir) '回到原来的目录
             Return Dirs
         Catch ex As Exception
             Throw

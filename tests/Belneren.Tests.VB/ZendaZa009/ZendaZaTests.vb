@@ -185,6 +185,25 @@ Namespace ZendaZa009
             End Try
         End Sub
 
+        ' Listing the folders of a folder leaves the client where it was, so the next call with the same
+        ' relative folder lists that folder again.
+        <Fact>
+        Public Sub FtpClientListsTheFilesOfAFolderAfterItsFolders()
+            Dim remote As String = "/tmp/belneren-ftp/root/t009d"
+            Directory.CreateDirectory(Path.Combine(remote, "sub"))
+            File.WriteAllText(Path.Combine(remote, "a.txt"), "a")
+            Try
+                Dim ftp As FTPClient = NewFtpClient()
+                Dim dirs As ArrayList = ftp.GetDirs("t009d")
+                Dim files As ArrayList = ftp.GetFiles("t009d")
+                ftp.Quit()
+                Assert.Equal(New Object() {"sub"}, dirs.ToArray())
+                Assert.Equal(New Object() {"a.txt"}, files.ToArray())
+            Finally
+                Directory.Delete(remote, True)
+            End Try
+        End Sub
+
         ' A product added to the product list is saved to aplist.xml and read back by a new
         ' DataSchema.
         <Fact>
