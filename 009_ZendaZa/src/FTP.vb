@@ -189,6 +189,7 @@ Public Class FTPClient
             End If
             SetTransferMode(True)
 
+            Dim curDir As String = _remotePath
             ChDir(P_remoteFolder)
 
             Dim path As ArrayList = GetDir()
@@ -217,7 +218,7 @@ Public Class FTPClient
                 Next
             End If
 
-            UpDir()
+            ChDir(curDir) '回到原来的目录
             Return Dirs
         Catch ex As Exception
             Throw
@@ -456,6 +457,7 @@ Public Class FTPClient
             If Not Directory.Exists(P_localPath + P_remoteFolder) Then
                 Directory.CreateDirectory(P_localPath + P_remoteFolder)
             End If
+            Dim curDir As String = _remotePath
             ChDir(P_remoteFolder)
 
             Dim path As ArrayList = GetDir()
@@ -485,7 +487,7 @@ Public Class FTPClient
                 Next
 
             End If
-            UpDir()
+            ChDir(curDir) '回到原来的目录
         Catch ex As Exception
             Throw
         End Try
@@ -613,6 +615,7 @@ Public Class FTPClient
                 Login()
             End If
             SetTransferMode(True)
+            Dim curDir As String = _remotePath
             ChDir(P_remoteFolder)
 
             Dim path As ArrayList = GetDir()
@@ -642,7 +645,7 @@ Public Class FTPClient
 
             End If
 
-            UpDir()
+            ChDir(curDir) '回到原来的目录
         Catch ex As Exception
             Throw
         End Try

@@ -185,21 +185,32 @@ Namespace ZendaZa009
             End Try
         End Sub
 
-        ' Listing the folders of a folder leaves the client where it was, so the next call with the same
-        ' relative folder lists that folder again.
-        <Fact>
-        Public Sub FtpClientListsTheFilesOfAFolderAfterItsFolders()
+        ' Listing, downloading or counting a folder leaves the client where it was, so the next call with a
+        ' relative folder finds it, also after a folder two levels down.
+        <Theory>
+        <InlineData("dirs", "t009d")>
+        <InlineData("files", "t009d/sub")>
+        <InlineData("download", "t009d/sub")>
+        <InlineData("count", "t009d/sub")>
+        Public Sub FtpClientIsBackInItsFolderAfterAFolderCall(ByVal action As String, ByVal folder As String)
             Dim remote As String = "/tmp/belneren-ftp/root/t009d"
             Directory.CreateDirectory(Path.Combine(remote, "sub"))
             File.WriteAllText(Path.Combine(remote, "a.txt"), "a")
+            Dim local As String = Path.Combine(Path.GetTempPath(), "t009-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(local)
             Try
                 Dim ftp As FTPClient = NewFtpClient()
-                Dim dirs As ArrayList = ftp.GetDirs("t009d")
+                Select Case action
+                    Case "dirs" : ftp.GetDirs(folder)
+                    Case "files" : ftp.GetFiles(folder)
+                    Case "download" : ftp.Download(folder, local & "/")
+                    Case "count" : ftp.Sum_File(folder, 0)
+                End Select
                 Dim files As ArrayList = ftp.GetFiles("t009d")
                 ftp.Quit()
-                Assert.Equal(New Object() {"sub"}, dirs.ToArray())
                 Assert.Equal(New Object() {"a.txt"}, files.ToArray())
             Finally
+                Directory.Delete(local, True)
                 Directory.Delete(remote, True)
             End Try
         End Sub
