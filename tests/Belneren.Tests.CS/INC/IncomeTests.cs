@@ -97,14 +97,31 @@ namespace Belneren.Tests.INC
             return values.ToArray();
         }
 
+        // This run's customer C<run> with its cheque K<run> of 1000 and its export order E<run> of 1500, still owed.
+        void ReceiptCustomer()
+        {
+            ApprovalTests.Sql("insert into cust (compid, custid, shortname, empid) values ('01', 'C" + run + "', '客戶 " + run + "', 'admin')");
+            ApprovalTests.Sql("insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'K" + run + "', 'C" + run + "', 1000, 0)");
+            ApprovalTests.Sql("insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed) values ('01', 'E" + run + "', '2026/11/05', 'C" + run + "', 1500, 1500, 0, 1500, '0')");
+        }
+
+        // This run's vendor V<run> with its open cheque P<run> of 800 paid to it and the asset M<run> of 800 it
+        // sold (a payable source of kind '02'); returns V<run>.
+        string PaymentVendor()
+        {
+            string vend = "V" + run;
+            ApprovalTests.Sql("insert into vend (compid, vendid, shortname) values ('01', '" + vend + "', '廠商一')");
+            ApprovalTests.Sql("insert into astpaychk (compid, paychkid, vendid, chkval, scredit) values ('01', 'P" + run + "', '" + vend + "', 800, 0)");
+            ApprovalTests.Sql("insert into assmeans (compid, meansid, meansname, qty, purchasedate, vendid, purchaseamt) values ('01', 'M" + run + "', '影印機', 1, '2026/11/10', '" + vend + "', 800)");
+            return vend;
+        }
+
         // Offsets the cheque of 1000 of this run's customer C<run> against its export order E<run> (of 1500,
         // still owed; a saved offset uses both up) and returns the receipt's number; a save whose offset
         // amount does not match the total is refused.
         string SaveReceipt()
         {
-            ApprovalTests.Sql("insert into cust (compid, custid, shortname, empid) values ('01', 'C" + run + "', '客戶 " + run + "', 'admin')");
-            ApprovalTests.Sql("insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'K" + run + "', 'C" + run + "', 1000, 0)");
-            ApprovalTests.Sql("insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed) values ('01', 'E" + run + "', '2026/11/05', 'C" + run + "', 1500, 1500, 0, 1500, '0')");
+            ReceiptCustomer();
             const string form = "/INC/INC010201f.aspx?npg=newload";
             string html = Get(form);
             Assert.StartsWith("OC", Value(html, "hid"));
@@ -126,9 +143,7 @@ namespace Belneren.Tests.INC
         // offset by the auto button, not yet saved.
         string OffsetReceipt(string form)
         {
-            ApprovalTests.Sql("insert into cust (compid, custid, shortname, empid) values ('01', 'C" + run + "', '客戶 " + run + "', 'admin')");
-            ApprovalTests.Sql("insert into astrecchk (compid, recchkid, custid, chkval, scredit) values ('01', 'K" + run + "', 'C" + run + "', 1000, 0)");
-            ApprovalTests.Sql("insert into porexporth (compid, hid, ddate, custid, amt, credit, scredit, ncredit, closed) values ('01', 'E" + run + "', '2026/11/05', 'C" + run + "', 1500, 1500, 0, 1500, '0')");
+            ReceiptCustomer();
             string html = Get(form);
             html = Post(form, html, "custid", "", Inputs(html, "custid", "C" + run, "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
             return Post(form, html, "autobtn", "", Inputs(html, "autobtn", "autobtn"));
@@ -183,10 +198,7 @@ namespace Belneren.Tests.INC
         [Fact]
         public void PaymentOffsetIsSavedAndShownByTheVendorReportsAndAMismatchIsRefused()
         {
-            string vend = "V" + run;
-            ApprovalTests.Sql("insert into vend (compid, vendid, shortname) values ('01', '" + vend + "', '廠商一')");
-            ApprovalTests.Sql("insert into astpaychk (compid, paychkid, vendid, chkval, scredit) values ('01', 'P" + run + "', '" + vend + "', 800, 0)");
-            ApprovalTests.Sql("insert into assmeans (compid, meansid, meansname, qty, purchasedate, vendid, purchaseamt) values ('01', 'M" + run + "', '影印機', 1, '2026/11/10', '" + vend + "', 800)");
+            string vend = PaymentVendor();
             const string form = "/INC/INC010202f.aspx?npg=newload";
             string html = Get(form);
             Assert.StartsWith("OP", Value(html, "hid"));
@@ -214,10 +226,7 @@ namespace Belneren.Tests.INC
         [Fact]
         public void PaymentWithABlankLineAmountIsRefusedAndStoresNothing()
         {
-            string vend = "V" + run;
-            ApprovalTests.Sql("insert into vend (compid, vendid, shortname) values ('01', '" + vend + "', '廠商一')");
-            ApprovalTests.Sql("insert into astpaychk (compid, paychkid, vendid, chkval, scredit) values ('01', 'P" + run + "', '" + vend + "', 800, 0)");
-            ApprovalTests.Sql("insert into assmeans (compid, meansid, meansname, qty, purchasedate, vendid, purchaseamt) values ('01', 'M" + run + "', '影印機', 1, '2026/11/10', '" + vend + "', 800)");
+            string vend = PaymentVendor();
             const string form = "/INC/INC010202f.aspx?npg=newload";
             string html = Get(form);
             html = Post(form, html, "vendid", "", Inputs(html, "vendid", vend, "ddate1", "2026/11/01", "ddate2", "2026/11/30"));
